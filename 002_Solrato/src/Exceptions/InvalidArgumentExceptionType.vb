@@ -1,0 +1,22 @@
+Namespace Exceptions
+
+
+#Region " enums "
+    ''' <summary>
+    ''' Values start at zero, so IsNull is also the default value.
+    ''' </summary>
+    Public Enum InvalidArgumentExceptionType
+        IsNull
+        OutOfRange
+        DoesNotImplementIComparable
+        KeyDoesNotExist
+        KeyAlreadyExist
+        ObjectDoesNotExist
+        InvalidFormat
+        ToFewValues
+        FileDoesNotExist
+    End Enum
+#End Region
+
+
+End Namespace

@@ -1,0 +1,12 @@
+Namespace Expression
+	
+	''' <summary>
+	''' Whether a parameter is adjusted by the fit or held at its value.
+	''' </summary>
+	Public Enum ParameterFitType
+		
+		Fit
+		Constant
+	End Enum
+	
+End Namespace

@@ -1,0 +1,36 @@
+Option Strict On
+
+Imports System.Reflection
+
+
+Public Module Util
+    
+    
+    ''' <summary>
+    ''' Accepts 1 to 6 characters: a letter first, then letters, digits or underscores.
+    ''' Char.IsLetter also accepts non-ASCII letters. On failure, errorMessage is set and False
+    ''' is returned.
+    ''' </summary>
+    Public Function VerifyParameterName(ByVal parameterName As String, ByRef errorMessage As String) As Boolean
+        If ((String.IsNullOrEmpty(parameterName)) _
+                    OrElse (parameterName.Length = 0)) Then
+            errorMessage = "Parameter name missing."
+            Return False
+        ElseIf (parameterName.Length > 6) Then
+            errorMessage = "Parameter name too long. Enter a name using 1-<VARIABLE> characters.".Replace("<VARIABLE>", 6.ToString)
+            Return False
+        ElseIf (Not(Char.IsLetter(parameterName.Chars(0)))) Then
+            errorMessage = "The name must begin with a letter."
+            Return False
+        Else
+            Dim c As Char
+            For Each c In parameterName.ToCharArray
+                If (Not (Char.IsLetterOrDigit(c) Or (c = "_"c))) Then
+                    errorMessage = "The name must not contain the character '<VARIABLE>'.".Replace("<VARIABLE>", c)
+                    Return False
+                End If
+            Next c
+            Return True
+        End If
+    End Function
+End Module

@@ -1,0 +1,45 @@
+''' <summary>
+''' This is a plain holder for one report print section. No value is checked on assignment.
+''' </summary>
+Public Class PrintSection
+
+    ''' <summary>
+    ''' "Uninitialized" and PrintInclusionStatus.Uninitialized remain until the owner assigns
+    ''' real values.
+    ''' </summary>
+    Protected _sectionName As String = "Uninitialized"
+    Protected _sectionDisplayName As String = "Uninitialized"
+    Protected _inclusion As PrintInclusionStatus = PrintInclusionStatus.Uninitialized
+
+    Public Property SectionName() As String
+        Get
+            SectionName = _sectionName
+        End Get
+        Set(ByVal value As String)
+            _sectionName = value
+        End Set
+    End Property
+
+    Public Property SectionDisplayName() As String
+        Get
+            SectionDisplayName = _sectionDisplayName
+        End Get
+        Set(ByVal value As String)
+            _sectionDisplayName = value
+        End Set
+    End Property
+
+    Public Property Inclusion() As PrintInclusionStatus
+        Get
+            Inclusion = _inclusion
+        End Get
+        Set(ByVal value As PrintInclusionStatus)
+            _inclusion = value
+        End Set
+    End Property
+
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' PDF is the only save-as format declared.
+''' </summary>
+Public Enum PreviewSaveAsFormats
+  PDF
+End Enum

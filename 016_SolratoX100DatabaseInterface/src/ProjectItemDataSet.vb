@@ -1,0 +1,2 @@
+Partial Class ProjectItemDataSet
+End Class

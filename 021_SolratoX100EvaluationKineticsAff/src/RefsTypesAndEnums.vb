@@ -1,0 +1,42 @@
+#Region "Enums"
+
+
+''' <summary>
+''' Members get implicit values 0 to 4. Reordering them changes any stored or compared integer
+''' value.
+''' </summary>
+Public Enum QCResultColor
+	Green
+	Yellow
+	Red
+	Blue
+	None
+End Enum
+
+''' <summary>
+''' Values run 0 to 5. The last three members combine two of the first three.
+''' </summary>
+Public Enum UValueDirection
+	ka
+	kd
+	Rmax
+	kakd
+	kaRmax
+	kdRmax
+End Enum
+
+#End Region
+
+''' <summary>
+''' Each wizard step that needs to store settings in wizard settings should implement IWizStep. 
+''' The save method can then be called by the wizard control for each wizard step.
+''' </summary>
+''' <remarks></remarks>
+Friend Interface IWizStep
+
+	Function OnNext() As Boolean
+	Function OnBack() As Boolean
+	Sub SaveWizStepSettings(ByVal wizardSettings As WizardSettingsItem)
+	Sub LoadWizStepSettings(ByVal wizardSettings As WizardSettingsItem)
+
+End Interface

@@ -1,0 +1,7 @@
+''' <summary>
+''' Selects whether the window shows solvent correction settings or results.
+''' </summary>
+Friend Enum WindowMode
+    Settings
+    Results
+End Enum

@@ -1,0 +1,9 @@
+''' <summary>
+''' Values are implicit, so QCPlot is zero and the default of unset fields.
+''' </summary>
+Friend Enum EvaluationPlotType
+    QCPlot
+    ResultPlot
+    CleanScreen
+    BindingLevelScreen
+End Enum

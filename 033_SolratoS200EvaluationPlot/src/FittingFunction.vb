@@ -1,0 +1,7 @@
+''' <summary>
+''' Linear is zero and thus the value of an unset field.
+''' </summary>
+Friend Enum FittingFunction
+    Linear
+    Parameter
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' AllSettings has value 0, so an unset SettingsMode reads as AllSettings.
+''' </summary>
+Public Enum SettingsMode
+    AllSettings
+    ReducedSettings
+End Enum
