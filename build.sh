@@ -1,0 +1,42 @@
+#!/usr/bin/env bash
+# Installs what the build needs, builds the native stand-ins in stubs/ and the solution into bin/,
+# then runs the tests under Mono and Xvfb. Last line: "N passed, N failed".
+set -euo pipefail
+cd "$(dirname "$0")"
+root=$(pwd)
+
+need=()
+command -v mono >/dev/null || need+=(mono-complete)
+command -v xvfb-run >/dev/null || need+=(xvfb)
+command -v xauth >/dev/null || need+=(xauth)
+command -v gcc >/dev/null || need+=(gcc)
+if [ ${#need[@]} -gt 0 ]; then
+  export DEBIAN_FRONTEND=noninteractive
+  apt-get update -q >/dev/null
+  apt-get install -y -q "${need[@]}" >/dev/null
+fi
+
+# Native stand-ins: every stubs/native/<name>/ folder of C files becomes bin/native/lib<name>.so
+mkdir -p bin/native
+for dir in stubs/native/*/; do
+  [ -d "$dir" ] || continue
+  name=$(basename "$dir")
+  gcc -shared -fPIC -O2 -Wall -Wno-unused -o "bin/native/lib$name.so" "$dir"*.c -lm
+done
+
+dotnet build Solrato.sln -nologo -v:q -clp:ErrorsOnly
+
+bash run.sh --config >/dev/null
+runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 2>/dev/null || true)
+[ -n "$runner" ] || { dotnet restore tests/Solrato.Tests.vbproj -nologo -v:q >/dev/null; runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48; }
+set +e
+MONO_TEST=1 bash run.sh --exec mono "$runner/xunit.console.exe" bin/Solrato.Tests.dll -noshadow -parallel none -noappdomain > bin/tests.log 2>&1
+status=$?
+set -e
+grep -vE '^\s*$' bin/tests.log | tail -40
+line=$(grep -E 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+' bin/tests.log | tail -1 || true)
+total=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$line"); failed=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$line"); errors=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$line"); skipped=$(sed -E 's/.*Skipped: ([0-9]+).*/\1/' <<<"$line")
+if [ -z "$line" ]; then echo "0 passed, 1 failed"; exit 1; fi
+failed=$((failed + errors))
+echo "$((total - failed - skipped)) passed, $failed failed"
+[ "$status" -eq 0 ] && [ "$failed" -eq 0 ]

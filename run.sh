@@ -1,0 +1,45 @@
+#!/usr/bin/env bash
+# Starts one of the programs under Mono: bash run.sh x100|s200|kinsummary|helpnavigator|logon [args]
+# (Xvfb when no DISPLAY is set). "--config" only writes bin/mono.config; "--exec CMD ..." runs CMD in the same setting.
+set -euo pipefail
+root=$(cd "$(dirname "$0")" && pwd)
+bin="$root/bin"
+
+# Native stand-in (stubs/native/<folder>) for each Windows DLL name the code declares.
+natives=(
+  "kernel32 kernel32" "kernel32.dll kernel32" "user32 user32" "user32.dll user32" "gdi32 gdi32" "gdi32.dll gdi32"
+  "winspool.drv winspool" "comdlg32.dll comdlg32" "msvcrt.dll msvcrt" "msvcrt msvcrt"
+  "Bvbutl.DLL bvbutl" "SolraTo1.DLL solrato1" "BData2.DLL bdata2" "Bmath2.DLL bmath2" "BChart5.ocx bchart5"
+)
+mkdir -p "$bin"
+{
+  echo "<configuration>"
+  for n in "${natives[@]}"; do
+    read -r dll lib <<<"$n"
+    [ -f "$bin/native/lib$lib.so" ] && echo "	<dllmap dll=\"i:$dll\" target=\"$bin/native/lib$lib.so\" os=\"!windows\"/>"
+  done
+  sed -e '/<\/\?configuration>/d' /etc/mono/config
+  echo "</configuration>"
+} > "$bin/mono.config"
+export MONO_CONFIG="$bin/mono.config" MONO_IOMAP=all
+
+case "${1:-}" in
+  --config) exit 0 ;;
+  --exec) shift; cmd=("$@") ;;
+  x100) exe=Solrato.X100.Evaluation.exe ;;
+  s200) exe=Solrato.S200.Evaluation.Main.exe ;;
+  kinsummary) exe=Solrato.S200.KinSummary.exe ;;
+  helpnavigator) exe=Solrato.X100.HelpNavigator.exe ;;
+  logon) exe=Logon.exe ;;
+  *) echo "usage: bash run.sh x100|s200|kinsummary|helpnavigator|logon [args]" >&2; exit 2 ;;
+esac
+if [ -z "${cmd+x}" ]; then
+  [ -f "$bin/$exe" ] || { echo "$1 is not in the build yet ($exe missing; run bash build.sh)" >&2; exit 1; }
+  shift
+  cmd=(mono "$bin/$exe" "$@")
+  cd "$bin"
+fi
+if [ -z "${DISPLAY:-}" ]; then
+  exec xvfb-run -a -s "-screen 0 1280x1024x24" "${cmd[@]}"
+fi
+exec "${cmd[@]}"
