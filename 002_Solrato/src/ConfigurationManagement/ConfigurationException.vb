@@ -79,7 +79,7 @@ Namespace ConfigurationManagement
     ''' <remarks>
     ''' </remarks>
     ''' -----------------------------------------------------------------------------
-    Public Sub New(ByVal type As ConfigurationExceptionType, ByVal arguments As String())
+    Public Sub New(ByVal type As ConfigurationExceptionType, ByVal ParamArray arguments As String())
       ' Only the category name is passed as the message. Any formatting of the arguments into it
       ' is left to the base class.
       MyBase.New(type.ToString(), arguments)

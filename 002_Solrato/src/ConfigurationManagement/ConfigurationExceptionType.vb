@@ -25,6 +25,16 @@ Namespace ConfigurationManagement
         NoFilePath
         InvalidSectionHandlerDefinition
         SectionDoesNotImplementIXmlSerializable
+        CannotReadFile
+        CouldNotAddSection
+        CouldNotUpdateSetting
+        InvalidXmlContent
+        ItemNotSerializable
+        KeyDoesNotExist
+        SectionAlreadyContainsKey
+        SectionAlreadyExists
+        SectionDoesNotExist
+        SettingAlreadyExists
     End Enum
 
 

@@ -713,7 +713,7 @@ Namespace ConfigurationManagement
             startPath = Application.StartupPath
 
 
-            value = Me.GetSetting(name, callingAssembly, callingAssemblyLocation, callingAssemblyname)
+            value = Me.GetSetting(name, callingAssembly, assemblyPath, callingAssemblyname)
 
             If Not value Is Nothing Then
                 Dim index As Integer
@@ -751,7 +751,7 @@ Namespace ConfigurationManagement
             startPath = Application.StartupPath
 
 
-            value = Me.GetSetting(name, callingAssembly, callingAssemblyLocation, callingAssemblyname)
+            value = Me.GetSetting(name, callingAssembly, assemblyPath, callingAssemblyname)
 
             ' Placeholders are resolved only in configured values. defaultValue is returned as
             ' given, with no replacement.
@@ -799,7 +799,7 @@ Namespace ConfigurationManagement
             basePath = AppDomain.CurrentDomain.BaseDirectory
             startPath = Application.StartupPath
 
-            value = Me.GetSetting(name, callingAssembly, callingAssemblyLocation, callingAssemblyname)
+            value = Me.GetSetting(name, callingAssembly, Path.GetDirectoryName(callingAssemblyLocation), callingAssemblyname)
 
             If Not value Is Nothing Then
                 Dim index As Integer
@@ -839,7 +839,7 @@ Namespace ConfigurationManagement
             startPath = Application.StartupPath
 
 
-            value = Me.GetSetting(name, callingAssembly, callingAssemblyLocation, callingAssemblyname)
+            value = Me.GetSetting(name, callingAssembly, Path.GetDirectoryName(callingAssemblyLocation), callingAssemblyname)
 
             If Not value Is Nothing Then
                 Dim index As Integer
@@ -886,10 +886,10 @@ Namespace ConfigurationManagement
 
             callingAssembly = Assembly.GetCallingAssembly()
             callingAssemblyLocation = callingAssembly.Location
-            ' Splits at the last "\". C:\App\Bin\Foo.dll gives "Foo.dll.config" and "C:\App\Bin",
-            ' the same as the Path-based split used elsewhere.
-            callingAssemblyname = callingAssemblyLocation.Substring(callingAssemblyLocation.LastIndexOf("\") + 1) & ".config"
-            callingAssemblyLocation = callingAssemblyLocation.Substring(0, callingAssemblyLocation.LastIndexOf("\"))
+            ' C:\App\Bin\Foo.dll gives "Foo.dll.config" and "C:\App\Bin", the same as the
+            ' Path-based split used elsewhere.
+            callingAssemblyname = Path.GetFileName(callingAssemblyLocation) & ".config"
+            callingAssemblyLocation = Path.GetDirectoryName(callingAssemblyLocation)
 
             If (_log.IsDebugEnabled) Then
                 _log.Debug("GetSection: CallingAssemblyConfigName=" & callingAssemblyname & "  location:" & callingAssemblyLocation)

@@ -571,8 +571,8 @@ Public Class ExceptionManager
         ' types use the framework assembly's config.
         If (exceptionTypeName.StartsWith("Solrato")) Then
             aLocation = System.Reflection.Assembly.GetAssembly(exception.GetType()).Location
-            aConfigName = IO.Path.GetFileName(aLocation) + ".config"
-            aLocation = IO.Path.GetDirectoryName(aLocation)
+            aConfigName = System.IO.Path.GetFileName(aLocation) + ".config"
+            aLocation = System.IO.Path.GetDirectoryName(aLocation)
         Else
             aConfigName = ConfigurationManager.Instance.FrameworkAssamblyConfigName
             aLocation = ConfigurationManager.Instance.FrameworkAssemblyLocation

@@ -109,7 +109,7 @@ Namespace ExceptionManagement
         ''' <param name="arguments">
         ''' The arguments used to substitude the place holders in the exception text.
         ''' </param>
-        Public Sub New(ByVal type As String, ByVal arguments() As String)
+        Public Sub New(ByVal type As String, ByVal ParamArray arguments() As String)
             ' Will use Error level mapped to MessageBoxIcon.Error
             MyBase.New(type)
             myType = type

@@ -30,7 +30,7 @@ Namespace Exceptions
 			MyBase.New(exception)
 		End Sub
 
-		Public Sub New(ByVal type As InstantiationExceptionType, ByVal arguments As String())
+		Public Sub New(ByVal type As InstantiationExceptionType, ByVal ParamArray arguments As String())
 			MyBase.New(type.ToString(), arguments)
 		End Sub
 

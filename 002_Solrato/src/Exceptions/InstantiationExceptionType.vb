@@ -14,6 +14,12 @@ Namespace Exceptions
         MethodAccessException
         ClassDoesNotImplementInterface
         InvalidApplicationArgument
+        CannotInstantiateType
+        FailedToFindOrOpenAssembly
+        MethodAccessDenied
+        MethodNotDefinedForInterface
+        MethodNotFound
+        MethodThrowsException
     End Enum
 #End Region
 

@@ -29,7 +29,7 @@ Namespace Exceptions
 			MyBase.New(type.ToString(), exception)
 		End Sub
 
-		Public Sub New(ByVal type As InvalidArgumentExceptionType, ByVal arguments As String())
+		Public Sub New(ByVal type As InvalidArgumentExceptionType, ByVal ParamArray arguments As String())
 			MyBase.New(type.ToString(), arguments)
 		End Sub
 	End Class

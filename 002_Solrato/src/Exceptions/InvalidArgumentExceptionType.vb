@@ -15,6 +15,15 @@ Namespace Exceptions
         InvalidFormat
         ToFewValues
         FileDoesNotExist
+        ArrayIndexOutOfRange
+        DuplicateItem
+        DuplicateKey
+        InvalidArgument_AlreadyExists
+        InvalidArgument_NotFound
+        InvalidDirectory
+        InvalidProperty
+        KeyNotFound
+        XmlNodeExpected
     End Enum
 #End Region
 

@@ -269,7 +269,7 @@ Namespace MessageManagement
 			End If
 		End Sub
 
-		Public Overloads Function ShowDialog(ByVal owner As Form, ByVal sectionName As String, ByVal messageKey As String, ByVal arguments() As String) As DialogResult
+		Public Overloads Function ShowDialog(ByVal owner As Form, ByVal sectionName As String, ByVal messageKey As String, ByVal ParamArray arguments() As String) As DialogResult
 			Dim configFileName As String
 			Dim callingAssemblyLocation As String = System.Reflection.Assembly.GetCallingAssembly().Location
 			configFileName = Path.GetFileName(callingAssemblyLocation) + ".config"

@@ -28,7 +28,7 @@ Namespace XmlManagement
             MyBase.New(exception)
         End Sub
 
-        Public Sub New(ByVal type As XmlManagementExceptionType, ByVal arguments As String())
+        Public Sub New(ByVal type As XmlManagementExceptionType, ByVal ParamArray arguments As String())
             MyBase.New(type.ToString(), arguments)
         End Sub
 

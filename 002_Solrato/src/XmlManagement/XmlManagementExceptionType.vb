@@ -18,6 +18,9 @@ Namespace XmlManagement
         InvalidChildNodeType
         InvalidOwnerDocument
         DublicateChildrenNames
+        DuplicateSettingFound
+        InvalidXml
+        XmlManagement_CannotWriteXmlFile
     End Enum
 
 #End Region

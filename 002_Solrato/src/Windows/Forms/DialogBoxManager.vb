@@ -88,6 +88,8 @@ Public Class DialogBoxManager
                 Dim curForm As Form
 				currentProcess = Process.GetCurrentProcess
 				curForm = CType(Control.FromHandle(currentProcess.MainWindowHandle), Form)
+				' Mono gives no main window handle; its first open form is the main window.
+				If curForm Is Nothing AndAlso Application.OpenForms.Count > 0 Then curForm = Application.OpenForms(0)
 
 				Do While Not (curForm.ParentForm Is Nothing)
 					curForm = curForm.ParentForm

@@ -1,0 +1,113 @@
+Imports System.Windows.Forms
+Imports Solrato.ConfigurationManagement
+Imports Solrato.ConfigurationManagement.Configuration
+Imports Solrato.ExceptionManagement
+Imports Solrato.IO
+Imports Solrato.Windows.Forms
+Imports Solrato.XmlManagement
+
+Public Class SolratoTests
+
+    ' Hands the first visible form other than owner to handle, from a timer on the dialog's thread.
+    Private Shared Function WhenShown(owner As Form, handle As Action(Of Form)) As System.Windows.Forms.Timer
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f IsNot owner AndAlso f.Visible)
+                                   If dialog Is Nothing Then Return
+                                   timer.Stop()
+                                   handle(dialog)
+                               End Sub
+        timer.Start()
+        Return timer
+    End Function
+
+    Private Shared Function ButtonTexts(dialog As Form) As String
+        Return String.Join("|", dialog.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).Select(Function(b) b.Text))
+    End Function
+
+    <Fact>
+    Public Sub ExceptionDialogShowsMessageWithDetails()
+        Dim shown As String = Nothing, details As String = Nothing
+        Using owner As New Form()
+            owner.Show()
+            Using WhenShown(owner, Sub(dialog)
+                                       shown = dialog.GetType().Name & ": " & dialog.Text & ": " & ButtonTexts(dialog)
+                                       Dim buttons = dialog.Controls.OfType(Of Button)().ToList()
+                                       buttons.First(Function(b) b.Text = "Show Details").PerformClick()
+                                       details = dialog.Controls.OfType(Of TextBox)().Single().Text
+                                       buttons.First(Function(b) b.Text = "Close").PerformClick()
+                                   End Sub)
+                ExceptionManager.Instance.ShowDialog(owner, New SolratoException("Disk is full", New IOException("write failed")))
+            End Using
+        End Using
+        ' "Show Details" is there because Solrato.dll.config sets showDetailedMessage to yes.
+        Assert.Equal("ExceptionDialogBox: Error: Show Details|Save Details|Close", shown)
+        Assert.StartsWith("Disk is full", details)
+        Assert.Contains("write failed", details)
+    End Sub
+
+    <Fact>
+    Public Sub MessageDialogBoxReturnsTheClickedButton()
+        Dim shown As String = Nothing
+        Dim result As DialogResult
+        Using owner As New Form()
+            owner.Show()
+            Using WhenShown(owner, Sub(dialog)
+                                       shown = dialog.Text & ": " & ButtonTexts(dialog)
+                                       dialog.Controls.OfType(Of Button)().First(Function(b) b.Text = "No").PerformClick()
+                                   End Sub)
+                ' Without an owner the dialog goes over DialogBoxManager's main form.
+                result = MessageDialogBox.ShowDialog("Curves", "Delete the selected curves?", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            End Using
+        End Using
+        Assert.Equal("Curves: Yes|No", shown)
+        Assert.Equal(DialogResult.No, result)
+    End Sub
+
+    ' The section comes from Solrato.Tests.dll.config beside this test assembly.
+    <Fact>
+    Public Sub GetSectionReadsTheCallersDllConfig()
+        Dim section = CType(ConfigurationManager.Instance.GetSection("Solrato.Tests/plot"), XmlSection)
+        Assert.Equal("Response (RU)", section.GetString("axisTitle"))
+    End Sub
+
+    <Fact>
+    Public Sub TransactedFileWriterCommitsAndRollsBack()
+        Dim fileName = Path.Combine(Path.GetTempPath(), "transacted-" & Guid.NewGuid().ToString("N") & ".txt")
+        Dim writer As New TransactedFileWriter(fileName, TransactedFileWriterModes.CreateNew)
+        Try
+            File.WriteAllText(writer.BeginTransaction(), "committed")
+            writer.EndTransaction(TransactionEndTypes.Commit)
+            File.WriteAllText(writer.BeginTransaction(), "discarded")
+            writer.EndTransaction(TransactionEndTypes.Rollback)
+            Assert.Equal("committed", File.ReadAllText(writer.TempFileName))
+
+            Dim reader As New TransactedFileReader(fileName)
+            Assert.Equal("committed", File.ReadAllText(reader.TempFileName))
+            reader.Close()
+        Finally
+            writer.Close()
+            File.Delete(fileName)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub IniConfigurationSavesAndReadsSettings()
+        Dim fileName = Path.Combine(Path.GetTempPath(), "ini-" & Guid.NewGuid().ToString("N") & ".ini")
+        File.WriteAllText(fileName, "[Plot]" & vbCrLf & "Color=Red" & vbCrLf)
+        Try
+            Dim config As New IniConfiguration("test.ini", fileName, False)
+            Assert.Equal("Red", config.GetSetting("plot/color"))
+            config.UpdateSetting("Plot/Color", "Blue")
+            config.AddSetting("Plot/Width", "2")
+            config.SaveConfiguration()
+
+            Dim reread As New IniConfiguration("test.ini", fileName, True)
+            Assert.Equal("Blue", reread.GetSetting("Plot/Color"))
+            Assert.Equal("2", reread.GetSetting("Plot/Width"))
+        Finally
+            File.Delete(fileName)
+        End Try
+    End Sub
+
+End Class
