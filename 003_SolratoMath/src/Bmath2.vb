@@ -150,7 +150,7 @@ Module Bmath2
     ' These functions give access to curve (function, non linear-fitting) handling
 
     ' Calculate a curve reading a specified function description
-    Public Declare Function mCrvExprCalculate Lib "Bmath2.DLL" (ByRef lpszFuncDescr As String, ByRef lpszPrmDescr As String, ByVal nNumPrm As Integer, ByRef lprPrm As Double, ByVal nNumPts As Integer, ByVal hX As Integer, ByRef lphY As Integer) As Integer
+    Public Declare Function mCrvExprCalculate Lib "Bmath2.DLL" (<MarshalAs(UnmanagedType.LPStr)> ByRef lpszFuncDescr As String, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszPrmDescr As String, ByVal nNumPrm As Integer, ByRef lprPrm As Double, ByVal nNumPts As Integer, ByVal hX As Integer, ByRef lphY As Integer) As Integer
 
     ''' <summary>
     ''' Works like mCrvExprCalculate, but the model comes from a function in a DLL. Pass the first
@@ -163,15 +163,15 @@ Module Bmath2
     ' BM_ODE,
 
     ' Calculate a curve from an ordinary differential equation
-    Public Declare Function mCrvODECalculateComp Lib "Bmath2.DLL" (ByRef lpszFuncDescr As String, ByRef lpszPrmDescr As String, ByVal nNumPts As Integer, ByVal hX As Integer, ByRef lphY As Integer, ByVal nMaxComp As Integer, ByRef lphCompArr As Integer) As Integer
+    Public Declare Function mCrvODECalculateComp Lib "Bmath2.DLL" (<MarshalAs(UnmanagedType.LPStr)> ByRef lpszFuncDescr As String, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszPrmDescr As String, ByVal nNumPts As Integer, ByVal hX As Integer, ByRef lphY As Integer, ByVal nMaxComp As Integer, ByRef lphCompArr As Integer) As Integer
     ' Calculate a curve reading a specified description of a RIODE model
-    Public Declare Function mCrvRIODECalculate Lib "Bmath2.DLL" (ByRef lpszModel As String, ByVal nNumPts As Integer, ByVal hX As Integer, ByRef lphY As Integer) As Integer
+    Public Declare Function mCrvRIODECalculate Lib "Bmath2.DLL" (<MarshalAs(UnmanagedType.LPStr)> ByRef lpszModel As String, ByVal nNumPts As Integer, ByVal hX As Integer, ByRef lphY As Integer) As Integer
 
     ''' <summary>
     ''' Unlike mCrvODECalculateComp, which takes nMaxComp by value, the component count goes by
     ''' reference here, so the library can write to it.
     ''' </summary>
-    Public Declare Function mCrvRIODECalculateComp Lib "Bmath2.DLL" (ByRef lpszModel As String, ByVal nNumPts As Integer, ByVal hX As Integer, ByRef lphY As Integer, ByRef pnComp As Integer, ByRef hCompArr As Integer) As Integer
+    Public Declare Function mCrvRIODECalculateComp Lib "Bmath2.DLL" (<MarshalAs(UnmanagedType.LPStr)> ByRef lpszModel As String, ByVal nNumPts As Integer, ByVal hX As Integer, ByRef lphY As Integer, ByRef pnComp As Integer, ByRef hCompArr As Integer) As Integer
 
     ' Syntax check on a function described by lpszExpr, 
     ' pnParsedStrLen points to a variable that will
@@ -181,12 +181,12 @@ Module Bmath2
     ' lpszPrmDesc may NOT be a NULL pointer
     ' Returns BME_OK if lpszExpr is a valid expression
     ' else the parsing error error specific error code
-    Public Declare Function mExpressionSyntaxCheck Lib "Bmath2.DLL" (ByRef lpszExpr As String, ByRef lpszPrmDesc As String, ByRef pnParsedLen As Integer, ByRef lpszErrMsg As String, ByVal nMaxLenErrMsg As Integer) As Integer
+    Public Declare Function mExpressionSyntaxCheck Lib "Bmath2.DLL" (<MarshalAs(UnmanagedType.LPStr)> ByRef lpszExpr As String, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszPrmDesc As String, ByRef pnParsedLen As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszErrMsg As String, ByVal nMaxLenErrMsg As Integer) As Integer
 
     ' Syntax check on a set of ODE's described by lpszExpr together with
     ' a parameter description in lpszPrmDesc
     ' If no syntax error is detected the return code is BME_OK
-    Public Declare Function mODESyntaxCheck Lib "Bmath2.DLL" (ByRef lpszExpr As String, ByRef lpszPrmDesc As String) As Integer
+    Public Declare Function mODESyntaxCheck Lib "Bmath2.DLL" (<MarshalAs(UnmanagedType.LPStr)> ByRef lpszExpr As String, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszPrmDesc As String) As Integer
 
     ' Syntax check on a time dependent model
     ' lpszModel may NOT be a NULL pointer
@@ -194,7 +194,7 @@ Module Bmath2
     ' else the specific error code
     'This function does not test the time series.
     ' For this reason an optimal number of restart points pnNumRestartPts is not calculated
-    Public Declare Function mRIODESyntaxCheck Lib "Bmath2.DLL" (ByRef lpszModel As String, ByRef pnNumRestartPts As Integer) As Integer
+    Public Declare Function mRIODESyntaxCheck Lib "Bmath2.DLL" (<MarshalAs(UnmanagedType.LPStr)> ByRef lpszModel As String, ByRef pnNumRestartPts As Integer) As Integer
 
     ' Data manipulation
 
@@ -206,24 +206,24 @@ Module Bmath2
     ' account, moving a sensorgram curve in the resonance direction, decimation (re-partition of the
     ' curve taking averaging or filtering points into account. If no transformation needs to be
     ' performed for a specified type of curve it is OK to set all transformations to zero.
-    Public Declare Function mCrvTransform Lib "Bmath2.DLL" (ByVal uiDataType As Integer, ByRef lpnNumPts As Integer, ByVal hX As Integer, ByVal hY As Integer, ByRef lpszTransExpr As String) As Integer
+    Public Declare Function mCrvTransform Lib "Bmath2.DLL" (ByVal uiDataType As Integer, ByRef lpnNumPts As Integer, ByVal hX As Integer, ByVal hY As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszTransExpr As String) As Integer
     ' Perform mathematics on a curve. uiDataType is used as above. nNumPts must
     ' specifies the required number of data point. lpszMath contains the mathematics description, ie scaling, inversion etc.
-    Public Declare Function mCrvMath Lib "Bmath2.DLL" (ByVal uiDataType As Integer, ByRef lpnNumPts As Integer, ByVal hX As Integer, ByVal hY As Integer, ByVal hY2 As Integer, ByRef lpszExpr As String) As Integer
+    Public Declare Function mCrvMath Lib "Bmath2.DLL" (ByVal uiDataType As Integer, ByRef lpnNumPts As Integer, ByVal hX As Integer, ByVal hY As Integer, ByVal hY2 As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszExpr As String) As Integer
     ' Calculate characteristics of the curve, eg area, slope etc
     ' nNumPts specifies the required number of data point. lpszCharExpr contains the characteristics description.
     ' prChar contains the characteristics.
-    Public Declare Function mCrvCalcChar Lib "Bmath2.DLL" (ByVal uiDataType As Integer, ByVal nNumPts As Integer, ByVal hX As Integer, ByVal hY As Integer, ByRef lpszCharExpr As String, ByRef prChar As Double) As Integer
+    Public Declare Function mCrvCalcChar Lib "Bmath2.DLL" (ByVal uiDataType As Integer, ByVal nNumPts As Integer, ByVal hX As Integer, ByVal hY As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszCharExpr As String, ByRef prChar As Double) As Integer
 
     ' Zap X-axis in components of the curve, handled as separate curves
     Public Declare Function mCrvZapXRange Lib "Bmath2.DLL" (ByVal uiDT As Integer, ByRef lpnNumPts As Integer, ByVal hX As Integer, ByVal hY As Integer, ByVal bMarkAsBad As Integer, ByVal rFromX As Double, ByVal rToX As Double) As Integer
     ' Estimate X-value from a specified Y value and a function description
-    Public Declare Function mExprEstimateX Lib "Bmath2.DLL" (ByRef lpszFuncDescr As String, ByRef lpszPrmDescr As String, ByVal rY As Double, ByVal rXMin As Double, ByVal rXMax As Double, ByRef rX As Double) As Integer
+    Public Declare Function mExprEstimateX Lib "Bmath2.DLL" (<MarshalAs(UnmanagedType.LPStr)> ByRef lpszFuncDescr As String, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszPrmDescr As String, ByVal rY As Double, ByVal rXMin As Double, ByVal rXMax As Double, ByRef rX As Double) As Integer
 
     ' Non-linear fit control 
     ' uiType is BM_EXPR, BM_DLL or BM_ODE, lpuiFlags, an array with the size of nGetNumPrm*nNoCrvs elements
     '  specifies how the parameters should be treated, see comments on parameter flags above.
-    Public Declare Function mFitBegin Lib "Bmath2.DLL" (ByVal nType As Integer, ByRef lpszFuncDescr As String, ByRef lpszPrmDescr As String, ByVal nNoCrvs As Integer, ByVal nNumPrm As Integer, ByRef lpuiFlags As Integer) As Integer
+    Public Declare Function mFitBegin Lib "Bmath2.DLL" (ByVal nType As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszFuncDescr As String, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszPrmDescr As String, ByVal nNoCrvs As Integer, ByVal nNumPrm As Integer, ByRef lpuiFlags As Integer) As Integer
 
     ' Acceptance check during fit beams, note that rAccept is interpreted as a relative value, a curve
     '  is accepted if rChi2/rChi2Best < rAccept, nStepLen tells how frequent warmstart backups should

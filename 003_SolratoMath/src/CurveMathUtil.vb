@@ -19,7 +19,7 @@ Public Module CurveMathUtil
 
         ' CInt(True) is -1 in Visual Basic, so that is what the native flag receives when
         ' markAsBad is True. Code -20 means the range removed every point.
-        Dim Result As Int32 = Bmath2.mCrvZapXRange(CShort(xHandle.Type), xHandle.NoPoints, xHandle.e, yHandle.e, CInt(markAsBad), fromX, toX)
+        Dim Result As Int32 = Bmath2.mCrvZapXRange(CShort(xHandle.Type), xHandle.NoPoints, xHandle.HandleValue, yHandle.HandleValue, CInt(markAsBad), fromX, toX)
         ' The y point count is copied from x after the call, so both arrays are read back at the
         ' same length.
         yHandle.NoPoints = xHandle.NoPoints
@@ -78,7 +78,7 @@ Public Module CurveMathUtil
     Private Sub CurveTransform(ByVal xHandle As Handle, ByVal yHandle As Handle, ByVal expression As String)
         ' The element type comes from the x handle; both public overloads build x and y from the
         ' same element type, so the two match.
-        Dim result As Int32 = Bmath2.mCrvTransform(CShort(xHandle.Type), xHandle.NoPoints, xHandle.e, yHandle.e, expression)
+        Dim result As Int32 = Bmath2.mCrvTransform(CShort(xHandle.Type), xHandle.NoPoints, xHandle.HandleValue, yHandle.HandleValue, expression)
         yHandle.NoPoints = xHandle.NoPoints
 
         Select Case result
@@ -127,7 +127,7 @@ Public Module CurveMathUtil
     Private Sub CurveMath(ByVal xHandle As Handle, ByVal yHandle As Handle, ByVal y2Handle As Handle, ByVal expression As String)
         ' Only the x point count is passed, so y and y2 are treated as having the same number of
         ' points as x.
-        Dim result As Int32 = Bmath2.mCrvMath(CShort(xHandle.Type), xHandle.NoPoints, xHandle.e, yHandle.e, y2Handle.e, _
+        Dim result As Int32 = Bmath2.mCrvMath(CShort(xHandle.Type), xHandle.NoPoints, xHandle.HandleValue, yHandle.HandleValue, y2Handle.HandleValue, _
             expression)
         yHandle.NoPoints = xHandle.NoPoints
 
@@ -223,7 +223,7 @@ Public Module CurveMathUtil
         Dim yHandle As New Handle(yArray)
         Try
             Dim result As Double
-            Dim r As Int32 = Bmath2.mCrvCalcChar(CShort(xHandle.Type), xHandle.NoPoints, xHandle.e, yHandle.e, expression, _
+            Dim r As Int32 = Bmath2.mCrvCalcChar(CShort(xHandle.Type), xHandle.NoPoints, xHandle.HandleValue, yHandle.HandleValue, expression, _
                 result)
             Select Case r
                 Case 0
@@ -289,9 +289,9 @@ Public Module CurveMathUtil
             ' place.
             If noParam = 0 Then
                 r = Bmath2.mCrvExprCalculate(expression, prmDescriptionOut, 0, CType(0.0, Double), _
-                    xHandle.NoPoints, xHandle.e, yArrayHandle)
+                    xHandle.NoPoints, xHandle.HandleValue, yArrayHandle)
             Else
-                r = Bmath2.mCrvExprCalculate(expression, prmDescriptionOut, noParam, prmValues(0), xHandle.NoPoints, xHandle.e, yArrayHandle)
+                r = Bmath2.mCrvExprCalculate(expression, prmDescriptionOut, noParam, prmValues(0), xHandle.NoPoints, xHandle.HandleValue, yArrayHandle)
             End If
             ' Only negative codes count as errors here.
             If r < 0 Then
@@ -304,7 +304,7 @@ Public Module CurveMathUtil
 
             ' The native call returns a new result array with as many points as x; it is copied to
             ' managed memory and then freed.
-            Dim yHandle As New Handle(yArrayHandle, xHandle.NoPoints, DataType.Double)
+            Dim yHandle As New Handle(yArrayHandle, xHandle.NoPoints, DataType.BDT_DBL)
             Try
                 Return yHandle.ToDoubleArray()
             Finally
@@ -335,7 +335,7 @@ Public Module CurveMathUtil
         Dim yArrayHandle As Int32
         Dim xHandle As New Handle(xArray)
         Try
-            Dim r As Int32 = Bmath2.mCrvODECalculateComp(expression, prmDescription, xHandle.NoPoints, xHandle.e, _
+            Dim r As Int32 = Bmath2.mCrvODECalculateComp(expression, prmDescription, xHandle.NoPoints, xHandle.HandleValue, _
                 yArrayHandle, 0, 0)
             If r < 0 Then
                 If r = -12 Then
@@ -345,7 +345,7 @@ Public Module CurveMathUtil
                 End If
             End If
 
-            Dim yHandle As New Handle(yArrayHandle, xHandle.NoPoints, DataType.Double)
+            Dim yHandle As New Handle(yArrayHandle, xHandle.NoPoints, DataType.BDT_DBL)
             Try
                 Return yHandle.ToDoubleArray()
             Finally
@@ -373,7 +373,7 @@ Public Module CurveMathUtil
         Dim yArrayHandle As Int32
         Dim xHandle As New Handle(xArray)
         Try
-            Dim r As Int32 = Bmath2.mCrvRIODECalculate(expression, xHandle.NoPoints, xHandle.e, yArrayHandle)
+            Dim r As Int32 = Bmath2.mCrvRIODECalculate(expression, xHandle.NoPoints, xHandle.HandleValue, yArrayHandle)
             If r < 0 Then
                 If r = -12 Then
                     Throw New SolratoMathException(SolratoMathExceptionType.FloatingPointException)
@@ -382,7 +382,7 @@ Public Module CurveMathUtil
                 End If
             End If
 
-            Dim yHandle As New Handle(yArrayHandle, xHandle.NoPoints, DataType.Double)
+            Dim yHandle As New Handle(yArrayHandle, xHandle.NoPoints, DataType.BDT_DBL)
             Try
                 Return yHandle.ToDoubleArray()
             Finally
@@ -405,7 +405,7 @@ Public Module CurveMathUtil
         Dim noMaxComponents As Int32 = 20
         Dim yArrayHandle As Int32
         Try
-            Dim r As Int32 = Bmath2.mCrvRIODECalculateComp(expression, xHandle.NoPoints, xHandle.e, yArrayHandle, noMaxComponents, yCompArrayHandle(0))
+            Dim r As Int32 = Bmath2.mCrvRIODECalculateComp(expression, xHandle.NoPoints, xHandle.HandleValue, yArrayHandle, noMaxComponents, yCompArrayHandle(0))
             If r < 0 Then
                 If r = -12 Then
                     Throw New SolratoMathException(SolratoMathExceptionType.FloatingPointException)
@@ -414,7 +414,7 @@ Public Module CurveMathUtil
                 End If
             End If
 
-            Dim yHandle As New Handle(yArrayHandle, xHandle.NoPoints, DataType.Double)
+            Dim yHandle As New Handle(yArrayHandle, xHandle.NoPoints, DataType.BDT_DBL)
             Try
                 yArray = yHandle.ToDoubleArray()
             Finally
@@ -424,7 +424,7 @@ Public Module CurveMathUtil
             yComp = New System.Collections.Generic.List(Of Double())
             ' One component array is read and freed for each slot.
             For i As Integer = 0 To noMaxComponents - 1
-                Dim yCompHandle As New Handle(yCompArrayHandle(i), xHandle.NoPoints, DataType.Double)
+                Dim yCompHandle As New Handle(yCompArrayHandle(i), xHandle.NoPoints, DataType.BDT_DBL)
                 Try
                     yComp.Add(yCompHandle.ToDoubleArray())
                 Finally

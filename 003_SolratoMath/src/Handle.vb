@@ -8,8 +8,8 @@ Friend Class Handle
   Implements IDisposable
 
   ''' <summary>
-  ''' Wraps an existing handle. Free and Dispose release it with FreeHGlobal, so it must come from
-  ''' AllocHGlobal.
+  ''' Wraps an existing handle. Free and Dispose release it with GlobalFree, so it must come from
+  ''' GlobalAlloc.
   ''' </summary>
   Public Sub New(ByVal handle As Integer, ByVal noPts As Integer, ByVal type As DataType)
     _handle = handle
@@ -20,21 +20,17 @@ Friend Class Handle
   Public Sub New(ByVal singleArray() As Single)
     ' Size is element size times count; 10 singles give 40 bytes. An empty array throws on
     ' singleArray(0).
-    Dim hptr As IntPtr = Marshal.AllocHGlobal(Marshal.SizeOf(singleArray(0)) * singleArray.Length)
-    Marshal.Copy(singleArray, 0, hptr, singleArray.Length)
-
-    ' The address is kept as Integer. ToInt32 throws OverflowException when it does not fit in
-    ' 32 bits.
-    _handle = hptr.ToInt32
+    _handle = GlobalAlloc(GMEM_MOVEABLE, Marshal.SizeOf(singleArray(0)) * singleArray.Length)
+    Marshal.Copy(singleArray, 0, GlobalLock(_handle), singleArray.Length)
+    GlobalUnlock(_handle)
     _type = DataType.BDT_FLT
     _noPts = singleArray.Length
   End Sub
 
   Public Sub New(ByVal doubleArray() As Double)
-    Dim hptr As IntPtr = Marshal.AllocHGlobal(Marshal.SizeOf(doubleArray(0)) * doubleArray.Length)
-    Marshal.Copy(doubleArray, 0, hptr, doubleArray.Length)
-
-    _handle = hptr.ToInt32
+    _handle = GlobalAlloc(GMEM_MOVEABLE, Marshal.SizeOf(doubleArray(0)) * doubleArray.Length)
+    Marshal.Copy(doubleArray, 0, GlobalLock(_handle), doubleArray.Length)
+    GlobalUnlock(_handle)
     _type = DataType.BDT_DBL
     _noPts = doubleArray.Length
   End Sub
@@ -109,8 +105,7 @@ Friend Class Handle
   ''' </summary>
   Public Sub Free()
     If Me._handle <> 0 Then
-      Dim hptr As New IntPtr(_handle)
-      Marshal.FreeHGlobal(hptr)
+      GlobalFree(_handle)
       _handle = 0
     End If
   End Sub
@@ -119,6 +114,9 @@ Friend Class Handle
     Free()
   End Sub
 
+  Private Const GMEM_MOVEABLE As Integer = &H2
+  Private Declare Function GlobalAlloc Lib "kernel32" (ByVal uFlags As Integer, ByVal dwBytes As Integer) As Integer
+  Private Declare Function GlobalFree Lib "kernel32" (ByVal hMem As Integer) As Integer
   Private Declare Function GlobalLock Lib "kernel32" (ByVal hMem As Integer) As IntPtr
   Private Declare Function GlobalUnlock Lib "kernel32" (ByVal hMem As Integer) As IntPtr
 End Class

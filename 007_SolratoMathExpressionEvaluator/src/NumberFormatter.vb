@@ -56,15 +56,14 @@ Public Class NumberFormatter
             Return number.ToString(format, numberFormatInfo)
         Else
             ' Exponent form. .NET writes a padded exponent such as "1.23E+006". The text is kept
-            ' up to and including the exponent sign, and the unpadded magnitude is appended, so
-            ' 1234567 with 3 digits gives "1.23E+6".
+            ' up to and including the exponent sign, and its exponent without padding is appended,
+            ' so 1234567 with 3 digits gives "1.23E+6".
             format = String.Format("E{0}", numberOfSignificantDigits - 1)
             Dim mant As String
             Dim expd As String = number.ToString(format, numberFormatInfo)
             Dim e As Integer = expd.IndexOf("E"c)
             mant = expd.Substring(0, e + 2)
-            If orderOfMagnitude < 0 Then orderOfMagnitude = -orderOfMagnitude
-            Return mant + orderOfMagnitude.ToString()
+            Return mant + CInt(expd.Substring(e + 2)).ToString()
         End If
     End Function
 

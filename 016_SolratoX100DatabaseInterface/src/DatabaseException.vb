@@ -235,7 +235,7 @@ End Module
 Public Enum DatabaseInterfaceExceptionType
     ''' <summary>
     ''' Every member carries an explicit value. New members go at the end with the next free
-    ''' number, 120, and existing values are neither reused nor shifted.
+    ''' number, 121, and existing values are neither reused nor shifted.
     ''' </summary>
     DBDisconnectionFailed = 0
     DBCouldNotReadConnectionStringValues = 1
@@ -372,4 +372,5 @@ Public Enum DatabaseInterfaceExceptionType
     RemoveProjectItemsCouplingFailed = 117
     UpdatesystemEventLogFailedConcurrencyViolation = 118
     UpdateSystemEventLogFailed = 119
+    SignatureNotFound = 120
 End Enum

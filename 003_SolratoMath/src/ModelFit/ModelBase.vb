@@ -136,7 +136,7 @@ Namespace ModelFit
 				Dim xArray As Handle = New Handle(curve.XArray)
 				Dim yArray As Handle = New Handle(curve.YArray)
 				Try
-					retValue = Bmath2.mFitAdd(xArray.NoPoints, xArray.Pointer, yArray.Pointer, noRestartPoints, restartPoints(0), _
+					retValue = Bmath2.mFitAdd(xArray.NoPoints, xArray.HandleValue, yArray.HandleValue, noRestartPoints, restartPoints(0), _
 							_parameters.Count, parameterArray(0))
 					If (retValue <> 0) Then
 						Throw New BMath2Exception("mFitAdd", retValue)

@@ -61,7 +61,7 @@ Public Class ConnectionStringHandler
     ''' later. File.Copy needs that folder to exist.
     ''' </summary>
     Public Shared Function GetFilePathFor(ByVal fileName As String) As String
-        Dim connectionsFilePath As String = Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Solrato\Solrato X100\"), fileName)
+        Dim connectionsFilePath As String = Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Solrato/Solrato X100/"), fileName)
         If (Not File.Exists(connectionsFilePath)) Then
             Dim sourceFilesPath As String = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly.Location()), fileName)
             If (File.Exists(sourceFilesPath)) Then

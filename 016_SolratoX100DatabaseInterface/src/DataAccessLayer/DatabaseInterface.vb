@@ -198,7 +198,7 @@ Namespace DataAccessLayer
         '''<param name="sqlString">complete sql sentence format, can't be null ("")</param>
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Security", "CA2100:Review SQL queries for security vulnerabilities", _
             Justification:="Is called with no user defined variables")> _
-        Friend Sub GetData(ByRef data As DataSet, ByVal tablename As String, ByVal sqlString As String)
+        Friend Sub GetData(ByRef data As DataSet, ByVal tablename As String, ByVal sqlString As String) Implements IDatabaseInterface.GetData
             ' Fill appends rows to table tablename in data and creates that table if it is absent.
             ' A table without a primary key therefore gains duplicate rows when it is filled
             ' again.
@@ -229,7 +229,7 @@ Namespace DataAccessLayer
         ''' <param name="parameters">tableName and data to be inserted</param>
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Security", "CA2100:Review SQL queries for security vulnerabilities", _
             Justification:="SQL string holds no user inputs that is not parameters")> _
-        Friend Sub GetDataWithParameters(ByRef data As DataSet, ByVal tablename As String, ByVal sqlString As String, ByVal parameters As ArrayList)
+        Friend Sub GetDataWithParameters(ByRef data As DataSet, ByVal tablename As String, ByVal sqlString As String, ByVal parameters As ArrayList) Implements IDatabaseInterface.GetDataWithParameters
             Dim comm As New SqlCommand
             Dim dataAdapter As New SqlDataAdapter
             Dim param As SqlParameter
@@ -266,7 +266,7 @@ Namespace DataAccessLayer
         '''<param name="sqlString">complete sql sentence format, can't be null ("")</param>
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Security", "CA2100:Review SQL queries for security vulnerabilities", _
             Justification:="Is called with no user defined variables")> _
-        Friend Sub GetDataNoTransaction(ByRef data As DataSet, ByVal tablename As String, ByVal sqlString As String)
+        Friend Sub GetDataNoTransaction(ByRef data As DataSet, ByVal tablename As String, ByVal sqlString As String) Implements IDatabaseInterface.GetDataNoTransaction
             ' If the connection is closed, Fill opens it and closes it again for this call only.
             Dim comm As New SqlCommand
             Dim dataAdapter As New SqlDataAdapter
@@ -438,7 +438,7 @@ Namespace DataAccessLayer
         ''' large data sets are to be retrieved ex Detergent Cleaning Function.</remarks>
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Security", "CA2100:Review SQL queries for security vulnerabilities", _
             Justification:="SQL string holds no user inputs that is not parameters")> _
-        Friend Sub ExecuteNonQueryWithParametersNoTransaction(ByVal sqlString As String, ByRef parameters As ArrayList, Optional ByVal arrayBindCount As Integer = -1)
+        Friend Sub ExecuteNonQueryWithParametersNoTransaction(ByVal sqlString As String, ByRef parameters As ArrayList, Optional ByVal arrayBindCount As Integer = -1) Implements IDatabaseInterface.ExecuteNonQueryWithParametersNoTransaction
 
             Dim cmd As New SqlCommand
             Dim param As SqlParameter

@@ -96,6 +96,11 @@ Namespace DataAccessLayer
         ''' </summary>
         Function ExecuteStoredProcedureWithResult(ByVal sqlString As String) As Object
 
+        Sub GetData(ByRef data As DataSet, ByVal tablename As String, ByVal sqlString As String)
+        Sub GetDataWithParameters(ByRef data As DataSet, ByVal tablename As String, ByVal sqlString As String, ByVal parameters As ArrayList)
+        Sub GetDataNoTransaction(ByRef data As DataSet, ByVal tablename As String, ByVal sqlString As String)
+        Sub ExecuteNonQueryWithParametersNoTransaction(ByVal sqlString As String, ByRef parameters As ArrayList, Optional ByVal arrayBindCount As Integer = -1)
+
     End Interface
 
 End Namespace

@@ -13,7 +13,7 @@ Friend Class SystemEventLogAccess
     Private _dbInterface As IDatabaseInterface
 
     Sub New()
-        _dbInterface = Solrato.X100.DatabaseInterface.DatabaseInterface.Create()
+        _dbInterface = Solrato.X100.DatabaseInterface.DataAccessLayer.DatabaseInterface.Create()
     End Sub
 
     ''' <summary>

@@ -9,7 +9,7 @@ Friend Class UserAccess
     Private _dbInterface As IDatabaseInterface
 
     Sub New()
-        _dbInterface = Solrato.X100.DatabaseInterface.DatabaseInterface.Create()
+        _dbInterface = Solrato.X100.DatabaseInterface.DataAccessLayer.DatabaseInterface.Create()
     End Sub
 
     Friend Function CreateUser(ByVal name As String, ByVal fullName As String, ByVal dbInterface As IDatabaseInterface) As Int64

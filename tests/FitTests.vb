@@ -1,0 +1,111 @@
+Imports Solrato.Math
+
+' Fits through Solrato.Math (003) and the Bmath2 stand-in, on curves made from known values plus noise.
+Public Class FitTests
+
+    Private ReadOnly _random As New Random(7)
+
+    Private Function Noise(ByVal sd As Double) As Double
+        Return sd * System.Math.Sqrt(-2 * System.Math.Log(1 - _random.NextDouble())) * System.Math.Cos(2 * System.Math.PI * _random.NextDouble())
+    End Function
+
+    <Fact>
+    Public Sub LinearFitRecoversSlopeAndIntercept()
+        Dim x(19), y(19) As Double
+        For i As Integer = 0 To 19
+            x(i) = i
+            y(i) = 2.5 * i - 3 + Noise(0.1)
+        Next
+        Dim line As New Expression.Expression("a*x+b", "x")
+        line.AddParameter("a", Expression.ParameterFitType.Fit, False, "1")
+        line.AddParameter("b", Expression.ParameterFitType.Fit, False, "YAtXMin")
+        line.Fit(x, y)
+        Assert.InRange(line.GetParameter("a").Value, 2.48, 2.52)
+        Assert.InRange(line.GetParameter("b").Value, -3.15, -2.85)
+        Assert.InRange(line.GetParameter("a").StandardError, 0.0005, 0.02)
+    End Sub
+
+    ' Start values come from the curve (YAtXMax, YAtXMin, XMedian); EstimateX then inverts the fit.
+    <Fact>
+    Public Sub FourParameterFitRecoversParametersAndEstimateXInvertsIt()
+        Dim x(11), y(11) As Double
+        For i As Integer = 0 To 11
+            x(i) = 0.1 * 2 ^ i
+            y(i) = 100 - 95 / (1 + (x(i) / 8) ^ 1.3) + Noise(0.5)
+        Next
+        Dim curve As New Expression.FourParameterExpression()
+        curve.Fit(x, y)
+        Assert.InRange(curve.GetParameter("Rhi").Value, 98, 102)
+        Assert.InRange(curve.GetParameter("Rlo").Value, 4, 6)
+        Assert.InRange(curve.GetParameter("A1").Value, 7.6, 8.4)
+        Assert.InRange(curve.GetParameter("A2").Value, 1.2, 1.4)
+
+        Dim xEst As Double
+        Assert.True(curve.EstimateX(curve.Calculate(20.0), 0.1, 204.8, xEst))
+        Assert.Equal(20.0, xEst, 6)
+        Assert.False(curve.EstimateX(150, 0.1, 204.8, xEst))
+        Assert.True(Double.IsNaN(xEst))
+    End Sub
+
+    ' 1:1 binding, injection 60 s to 240 s: the model text as the model editor and ModelKinetics lay it out.
+    <Fact>
+    Public Sub RIODEFitOfThreeConcentrationsRecoversKaKdRmax()
+        Const ka As Double = 200000.0, kd As Double = 0.002, rmax As Double = 80
+        Dim model As New ModelFit.RIODE("0 + AB;$1=ka*Conc*B - kd*AB;B=0 - ($1)|RMax;AB=0 + ($1)|0;" & _
+            "@t;ka;kd;Conc;RMax@ka=ka;kd=kd;Conc=Conc#0;RMax=RMax;@Conc=Conc#1;@Conc=Conc#0;")
+        model.AddParameter("ka", ParameterFit.FitGlobal, True)
+        model.AddParameter("kd", ParameterFit.FitGlobal, True)
+        model.AddParameter("RMax", ParameterFit.FitGlobal, True)
+        model.AddParameter("Conc#0", ParameterFit.Fixed, False)
+        model.AddParameter("Conc#1", ParameterFit.Fixed, False)
+        For Each conc As Double In New Double() {0.000000025, 0.0000001, 0.0000004}
+            Dim kobs As Double = ka * conc + kd, req As Double = ka * conc * rmax / kobs
+            Dim x(359), y(359) As Double
+            For i As Integer = 0 To 359
+                x(i) = i
+                If i > 240 Then
+                    y(i) = req * (1 - System.Math.Exp(-kobs * 180)) * System.Math.Exp(-kd * (i - 240))
+                ElseIf i > 60 Then
+                    y(i) = req * (1 - System.Math.Exp(-kobs * (i - 60)))
+                End If
+                y(i) += Noise(0.3)
+            Next
+            Dim curve As New ModelFit.FitCurve(x, y)
+            curve.AddParameter("ka", 50000.0)
+            curve.AddParameter("kd", 0.01)
+            curve.AddParameter("RMax", 50)
+            curve.AddParameter("Conc#0", 0)
+            curve.AddParameter("Conc#1", conc)
+            curve.AddRestartPoint(60)
+            curve.AddRestartPoint(240)
+            model.AddCurve(curve)
+        Next
+        model.BeginFit()
+        Try
+            Dim iterations As Integer
+            Do Until model.DoIteration(iterations)
+            Loop
+        Finally
+            model.EndFit()
+        End Try
+        For c As Integer = 0 To 2
+            Assert.InRange(model.GetParameterValue(c, "ka"), 190000.0, 210000.0)
+            Assert.InRange(model.GetParameterValue(c, "kd"), 0.0019, 0.0021)
+            Assert.InRange(model.GetParameterValue(c, "RMax"), 79, 81)
+        Next
+        Assert.InRange(model.Chi2, 0.06, 0.12)
+        Assert.InRange(model.GetParameterStandardError(0, "ka"), 1, 5000)
+    End Sub
+
+    <Fact>
+    Public Sub ExpressionSyntaxErrorIsReported()
+        Dim wrong As New Expression.Expression("a*x+*b", "x")
+        wrong.AddParameter("a", 1)
+        wrong.AddParameter("b", 2)
+        Dim position As Integer, message As String = ""
+        Assert.False(wrong.SyntaxCheck(position, message))
+        Assert.Equal(4, position)
+        Assert.Contains("position 5", message)
+    End Sub
+
+End Class
