@@ -476,8 +476,8 @@ namespace BchartLib {
     
     /// <summary>
     /// bcmsMin and bcmsMax are range bounds that alias real styles: Min equals None (0) and Max
-    /// equals SolidTriDown (10). A new style beyond 10 would also need bcmsMax moved. Because of
-    /// the aliases, ToString on 0 or 10 may print either name.
+    /// equals psQuestion (15), the last style. A new style beyond 15 would also need bcmsMax moved. Because of
+    /// the aliases, ToString on 0 or 15 may print either name.
     /// </summary>
     public enum psMarkerStyle {
         
@@ -504,8 +504,16 @@ namespace BchartLib {
         bcmsTriDown = 9,
         
         bcmsSolidTriDown = 10,
+        // The names below are the ones the calling code uses for the same styles.
+        psMsNone = 0, psMarkerNone = 0, piMarkerNone = 0,
+        psStylePlus = 1, psCross = 1, psASTERISK = 2, bcMSStar = 2, psMarkerStyleStar = 2, psMarkerStyleStarFilled = 2,
+        psMarkerSquare = 3, psMarkerStyleBox = 3, psStyleSquareFilled = 4, psMarkerStyleBoxFilled = 4,
+        psStyleDiamond = 5, dtDiamond = 5, psMarkerStyleDiamond = 5, psStyleDiamondFilled = 6, psMarkerStyleDiamondFilled = 6,
+        psMarkerTriangle = 7, psMarkerStyleTriangle = 7, psStyleTriangleFilled = 8, psMarkerStyleTriangleFilled = 8,
+        psStyleTriangleInverted = 9, psStyleTriangleInvertedFilled = 10,
+        psStyleCircle = 11, bcMSCircle = 11, psRING2 = 12, psVLine = 13, psInfo = 14, psQuestion = 15,
         
-        bcmsMax = 10,
+        bcmsMax = 15,
     }
     
     /// <summary>
@@ -539,6 +547,9 @@ namespace BchartLib {
         bcloDown = 90,
         
         bcloUp = 270,
+        // The names below are the ones the calling code uses for the same orientations.
+        oHorizontal = 0, piLabelHorizontal = 0, piLblorientHorizontal = 0,
+        loVert270 = 270, piORIENT_270 = 270, piLabelOrientation270 = 270, bcPLOVertical = 270, piLabelCounterClockwise = 270,
     }
     
     /// <summary>
@@ -555,6 +566,9 @@ namespace BchartLib {
         bclpBelow = 3,
         
         bclpRight = 4,
+        // The names below are the ones the calling code uses for the same placements.
+        lpAtItem = 0, piLabelCenter = 0, lpOppositeAnchor = 1, piLabelPlacementAbove = 1, plAbovePoint = 1,
+        piLpLeft = 2, bcPLUpperLeft = 2, piLabelRight = 4, piLblplaceRightTop = 4, piPLACE_OUTSIDE_TOP_RIGHT = 4,
     }
     
     /// <summary>
@@ -565,7 +579,7 @@ namespace BchartLib {
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("E34463EC-96A4-11D4-A379-C346D39B714E")]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(4288)))]
-    public interface IbcPointData {
+    public partial interface IbcPointData {
         
         /// <summary>
         /// The result is an Int32, not a Boolean, so compare it against zero rather than casting
@@ -583,7 +597,7 @@ namespace BchartLib {
     [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("E34463E3-96A4-11D4-A379-C346D39B714E")]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(4288)))]
-    public interface IbcPointItem {
+    public partial interface IbcPointItem {
         
         [System.Runtime.InteropServices.DispIdAttribute(14)]
         [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType=System.Runtime.CompilerServices.MethodCodeType.Runtime)]
@@ -593,28 +607,24 @@ namespace BchartLib {
     /// <summary>
     /// The class mirrors IbcPointData. Its IsVisible must keep DispId 7 to match.
     /// </summary>
-    [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("E34463ED-96A4-11D4-A379-C346D39B714E")]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(2)))]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public class bcPointDataClass : IbcPointData, bcPointData {
+    public partial class bcPointDataClass : IbcPointData, bcPointData {
         
         [System.Runtime.InteropServices.DispIdAttribute(7)]
-        [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType=System.Runtime.CompilerServices.MethodCodeType.Runtime)]
-        public virtual extern System.Int32 IsVisible();
+        public virtual System.Int32 IsVisible() { return Style.MarkerStyle != psMarkerStyle.bcmsNone ? -1 : 0; }
     }
 
     /// <summary>
     /// The class mirrors IbcPointItem. Its IsVisible must keep DispId 14 to match.
     /// </summary>
-    [System.Runtime.InteropServices.ComImportAttribute()]
     [System.Runtime.InteropServices.GuidAttribute("E34463E4-96A4-11D4-A379-C346D39B714E")]
     [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(2)))]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
-    public class bcPointItemClass : IbcPointItem, bcPointItem {
+    public partial class bcPointItemClass : IbcPointItem, bcPointItem {
         
         [System.Runtime.InteropServices.DispIdAttribute(14)]
-        [System.Runtime.CompilerServices.MethodImplAttribute(System.Runtime.CompilerServices.MethodImplOptions.InternalCall, MethodCodeType=System.Runtime.CompilerServices.MethodCodeType.Runtime)]
-        public virtual extern System.Int32 IsVisible();
+        public virtual System.Int32 IsVisible() { return LabelVisible != 0 || Data.IsVisible() != 0 ? -1 : 0; }
     }
 }
