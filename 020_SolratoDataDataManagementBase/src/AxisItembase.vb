@@ -19,6 +19,8 @@ Public MustInherit Class AxisItemBase
 		YAxis = 2
 		OverlayAxis = 3
 		TopAxis = 1           ' Not currently supported
+		xaxis2 = TopAxis
+		yaxis2 = OverlayAxis
 	End Enum
 
 #Region "Member variables"

@@ -3,10 +3,9 @@ Option Explicit On
 Imports BchartLib
 
 ''' <summary>
-''' Friend limits these declarations to this assembly, and as module members they can be called
-''' without qualifying them by the module name.
+''' As module members these declarations can be called without qualifying them by the module name.
 ''' </summary>
-Friend Module BChart5
+Public Module BChart5
 
     ''' <summary>
     ''' The layout is sequential with four 32-bit fields in this order, so the native side reads
@@ -318,6 +317,34 @@ Friend Module BChart5
     ''' </summary>
     Public Const BC_EXCEPTION_OFS As Integer = &H1F40
 
+    ''' <summary>
+    ''' Options for cAxisAdjustScale; AutoScaleX Or LogScaleX Or UseFixScaleY is the 28 that other
+    ''' callers pass.
+    ''' </summary>
+    Public Enum eAxisRescaleFlag
+        AutoScaleX = BCAAS_INIT
+        LogScaleX = BCAAS_LABEL
+        UseFixScaleY = BCAAS_MARKER
+        UseMarginY = BCAAS_MARG
+    End Enum
+
+    Public Enum eCursorType
+        eCursorTypeVertical = BCCT_VERT
+        eCursorTypeDasheddotted = BCCT_DOTTED
+    End Enum
+
+    Public Enum eMarker4Type
+        eMarkerStar = BCMS_CROSS
+    End Enum
+
+    ''' <summary>
+    ''' The array types of cCrvXYSetArrays, the same values as HandleType.
+    ''' </summary>
+    Public Enum eXYType
+        eXYFloat = HandleType.BDT_FLT
+        eXYDouble = HandleType.BDT_DBL
+    End Enum
+
 #End Region
 
 #Region " BChart 4 Compatiblity layer - native code declarations"
@@ -474,7 +501,7 @@ Friend Module BChart5
     Public Declare Ansi Function cPointAdd Lib "BChart5.ocx" (ByVal lChart As Integer, ByVal IPt As IbcPointItem) As Integer
     Public Declare Ansi Function cPointRemove Lib "BChart5.ocx" (ByVal lChart As Integer, ByVal IPt As IbcPointItem) As Integer
     Public Declare Ansi Function cPointRemoveAll Lib "BChart5.ocx" (ByVal lChart As Integer) As Integer
-    Public Declare Ansi Function cPt2Point Lib "BChart5.ocx" (ByVal lChart As Integer, ByVal lX As Integer, ByVal lY As Integer, ByRef pIPt As IbcPointItem) As Integer
+    Public Declare Ansi Function cPt2Point Lib "BChart5.ocx" (ByVal lChart As Integer, ByVal lX As Integer, ByVal lY As Integer, <System.Runtime.InteropServices.Out()> ByRef pIPt As IbcPointItem) As Integer
 
 #End Region
 

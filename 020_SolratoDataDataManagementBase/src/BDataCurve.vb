@@ -41,6 +41,7 @@ Public Class BDataCurve
     ''' Open and Save must use this exact stream name, including its leading control character.
     ''' </summary>
     Private Const STREAM_ATTRIBUTES As String = ChrW(3) & "Attributes"
+    Public Const BDATA_OK As Integer = BDE_OK
 #End Region
 
     Public Sub New()
@@ -784,7 +785,7 @@ Public Class BDataCurve
             Throw New ArgumentException("Arrays have different length.")
         End If
 
-        result = dCrvXYSetArrays(_bdataCurveHandle, xHandle.Type, xHandle.NoPoints, xHandle.a, yHandle.a)
+        result = dCrvXYSetArrays(_bdataCurveHandle, xHandle.Type, xHandle.NoPoints, xHandle.Handle, yHandle.Handle)
         If result <> 0 Then
             Throw New BDataException(result, "dCrvXYSetArrays")
         End If
@@ -794,7 +795,7 @@ Public Class BDataCurve
         Dim result As Integer
         Dim pY As Integer
         ' The new y handle takes the count and type of xHandle, and the caller must Free it.
-        result = dCrvInterpolateYArray(_bdataCurveHandle, xHandle.Type, xHandle.NoPoints, xHandle.a, pY)
+        result = dCrvInterpolateYArray(_bdataCurveHandle, xHandle.Type, xHandle.NoPoints, xHandle.Handle, pY)
         If result <> 0 Then
             Throw New BDataException(result, "dCrvInterpolateYArray")
         Else

@@ -37,4 +37,10 @@ Public Enum BDataCurveClass
     ''' </summary>
     Dip = 22
     ResponseDifference = 23
+    Float = Sensorgram
+    Normal = Sensorgram
+    Raw = Sensorgram
+    times = Sensorgram
+    NoCalculationCurve = Sensorgram
+    BDATACURVE_CLS_ARBITRARY = GenericCurve
 End Enum

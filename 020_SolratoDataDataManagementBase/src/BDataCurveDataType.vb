@@ -18,4 +18,13 @@ Public Enum BDataCurveDataType
     ''' </summary>
     Doubles = 2
     Floats = 1
+    X100 = Floats
+    BFloat = Floats
+    singleType = Floats
+    SingleNumber = Floats
+    BDCCurveX = Floats
+    doubleType = Doubles
+    B_XY_DOUBLE = Doubles
+    [Single] = Floats
+    [Double] = Doubles
 End Enum

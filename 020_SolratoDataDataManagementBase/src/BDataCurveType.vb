@@ -21,4 +21,9 @@ Public Enum BDataCurveType
     ''' </summary>
     Segmented = 1
     XY = 2
+    SegmentedCurve = Segmented
+    Sensorgram = XY
+    SpectrometerResponse = XY
+    kineticsData = XY
+    CURVE_ARBITRARY = XY
 End Enum

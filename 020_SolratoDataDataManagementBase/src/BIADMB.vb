@@ -7,7 +7,7 @@ Option Explicit On
 ''' The *_LAST constants hold the highest id in their group. BIACLS_LAST equals BIACLS_RESPDIFF
 ''' (23), so a new class with a higher id needs BIACLS_LAST raised with it.
 ''' </summary>
-Module BIA
+Public Module BIA
 	' SolraTo Framework uses the same base Interface that BIALogue does
 	Public Const BIAIMPL_CRV As Short = 1
 	Public Const BIAIMPL_XYCRV As Short = 6
@@ -77,7 +77,7 @@ End Module
 	'we can return 0 only with value 0 so we have no option of return 0 if successful.
 	'all the functions return non zero to signal ERROR.
 
-Module Solrato1
+Public Module Solrato1
 
 
 	''' <summary>

@@ -12,7 +12,7 @@
 ''' Handles are plain Integers, so nothing frees them automatically: each open or create needs its
 ''' matching close or delete.
 ''' </summary>
-Friend Module Bdata2
+Public Module Bdata2
 ''' <summary>
 ''' The Declare statements below name the library with their own literal and do not use this
 ''' constant, so changing it does not redirect them.
@@ -86,6 +86,12 @@ Public Const BD_READ       = &H00
 ''' </summary>
 Public Const BD_READWRITE  = &H01
 Public Const BD_CREATE     = &H02
+
+Public Enum OpenModes
+    CFstgRead = BD_READ
+    cFStgReadWrite = BD_READWRITE
+    cFStgWrite = BD_CREATE
+End Enum
 
 ' Starting point of seek commands are relative to
 '
@@ -306,7 +312,7 @@ Declare Sub dSetTrace Lib "BData2.DLL" Alias "dSetTrace" (ByVal bOn As Integer, 
 '    __declspec(dllexport) int __stdcall dGetLastErr();
 Declare Function dGetLastErr Lib "BData2.DLL" Alias "dGetLastErr" () As Integer
 '    __declspec(dllexport) long __stdcall dGetErrMsg( int nErrCode, void *lpBuffer,  int cbBuffer);
-Declare Function dGetErrMsg Lib "BData2.DLL" Alias "dGetErrMsg" (ByVal nErrCode As Integer, ByRef lpszBuffer As String, ByVal cbBuffer As Integer) As Integer
+Declare Function dGetErrMsg Lib "BData2.DLL" Alias "dGetErrMsg" (ByVal nErrCode As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszBuffer As String, ByVal cbBuffer As Integer) As Integer
 
 '__declspec(dllexport) int __stdcall dCrvGetType( int hCrv);
 Declare Function dCrvGetType Lib "BData2.DLL" Alias "dCrvGetType" (ByVal hCrv As Integer) As Integer
@@ -323,17 +329,17 @@ Declare Function dCrvClone Lib "BData2.DLL" Alias "dCrvClone" (ByVal hTmplCrv As
 '__declspec(dllexport) int __stdcall dCrvDelete( int hCrv);
 Declare Function dCrvDelete Lib "BData2.DLL" Alias "dCrvDelete" (ByVal hCrv As Integer) As Integer
 '__declspec(dllexport) int __stdcall dCrvSetName( int hCrv, LPSTR lpszName);
-Declare Function dCrvSetName Lib "BData2.DLL" Alias "dCrvSetName" (ByVal hCrv As Integer, ByRef lpszName As String) As Integer
+Declare Function dCrvSetName Lib "BData2.DLL" Alias "dCrvSetName" (ByVal hCrv As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszName As String) As Integer
 '__declspec(dllexport) int __stdcall dCrvGetName( int hCrv, LPSTR lpszName, UINT uiMaxLen);
-Declare Function dCrvGetName Lib "BData2.DLL" Alias "dCrvGetName" (ByVal hCrv As Integer, ByRef lpszName As String, ByVal uiMaxLen As Integer) As Integer
+Declare Function dCrvGetName Lib "BData2.DLL" Alias "dCrvGetName" (ByVal hCrv As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszName As String, ByVal uiMaxLen As Integer) As Integer
 '__declspec(dllexport) int __stdcall dCrvSetAxisLabel( int hCrv, UINT uiAxId, LPSTR lpszLabel);
-Declare Function dCrvSetAxisLabel Lib "BData2.DLL" Alias "dCrvSetAxisLabel" (ByVal hCrv As Integer, ByVal uiAxId As Integer, ByRef lpszLabel As String) As Integer
+Declare Function dCrvSetAxisLabel Lib "BData2.DLL" Alias "dCrvSetAxisLabel" (ByVal hCrv As Integer, ByVal uiAxId As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszLabel As String) As Integer
 '__declspec(dllexport) int __stdcall dCrvGetAxisLabel( int hCrv, UINT uiAxId, LPSTR lpszLabel, UINT uiMaxLen);
-Declare Function dCrvGetAxisLabel Lib "BData2.DLL" Alias "dCrvGetAxisLabel" (ByVal hCrv As Integer, ByVal uiAxId As Integer, ByRef lpszLabel As String, ByVal uiMaxLen As Integer) As Integer
+Declare Function dCrvGetAxisLabel Lib "BData2.DLL" Alias "dCrvGetAxisLabel" (ByVal hCrv As Integer, ByVal uiAxId As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszLabel As String, ByVal uiMaxLen As Integer) As Integer
 '__declspec(dllexport) int __stdcall dCrvSetAxisUnit( int hCrv, UINT uiAxId, LPSTR lpszUnit);
-Declare Function dCrvSetAxisUnit Lib "BData2.DLL" Alias "dCrvSetAxisUnit" (ByVal hCrv As Integer, ByVal uiAxId As Integer, ByRef lpszUnit As String) As Integer
+Declare Function dCrvSetAxisUnit Lib "BData2.DLL" Alias "dCrvSetAxisUnit" (ByVal hCrv As Integer, ByVal uiAxId As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszUnit As String) As Integer
 '__declspec(dllexport) int __stdcall dCrvGetAxisUnit( int hCrv, UINT uiAxId, LPSTR lpszUnit, UINT uiMaxLen);
-Declare Function dCrvGetAxisUnit Lib "BData2.DLL" Alias "dCrvGetAxisUnit" (ByVal hCrv As Integer, ByVal uiAxId As Integer, ByRef lpszUnit As String, ByVal uiMaxLen As Integer) As Integer
+Declare Function dCrvGetAxisUnit Lib "BData2.DLL" Alias "dCrvGetAxisUnit" (ByVal hCrv As Integer, ByVal uiAxId As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszUnit As String, ByVal uiMaxLen As Integer) As Integer
 '__declspec(dllexport) int __stdcall dCrvSSetDataSamp( int hCrv, double rXOfs, double rDX, UINT uiAvgCnt);
 Declare Function dCrvSSetDataSamp Lib "BData2.DLL" Alias "dCrvSSetDataSamp" (ByVal hCrv As Integer, ByVal rXOfs As Double, ByVal rDX As Double, ByVal uiAvgCnt As Integer) As Integer
 '__declspec(dllexport) int __stdcall dCrvSGetDataSamp( int hCrv, double * prXOfs, double * prDX, UINT * puiAvgCnt, 
@@ -421,11 +427,11 @@ Declare Function dCrvGetLinkDependency Lib "BData2.DLL" Alias "dCrvGetLinkDepend
 '__declspec(dllexport) int __stdcall dCrvSetLinkDependency(int hCrv, BOOL bLinkDependent);     // Do not call this
 Declare Function dCrvSetLinkDependency Lib "BData2.DLL" Alias "dCrvSetLinkDependency" (ByVal hCrv As Integer, ByVal bLinkDependent As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStgFileCreate(LPSTR lpszFName,int bBIAFile);
-Declare Function dStgFileCreate Lib "BData2.DLL" Alias "dStgFileCreate" (ByRef lpszFName As String, ByVal bBIAFile As Integer) As Integer
+Declare Function dStgFileCreate Lib "BData2.DLL" Alias "dStgFileCreate" (<MarshalAs(UnmanagedType.LPStr)> ByRef lpszFName As String, ByVal bBIAFile As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStgFileOpen(LPSTR lpszFName,int bBIAFile,int uiMode);
-Declare Function dStgFileOpen Lib "BData2.DLL" Alias "dStgFileOpen" (ByRef lpszFName As String, ByVal bBIAFile As Integer, ByVal uiMode As Integer) As Integer
+Declare Function dStgFileOpen Lib "BData2.DLL" Alias "dStgFileOpen" (<MarshalAs(UnmanagedType.LPStr)> ByRef lpszFName As String, ByVal bBIAFile As Integer, ByVal uiMode As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStgFileSave( int hStg, int bSaveAs, LPSTR lpszSaveAsFName);
-Declare Function dStgFileSave Lib "BData2.DLL" Alias "dStgFileSave" (ByVal hStg As Integer, ByVal bSaveAs As Integer, ByRef lpszSaveAsFName As String) As Integer
+Declare Function dStgFileSave Lib "BData2.DLL" Alias "dStgFileSave" (ByVal hStg As Integer, ByVal bSaveAs As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszSaveAsFName As String) As Integer
 '__declspec(dllexport) int __stdcall dStgFileClose( int hStg);
 Declare Function dStgFileClose Lib "BData2.DLL" Alias "dStgFileClose" (ByVal hStg As Integer) As Integer
 
@@ -442,17 +448,17 @@ Declare Function dMemBlkSave Lib "BData2.DLL" Alias "dMemBlkSave" (ByRef lpszFNa
 Declare Function dMemBlkLoad Lib "BData2.DLL" Alias "dMemBlkLoad" (ByRef lpszFName As String) As Integer
 
 '__declspec(dllexport) int __stdcall dStgFileSetAppInfo( int hStg, LPSTR lpszApp, UINT uiAppVer);
-Declare Function dStgFileSetAppInfo Lib "BData2.DLL" Alias "dStgFileSetAppInfo" (ByVal hStg As Integer, ByRef lpszApp As String, ByVal uiAppVer As Integer) As Integer
+Declare Function dStgFileSetAppInfo Lib "BData2.DLL" Alias "dStgFileSetAppInfo" (ByVal hStg As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszApp As String, ByVal uiAppVer As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStgFileGetAppInfo( int hStg, LPSTR lpszApp, UINT uiMaxLen, ULONG *puiAppVer);
 Declare Function dStgFileGetAppInfo Lib "BData2.DLL" Alias "dStgFileGetAppInfo" (ByVal hStg As Integer, ByRef lpszApp As String, ByVal uiMaxLen As Integer, ByRef puiAppVer As Integer) As Integer
 
 '__declspec(dllexport) int __stdcall dStgFileSetCompability(int hStg,LPSTR lpszType,UINT uiVer);
-Declare Function dStgFileSetCompability Lib "BData2.DLL" Alias "dStgFileSetCompability" (ByVal hStg As Integer, ByRef lpszType As String, ByVal uiVer As Integer) As Integer
+Declare Function dStgFileSetCompability Lib "BData2.DLL" Alias "dStgFileSetCompability" (ByVal hStg As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszType As String, ByVal uiVer As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStgFileGetCompability(int hStg,LPSTR lpszType, UINT uiMaxLen, UINT *puiVer);
-Declare Function dStgFileGetCompability Lib "BData2.DLL" Alias "dStgFileGetCompability" (ByVal hStg As Integer, ByRef lpszType As String, ByVal uiMaxLen As Integer, ByRef puiVer As Integer) As Integer
+Declare Function dStgFileGetCompability Lib "BData2.DLL" Alias "dStgFileGetCompability" (ByVal hStg As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszType As String, ByVal uiMaxLen As Integer, ByRef puiVer As Integer) As Integer
 
 '__declspec(dllexport) int __stdcall dStgOpen(int hStg, LPSTR lpszName, UINT uiMode);
-Declare Function dStgOpen Lib "BData2.DLL" Alias "dStgOpen" (ByVal hStg As Integer, ByRef lpszName As String, ByVal uiMode As Integer) As Integer
+Declare Function dStgOpen Lib "BData2.DLL" Alias "dStgOpen" (ByVal hStg As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszName As String, ByVal uiMode As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStgClose( int hStg);
 Declare Function dStgClose Lib "BData2.DLL" Alias "dStgClose" (ByVal hStg As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStgCopy( int hStgDest, int hStgSrc);
@@ -462,15 +468,15 @@ Declare Function dStgDelete Lib "BData2.DLL" Alias "dStgDelete" (ByVal hStg As I
 '__declspec(dllexport) int __stdcall dStgRename( int hStg, char *pszOldName, char *pszNewName);
 Declare Function dStgRename Lib "BData2.DLL" Alias "dStgRename" (ByVal hStg As Integer, ByRef pszOldName As String, ByRef pszNewName As String) As Integer
 '__declspec(dllexport) int __stdcall dStmSave(int hStg, LPSTR lpszName, char *pv, int cbWrite);
-Declare Function dStmSave Lib "BData2.DLL" Alias "dStmSave" (ByVal hStg As Integer, ByRef lpszName As String, ByRef pv As String, ByVal cbWrite As Integer) As Integer
+Declare Function dStmSave Lib "BData2.DLL" Alias "dStmSave" (ByVal hStg As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszName As String, <MarshalAs(UnmanagedType.LPStr)> ByRef pv As String, ByVal cbWrite As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStmLoad(int hStg, LPSTR lpszName, char *pv, int cbMaxRead, int *pcbRead);
-Declare Function dStmLoad Lib "BData2.DLL" Alias "dStmLoad" (ByVal hStg As Integer, ByRef lpszName As String, ByRef pv As String, ByVal cbMaxRead As Integer, ByRef pcbRead As Integer) As Integer
+Declare Function dStmLoad Lib "BData2.DLL" Alias "dStmLoad" (ByVal hStg As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszName As String, <MarshalAs(UnmanagedType.LPStr)> ByRef pv As String, ByVal cbMaxRead As Integer, ByRef pcbRead As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStmCopyStream2File( int hStg, char *pszStreamName, char *pszFileName, int bTxtFile);
-Declare Function dStmCopyStream2File Lib "BData2.DLL" Alias "dStmCopyStream2File" (ByVal hStg As Integer, ByRef pszStreamName As String, ByRef pszFileName As String, ByVal bTxtFile As Integer) As Integer
+Declare Function dStmCopyStream2File Lib "BData2.DLL" Alias "dStmCopyStream2File" (ByVal hStg As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef pszStreamName As String, <MarshalAs(UnmanagedType.LPStr)> ByRef pszFileName As String, ByVal bTxtFile As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStmCopyFile2Stream( int hStg, char *pszFileName, char *pszStreamName, int bTxtFile);
-Declare Function dStmCopyFile2Stream Lib "BData2.DLL" Alias "dStmCopyFile2Stream" (ByVal hStg As Integer, ByRef pszFileName As String, ByRef pszStreamName As String, ByVal bTxtFile As Integer) As Integer
+Declare Function dStmCopyFile2Stream Lib "BData2.DLL" Alias "dStmCopyFile2Stream" (ByVal hStg As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef pszFileName As String, <MarshalAs(UnmanagedType.LPStr)> ByRef pszStreamName As String, ByVal bTxtFile As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStmGetSize(int hStg, LPSTR lpszName, int *pdwSize);
-Declare Function dStmGetSize Lib "BData2.DLL" Alias "dStmGetSize" (ByVal hStg As Integer, ByRef lpszName As String, ByRef pdwSize As Integer) As Integer
+Declare Function dStmGetSize Lib "BData2.DLL" Alias "dStmGetSize" (ByVal hStg As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszName As String, ByRef pdwSize As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStmOpen( int hStg, LPSTR lpszName, UINT uiMode);
 Declare Function dStmOpen Lib "BData2.DLL" Alias "dStmOpen" (ByVal hStg As Integer, ByRef lpszName As String, ByVal uiMode As Integer) As Integer
 '__declspec(dllexport) int __stdcall dStmClose( int hStm);
@@ -501,7 +507,7 @@ Declare Function dStgEnumCreate Lib "BData2.DLL" Alias "dStgEnumCreate" (ByVal h
 ''' The size of each entry comes back in pdwSize and its type in pdwType. cbMaxLen limits the name
 ''' written to lpszName.
 ''' </summary>
-Declare Function dStgEnumNext Lib "BData2.DLL" Alias "dStgEnumNext" (ByVal hEnum As Integer, ByRef pdwType As Integer, ByRef pdwSize As Integer, ByRef lpszName As String, ByVal cbMaxLen As Integer) As Integer
+Declare Function dStgEnumNext Lib "BData2.DLL" Alias "dStgEnumNext" (ByVal hEnum As Integer, ByRef pdwType As Integer, ByRef pdwSize As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszName As String, ByVal cbMaxLen As Integer) As Integer
 ''' <summary>
 ''' Pair each dStgEnumCreate with one call here. The handle is a plain Integer, so nothing else
 ''' releases it.
@@ -548,7 +554,7 @@ Declare Function dDSTableCreateXYArraysFromYCol Lib "BData2.DLL" Alias "dDSTable
 
 ' Result file read access functions
 '
-Declare Function dRFOpen Lib "BData2.DLL" Alias "dRFOpen" (ByRef phRBlk As Integer, ByRef lpszFile As String, ByVal uiFlags As Integer) As Integer
+Declare Function dRFOpen Lib "BData2.DLL" Alias "dRFOpen" (ByRef phRBlk As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszFile As String, ByVal uiFlags As Integer) As Integer
 ''' <summary>
 ''' hRBlk is the value that dRFOpen wrote to phRBlk, not dRFOpen's return value.
 ''' </summary>
@@ -560,11 +566,11 @@ Declare Function dRFUnlock Lib "BData2.DLL" Alias "dRFUnlock" (ByVal hRBlk As In
 ''' dStgFileSetCompability above. Correcting the spelling in the Alias would fail to bind, with an
 ''' EntryPointNotFoundException on the first call.
 ''' </summary>
-Declare Function dRFFileGetCompability Lib "BData2.DLL" Alias "dRFFileGetCompability" (ByVal hRBlk As Integer, ByRef lpszType As String, ByVal uiMaxLen As Integer, ByRef puiVer As Integer) As Integer
+Declare Function dRFFileGetCompability Lib "BData2.DLL" Alias "dRFFileGetCompability" (ByVal hRBlk As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszType As String, ByVal uiMaxLen As Integer, ByRef puiVer As Integer) As Integer
 ''' <summary>
 ''' uiDescType takes a BDRFD_ value from 1 to 10. Zero is not among them.
 ''' </summary>
-Declare Function dRFGetDesc Lib "BData2.DLL" Alias "dRFGetDesc" (ByVal hRBlk As Integer, ByVal uiDescType As Integer, ByRef lpszDesc As String, ByVal uiMaxLen As Integer) As Integer
+Declare Function dRFGetDesc Lib "BData2.DLL" Alias "dRFGetDesc" (ByVal hRBlk As Integer, ByVal uiDescType As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszDesc As String, ByVal uiMaxLen As Integer) As Integer
 ''' <summary>
 ''' uiInfoType takes a BDRFI_ value from 1 to 10. The requested number comes back in pdwInfo.
 ''' </summary>
@@ -592,29 +598,29 @@ Declare Function dRFGetCycleKey Lib "BData2.DLL" Alias "dRFGetCycleKey" (ByVal h
 ''' </summary>
 Declare Function dRFLoadCrv Lib "BData2.DLL" Alias "dRFLoadCrv" (ByVal hRBlk As Integer, ByVal uiCrvInx As Integer, ByRef phCrv As Integer) As Integer
 Declare Function dRFLoadAttr Lib "BData2.DLL" Alias "dRFLoadAttr" (ByVal hRBlk As Integer, ByVal uiCrvInx As Integer, ByRef pdwColor As Integer, ByVal pdwBackColor As Integer, ByRef pnLineStyle As Integer, ByRef pnLineSize As Integer, ByRef pnMarkerStyle As Integer, ByRef pnMarkerSize As Integer, ByRef pbOverlay As Integer) As Integer
-Declare Function dRFLoadKeyword Lib "BData2.DLL" Alias "dRFLoadKeyword" (ByVal hRBlk As Integer, ByVal uiCrvInx As Integer, ByVal uiInx As Integer, ByRef lpszKey As String, ByVal uiMaxKey As Integer, ByRef lpszVal As String, ByVal uiMaxVal As Integer) As Integer
-Declare Function dRFLoadRPoint Lib "BData2.DLL" Alias "dRFLoadRPoint" (ByVal hRBlk As Integer, ByVal uiCrvInx As Integer, ByVal uiInx As Integer, ByRef prX As Double, ByRef prWnd As Double, ByRef pbBaseline As Integer, ByRef lpszId As String, ByVal uiMaxLen As Integer) As Integer
+Declare Function dRFLoadKeyword Lib "BData2.DLL" Alias "dRFLoadKeyword" (ByVal hRBlk As Integer, ByVal uiCrvInx As Integer, ByVal uiInx As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszKey As String, ByVal uiMaxKey As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszVal As String, ByVal uiMaxVal As Integer) As Integer
+Declare Function dRFLoadRPoint Lib "BData2.DLL" Alias "dRFLoadRPoint" (ByVal hRBlk As Integer, ByVal uiCrvInx As Integer, ByVal uiInx As Integer, ByRef prX As Double, ByRef prWnd As Double, ByRef pbBaseline As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszId As String, ByVal uiMaxLen As Integer) As Integer
 Declare Function dRFLoadAPoint Lib "BData2.DLL" Alias "dRFLoadAPoint" (ByVal hRBlk As Integer, ByVal uiCrvInx As Integer, ByVal uiInx As Integer, ByRef prFromX As Double, ByRef prToX As Double, ByRef prIcptWnd As Double, ByRef prOffset As Double, ByRef lpszId As String, ByVal uiMaxLen As Integer) As Integer
-Declare Function dRFLoadEvent Lib "BData2.DLL" Alias "dRFLoadEvent" (ByVal hRBlk As Integer, ByVal uiCycle As Integer, ByVal uiInx As Integer, ByRef plTime As Integer, ByRef pnEvClass As Integer, ByRef lpszPrm As String, ByVal uiMaxLen As Integer) As Integer
+Declare Function dRFLoadEvent Lib "BData2.DLL" Alias "dRFLoadEvent" (ByVal hRBlk As Integer, ByVal uiCycle As Integer, ByVal uiInx As Integer, ByRef plTime As Integer, ByRef pnEvClass As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszPrm As String, ByVal uiMaxLen As Integer) As Integer
 
-Declare Function dRFGetRun Lib "BData2.DLL" Alias "dRFGetRun" (ByVal hRBlk As Integer, ByVal uiRunInx As Integer, ByRef puiCycle As Integer, ByRef puiWndId As Integer, ByRef lpszTitle As String, ByVal uiMaxTitle As Integer, ByRef lpszChartTitle As String, ByVal uiMaxChartTitle As Integer) As Integer
+Declare Function dRFGetRun Lib "BData2.DLL" Alias "dRFGetRun" (ByVal hRBlk As Integer, ByVal uiRunInx As Integer, ByRef puiCycle As Integer, ByRef puiWndId As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszTitle As String, ByVal uiMaxTitle As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszChartTitle As String, ByVal uiMaxChartTitle As Integer) As Integer
 Declare Function dRFGetRunCrv Lib "BData2.DLL" Alias "dRFGetRunCrv" (ByVal hRBlk As Integer, ByVal uiRunInx As Integer, ByVal uiInx As Integer, ByRef puiCrvInx As Integer) As Integer
-Declare Function dRFGetRunAxis Lib "BData2.DLL" Alias "dRFGetRunAxis" (ByVal hRBlk As Integer, ByVal uiRunInx As Integer, ByVal uiAxisId As Integer, ByRef lpszLbl As String, ByVal uiMaxLbl As Integer, ByRef prMin As Double, ByRef prMax As Double, ByRef prTick As Double) As Integer
+Declare Function dRFGetRunAxis Lib "BData2.DLL" Alias "dRFGetRunAxis" (ByVal hRBlk As Integer, ByVal uiRunInx As Integer, ByVal uiAxisId As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszLbl As String, ByVal uiMaxLbl As Integer, ByRef prMin As Double, ByRef prMax As Double, ByRef prTick As Double) As Integer
 Declare Function dRFLoadMeth Lib "BData2.DLL" Alias "dRFLoadMeth" (ByVal hRBlk As Integer, ByRef lpszTitle As String, ByVal uiMaxTitle As Integer, ByVal lOfs As Integer, ByRef lpszMeth As String, ByVal lMaxMeth As Integer) As Integer
-Declare Function dRFLoadNotebook Lib "BData2.DLL" Alias "dRFLoadNotebook" (ByVal hRBlk As Integer, ByRef lpszNotes As String, ByVal uiMaxLen As Integer) As Integer
+Declare Function dRFLoadNotebook Lib "BData2.DLL" Alias "dRFLoadNotebook" (ByVal hRBlk As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef lpszNotes As String, ByVal uiMaxLen As Integer) As Integer
 Declare Function dRFLoadRPointTable Lib "BData2.DLL" Alias "dRFLoadRPointTable" (ByVal hRBlk As Integer, ByRef pszTable As String, ByVal uiMaxLen As Integer) As Integer
-Declare Function dRFLoadAppData Lib "BData2.DLL" Alias "dRFLoadAppData" (ByVal hRBlk As Integer, ByVal uiInx As Integer, ByRef pszName As String, ByVal uiMaxName As Integer, ByRef pszAppData As String, ByVal dwMaxAppData As Integer) As Integer
+Declare Function dRFLoadAppData Lib "BData2.DLL" Alias "dRFLoadAppData" (ByVal hRBlk As Integer, ByVal uiInx As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef pszName As String, ByVal uiMaxName As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef pszAppData As String, ByVal dwMaxAppData As Integer) As Integer
 Declare Function dRFCopyAppData2File Lib "BData2.DLL" Alias "dRFCopyAppData2File" (ByVal hRBlk As Integer, ByVal uiInx As Integer, ByRef pszName As String, ByVal uiMaxName As Integer, ByRef pszFileName As String, ByRef pbTxtFile As Integer) As Integer
 
 ''' <summary>
 ''' uiDataId takes a BDRFCD_ value from 1 to 11.
 ''' </summary>
-Declare Function dRFGetChipData Lib "BData2.DLL" Alias "dRFGetChipData" (ByVal hRBlk As Integer, ByVal uiChipInx As Integer, ByVal uiDataId As Integer, ByRef pszData As String, ByVal uiMaxLen As Integer) As Integer
+Declare Function dRFGetChipData Lib "BData2.DLL" Alias "dRFGetChipData" (ByVal hRBlk As Integer, ByVal uiChipInx As Integer, ByVal uiDataId As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef pszData As String, ByVal uiMaxLen As Integer) As Integer
 ''' <summary>
 ''' uiDataId takes a BDRFCSD_ value from 1 to 5. The flow cell and spot are chosen by uiFc and
 ''' uiSpot.
 ''' </summary>
-Declare Function dRFGetChipSpotData Lib "BData2.DLL" Alias "dRFGetChipSpotData" (ByVal hRBlk As Integer, ByVal uiChipInx As Integer, ByVal uiFc As Integer, ByVal uiSpot As Integer, ByVal uiDataId As Integer, ByRef pszData As String, ByVal uiMaxLen As Integer) As Integer
+Declare Function dRFGetChipSpotData Lib "BData2.DLL" Alias "dRFGetChipSpotData" (ByVal hRBlk As Integer, ByVal uiChipInx As Integer, ByVal uiFc As Integer, ByVal uiSpot As Integer, ByVal uiDataId As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef pszData As String, ByVal uiMaxLen As Integer) As Integer
 ''' <summary>
 ''' uiDataId takes a BDRFPM_ value from 1 to 6. cbMax limits what is written to pszRet.
 ''' </summary>

@@ -149,7 +149,7 @@ Public MustInherit Class CurveItemBase
             ' right. Invalid ones add nothing.
             For Each rpt As ReportPointItemBase In _reportPoints
                 If rpt.IsValid Then 'display only valid report points
-                    Dim tplRpt As ThreePointPlotValues = rpt.GetTriPlotValues()
+                    Dim tplRpt As Global.Solrato.Data.DataManagementBase.ThreePointPlotValues = rpt.GetTriPlotValues()
                     'create a tri-plot
                     bce = BChart5.cCrvXYAdd(chartId, rptCrvId, tplRpt.xLeft, tplRpt.yLeft)
                     If bce < 0 Then
@@ -342,7 +342,7 @@ Public MustInherit Class CurveItemBase
 
                 'update curve in Bdata
                 bce = Bdata2.dCrvXYSetArrays(_bDataCurve.BDataCurveHandle, 1, _
-                                             dx.Length, hXDestinationHandle.a, hYDestinationHandle.a)
+                                             dx.Length, hXDestinationHandle.Handle, hYDestinationHandle.Handle)
 
                 If bce <> BDataCurve.BDATA_OK Then
                     Throw New BDataException(bce, "dCrvXYSetArrays")

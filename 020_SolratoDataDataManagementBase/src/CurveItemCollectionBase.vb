@@ -49,7 +49,7 @@ Public MustInherit Class CurveItemCollectionBase
     Public ReadOnly Property Item(ByVal key As String) As CurveItemBase
         Get
             If Not _curves.ContainsKey(key) Then
-                Throw New Collections.Generic.KeyNotFoundException()
+                Throw New Generic.KeyNotFoundException()
             End If
 
             Return CType(_curves.Item(key), CurveItemBase)

@@ -26,7 +26,7 @@ Public Class DataManagementBaseException : Inherits SolratoException
         MyBase.New(type.ToString, exception)
     End Sub
 
-    Public Sub New(ByVal type As DataManagementBaseExceptionType, ByVal arguments() As String)
+    Public Sub New(ByVal type As DataManagementBaseExceptionType, ByVal ParamArray arguments() As String)
         MyBase.New(type.ToString, arguments)
     End Sub
 #End Region

@@ -31,4 +31,8 @@ Public Enum DataManagementBaseExceptionType
     FileOpenAbortedByUser
     NoMethodScaleAvailable
     NoTickSizeAvailable
+    BChartError
+    ChartError
+    InvalidValue
+    NeedInPolicy
 End Enum

@@ -36,7 +36,7 @@ Public Class Handle
     ''' <param name="type">Handle data type.</param>
     Public Sub New(ByVal handle As Integer, ByVal noPts As Integer, ByVal type As HandleType)
         ' Adopts a handle from the caller. Free and Dispose later release it with
-        ' Marshal.FreeHGlobal.
+        ' GlobalFree.
         _handle = handle
         _type = type
         _noPts = noPts
@@ -52,9 +52,10 @@ Public Class Handle
 
         ' Four bytes per Single, so 100 values need 400 bytes. An empty array throws
         ' IndexOutOfRangeException on singleArray(0), and Nothing throws NullReferenceException.
-        handlePtr = Marshal.AllocHGlobal(Marshal.SizeOf(singleArray(0)) * singleArray.Length)
+        handle = GlobalAlloc(GMEM_MOVEABLE, Marshal.SizeOf(singleArray(0)) * singleArray.Length)
+        handlePtr = GlobalLock(handle)
         Marshal.Copy(singleArray, 0, handlePtr, singleArray.Length)
-        handle = handlePtr.ToInt32()
+        GlobalUnlock(handle)
 
         _handle = handle
         _type = HandleType.BDT_FLT
@@ -71,10 +72,10 @@ Public Class Handle
 
         ' Eight bytes per Double, so 100 values need 800 bytes. An empty array throws
         ' IndexOutOfRangeException on doubleArray(0).
-        handlePtr = Marshal.AllocHGlobal(Marshal.SizeOf(doubleArray(0)) * doubleArray.Length)
-
+        handle = GlobalAlloc(GMEM_MOVEABLE, Marshal.SizeOf(doubleArray(0)) * doubleArray.Length)
+        handlePtr = GlobalLock(handle)
         Marshal.Copy(doubleArray, 0, handlePtr, doubleArray.Length)
-        handle = handlePtr.ToInt32()
+        GlobalUnlock(handle)
 
         _handle = handle
         _type = HandleType.BDT_DBL
@@ -147,7 +148,7 @@ Public Class Handle
     ''' <summary>
     ''' Gets the internal handle.
     ''' </summary>
-    Public ReadOnly Property InternalHandle() As Integer
+    Public ReadOnly Property Handle() As Integer
         Get
             Return _handle
         End Get
@@ -186,8 +187,7 @@ Public Class Handle
     Public Sub Free()
         ' Zero marks a handle already freed or never held, so a repeated Free does nothing.
         If _handle <> 0 Then
-            Dim pHandle As New IntPtr(_handle)
-            Marshal.FreeHGlobal(pHandle)
+            GlobalFree(_handle)
             _handle = 0
         End If
     End Sub
@@ -205,6 +205,10 @@ Public Class Handle
 
 
 #Region "DLL functions"
+
+    Private Const GMEM_MOVEABLE As Integer = &H2
+    Private Declare Function GlobalAlloc Lib "kernel32" (ByVal uFlags As Integer, ByVal dwBytes As Integer) As Integer
+    Private Declare Function GlobalFree Lib "kernel32" (ByVal hMem As Integer) As Integer
 
     ''' <summary>
     ''' Locks a global memory object and returns a pointer to the first

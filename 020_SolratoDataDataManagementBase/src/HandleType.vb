@@ -18,4 +18,6 @@ Public Enum HandleType As Short
     ''' </summary>
     BDT_FLT = 1
     BDT_DBL = 2
+    Floats = BDT_FLT
+    Doubles = BDT_DBL
 End Enum

@@ -405,7 +405,7 @@ Public MustInherit Class ReportPointItemBase
 
                 ' It writes absoluteResponse, slope, SD and LRSD. Only a return of 0 marks the
                 ' point valid.
-                result = Solrato1.cuCalcReportPt(xData.NoPoints, xData.a, yData.a, _calculatedData.absoluteResponse, _calculatedData.slope, _calculatedData.standardDeviation, _calculatedData.linearRegressionStandardDeviation)
+                result = Solrato1.cuCalcReportPt(xData.NoPoints, xData.Handle, yData.Handle, _calculatedData.absoluteResponse, _calculatedData.slope, _calculatedData.standardDeviation, _calculatedData.linearRegressionStandardDeviation)
 
                 If result = 0 Then
                     _calculatedData.isReportPointValid = True

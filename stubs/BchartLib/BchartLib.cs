@@ -113,7 +113,7 @@ namespace BchartLib {
 
     /// <summary>Line styles (the GDI pen styles) and widths passed to the curve create calls.</summary>
     public enum cCurveStyles { cSolid = 0, cDashed = 1, cNoCurve = 5 }
-    public enum bcLineStyle { lsSolid_6 = 0 }
+    public enum bcLineStyle { lsSolid_6 = 6 }
     public enum bcCurveStyle { cvStyleUnconnectedLine = 5 }
     /// <summary>Marker size of the report point curve (cCrvSetMarker) and the group object id of cGrpAssign.</summary>
     public enum bcMarkerStyle { msBox = 3 }
