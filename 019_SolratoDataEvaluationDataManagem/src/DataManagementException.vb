@@ -4,6 +4,8 @@
 Public Class DataManagementException
     Inherits Solrato.ExceptionManagement.SolratoException
 
+    Private m_exceptionLogType As ExceptionManagement.ExceptionLogType
+
     Public Sub New(ByVal type As DataManagementExceptionType)
         MyBase.New(type.ToString)
         Me.m_exceptionLogType = ExceptionManagement.ExceptionLogType.DomainError
@@ -30,3 +32,12 @@ Public Class DataManagementException
         End Get
     End Property
 End Class
+
+Namespace Global.Solrato.ExceptionManagement
+    ''' <summary>
+    ''' How a DataManagementException is to be logged.
+    ''' </summary>
+    Friend Enum ExceptionLogType
+        DomainError
+    End Enum
+End Namespace

@@ -30,7 +30,7 @@ Public Class DataSelection
     ''' <summary>
     ''' Bits are ORed into the flag, so adding the same ASP twice changes nothing.
     ''' </summary>
-    Public Sub AddCycleASP(ByVal cycleASP As Solrato.Data.DataManagementBase.CycleASP)
+    Public Sub AddCycleASP(ByVal cycleASP As CycleASP)
         _cycleASPs = _cycleASPs Or cycleASP
     End Sub
 
@@ -47,7 +47,7 @@ Public Class DataSelection
     ''' <summary>
     ''' Types accumulate as ORed bits. Adding one type never clears another.
     ''' </summary>
-    Public Sub AddCurveType(ByVal curveType As Solrato.Data.DataManagementBase.CurveType)
+    Public Sub AddCurveType(ByVal curveType As CurveType)
         _curveTypes = _curveTypes Or curveType
     End Sub
 

@@ -31,8 +31,8 @@ Public Class KeywordItemCollection
                 Throw New BDataException(moreKeywords, "dRFLoadKeyword")
             End If
 
-            key = Util.Convert2BasicString(key)
-            value = Util.Convert2BasicString(value)
+            key = DataManagementBase.Util.Convert2BasicString(key)
+            value = DataManagementBase.Util.Convert2BasicString(value)
 
             MyBase.Add(New KeywordItem(curve, key, value, KeywordType.Undefined))
 

@@ -21,7 +21,7 @@ Public Class KeywordTableDataModifier
         ' An unknown file number or a file without a ConcUnit tag is ignored silently and does not
         ' mark the data dirty.
         If dm Is Nothing Then Exit Sub
-        Dim fileTag As FileTagItem = dm.FileTags.Item(Solrato.Data.DataManagementBase.FileTagType.ConcUnit)
+        Dim fileTag As FileTagItem = dm.FileTags.Item(FileTagType.ConcUnit)
         If fileTag Is Nothing Then Exit Sub
 
         fileTag.SetValue(newConcUnit)

@@ -8,6 +8,28 @@ Public Enum CurveType
     ReferenceSubtracted = 8
     Corrected = 16
     SpotR = 32
+    ' Names the callers use: the first four are other names of the types above.
+    ActiveSensorgramm = Active
+    RefSubSensorGramm = ReferenceSubtracted
+    Reference_Subtracted = ReferenceSubtracted
+    CorrectedSensorgram = Corrected
+    Absolute = 64
+    AbsoluteResponse = 128
+    Affinity = 256
+    AnySensorgram = 512
+    BaseLine = 1024
+    Concentration = 2048
+    ConcentrationSeries = 4096
+    DifferenceResponse = 8192
+    Diffusion = 16384
+    DoubleReferenced = 32768
+    KineticsSingle = 65536
+    ManualInjectionSeries = 131072
+    ReferenceSubtractedResponse = 262144
+    SensorDiagramMarker = 524288
+    SolventCorrected = 1048576
+    SourceStandard = 2097152
+    Standard = 4194304
 End Enum
 
 ''' <summary>
@@ -22,6 +44,53 @@ Public Enum CycleASP
     SolventCorrection = 32
     Calibration = 128
     Undefined = 256
+    ' Names the callers use. Other names of the ASPs above, and All of them:
+    SampleCycle = Sample
+    CalibrationCycle = Calibration
+    ConditioningCycle = Conditioning
+    ControlSampleCycle = ControlSample
+    Control = ControlSample
+    Controls = ControlSample
+    SolventCorrectionCycle = SolventCorrection
+    StartupCycle = StartUp
+    UndefinedCycle = Undefined
+    All = 415
+    ' Added to a DataSelection, so single bits:
+    ReferenceInjection = 64
+    ByCycle = 512
+    Cutoff = 1024
+    Injection = 2048
+    GeneralLigAnalyte = 4096
+    MultipleRmax = 8192
+    None = 16384
+    SampleAspirate = 32768
+    ' Only compared, so consecutive values from 65536:
+    ASP200Cycle = 65536
+    Affinity
+    Blank
+    BulkBuffer
+    CleanScreen
+    Concentration
+    ControlSampleStart
+    ControlSpecial
+    InjectKick
+    InjectKickAffinity
+    Inject_Affinity
+    Inject_Kinetic
+    Low
+    Mix
+    NON
+    NotChart
+    PrimeSolvent
+    RSCycle
+    Regeneration
+    SampleInjection
+    SampleStart
+    Sensor
+    Sensorgram
+    Standard
+    Unknown
+    X100Specific
 End Enum
 
 ''' <summary>
@@ -49,6 +118,27 @@ Public Enum DataManagementExceptionType
     InjectionTimeNotValid
     CurveNameAlreadyExistsInCollection
     BDE_ErrorCode
+    ' Names the callers use; the first ones are other names of the result file types above.
+    FileIsNotExperimentFile = ResultFileIsNotASolratoResultFile
+    NotAResultFile = ResultFileIsNotASolratoResultFile
+    FileIsIncompatibleVersion = ResultFileIsIncompatibleVersion
+    InvalidVersion = ResultFileIsIncompatibleVersion
+    FileIsIncompatibleFormat = ResultFileIsIncompatibleFormat
+    FileFormatNotRecognised = ResultFileIsIncompatibleFormat
+    FileNotFound = ResultFileNotFound
+    FileCannotBeAccessed = ResultFileCannotBeAccessed
+    FileLocked = ResultFileCannotBeAccessed
+    FileIsNotSolratoFile = ResultFileIsUnknownFileType
+    OpenFileFailed = ResultFileIsUnknownFileType
+    FileContainsNoSensorgramData = ResultFileDoesNotContainAnySensorgrams
+    NoResultRecords = ResultFileDoesNotContainAnySensorgrams
+    CouldNotFindItem = BDE_ErrorCode + 1
+    DirectoryNotFound
+    FileLockedByOtherProcess
+    IncompatibleResultFile
+    IncompatibleSoftwareVersion
+    ObjectNotFound
+    ResultfileUpdateNeeded
 End Enum
 
 Public Enum InjectionType
@@ -61,6 +151,14 @@ Public Enum InjectionType
     Enhancement = 64
     Other = 128
     General = 256
+    ' Names the callers use; the first two are other names of the types above.
+    SampleInjection = Sample
+    CaptureInjection = Capture
+    Blank = 512
+    Buffer = 1024
+    CaptureStarted = 2048
+    CaptureEnded = 4096
+    Dissociation = 8192
 End Enum
 
 ''' <summary>
@@ -82,10 +180,63 @@ End Enum
     SampleD = 4096
     SampleBlank = 8192
     SampleLigand = 16384
+    ' Names the callers use. Other names of the sample keywords and types above:
+    SampleInjection = SampleName
+    Sample = SampleName
+    INJ_SAMPLE = SampleName
+    Injection_Parameters_Sample_Name = SampleName
+    Concentration = SampleConc
+    Conc = SampleConc
+    ConcentrationA = SampleConc
+    SampleConcentration = SampleConc
+    ANALYTE_CONC = SampleConc
+    MolecularWeight = SampleMW
+    MW = SampleMW
+    MolWeight = SampleMW
+    SampleMolecularWeight = SampleMW
+    MOL_WEIGHT = SampleMW
+    Dilution = SampleDilution
+    DilutionFactor = SampleDilution
+    DiffusionCoefficient = SampleD
+    Diffusion = SampleD
+    Ligand = SampleLigand
+    ASSAY_STEP = AssayStep
+    ' The type of the "Curve" and "File" variables:
+    Variable = 32768
+    SystemVariable = Variable
+    [String] = Variable
+    CurveName = 65536
+    Cycle = 131072
+    CYCLE_NAME = Cycle
+    Baseline = 262144
+    BiaInjectionKeywords = 524288
+    CAL1Concentration = 1048576
+    Coupling_VolumeFactor = 2097152
+    FIA_NAME = 4194304
+    HideCurveComment = 8388608
+    MaterialKeywords = 16777216
+    Misc = 33554432
+    Numerical = 67108864
+    SAM_Injection = 134217728
+    Text = 268435456
+    UserControlSampleIDString = 536870912
+    cItem = 1073741824
 End Enum
 
 Public Enum KeywordValueType
     Undefined
     Numerical
     [String]
+    ' Names the callers use for the two above
+    Alphanumerical = [String]
+    NoValue = Undefined
+End Enum
+
+''' <summary>
+''' BData result codes tested by the collections (the BDE_ constants of Bdata2).
+''' </summary>
+Friend Enum BDataError
+    StorageUnitNotFound = DataManagementBase.Bdata2.BDE_NEXIST
+    EndOfFile = DataManagementBase.Bdata2.BDE_EOF
+    RecordNotFound = DataManagementBase.Bdata2.BDE_MSNGREC
 End Enum

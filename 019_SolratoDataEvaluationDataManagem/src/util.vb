@@ -9,7 +9,7 @@ Module Util
                           ByVal stream As String)
         Dim num As Integer
 
-        num = BData2.dStmSave(storageHandle, streamName, stream, stream.Length)
+        num = DataManagementBase.BData2.dStmSave(storageHandle, streamName, stream, stream.Length)
         If num <> 0 Then
             Throw New DataManagementBase.BDataException(num, "dStmSave")
         End If
@@ -25,7 +25,7 @@ Module Util
         Dim num As Integer
         Dim size As Integer
 
-        num = BData2.dStmGetSize(storageHandle, streamName, size)
+        num = DataManagementBase.BData2.dStmGetSize(storageHandle, streamName, size)
         If num <> 0 Then
             If num = -42 Then
                 Return False
@@ -37,7 +37,7 @@ Module Util
         ' The buffer is one character longer than the stream, then cut back to size: a size of 12
         ' loads into 13 characters and returns 12.
         stream = New String(Chr(0), size + 1)
-        num = BData2.dStmLoad(storageHandle, streamName, stream, stream.Length, size)
+        num = DataManagementBase.BData2.dStmLoad(storageHandle, streamName, stream, stream.Length, size)
         If num <> 0 Then
             Throw New DataManagementBase.BDataException(num, "dStmLoad")
         End If

@@ -18,7 +18,7 @@ Public MustInherit Class CurveItemBase
 #End Region 'Constructor
 
 #Region "Properties"
-    Protected Friend ReadOnly Property BDataCurve() As BDataCurve
+    Public ReadOnly Property BDataCurve() As BDataCurve
         Get
             Return _bDataCurve
         End Get
