@@ -23,10 +23,16 @@ for dir in stubs/native/*/; do
   name=$(basename "$dir")
   gcc -shared -fPIC -O2 -Wall -Wno-unused -o "bin/native/lib$name.so" "$dir"*.c -lm
 done
+ln -sf libcups.so bin/native/libcups.so.2
+# the tool that writes a .blr result file from a text description (stubs/native/bdata2/mkblr.c)
+gcc -O2 -Wall -Wno-unused -DBDATA2_MKBLR -o bin/native/mkblr stubs/native/bdata2/*.c -lm
 
 dotnet build Solrato.sln -nologo -v:q -clp:ErrorsOnly
 
 bash run.sh --config >/dev/null
+# the default report store that the programs print with
+mkdir -p bin/AppData
+bash run.sh --exec mono bin/ReportStore.exe 014_SolratoWindowsFormsReportControl/src/AppData/Default.txt bin/AppData/Default.brp
 runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 2>/dev/null || true)
 [ -n "$runner" ] || { dotnet restore tests/Solrato.Tests.vbproj -nologo -v:q >/dev/null; runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48; }
 set +e

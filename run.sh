@@ -5,7 +5,7 @@ set -euo pipefail
 root=$(cd "$(dirname "$0")" && pwd)
 bin="$root/bin"
 
-# Native stand-in (stubs/native/<folder>) for each Windows DLL name the code declares.
+# Native stand-in (stubs/native/<folder>) for each Windows DLL name the code declares; a later dllmap line wins.
 natives=(
   "kernel32 kernel32" "kernel32.dll kernel32" "user32 user32" "user32.dll user32" "gdi32 gdi32" "gdi32.dll gdi32"
   "winspool.drv winspool" "comdlg32.dll comdlg32" "msvcrt.dll msvcrt" "msvcrt msvcrt"
@@ -14,14 +14,16 @@ natives=(
 mkdir -p "$bin"
 {
   echo "<configuration>"
+  sed -e '/<\/\?configuration>/d' /etc/mono/config
   for n in "${natives[@]}"; do
     read -r dll lib <<<"$n"
     [ -f "$bin/native/lib$lib.so" ] && echo "	<dllmap dll=\"i:$dll\" target=\"$bin/native/lib$lib.so\" os=\"!windows\"/>"
   done
-  sed -e '/<\/\?configuration>/d' /etc/mono/config
   echo "</configuration>"
 } > "$bin/mono.config"
 export MONO_CONFIG="$bin/mono.config" MONO_IOMAP=all
+# System.Drawing's printing loads libcups.so.2 by its own config: the printer stand-in is found first here.
+export LD_LIBRARY_PATH="$bin/native${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
 
 case "${1:-}" in
   --config) exit 0 ;;

@@ -60,7 +60,7 @@ Module [Global]
     ''' These are the ANSI ("A") entry points, so strings are marshalled as ANSI. Handles are
     ''' held as 32-bit Integers.
     ''' </summary>
-    Friend Declare Function CreateDC Lib "gdi32" Alias "CreateDCA" (ByVal lpDriverName As String, ByVal lpDeviceName As String, ByVal lpOutput As String, ByVal lpInitData As Integer) As Integer
+    Friend Declare Function CreateDC Lib "gdi32" Alias "CreateDCA" (ByVal lpDriverName As String, ByVal lpDeviceName As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpOutput As String, ByVal lpInitData As Integer) As Integer
     Friend Declare Function DeleteDC Lib "gdi32" (ByVal hDC As Integer) As Integer
     Friend Declare Function OpenPrinter Lib "winspool.drv" Alias "OpenPrinterA" (ByVal pPrinterName As String, ByRef phPrinter As Integer, ByVal pDefault As Integer) As Integer
     Public Declare Function ClosePrinter Lib "winspool.drv" (ByVal hPrinter As Integer) As Integer

@@ -13,7 +13,7 @@ Public Class PrepareReportException : Inherits SolratoException
         MyBase.New(type.ToString(), exception)
     End Sub
 
-    Public Sub New(ByVal type As PrepareReportExceptionType, ByVal arguments As String())
+    Public Sub New(ByVal type As PrepareReportExceptionType, ByVal ParamArray arguments As String())
         MyBase.New(type.ToString(), arguments)
     End Sub
 

@@ -11,5 +11,5 @@ Public Enum ReportConfigurationExceptionType
   DisplayNameIsNotUnique
   InvalidReportConfiguration_ObjectIsNothing
   ReportLayoutNotSpecified
-  ReportLayoutNotDefinedForSection
+  ReportSectionNotFound
 End Enum

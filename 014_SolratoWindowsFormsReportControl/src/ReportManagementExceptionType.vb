@@ -7,11 +7,11 @@ Public Enum ReportManagementExceptionType
   ''' Members take implicit values from zero in declaration order, so inserting one shifts later
   ''' values.
   ''' </summary>
-  FailedToOpenStorageFile
+  LoadError_CouldNotOpenStorage
   InvalidFileTypeOfStorageFile
-  ErrorReadingStorageFile
+  LoadError_MissingSubStorage
   SaveError_DataManagerIsReadOnly
-  FailedToSaveStorageFile
+  SaveError_CouldNotWriteStorage
 
   InvalidPrinterName
   FailedToLoadLL

@@ -42,7 +42,7 @@ Public Class ReportManager
 
 		' Reports are looked up in an "AppData" folder next to the assembly file, not in the
 		' user's application data folder.
-		[Global].reportStorageDirectory = dllFI.DirectoryName + "\AppData"
+		[Global].reportStorageDirectory = Path.Combine(dllFI.DirectoryName, "AppData")
 
 		[Global].allowDesigner = allowDesigner
 

@@ -99,7 +99,7 @@ Friend Class SelectPrinterDialog
 			_printerComboBox.SelectedIndex = -1
 		End If
 
-		For Each reportLayout As Solrato.Windows.Forms.ReportControl.ReportData.rdReportLayoutItem In Solrato.Windows.Forms.ReportControl.ReportData.DataManager.Instance.ReportLayouts
+		For Each reportLayout As Global.Solrato.Windows.Forms.ReportControl.ReportData.rdReportLayoutItem In Global.Solrato.Windows.Forms.ReportControl.ReportData.DataManager.Instance.ReportLayouts
 			_reportLayoutComboBox.Items.Add(reportLayout)
 		Next
 		If (_reportLayoutComboBox.Items.Count > 0) Then
@@ -154,7 +154,7 @@ Friend Class SelectPrinterDialog
 				_printerStatusTimer.Stop()
 			End If
 		Catch ex As Exception
-			Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
+			Global.Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
 		End Try
 	End Sub
 
@@ -172,7 +172,7 @@ Friend Class SelectPrinterDialog
 			' of its own, so the dialog stays open whenever Verify fails.
 			Me.DialogResult = DialogResult.OK
 		Catch ex As Exception
-			Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
+			Global.Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
 		End Try
 	End Sub
 
@@ -210,7 +210,7 @@ Friend Class SelectPrinterDialog
 		Try
 			Me.DialogResult = DialogResult.Cancel
 		Catch ex As Exception
-			Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
+			Global.Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
 		End Try
 	End Sub
 
@@ -234,7 +234,7 @@ Friend Class SelectPrinterDialog
 			_whereLabel.Text = _printerStatus.PortName
 			_commentLabel.Text = _printerStatus.Comment
 		Catch ex As Exception
-			Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
+			Global.Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
 		End Try
 	End Sub
 
@@ -248,7 +248,7 @@ Friend Class SelectPrinterDialog
 		Try
 			_printerStatusTimer.Stop()
 		Catch ex As Exception
-			Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
+			Global.Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
 		End Try
 	End Sub
 
@@ -262,7 +262,7 @@ Friend Class SelectPrinterDialog
 		Try
 			_reportManager.DoDisplayHelpTopic(Me, HelpButtons.SelectPrinterDialog)
 		Catch ex As Exception
-			Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
+			Global.Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
 		End Try
 	End Sub
 #End Region

@@ -314,9 +314,9 @@ Friend Module Bvbutl
     Public Declare Function uShellExecute Lib "Bvbutl.DLL" (ByRef pszCmd As String, ByRef pszDir As String, ByVal nWndStyle As Integer, ByRef phProcess As Integer) As Integer
 
     Public Declare Function uGetPrinterStatus Lib "Bvbutl.DLL" (ByVal hPrinter As Integer, ByRef pdwStatus As Integer) As Integer
-    Public Declare Function uGetPrinterDriverName Lib "Bvbutl.DLL" (ByVal hPrinter As Integer, ByRef pszDriverName As String, ByVal dwMaxLen As Integer) As Integer
-    Public Declare Function uGetPrinterPortName Lib "Bvbutl.DLL" (ByVal hPrinter As Integer, ByRef pszPortName As String, ByVal dwMaxLen As Integer) As Integer
-    Public Declare Function uGetPrinterComment Lib "Bvbutl.DLL" (ByVal hPrinter As Integer, ByRef pszComment As String, ByVal dwMaxLen As Integer) As Integer
+    Public Declare Function uGetPrinterDriverName Lib "Bvbutl.DLL" (ByVal hPrinter As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef pszDriverName As String, ByVal dwMaxLen As Integer) As Integer
+    Public Declare Function uGetPrinterPortName Lib "Bvbutl.DLL" (ByVal hPrinter As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef pszPortName As String, ByVal dwMaxLen As Integer) As Integer
+    Public Declare Function uGetPrinterComment Lib "Bvbutl.DLL" (ByVal hPrinter As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef pszComment As String, ByVal dwMaxLen As Integer) As Integer
     ''' <summary>
     ''' The returned handle comes back through phDevModeOut. This overload passes a whole DEVMODE,
     ''' so its layout must match the native one.
