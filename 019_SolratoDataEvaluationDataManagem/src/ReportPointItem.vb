@@ -369,7 +369,7 @@ Public Class ReportPointItemCollection
 #Region "Collection handling"
     Default Public Overloads ReadOnly Property Item(ByVal reportPointName As String) As ReportPointItem
         Get
-            Return CType(MyBase.Item(reportPointName), ReportPointItem)
+            Return CType(MyBase.ItemNoException(reportPointName), ReportPointItem)
         End Get
     End Property
 

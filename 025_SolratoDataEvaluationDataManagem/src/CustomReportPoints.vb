@@ -30,6 +30,14 @@ Public Class CustomReportPoints
 		Return customPointListDlg.DoModal(owner, Me, _dataReader, _dataModifier, _customRptSettings, warningMessage)
 	End Function
 
+    ''' <summary>
+    ''' The S200 form: changed tells whether report points were added, edited or removed.
+    ''' </summary>
+    Public Function ShowDialog(ByVal owner As Form, ByRef changed As Boolean) As Boolean
+        changed = ShowDialog(owner, "")
+        Return changed
+    End Function
+
     Friend Sub ShowHelpTopic(ByVal owner As Form, ByVal helpTopic As CustomReportPointsHelpTopic, ByVal fromButton As Boolean)
         RaiseEvent ShowCustomReportPointsHelpTopic(owner, helpTopic, fromButton)
     End Sub

@@ -154,7 +154,7 @@ Public Class ImmobilizedLigandsHandler
     ''' <param name="fileNumber"></param>
     ''' <returns>List of immobilized ligands.</returns>
     Public Shared Function GetImmobilizedLigandsFromRun(ByVal dataReader As DataReader, ByVal fileNumber As Integer) As List(Of ImmobilizedLigand)
-        Dim currentChipInformationItem As ChipInformationItem = dataReader.GetChipInformation(fileNumber)
+        Dim currentChipInformationItem As ChipInformation = dataReader.GetChipInformation(fileNumber)
         ' An undefined molecular weight becomes 0, not Nothing, so these ligands always save an MW
         ' attribute.
         Dim immobilizeLigandList As List(Of ImmobilizedLigand) = currentChipInformationItem.SpotInformations.OfType(Of SpotInformationItem)().[Select](Function(s) New ImmobilizedLigand(fileNumber, s.FlowCellNumber, s.LigandName, If(s.LigandMolecularWeightIsDefined, s.LigandMolecularWeight, 0))).ToList()

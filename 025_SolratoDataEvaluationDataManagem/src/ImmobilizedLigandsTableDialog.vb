@@ -204,7 +204,7 @@ Public Class ImmobilizedLigandsTableDialog
             newRow = ligandTable.NewRow
             newRow(DATASET_COLUMN_FILE) = item.FileNumber
             newRow(DATASET_COLUMN_FLOWCELL) = item.FlowCell
-            newRow(DATASET_COLUMN_LIGAND) = item.ImmobilizedLigandName
+            newRow(DATASET_COLUMN_LIGAND) = item.ImmobilizedLigand
             ' A missing or zero weight leaves the cell as DBNull and shows blank. OK turns
             ' blank back into 0.
             If item.MW.HasValue AndAlso item.MW.Value > 0 Then
@@ -218,7 +218,7 @@ Public Class ImmobilizedLigandsTableDialog
         Dim tmp = New GridDataBoundWrapper(grid)
         ' Selection is copied out and cleared so highlighted cells do not show in the report
         ' images, then restored at the end.
-        Dim selectedRanges As New Collections.ArrayList
+        Dim selectedRanges As New ArrayList
         For Each Range As Syncfusion.Windows.Forms.Grid.GridRangeInfo In grid.Selections
             selectedRanges.Add(Range)
         Next

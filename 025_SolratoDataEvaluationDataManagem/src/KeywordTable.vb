@@ -42,6 +42,7 @@ Public Class KeywordTable
     Private _concentrationUnit As String = String.Empty ' The shared concentration unit of the current result file
 
     Private _listOfRowItems As List(Of RowItem) ' A list holding information of the injections that is performed for each cycle
+    Private _immobilizedLigands As List(Of ImmobilizedLigand) ' The immobilized ligands written to the blank injections' sample keywords on save, or Nothing
     Private _disabledCells As ArrayList ' An arraylist holding information of which keyword and cycle to be disabled
 
     Private Const SAMPLE_INJECT As String = "Sample"
@@ -127,6 +128,14 @@ Public Class KeywordTable
             InitiateConcentrationUnitComboBox()
         End If
         _keywordTableForm.Init(parentIcon, _fileContainsAtLeastTwoSampleInject, publishedMode, warningMessage)
+    End Sub
+
+    ''' <summary>
+    ''' Constructor without icon, with the immobilized ligands of the result files (Nothing for none).
+    ''' </summary>
+    Public Sub New(ByVal warningMessage As String, ByVal dataReader As DataReader, ByVal dataModifier As KeywordTableDataModifier, ByVal publishedMode As Boolean, ByVal immobilizedLigands As List(Of ImmobilizedLigand))
+        Me.New(Nothing, warningMessage, dataReader, dataModifier, publishedMode)
+        _immobilizedLigands = immobilizedLigands
     End Sub
 
     ''' <summary>
@@ -1013,8 +1022,8 @@ Public Class KeywordTable
             ' Consecutive columns with the same prefix widen the current group.
             If theCurrentCellValue = theLastCellValue Then
                 'Next cell
-                theMergeStartColumn = Math.Min(theMergeStartColumn, i) 'This handles if sample and general are mixed!
-                theMergeEndColumn = Math.Max(theMergeEndColumn, i)
+                theMergeStartColumn = System.Math.Min(theMergeStartColumn, i) 'This handles if sample and general are mixed!
+                theMergeEndColumn = System.Math.Max(theMergeEndColumn, i)
             Else
                 ' A new prefix closes the previous group. Row 0 is merged over it and shows
                 ' the command, for example "Sample 1 ".
@@ -1360,7 +1369,7 @@ Public Class KeywordTable
                             AddColumn(currentDataTable, theCurrentCurve.KeyWords.Item(theKeyString).Key.ToString, Type.GetType(SYSTEM_TYPE_STRING), False, theCurrentCurve.KeyWords.Item(theKeyString).Type.ToString)
                         Catch ex As Exception
                             If Not theCurrentCurve.KeyWords.ContainsKey(theKeyString) Then
-                                Util.EvalMessageBox("Keyword '" & theKeyString & "' could not be found in keyword collection" & _
+                                X100.Evaluation.Shared.Util.EvalMessageBox("Keyword '" & theKeyString & "' could not be found in keyword collection" & _
                                     System.Environment.NewLine & "Keyword table could not be completed correctly", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                 ' This returns at once, so the General, Capture and
                                 ' Enhancement columns and the unit summary below are skipped.
@@ -1838,7 +1847,7 @@ Public Class KeywordTable
                     theSortState = _theDataSet.Tables(KEYWORD_TABLE).DefaultView.Sort
 
                     'Add the keyword
-                    .SaveCurrentRowFilter(GridDataBoundWrapper.ColumnCorretions.HeadersAffectedByAddKeyWord, "", "", "")
+                    .SaveCurrentRowFilter(GridDataBoundWrapper.ColumnCorretions.addColumn, "", "", "")
                     ' The current filter is saved just above, before the table is rebuilt, so
                     ' the refill below can restore it.
                     AddNewKeywordToDataSet()
@@ -1989,7 +1998,7 @@ Public Class KeywordTable
                 theDataTable.DefaultView.Sort = ""
 
                 For Each theColumnToRemove As String In theColumns
-                    .SaveCurrentRowFilter(GridDataBoundWrapper.ColumnCorretions.ColAndFilterAffectedByRemoveDuringUnPrepare, "", theColumnToRemove, "")
+                    .SaveCurrentRowFilter(GridDataBoundWrapper.ColumnCorretions.removeColumn, "", theColumnToRemove, "")
 
                     ' A column in the list may not exist, for example a plain Conc column when
                     ' no cycle has a single injection. It is then skipped.
@@ -2216,6 +2225,7 @@ Public Class KeywordTable
                     SaveAssayStepPurposeKeyword(currentTable, curve, currentCycleNo)
                 Next
             Next
+            If _immobilizedLigands IsNot Nothing Then ImmobilizedLigandsHandler.UpdateSampleLigandKeyWord(_dataReader, _dataModifier, _immobilizedLigands)
 
             'Collect the numerical injection keywords
             theNumericalKeywordNames = New List(Of String)

@@ -146,7 +146,7 @@ Friend Class KeywordTableForm
             editableKeywordsWithRef = _keywordTableInstance.GetEditableKeywords(ChangingStatus.Edit)
             'In the keyword table, there are 3 disabled names for the keywords (Sample_Injection, Sample_ID, Note)
             If Not editableKeywordsWithRef.Count > 3 Then
-                Util.EvalMessageBox(NO_KEYWORDS_TO_RENAME, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                X100.Evaluation.Shared.Util.EvalMessageBox(NO_KEYWORDS_TO_RENAME, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             Else
                 ' open new form to set the edit properties of the new name
@@ -198,7 +198,7 @@ Friend Class KeywordTableForm
                 '##  <= help 
                 _keywordTableInstance.ShowHelpTopic(Me, KeywordTableHelpTopic.KeywordTable, False)
             Else
-                Util.EvalMessageBox(NO_KEYWORDS_TO_REMOVE, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                X100.Evaluation.Shared.Util.EvalMessageBox(NO_KEYWORDS_TO_REMOVE, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 
         Catch exc As System.Exception
@@ -222,7 +222,7 @@ Friend Class KeywordTableForm
             ' In VB string comparison Nothing equals "", so a missing message also skips the
             ' prompt.
             If Not _warningMessage = "" Then
-                messageInWarning = Util.EvalMessageBox(_warningMessage, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
+                messageInWarning = X100.Evaluation.Shared.Util.EvalMessageBox(_warningMessage, MessageBoxButtons.OKCancel, MessageBoxIcon.Question)
             Else
                 messageInWarning = DialogResult.OK
             End If

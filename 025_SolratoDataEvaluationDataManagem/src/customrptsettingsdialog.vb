@@ -30,7 +30,7 @@ Friend Class CustomRptSettingsDialog
     ''' values can be changed.
     ''' </summary>
     Private Const _MESSAGE_WRONG_SETTINGS As String = _
-    "All report points are out of range with the settings you gave." & Util.NL & _
+    "All report points are out of range with the settings you gave." & vbNewLine & _
     "Give new parameter values."
 
     ' Columns in the cycle overview
@@ -251,7 +251,7 @@ Friend Class CustomRptSettingsDialog
                 _customRptSettings.GetSettingsFromDialog(Me, _dataReader)
 
                 If Not _customRptSettings.AtLeastOneRptIsOnCurve(_dataReader) Then
-                    Util.EvalMessageBox(_MESSAGE_WRONG_SETTINGS, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    X100.Evaluation.Shared.Util.EvalMessageBox(_MESSAGE_WRONG_SETTINGS, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Exit Sub
                 End If
 
@@ -259,7 +259,7 @@ Friend Class CustomRptSettingsDialog
                     ' If the user picks Cancel in this message box, the form's DialogResult
                     ' becomes Cancel. The dialog then closes as cancelled and does not go back
                     ' to editing.
-                    DialogResult = Util.EvalMessageBox(_warningMessage, MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation)
+                    DialogResult = X100.Evaluation.Shared.Util.EvalMessageBox(_warningMessage, MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation)
                 Else
                     DialogResult = DialogResult.OK
                 End If
