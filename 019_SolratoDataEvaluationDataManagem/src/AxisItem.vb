@@ -37,7 +37,7 @@ Public Class AxisItem
         Name = New String(ControlChars.NullChar, 33)
         RC = dRFGetRunAxis(resultBlockHandle, runIndex, CInt(_axisId), Name, Name.Length, MethodMin, MethodMax, TickSize)
         If RC = 0 Then
-            _label = Trim(Name.Substring(0, Name.IndexOf(ControlChars.NullChar)))
+            _label = Trim(DataManagementBase.Util.Convert2BasicString(Name))
             ' -1 marks an unset value. The scale is applied only when both ends are set, so a
             ' single bound is ignored.
             If Not TickSize = -1 Then
