@@ -117,7 +117,7 @@ Partial Public Class DeluxListView
                     Case GroupableListViewItemDataType.TypeDate
                         currentValue = GetDateGroupKey(groupableItem.GetDateValue(_groupListAccordingToKey))
                 End Select
-                If groupableItem.IsInGroup(_groupListAccordingToKey) Then
+                If groupableItem.IsGroupable(_groupListAccordingToKey) Then
                     If groupDictionary.ContainsKey(currentValue) = False Then
                         ' The header is the prefix and the value joined by ": ". For example,
                         ' a "Date" column gives "Date: Last Week".

@@ -46,7 +46,7 @@ Public Class EulaDialog
 
         'OK to settings if accepted
         'Cancel the settings if not amcepted, unless the GUI has only the READ agreement function
-        If eulaDlg.DialogResult = Windows.Forms.DialogResult.OK Then
+        If eulaDlg.DialogResult = System.Windows.Forms.DialogResult.OK Then
             'Accept the eula
             eulaDlg._eulaSettings.AcceptEula(applicationVersion)
             ' On acceptance the version and timestamp are written before the start-up preference.
@@ -67,10 +67,10 @@ Public Class EulaDialog
     ''' <summary>
     ''' Initializes the dialog GUI
     ''' </summary>
-    Private Sub InitDialog(ByVal applicationName As String, ByVal showAcceptGui As Boolean)
+    Protected Sub InitDialog(ByVal applicationName As String, ByVal showAcceptGui As Boolean)
         'Using the file solution = all based on one format (rtf). 
         'New positions added to the EULA will be automatically added.
-        _licenseTextbox.LoadFile(GetLicensFileStream, Windows.Forms.RichTextBoxStreamType.RichText)
+        _licenseTextbox.LoadFile(GetLicensFileStream, System.Windows.Forms.RichTextBoxStreamType.RichText)
         ' Appends to the designer text "License agreement for ".
         _licenseAgreementLabel.Text += applicationName
 
@@ -86,7 +86,7 @@ Public Class EulaDialog
         ' state.
         _acceptCheckBox_CheckStateChanged(Nothing, Nothing)
         _acceptButton.Visible = showAcceptGui
-        ' Ticking the hidden box raises CheckStateChanged, which enables the start-up checkbox in
+        ' Ticking the hidden box raises CheckedChanged, which enables the start-up checkbox in
         ' read-only mode.
         If showAcceptGui = False Then
             'The state "Accept/not accept" is forced to TRUE to enable the reading/not-read eula functionality
@@ -98,7 +98,7 @@ Public Class EulaDialog
     ''' <summary>
     ''' Enables/disables the accept button and the do-not-show-again-checkbox
     ''' </summary>
-    Private Sub _acceptCheckBox_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _acceptCheckBox.CheckStateChanged
+    Private Sub _acceptCheckBox_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _acceptCheckBox.CheckedChanged
         _acceptButton.Enabled = _acceptCheckBox.Checked
         _dontShowAtStartupCheckBox.Enabled = _acceptCheckBox.Checked
     End Sub

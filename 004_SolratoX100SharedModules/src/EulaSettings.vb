@@ -131,6 +131,23 @@ Public Class EulaSettings
 
 
     ''' <summary>
+    ''' The settings of the running program (the S200 programs open it so), kept in Eula.ini in
+    ''' its user application data folder.
+    ''' </summary>
+    Public Shared ReadOnly Property ForCurrentApplication() As EulaSettings
+        Get
+            Return New EulaSettings(New IniFile(System.IO.Path.Combine(Application.UserAppDataPath, "Eula.ini"), True))
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' True when the running program must show the EULA at start-up (see MustEulaBeAccepted).
+    ''' </summary>
+    Public Shared Function CanShowEULA() As Boolean
+        Return ForCurrentApplication.MustEulaBeAccepted(Application.ProductVersion)
+    End Function
+
+    ''' <summary>
     ''' Returns flag indicating if the EULA must be (shown and) accepted or not.
     ''' </summary>
     ''' <param name="currentVersion">The currently used application version</param>

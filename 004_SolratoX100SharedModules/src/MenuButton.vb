@@ -45,6 +45,8 @@ Public Class MenuButton
         ' After InitializeComponent, Name is "MenuButton", so this sets the initial text of
         ' the inner button.
         _radioButton.Text = Me.Name
+        ' The arrow image is a blank placeholder; the designer resources hold no image stream.
+        If _arrowImageList.Images.Count = 0 Then _arrowImageList.Images.Add(New Bitmap(11, 7))
     End Sub
 
 #End Region

@@ -53,13 +53,13 @@ Public Class NumberFormatter
                 numberExponent = 0
             Else
                 ' The exponent is floor(log10|x|): 1234 gives 3 and 0.05 gives -2.
-                numberExponent = CInt(Int(Math.Log10(Math.Abs(number))))
+                numberExponent = CInt(Int(System.Math.Log10(System.Math.Abs(number))))
             End If
 
             ' Values from 1 up to 10^digits are written in fixed notation, with decimals filling
             ' the remaining digits. 12.3456 with 4 digits has exponent 1 and pattern "0.00",
             ' giving "12.35".
-            If (numberExponent >= 0 AndAlso Math.Abs(number) >= 0 AndAlso Math.Abs(number) <= Math.Pow(10, numberOfSignificantDigits)) Then
+            If (numberExponent >= 0 AndAlso System.Math.Abs(number) >= 0 AndAlso System.Math.Abs(number) <= System.Math.Pow(10, numberOfSignificantDigits)) Then
                 Dim formatString As String
                 If numberOfSignificantDigits <= (numberExponent + 1) Then
                     formatString = "0"
@@ -167,10 +167,10 @@ Public Class NumberFormatter
             If (number = 0.0) Then
                 numberExponent = 0
             Else
-                numberExponent = CInt(Int(Math.Log10(Math.Abs(number))))
+                numberExponent = CInt(Int(System.Math.Log10(System.Math.Abs(number))))
             End If
 
-            If (numberExponent >= 0 AndAlso Math.Abs(number) >= 0 AndAlso Math.Abs(number) <= Math.Pow(10, numberOfDigits)) Then
+            If (numberExponent >= 0 AndAlso System.Math.Abs(number) >= 0 AndAlso System.Math.Abs(number) <= System.Math.Pow(10, numberOfDigits)) Then
                 Dim formatString As String
                 If numberOfDigits <= (numberExponent + 1) Then
                     formatString = "0"
@@ -195,11 +195,11 @@ Public Class NumberFormatter
                     modx = 3 + modx
                 End If
                 numberExponent = numberExponent - modx
-                Dim d As Double = number * Math.Pow(10, -numberExponent)
+                Dim d As Double = number * System.Math.Pow(10, -numberExponent)
                 ' The ceiling of log10 counts integer digits. 0.0000456 scales to d = 45.6, which
                 ' gives 2, and with 4 digits the pattern "00.00" yields "45.60E-6".
-                Dim srcNumberOfIntegerDigits As Int32 = CInt(Math.Ceiling(Math.Log10(Math.Abs(d))))
-                Dim formatNumberDefault As String = New String("0"c, Math.Max(1, srcNumberOfIntegerDigits)) + "." + New String("0"c, Math.Max(0, numberOfDigits - srcNumberOfIntegerDigits))
+                Dim srcNumberOfIntegerDigits As Int32 = CInt(System.Math.Ceiling(System.Math.Log10(System.Math.Abs(d))))
+                Dim formatNumberDefault As String = New String("0"c, System.Math.Max(1, srcNumberOfIntegerDigits)) + "." + New String("0"c, System.Math.Max(0, numberOfDigits - srcNumberOfIntegerDigits))
 
                 formattedNumber = d.ToString(formatNumberDefault, numberFormatInfo)
                 If (removeEndingZeros) Then

@@ -11,7 +11,7 @@ Public Module ReportManagerHelper
     Private Const _VALUE_FRAMEWORK_NAME As String = "MissingFrameworkSupportSignaled"
 
     Public Sub AddRegistryKeys()
-        Dim processName As String = IO.Path.GetFileNameWithoutExtension(Diagnostics.Process.GetCurrentProcess().MainModule.FileName)
+        Dim processName As String = System.IO.Path.GetFileNameWithoutExtension(Diagnostics.Process.GetCurrentProcess().MainModule.FileName)
         ' The subkey is the executable name without extension, upper-cased, so "Lab.exe" maps to
         ' "LAB".
         Dim keyName As String = String.Format(_KEY_FORMAT, processName.ToUpperInvariant())

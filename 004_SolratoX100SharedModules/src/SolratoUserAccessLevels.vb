@@ -6,4 +6,12 @@ Public Enum SolratoUserAccessLevels
     User = 1
     Developer = 2
     Administrator = 3
+    ' The names the S200 programs use for the same levels (groups BIAuser, BIAdeveloper, BIAadministrator).
+    LevelUnknown = NotMemberOfAnySolratoGroup
+    BIAuser = User
+    [Operator] = User
+    BIAdeveloper = Developer
+    BIAadministrator = Administrator
+    Supervisor = Administrator
+    SolratoExpert = Administrator
 End Enum

@@ -597,10 +597,10 @@ Public Class ItemPreviousNextSelectBox
             ' Height is clipped to the room on the chosen side. For example, with 300 free
             ' below and 500 above, a 400-high form goes above, keeping height 400 with its top
             ' 400 above the control.
-            form.Height = Math.Min(form.Height, (currentScreen.WorkingArea.Bottom - screenRect.Bottom))
+            form.Height = System.Math.Min(form.Height, (currentScreen.WorkingArea.Bottom - screenRect.Bottom))
             form.Top = screenRect.Bottom
         Else
-            form.Height = Math.Min(form.Height, (screenRect.Top - currentScreen.WorkingArea.Top))
+            form.Height = System.Math.Min(form.Height, (screenRect.Top - currentScreen.WorkingArea.Top))
             form.Top = screenRect.Top - form.Height
         End If
 

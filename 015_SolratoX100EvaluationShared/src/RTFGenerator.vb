@@ -145,7 +145,7 @@ Public Class RTFGenerator
             For Each line In Me._rtfLines
                 If line.Type = LineType.Item Then
                     stringSize = g.MeasureString(line.Key, normalFont)
-                    maxWidthOfRecordLabel = Math.Max(stringSize.Width, maxWidthOfRecordLabel)
+                    maxWidthOfRecordLabel = System.Math.Max(stringSize.Width, maxWidthOfRecordLabel)
                 End If
             Next
 

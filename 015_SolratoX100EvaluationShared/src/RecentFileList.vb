@@ -115,6 +115,7 @@ Public Class RecentFileList
 
         '-- Insert the file at the top of the list
         Me._recentFileList.Insert(0, fileListItem)
+        Me.SaveKeys()
 
         '-- Update the Recent file list menu items
         Me.UpdateMenuItems()
@@ -144,6 +145,7 @@ Public Class RecentFileList
 
         '-- Insert the file at the top of the list
         Me._recentFileList.Insert(0, fileListItem)
+        Me.SaveKeys()
 
         '-- Update the Recent file list menu items
         Me.UpdateToolStripMenuItems()

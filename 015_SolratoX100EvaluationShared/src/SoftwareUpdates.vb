@@ -8,8 +8,8 @@ Imports System.Windows.Forms
 ''' two INI-style logs under the startup folder.
 ''' </summary>
 Public Class SoftwareUpdates
-    Private Const _VERSION_LOG_FILE As String = "\SYSTEM\Version.log"
-    Private Const _UPDATES_LOG_FILE As String = "\SYSTEM\Updates.log"
+    Private Const _VERSION_LOG_FILE As String = "/SYSTEM/Version.log"
+    Private Const _UPDATES_LOG_FILE As String = "/SYSTEM/Updates.log"
     Private Const _VERSION_SECTION As String = "Version"
     Private Const _EDITION_KEY As String = "Edition"
     Private Const _UPDATES_SECTION As String = "Updates"

@@ -36,10 +36,10 @@ Public Class TransactedFileWriter
 
         Me._destinationFileName = destinationFileName
 
-        ' AlwaysCreate creates or truncates the destination and leaves the temp file empty.
+        ' CreateAlways creates or truncates the destination and leaves the temp file empty.
         ' OpenExisting requires the file to exist and copies it into the temp file. The Read
         ' share lets others read but never write while the writer is open.
-        If (mode = TransactedFileWriterModes.AlwaysCreate) Then
+        If (mode = TransactedFileWriterModes.CreateAlways) Then
             _destinationStream = _
               New FileStream( _
                 destinationFileName, FileMode.Create, FileAccess.ReadWrite, FileShare.Read, _BUFFER_SIZE)
@@ -202,7 +202,7 @@ Public Class TransactedFileWriter
                     _destinationStream.Lock(0, length)
                     locked = True
                     Exit While
-                Catch dflex As IO.IOException
+                Catch dflex As System.IO.IOException
                     If lockTimeOut <= 0 Then
                         Throw New TransactedFileException(TransactedFileExceptionTypes.DestinationFileLockTimeout, dflex)
                     End If
@@ -217,7 +217,7 @@ Public Class TransactedFileWriter
                 ' Setting the length first makes the destination end exactly where the temp
                 ' data ends. An IOException here is reported as lack of disc space.
                 _destinationStream.SetLength(_tempStream.Length)
-            Catch noSpaceEx As IO.IOException
+            Catch noSpaceEx As System.IO.IOException
                 Throw New TransactedFileException(TransactedFileExceptionTypes.NotEnoughDiscSpace, noSpaceEx)
             End Try
 

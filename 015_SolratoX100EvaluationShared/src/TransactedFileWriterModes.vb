@@ -34,4 +34,8 @@ Public Enum TransactedFileWriterModes
     ''' </summary>
     ''' <remarks></remarks>
     OpenExisting
+    ''' <summary>
+    ''' The destination file is created, or truncated when it exists, with an empty temporary file.
+    ''' </summary>
+    CreateAlways
 End Enum

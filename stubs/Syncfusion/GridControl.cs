@@ -167,7 +167,7 @@ namespace Syncfusion.Windows.Forms.Grid
         public event CancelEventHandler CurrentCellValidating;
         public event EventHandler CurrentCellValidated;
         public event EventHandler<GridCurrentCellValidateStringEventArgs> CurrentCellValidateString;
-        public event EventHandler CurrentCellAcceptedChanges;
+        public event CancelEventHandler CurrentCellAcceptedChanges;
         public event CancelEventHandler CurrentCellDeleting;
         public event KeyEventHandler CurrentCellKeyDown;
         public event KeyPressEventHandler CurrentCellKeyPress;
@@ -199,8 +199,8 @@ namespace Syncfusion.Windows.Forms.Grid
             if (h != null) h(this, e);
         }
         internal bool Raise<T>(EventHandler<T> h, T e) where T : CancelEventArgs { if (h != null) h(this, e); return !e.Cancel; }
-        internal bool RaiseMoving(int r, int c) { return Raise(CurrentCellMoving, new GridCurrentCellMovingEventArgs(r, c)); }
-        internal bool RaiseActivating(int r, int c) { return Raise(CurrentCellActivating, new GridCurrentCellActivatingEventArgs(r, c)); }
+        internal bool RaiseMoving(int r, ref int c) { var e = new GridCurrentCellMovingEventArgs(r, c); bool ok = Raise(CurrentCellMoving, e); c = e.ColIndex; return ok; }
+        internal bool RaiseActivating(int r, ref int c) { var e = new GridCurrentCellActivatingEventArgs(r, c); bool ok = Raise(CurrentCellActivating, e); c = e.ColIndex; return ok; }
         internal void RaiseMoved(int r, int c)
         {
             if (CurrentCellMoved != null) CurrentCellMoved(this, new GridCurrentCellMovedEventArgs(r, c));
@@ -215,7 +215,7 @@ namespace Syncfusion.Windows.Forms.Grid
         internal void RaiseAccepted()
         {
             if (CurrentCellValidated != null) CurrentCellValidated(this, EventArgs.Empty);
-            if (CurrentCellAcceptedChanges != null) CurrentCellAcceptedChanges(this, EventArgs.Empty);
+            if (CurrentCellAcceptedChanges != null) CurrentCellAcceptedChanges(this, new CancelEventArgs());
             if (CurrentCellChanged != null) CurrentCellChanged(this, EventArgs.Empty);
         }
         internal void RaiseStartEditing() { if (CurrentCellStartEditing != null) CurrentCellStartEditing(this, EventArgs.Empty); }

@@ -35,8 +35,8 @@ namespace Syncfusion.Windows.Forms.Grid
         {
             if (rowIndex == row && colIndex == col) return true;
             if (IsEditing && !EndEdit()) return false;
-            if (!grid.RaiseMoving(rowIndex, colIndex)) return false;
-            if (!dontActivate && !grid.RaiseActivating(rowIndex, colIndex)) return false;
+            if (!grid.RaiseMoving(rowIndex, ref colIndex)) return false;
+            if (!dontActivate && !grid.RaiseActivating(rowIndex, ref colIndex)) return false;
             row = rowIndex; col = colIndex;
             grid.RaiseMoved(row, col);
             if ((options & GridSetCurrentCellOptions.ScrollInView) != 0) grid.ScrollCellInView(row, col);

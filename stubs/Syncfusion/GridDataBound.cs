@@ -217,8 +217,8 @@ namespace Syncfusion.Windows.Forms.Grid
             int field = grid.Binder.ColIndexToField(col);
             var text = st.Text;
             st.Tag = text == GridFilterBarStrings[0] || text == "" ? null : "[" + grid.Binder.InternalColumns[field].MappingName + "] = '" + text.Replace("'", "''") + "'";
-            if (FilterBarTextChanged != null) FilterBarTextChanged(this, new GridFilterBarTextChangedEventArgs(col, text));
             ApplyTags();
+            if (FilterBarTextChanged != null) FilterBarTextChanged(this, new GridFilterBarTextChangedEventArgs(col, text));
         }
 
         void ApplyTags()

@@ -30,7 +30,7 @@ namespace Syncfusion.Windows.Forms.Grid
     {
         public GridCellEventArgsBase(int row, int col) { RowIndex = row; ColIndex = col; }
         public int RowIndex { get; private set; }
-        public int ColIndex { get; private set; }
+        public int ColIndex { get; set; }
     }
 
     public class GridQueryCellInfoEventArgs : SyncfusionHandledEventArgs

@@ -1,8 +1,8 @@
 Imports System.Runtime.InteropServices
 Imports AxBchartLib
-Imports BChart5
+Imports Solrato.Data.DataManagementBase.BChart5
 imports Solrato.ExceptionManagement
-imports Bdata2
+imports Solrato.Data.DataManagementBase.Bdata2
 Imports Syncfusion.XlsIO
 Imports Syncfusion.Windows.Forms.Grid
 
@@ -84,11 +84,11 @@ Namespace ExportToExcel
 		''' </remarks>
 		Public Sub SetCurrentCell (ByVal newRow As Integer, ByVal newColumn As Integer)
 			'Never go back up the current row or column with this method 
-			_currentRow = Math.Max(_currentRow, newRow)
+			_currentRow = System.Math.Max(_currentRow, newRow)
 			' Example: cursor (5, 3) and SetCurrentCell(2, 7) gives (5, 7). GotoNextRow,
 			' InsertEmptyRows, InsertTabSeparatedText and InsertBDataCurve write the cursor fields
 			' directly instead.
-			_currentColumn = Math.Max(_currentColumn, newColumn)
+			_currentColumn = System.Math.Max(_currentColumn, newColumn)
 		End Sub
 		#End Region
 

@@ -8,7 +8,7 @@ Namespace ExportToExcel
 ''' that differ only in case therefore collide.
 ''' </summary>
 Public Class ExcelWorkSheetCollection
-    Inherits Collections.Specialized.NameObjectCollectionBase
+    Inherits System.Collections.Specialized.NameObjectCollectionBase
 
 #Region "Construction"
 

@@ -147,6 +147,11 @@ Namespace Grid
         ''' </summary>
         Public Event GetToolTipText(ByRef currentToolTip As String, ByVal currentColumn As Integer, ByVal cellTag As String)
 
+        ''' <summary>
+        ''' Raised when the user changes the text of a filter bar cell, after the filter is applied.
+        ''' </summary>
+        Public Event FilterTextUpdated As EventHandler(Of GridFilterBarTextChangedEventArgs)
+
 #End Region
 
 #Region "Public Properties"
@@ -217,6 +222,7 @@ Namespace Grid
                 _theFilterBar.GridFilterBarStrings(0) = "(All)"
                 _theFilterBar.GridFilterBarStrings(1) = ""
                 _theFilterBar.WireGrid(_grid)
+                AddHandler _theFilterBar.FilterBarTextChanged, AddressOf FilterBarTextChanged
 
                 ' False restores the saved _filterText, _filterTag and _selectedFilterString
                 ' rather than clearing them.
@@ -226,6 +232,29 @@ Namespace Grid
                 Throw ex
             End Try
         End Sub
+
+        Private Sub FilterBarTextChanged(ByVal sender As Object, ByVal e As GridFilterBarTextChangedEventArgs)
+            RaiseEvent FilterTextUpdated(Me, e)
+        End Sub
+
+        ''' <summary>
+        ''' Applies a saved row filter of the filter bar, keeping only the terms whose column the
+        ''' bound table still has; PARTIALLY_APPLIED tells that terms were left out.
+        ''' </summary>
+        Public Function ApplyFilter(ByVal rowFilter As String) As FilterStatus
+            Dim table As DataTable = TryCast(_grid.DataSource, DataTable)
+            If String.IsNullOrEmpty(rowFilter) OrElse _theFilterBar Is Nothing OrElse table Is Nothing Then
+                Return FilterStatus.APPLIED
+            End If
+            Dim terms() As String = GridFilterParser.SplitRowFilter(rowFilter)
+            Dim keptTerms As New List(Of String)
+            For Each term As String In terms
+                If table.Columns.Contains(GridFilterParser.ParseRowFilter(term)(0).Key) Then keptTerms.Add(term)
+            Next
+            _theFilterBar.RowFilter = String.Join(" and ", keptTerms.ToArray)
+            If keptTerms.Count < terms.Length Then Return FilterStatus.PARTIALLY_APPLIED
+            Return FilterStatus.APPLIED
+        End Function
 
         Public Sub RemoveYellowishColorToneInHeaders()
             _grid.BaseStylesMap("Header").StyleInfo.Interior = _cellHeaderInteriorvERTICALGradient
@@ -2293,8 +2322,8 @@ Namespace Grid
             Dim g As Graphics = _grid.CreateGraphics()
             ' DpiX / 2.54 is pixels per centimetre. At 96 dpi and objectWidth 2100, 37.795 * 21 =
             ' 793.7, floored to 793 pixels.
-            widthPageInPixel = CInt(Math.Floor((g.DpiX / 2.54) * (objectWidth / 100)))
-            heightPageInPixel = CInt(Math.Floor((g.DpiY / 2.54) * (objectHeight / 100)))
+            widthPageInPixel = CInt(System.Math.Floor((g.DpiX / 2.54) * (objectWidth / 100)))
+            heightPageInPixel = CInt(System.Math.Floor((g.DpiY / 2.54) * (objectHeight / 100)))
 
             While (topRowBound <= GetNoOfRowsOfGrid() AndAlso leftColumBound <= GetNoOfColcOfGrid())
 

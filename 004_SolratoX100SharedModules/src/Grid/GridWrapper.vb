@@ -677,8 +677,8 @@ Namespace Grid
 			g = _grid.CreateGraphics()
 			' objectWidth is in hundredths of a centimetre. At 96 dpi, 2100 (21 cm) gives 96 /
 			' 2.54 * 21 = 793.7, floored to 793 pixels.
-			pageWidth = CInt(Math.Floor(g.DpiX / 2.54 * (objectWidth / 100)))
-			pageHeight = CInt(Math.Floor(g.DpiY / 2.54 * (objectHeight / 100)))
+			pageWidth = CInt(System.Math.Floor(g.DpiX / 2.54 * (objectWidth / 100)))
+			pageHeight = CInt(System.Math.Floor(g.DpiY / 2.54 * (objectHeight / 100)))
 
 			' Pages are cut left to right across a band of rows. When the columns run out, the
 			' column resets to 0 and the next band of rows starts.

@@ -21,6 +21,17 @@ Namespace Splitter
             Solid = 4 'ButtonBorderStyle.Solid
             Dotted = 2 'ButtonBorderStyle.Dotted
             None = 0 'ButtonBorderStyle.None
+            ' Names other callers use for the same styles.
+            [Default] = None
+            NoBorder = None
+            Hidden = None
+            Transparent = None
+            SingleBorder = Solid
+            Borders = Solid
+            TopBorder = Solid
+            BottomBorder = Solid
+            Bottom = Solid
+            BorderUpAndBottom = Solid
         End Enum
         Private _border As Border
         Private _image As Bitmap

@@ -1,0 +1,57 @@
+''' <summary>
+''' Ids of the cycle events that CycleEventFormatter formats; the resource keys are these names.
+''' </summary>
+Public Enum CycleEventIds
+    RecycleBottleInsertionNeeded = 1
+    BufferBottleInsertionNeeded = 2
+    InstrumentWarmUpStarted = 3
+    CycleExecutionStarted = 4
+    PressureDriftProhibitsCycleStart = 5
+    WorkingTemperatureAchieved = 6
+    WorkingTemperatureSet = 7
+    InjectionStarted = 8
+    InjectionStopped = 9
+    ClogReported = 10
+    SelectTray = 11
+    SelectRack = 12
+    SelectBottle = 13
+    PressureDriftNoted = 14
+    BidirectionalWash = 15
+    ScriptWash = 16
+    SampleCounterUpdate = 17
+    ObservingTemperature = 18
+    TemperatureNotStabilized = 19
+    InjectionFlowhogSuspected = 20
+    InstrumentHasBeenCalibrated = 21
+    TemperaturBlockNotStable = 22
+    AllReagentsUsedUp = 23
+    ReagentInfoUsedForInjection = 24
+    ReagentsUsedUpForLine = 25
+    IntakeOfSample = 26
+    IntakeOfSampleFromRack = 27
+    ReagentsAreUsed = 28
+    DispensingToFilledBottleNotPossible = 29
+    FractionReservoirRackReplaced = 30
+    InjectIDSetManually = 31
+    SampleRackReplaced = 32
+    InjectSample = 33
+    SampleCounterUpdateWithoutSelectBottle = 34
+    InjectSampleFromTray = 35
+    FractionationMode = 36
+    SampleInjectionSuspension = 37
+    SampleIntakeSuspension = 38
+    SampleDispensingStarted = 39
+    DualInjectionNeedle = 40
+    SuspendingInjectionNeedle = 41
+    CapillaryFlushStartedDuringIntake = 42
+    FractionsReadyForCollection90D = 43
+    FractionsReadyForCollection90T = 44
+    FractionsReadyForCollection180 = 45
+    SetTemperature = 46
+    SetTemperatureDuringRun = 47
+    RunBootedFromDir = 48
+    NewSeriesStarted = 49
+    StartUsingNewFlowcells = 50
+    WritingChipCalibrationDataToInstrument = 51
+    CalibratedChipDetected = 52
+End Enum

@@ -1,0 +1,88 @@
+Imports Solrato.Data.EvaluationDataManagement
+
+Public Class EvaluationDataTests
+
+    ' Two sample cycles, each with a sample injection, the curves of flow cells 1 and 2 and a report point.
+    Private Const Description As String =
+        "desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoS200" & vbLf &
+        "cycle 1" & vbLf & "event 10 33 iSample 1;F30" & vbLf & "event 20 34 F30" & vbLf & "run 1 Cycle: 1" & vbLf &
+        "curve Sensorgram Fc=1" & vbLf & "sampled" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf &
+        "keyword Sample_1_Sample = Analyte B" & vbLf & "keyword Sample_1_Conc# = 25" & vbLf &
+        "rpoint 25 2 0 Binding" & vbLf & "data" & vbLf & "0 100" & vbLf & "10 100" & vbLf & "20 160" & vbLf & "30 150" & vbLf & "end" & vbLf &
+        "curve Sensorgram Fc=2" & vbLf & "sampled" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf &
+        "data" & vbLf & "0 200" & vbLf & "10 200" & vbLf & "20 240" & vbLf & "30 230" & vbLf & "end" & vbLf &
+        "cycle 2" & vbLf & "event 10 33 iSample 1;F30" & vbLf & "event 20 34 F30" & vbLf & "run 1 Cycle: 2" & vbLf &
+        "curve Sensorgram Fc=1" & vbLf & "sampled" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf &
+        "keyword Sample_1_Sample = Analyte C" & vbLf & "keyword Sample_1_Conc# = 50" & vbLf &
+        "data" & vbLf & "0 100" & vbLf & "30 190" & vbLf & "end" & vbLf
+
+    ' Makes the .blr with the BData2 stand-in's tool (bin/native/mkblr) and opens it.
+    Private Shared Function OpenMadeResultFile() As EvaluationDataManager
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(Path.Combine(folder, "run.txt"), Description)
+        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(EvaluationDataTests).Assembly.Location), "native", "mkblr"),
+                                                      """" & Path.Combine(folder, "run.txt") & """ """ & Path.Combine(folder, "run.blr") & """") With {.UseShellExecute = False})
+        tool.WaitForExit()
+        Assert.Equal(0, tool.ExitCode)
+        Dim data As New EvaluationDataManager()
+        data.OpenResultFile(Path.Combine(folder, "run.blr"))
+        Directory.Delete(folder, True)
+        Return data
+    End Function
+
+    <Fact>
+    Public Sub OpensResultFileAndReadsItsData()
+        Dim reader As DataReader = OpenMadeResultFile().GetDataReader()
+        Assert.Equal(1, reader.NumberOfResultFiles)
+        Assert.Equal(2, reader.NumberOfCyclesInResultFile(1))
+        Dim cycle As CycleItem = reader.GetCycle(1, 1)
+        Assert.Equal(CycleASP.Sample, cycle.CycleASP)
+        Assert.Equal(1, cycle.Windows.Count)
+        Assert.Equal(New String() {"Fc=1", "Fc=2"}, reader.CurveNames().ToArray())
+        Dim curve As CurveItem = reader.GetCurve(1, 2, "Fc=1")
+        Assert.Equal("Analyte C", curve.GetKeyword(KeywordType.SampleName, "Sample 1").Value)
+        Assert.Equal(New String() {"Sample_1_Conc"}, reader.NumericalKeywordNames().ToArray())
+        Assert.Equal(New String() {"Sample 1"}, reader.InjectionNames().ToArray())
+        Dim point As ReportPointItem = reader.GetReportPoints(New DataSelection()).Single()
+        Assert.Equal("Binding", point.Name)
+        Assert.Equal("Sample 1", reader.GetSampleInjection(point))
+    End Sub
+
+    <Fact>
+    Public Sub ExcludedCycleIsReportedAndMakesDataDirty()
+        Dim data = OpenMadeResultFile()
+        Dim changed As String = ""
+        AddHandler data.CycleIncludeStateChanged, Sub(f, c, included) changed = f & "/" & c & "/" & included
+        data.GetDataModifier().SetCycleIncludeState(1, 2, False)
+        Assert.False(data.GetDataReader().GetCycle(1, 2).IsIncluded)
+        Assert.True(data.GetDataReader().GetCycle(1, 1).IsIncluded)
+        Assert.Equal("1/2/False", changed)
+        Assert.True(data.Dirty)
+    End Sub
+
+    <Fact>
+    Public Sub CreatedCurveJoinsItsCycleAndDeletedCurveLeavesIt()
+        Dim data = OpenMadeResultFile()
+        Dim modifier As DataModifier = data.GetDataModifier()
+        Dim template As CurveItem = data.GetDataReader().GetCurve(1, 1, "Fc=2")
+        modifier.CreateCurve(template, "Fc=2-1", CurveType.ReferenceSubtracted, New Single() {0, 10, 20}, New Single() {100, 100, 80})
+        Dim created As CurveItem = data.GetDataReader().GetCurve(1, 1, "Fc=2-1")
+        Assert.Equal(CurveType.ReferenceSubtracted, created.Type)
+        Assert.Equal(template.KeyWords.Count, created.KeyWords.Count)
+        Dim ex = Assert.Throws(Of DataManagementException)(Sub() modifier.CreateCurve(template, "Fc=2-1", CurveType.Active, New Single() {0}, New Single() {0}))
+        Assert.Equal(DataManagementExceptionType.CurveNameAlreadyExistsInCollection, ex.Type)
+        modifier.DeleteCurve(created)
+        Assert.Null(data.GetDataReader().GetCurve(1, 1, "Fc=2-1"))
+        Assert.NotNull(data.GetDataReader().GetCurve(1, 1, "Fc=2"))
+    End Sub
+
+    <Fact>
+    Public Sub MissingResultFileIsReportedAndNotAdded()
+        Dim data As New EvaluationDataManager()
+        Dim ex = Assert.Throws(Of DataManagementException)(Sub() data.OpenResultFile(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".blr")))
+        Assert.Equal(DataManagementExceptionType.ResultFileNotFound, ex.Type)
+        Assert.Equal(0, data.NumberOfResultFiles)
+    End Sub
+
+End Class

@@ -1,0 +1,149 @@
+Imports System.Windows.Forms
+Imports Solrato.Data.EvaluationDataManagement
+Imports Solrato.Data.EvaluationDataManagement.UI
+Imports Syncfusion.Windows.Forms.Grid
+
+Public Class EvaluationDataUITests
+
+    ' Two sample cycles (Sample 1 injected at 10 s) with the curves of flow cells 1 and 2.
+    Private Const Description As String =
+        "env EnvironmentType=SolratoS200" & vbLf & "filetag ConcUnit=nM" & vbLf &
+        "cycle 1" & vbLf & "event 10 33 iSample 1;F30" & vbLf & "event 20 34 F30" & vbLf & "run 1 Cycle: 1" & vbLf &
+        "curve Fc=1" & vbLf & "sampled" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf &
+        "keyword Sample_1_Sample = Analyte B" & vbLf & "keyword Sample_1_Conc# = 25" & vbLf &
+        "data" & vbLf & "0 100" & vbLf & "10 100" & vbLf & "20 160" & vbLf & "30 150" & vbLf & "end" & vbLf &
+        "curve Fc=2" & vbLf & "sampled" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf &
+        "keyword Sample_1_Sample = Analyte B" & vbLf & "keyword Sample_1_Conc# = 25" & vbLf &
+        "data" & vbLf & "0 200" & vbLf & "10 200" & vbLf & "20 240" & vbLf & "30 230" & vbLf & "end" & vbLf &
+        "cycle 2" & vbLf & "event 10 33 iSample 1;F30" & vbLf & "event 20 34 F30" & vbLf & "run 1 Cycle: 2" & vbLf &
+        "curve Fc=1" & vbLf & "sampled" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf &
+        "keyword Sample_1_Sample = Analyte C" & vbLf & "keyword Sample_1_Conc# = 50" & vbLf &
+        "data" & vbLf & "0 100" & vbLf & "10 100" & vbLf & "20 190" & vbLf & "30 170" & vbLf & "end" & vbLf
+
+    ' Makes the .blr with the BData2 stand-in's tool (bin/native/mkblr) and opens it.
+    Private Shared Function OpenMadeResultFile() As EvaluationDataManager
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(Path.Combine(folder, "run.txt"), Description)
+        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(EvaluationDataUITests).Assembly.Location), "native", "mkblr"),
+                                                      """" & Path.Combine(folder, "run.txt") & """ """ & Path.Combine(folder, "run.blr") & """") With {.UseShellExecute = False})
+        tool.WaitForExit()
+        Assert.Equal(0, tool.ExitCode)
+        Dim data As New EvaluationDataManager()
+        data.OpenResultFile(Path.Combine(folder, "run.blr"))
+        Directory.Delete(folder, True)
+        Return data
+    End Function
+
+    ' Shows a dialog over an owner form and runs each step, in turn, on the shown form whose title starts with the step's text, the way a user
+    ' answers the dialogs; after 30 s every open form is closed so that a stuck dialog fails the test.
+    Private Shared Function Drive(show As Func(Of Form, Object), ParamArray steps As Tuple(Of String, Action(Of Form))()) As Object
+        Dim queue As New Queue(Of Tuple(Of String, Action(Of Form)))(steps)
+        Dim deadline = DateTime.Now.AddSeconds(30)
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   If DateTime.Now > deadline Then
+                                       For Each f In Application.OpenForms.OfType(Of Form)().ToArray() : f.Close() : Next
+                                   ElseIf queue.Count > 0 Then
+                                       Dim form = Application.OpenForms.OfType(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Text.StartsWith(queue.Peek().Item1))
+                                       If form IsNot Nothing Then
+                                           Dim stepAction = queue.Dequeue().Item2
+                                           form.BeginInvoke(Sub() stepAction(form))
+                                       End If
+                                   End If
+                               End Sub
+        timer.Start()
+        Using timer
+            Using owner As New Form()
+                Dim result = show(owner)
+                Assert.Empty(queue)
+                Return result
+            End Using
+        End Using
+    End Function
+
+    Private Shared Function [Step](title As String, action As Action(Of Form)) As Tuple(Of String, Action(Of Form))
+        Return Tuple.Create(title, action)
+    End Function
+
+    Private Shared Function Find(Of T As Control)(form As Form, name As String) As T
+        Return CType(form.Controls.Find(name, True).Single(), T)
+    End Function
+
+    Private Shared Sub Click(form As Form, name As String)
+        Find(Of Button)(form, name).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub KeywordTableEditIsSavedToTheCurves()
+        Dim data = OpenMadeResultFile()
+        Dim table As New KeywordTable("", data.GetDataReader(), data.GetKeywordTableDataModifier(), False, New List(Of ImmobilizedLigand)())
+        Dim result = Drive(Function(owner) table.ShowKeywordTableForm(owner),
+            [Step]("Keyword Table", Sub(form)
+                                        ' Types 75 into the Conc cell of cycle 2 and presses Finish.
+                                        Dim grid = Find(Of GridDataBoundGrid)(form, "_keywordGrid")
+                                        Dim view = grid.Binder.View
+                                        Dim position = Enumerable.Range(0, view.Count).Single(Function(i) CInt(view(i)("Cycle")) = 2)
+                                        grid.CurrentCell.MoveTo(grid.Binder.PositionToRowIndex(position), grid.Binder.FieldToColIndex(view.Table.Columns.IndexOf("Sample_1_Conc")))
+                                        grid.CurrentCell.BeginEdit()
+                                        grid.CurrentCell.Renderer.ControlText = "75"
+                                        grid.CurrentCell.EndEdit()
+                                        Click(form, "_finishButton")
+                                    End Sub))
+        Assert.Equal(DialogResult.OK, result)
+        Dim reader = data.GetDataReader()
+        Assert.Equal("75", reader.GetCurve(1, 2, "Fc=1").GetKeyword(KeywordType.SampleConc, "Sample 1").Value)
+        Assert.Equal("25", reader.GetCurve(1, 1, "Fc=2").GetKeyword(KeywordType.SampleConc, "Sample 1").Value)
+        Assert.Equal("Sample", reader.GetCurve(1, 2, "Fc=1").KeyWords("AssayStepPurpose").Value)
+    End Sub
+
+    Private Shared Function LateTimes(reader As DataReader) As Double()
+        Return reader.GetReportPoints(New DataSelection()).Where(Function(p) p.Name = "Late").Select(Function(p) p.Time).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub CustomReportPointIsAddedEditedAndRemovedInTheDialog()
+        Dim data = OpenMadeResultFile()
+        Dim reader = data.GetDataReader()
+        ' Adds "Late", 25 s after cycle start, to cycles 1 and 2 (X100 form of the dialog).
+        Dim points As New CustomReportPoints(reader, data.GetCustomRptDataModifier(), "")
+        Dim added = Drive(Function(owner) points.ShowDialog(owner, ""),
+            [Step]("Custom Report Points", Sub(form) Click(form, "_addButton")),
+            [Step]("Add Custom Report Point", Sub(form)
+                                                  Find(Of TextBox)(form, "_idTextBox").Text = "Late"
+                                                  Find(Of TextBox)(form, "_timeTextBox").Text = "25"
+                                                  Find(Of RadioButton)(form, "_selectedCyclesRadioButton").Checked = True
+                                                  Dim cycles = Find(Of GridControl)(form, "_cycleGrid")
+                                                  cycles(1, 1).CellValue = "True"
+                                                  cycles(2, 1).CellValue = "True"
+                                                  Click(form, "_okButton")
+                                              End Sub),
+            [Step]("Custom Report Points", Sub(form) Click(form, "_closeButton")))
+        Assert.True(CBool(added))
+        Assert.Equal(New Double() {25, 25, 25}, LateTimes(reader))
+        Dim settings = points.GetSettings()
+        Assert.Contains("<Id>Late</Id>", settings)
+
+        ' Moves it to 15 s, then deletes it (S200 form, as the program reopens it from the saved settings).
+        Dim edited As Double() = Nothing, changed As Boolean
+        points = New CustomReportPoints(reader, data.GetCustomRptDataModifier(), settings)
+        Dim accepted = Drive(Function(owner) points.ShowDialog(owner, changed),
+            [Step]("Custom Report Points", Sub(form) Click(form, "_editButton")),
+            [Step]("Edit Custom Report Point [Late]", Sub(form)
+                                                          Find(Of TextBox)(form, "_timeTextBox").Text = "15"
+                                                          Click(form, "_okButton")
+                                                      End Sub),
+            [Step]("Custom Report Points", Sub(form)
+                                               edited = LateTimes(reader)
+                                               Click(form, "_deleteButton")
+                                           End Sub),
+            [Step]("Solrato X100 Evaluation", Sub(form) form.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()),
+            [Step]("Custom Report Points", Sub(form) Click(form, "_closeButton")))
+        Assert.True(CBool(accepted))
+        Assert.True(changed)
+        Assert.Equal(New Double() {15, 15, 15}, edited)
+        Assert.Empty(LateTimes(reader))
+        Assert.DoesNotContain("Late", points.GetSettings())
+    End Sub
+
+End Class
