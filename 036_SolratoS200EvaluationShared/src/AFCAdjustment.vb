@@ -119,9 +119,9 @@ Public Class AFCAdjustment
     End Sub
 
     Public Overrides Function AffectsAdjustment(ByVal currentCycles As IEnumerable(Of CycleItem)) As Boolean
-        ' Only affinity cycles can affect the adjustment, and only when their sample name
+        ' Only control sample cycles can affect the adjustment, and only when their sample name
         ' matches the positive or the negative control name.
-        Dim affectingCycleItems As List(Of CycleItem) = (From c As CycleItem In currentCycles Where c.CycleASP = CycleASP.Affinity Select c).ToList
+        Dim affectingCycleItems As List(Of CycleItem) = (From c As CycleItem In currentCycles Where c.CycleASP = CycleASP.ControlSample Select c).ToList
         If Not affectingCycleItems Is Nothing AndAlso affectingCycleItems.Count > 0 Then
             For Each affectingCycleItem As CycleItem In affectingCycleItems
                 Dim affectingSampleNameKeyword As KeywordItem = affectingCycleItem.Curves.AnyCurve.GetKeyword(KeywordType.SampleName)
@@ -263,9 +263,9 @@ Public Class AFCCurveAdjustment
                 afcc = New AFCCurveItem
                 afcc.PlotPointOriginal = ppA
                 afcc.CycleIncluded = pointItem.IsIncluded
-                ' A point counts as a control sample only if it comes from an affinity cycle
+                ' A point counts as a control sample only if it comes from a control sample cycle
                 ' and is also included.
-                afcc.IsControlSample = ((pointItem.CycleASP = CycleASP.Affinity) AndAlso pointItem.IsIncluded)
+                afcc.IsControlSample = ((pointItem.CycleASP = CycleASP.ControlSample) AndAlso pointItem.IsIncluded)
                 sampleNameKeyword = pointItem.Curve.GetKeyword(KeywordType.SampleName)
                 If Not sampleNameKeyword Is Nothing Then
                     afcc.SampleName = sampleNameKeyword.Value

@@ -1,7 +1,7 @@
 Partial Class AdjustSensorgramDialog
 #Region "Windows Form Designer generated code "
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-        Dim resources As System.Resources.ComponentResourceManager = New System.Resources.ComponentResourceManager(GetType(AdjustSensorgramDialog))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(AdjustSensorgramDialog))
         Me.GroupBox1 = New System.Windows.Forms.GroupBox
         Me._xAdjustInjectionEventComboBox = New System.Windows.Forms.ComboBox
         Me._xAdjustReportPointComboBox = New System.Windows.Forms.ComboBox

@@ -79,7 +79,7 @@ Partial Public Class AdjustSensorgramDialog
         _adjustmentSettings.YInjectionName, _
         _adjustmentSettings.YReportPointName)
         'Set state for Y2-Adjustment ------------------------------------
-        If settingsMode = SettingsMode.Evalutate Then
+        If settingsMode = SettingsMode.AllSettings Then
             ' Y2 has no Off button, so Nothing is passed and the normalize checkbox takes its
             ' place.
             SetStateForAdjustmentControls(_adjustmentSettings.Y2AdjustmentType, _
@@ -464,7 +464,7 @@ Partial Public Class AdjustSensorgramDialog
         _dataReader = dataReader
         _adjustmentSettings = sensorgramSettings
         Call InitializeDialog(settingsMode)
-        If settingsMode = SettingsMode.Evalutate Then
+        If settingsMode = SettingsMode.AllSettings Then
             ' The topic depends on the mode and is read later by the Help button.
             _helpTopic = HelpTopic.Shared_SensorgramAdjust
         Else

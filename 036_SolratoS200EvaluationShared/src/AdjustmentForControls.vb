@@ -1,4 +1,4 @@
-Imports Solrato.SolratoMath.Expressions
+Imports Solrato.Math.Expression
 Imports Solrato.S200.SharedModules
 
 ''' <summary>

@@ -4,7 +4,7 @@ Imports System.Drawing
 Imports System.Globalization
 Imports System.Collections.Generic
 
-Imports Solrato.SolratoMath.Expressions
+Imports Solrato.Math.Expression
 
 Imports BchartLib
 Imports AxBchartLib
@@ -102,8 +102,8 @@ Public Class AdjustmentItem
 		End If
 
 		' The range covers every added curve, including data curves and excluded cycles.
-		_firstCycle = Math.Min(_firstCycle, curve.Cycle)
-		_lastCycle = Math.Max(_lastCycle, curve.Cycle)
+		_firstCycle = System.Math.Min(_firstCycle, curve.Cycle)
+		_lastCycle = System.Math.Max(_lastCycle, curve.Cycle)
 	End Sub
 
 	''' <param name="posControlName">The name of positive control</param>

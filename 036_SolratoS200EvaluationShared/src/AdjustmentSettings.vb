@@ -62,7 +62,7 @@ Implements IAdjustmentSettings
 #End Region
 
 #Region "Properties"
-    Friend Property SelectedCycleTypes() As CycleASP
+    Friend Property SelectedCycleTypes() As CycleASP Implements IAdjustmentSettings.SelectedCycleTypes
         Get
             Return _selectedCycleTypes
         End Get
@@ -71,7 +71,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property BlankSubtractionEnabled() As Boolean
+    Friend Property BlankSubtractionEnabled() As Boolean Implements IAdjustmentSettings.BlankSubtractionEnabled
         Get
             Return _blankSubtractionEnabled
         End Get
@@ -84,13 +84,13 @@ Implements IAdjustmentSettings
     ''' Only the reference is read-only. The same list instance is returned every time, and callers
     ''' add and remove cycles on it directly.
     ''' </summary>
-    Friend ReadOnly Property Cycles() As ArrayList
+    Friend ReadOnly Property Cycles() As ArrayList Implements IAdjustmentSettings.Cycles
         Get
             Return _cycles
         End Get
     End Property
 
-    Friend Property XReportPointName() As String
+    Friend Property XReportPointName() As String Implements IAdjustmentSettings.XReportPointName
         Get
             Return _xReportPointName
         End Get
@@ -99,7 +99,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property YReportPointName() As String
+    Friend Property YReportPointName() As String Implements IAdjustmentSettings.YReportPointName
         Get
             Return _yReportPointName
         End Get
@@ -108,7 +108,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property Y2ReportPointName() As String
+    Friend Property Y2ReportPointName() As String Implements IAdjustmentSettings.Y2ReportPointName
         Get
             Return _y2ReportPointName
         End Get
@@ -116,7 +116,7 @@ Implements IAdjustmentSettings
             _y2ReportPointName = Value
         End Set
     End Property
-    Friend Property XInjectionEvent() As InjectionEventType
+    Friend Property XInjectionEvent() As InjectionEventType Implements IAdjustmentSettings.XInjectionEvent
         Get
             Return _xInjectionEvent
         End Get
@@ -124,7 +124,7 @@ Implements IAdjustmentSettings
             _xInjectionEvent = Value
         End Set
     End Property
-    Friend Property YInjectionEvent() As InjectionEventType
+    Friend Property YInjectionEvent() As InjectionEventType Implements IAdjustmentSettings.YInjectionEvent
         Get
             Return _yInjectionEvent
         End Get
@@ -132,7 +132,7 @@ Implements IAdjustmentSettings
             _yInjectionEvent = Value
         End Set
     End Property
-    Friend Property Y2InjectionEvent() As InjectionEventType
+    Friend Property Y2InjectionEvent() As InjectionEventType Implements IAdjustmentSettings.Y2InjectionEvent
         Get
             Return _y2InjectionEvent
         End Get
@@ -140,7 +140,7 @@ Implements IAdjustmentSettings
             _y2InjectionEvent = Value
         End Set
     End Property
-    Friend Property XInjectionName() As String
+    Friend Property XInjectionName() As String Implements IAdjustmentSettings.XInjectionName
         Get
             Return _xInjectionName
         End Get
@@ -148,7 +148,7 @@ Implements IAdjustmentSettings
             _xInjectionName = Value
         End Set
     End Property
-    Friend Property YInjectionName() As String
+    Friend Property YInjectionName() As String Implements IAdjustmentSettings.YInjectionName
         Get
             Return _yInjectionName
         End Get
@@ -156,7 +156,7 @@ Implements IAdjustmentSettings
             _yInjectionName = Value
         End Set
     End Property
-    Friend Property Y2InjectionName() As String
+    Friend Property Y2InjectionName() As String Implements IAdjustmentSettings.Y2InjectionName
         Get
             Return _y2InjectionName
         End Get
@@ -165,7 +165,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property XAdjustmentType() As SensorgramAdjustmentType
+    Friend Property XAdjustmentType() As SensorgramAdjustmentType Implements IAdjustmentSettings.XAdjustmentType
         Get
             Return _xAdjustmentType
         End Get
@@ -174,7 +174,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property YAdjustmentType() As SensorgramAdjustmentType
+    Friend Property YAdjustmentType() As SensorgramAdjustmentType Implements IAdjustmentSettings.YAdjustmentType
         Get
             Return _yAdjustmentType
         End Get
@@ -183,7 +183,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property Y2AdjustmentType() As SensorgramAdjustmentType
+    Friend Property Y2AdjustmentType() As SensorgramAdjustmentType Implements IAdjustmentSettings.Y2AdjustmentType
         Get
             Return _y2AdjustmentType
         End Get
@@ -192,7 +192,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property BlankSubCurveName() As String
+    Friend Property BlankSubCurveName() As String Implements IAdjustmentSettings.BlankSubCurveName
         Get
             Return _blankSubCurveName
         End Get
@@ -201,7 +201,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property BlankSubtractionMode() As BlankSubtractionMode
+    Friend Property BlankSubtractionMode() As BlankSubtractionMode Implements IAdjustmentSettings.BlankSubtractionMode
         Get
             Return _blankSubtractionMode
         End Get
@@ -210,7 +210,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property BlankSubtractionType() As BlankSubtractionType
+    Friend Property BlankSubtractionType() As BlankSubtractionType Implements IAdjustmentSettings.BlankSubtractionType
         Get
             Return _blankSubtractionType
         End Get
@@ -219,7 +219,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property BlankType() As BlankType
+    Friend Property BlankType() As BlankType Implements IAdjustmentSettings.BlankType
         Get
             Return _blankType
         End Get
@@ -228,7 +228,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property BlankSample() As String
+    Friend Property BlankSample() As String Implements IAdjustmentSettings.BlankSample
         Get
             Return _blankSample
         End Get
@@ -237,7 +237,7 @@ Implements IAdjustmentSettings
         End Set
     End Property
 
-    Friend Property BlankSubCycleName() As String
+    Friend Property BlankSubCycleName() As String Implements IAdjustmentSettings.BlankSubCycleName
         Get
             Return _blankSubCycleName
         End Get

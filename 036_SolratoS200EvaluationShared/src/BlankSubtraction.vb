@@ -6,18 +6,6 @@ Imports Solrato.XmlManagement
 Imports System.Text
 Imports System.Windows.Forms
 
-Public Enum BlankType
-  SubtractOnSample
-  SubtractOnConc
-End Enum
-
-Public Enum BlankSubtractionMode
-  NearestBlank
-  AverageNearestBlanks
-  PrecedingBlank
-  FollowingBlank
-End Enum
-
 Public Class BlankSubtraction
   Inherits AdjustmentBase
 

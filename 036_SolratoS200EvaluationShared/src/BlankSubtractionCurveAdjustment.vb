@@ -233,7 +233,7 @@ Public Class BlankSubtractionCurveAdjustment
         ' The list is rebuilt on every call, so changed blank settings or inclusion flags take
         ' effect on the next run.
         _blankCyclesList = New List(Of FileCycleKey)
-        If BlankSubtraction.BlankType = [Shared].BlankType.Sample Then
+        If BlankSubtraction.BlankType = [Shared].BlankType.SubtractOnSample Then
             ' Only included points whose sample name matches BlankSample and whose CycleASP
             ' matches count as blanks.
             For Each itm As PointItem In (From p As PointItem In PointItems Where p.SampleName = DirectCast(AdjustmentBase, BlankSubtraction).BlankSample AndAlso p.CycleASP = CType(16, Solrato.Data.EvaluationDataManagement.CycleASP) AndAlso p.IsIncluded Select p).ToList()

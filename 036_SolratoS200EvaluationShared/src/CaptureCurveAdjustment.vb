@@ -57,7 +57,7 @@ Public Class CaptureCurveAdjustment
                         End If
                         ' Check if CaptureLevel is valid.
                         If Not captureLevel.Equals(Double.NaN) Then
-                            If _captureAdjustment.ReportPointAdjustment.ResponseType = ResponseType.Absolute Then
+                            If _captureAdjustment.ReportPointAdjustment.ResponseType = ResponseType.AbsoluteResponse Then
                                 ' Currently capture adjustment is disabled if the ReportPoint table in absolute mode.
                                 adjustedItem.IsValid = False
                                 Exit For
@@ -103,9 +103,9 @@ Public Class CaptureCurveAdjustment
 
         For Each injection As Data.EvaluationDataManagement.InjectionItem In reportPoint.Curve.Cycle.Injections
             If injection.Type = Data.EvaluationDataManagement.InjectionType.CaptureInjection Then
-                StartReportPoint = Math.Min(StartReportPoint, injection.StartTime)
+                StartReportPoint = System.Math.Min(StartReportPoint, injection.StartTime)
             ElseIf injection.Type = Data.EvaluationDataManagement.InjectionType.Dissociation Then
-                StartCaptureBaseline = Math.Min(StartCaptureBaseline, injection.StartTime)
+                StartCaptureBaseline = System.Math.Min(StartCaptureBaseline, injection.StartTime)
             End If
         Next
 

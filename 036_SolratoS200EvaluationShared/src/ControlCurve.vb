@@ -6,7 +6,7 @@ Public Class ControlCurve
 
 
     Private _curves As List(Of AFCCurveItem)
-    Private _expression As Solrato.SolratoMath.Expressions.ExpressionBase
+    Private _expression As Solrato.Math.Expression.ExpressionBase
     Private _xValues() As Double
     Private _yValues() As Double
     Private _curveName As String
@@ -39,7 +39,7 @@ Public Class ControlCurve
         End Set
     End Property
 
-    Friend ReadOnly Property Expression() As Solrato.SolratoMath.Expressions.ExpressionBase
+    Friend ReadOnly Property Expression() As Solrato.Math.Expression.ExpressionBase
         Get
             Return _expression
         End Get
@@ -98,7 +98,7 @@ Public Class ControlCurve
         Dim curveId As Integer
         Dim pointId As Integer
         If drawLine And _fittingStatus = FittingStatus.vaild Then
-            curveId = Solrato.S200.SharedModules.BChart5.cCrvExprCreate(chart.lChart, legendText, _expression.BChart5Expression, _
+            curveId = BChart5.cCrvExprCreate(chart.lChart, legendText, _expression.BChart5Expression, _
             firstCycle, lastCycle, style, _LINE_WIDTH, RGB(color.R, color.G, color.B))
             If curveId < 0 Then
                 Throw New BChartException("cCrvExprCreate", curveId)
@@ -113,7 +113,7 @@ Public Class ControlCurve
                 If Not Single.IsNaN(point.y) Then
                     point.AllowExport = -1
                     point.Color = color
-                    pointId = Solrato.S200.SharedModules.BChart5.cPointAdd(chart.lChart, point)
+                    pointId = BChart5.cPointAdd(chart.lChart, point)
                     If pointId < 0 Then
                         Throw New BChartException("cPointAdd", pointId)
                     End If
@@ -147,11 +147,11 @@ Public Class ControlCurve
             _fittingStatus = FittingStatus.FittingFail
             Return False
         End If
-        _expression = New Solrato.SolratoMath.Expressions.LinearRegressionExpression()
+        _expression = New Solrato.Math.Expression.LinearRegressionExpression()
         Try
             _expression.Fit(_xValues, _yValues)
-        Catch ex As Solrato.SolratoMath.SolratoMathException
-            If ex.ExceptionType = SolratoMath.SolratoMathExceptionType.LinearDependent Then
+        Catch ex As Solrato.Math.SolratoMathException
+            If ex.Type = Solrato.Math.SolratoMathExceptionType.FittingFailed Then
                 'skip data with bad X
                 _fittingStatus = FittingStatus.FittingFail
                 message.AppendMessage(_BAD_DATA)
@@ -188,11 +188,11 @@ Public Class ControlCurve
             message.AppendMessage(_BAD_DATA)
             Return False
         End If
-        _expression = New Solrato.SolratoMath.Expressions.SecondDegreePolynomial
+        _expression = New Solrato.Math.Expression.SecondDegreePolynomial
         Try
             _expression.Fit(_xValues, _yValues)
-        Catch ex As Solrato.SolratoMath.SolratoMathException
-            If ex.ExceptionType = SolratoMath.SolratoMathExceptionType.LinearDependent Then
+        Catch ex As Solrato.Math.SolratoMathException
+            If ex.Type = Solrato.Math.SolratoMathExceptionType.FittingFailed Then
                 'skip data with bad X
                 message.AppendMessage(_BAD_DATA)
                 Return False
@@ -217,9 +217,9 @@ Public Class ControlCurve
         If drawLine Then
             ' 0.0*x makes the expression constant. Invariant formatting keeps a period as decimal
             ' separator in any locale, e.g. 12.5 rather than 12,5.
-            curveId = Solrato.S200.SharedModules.BChart5.cCrvExprCreate(chart.lChart, legendText, _
+            curveId = BChart5.cCrvExprCreate(chart.lChart, legendText, _
                       "0.0*x+" + yValue.ToString(Globalization.NumberFormatInfo.InvariantInfo) + "|x", _
-                      firstCycle, lastCycle, Solrato.S200.SharedModules.LineStyle.Dot, 0, _
+                      firstCycle, lastCycle, LineStyle.Dot, 0, _
                       RGB(color.R, color.G, color.B))
             If curveId < 0 Then
                 Throw New BChartException("cCrvExpr...", curveId)
@@ -242,7 +242,7 @@ Public Class ControlCurve
     ''' A negative id from cPointAdd signals failure and is raised as an exception.
     ''' </summary>
     Private Shared Sub AddPointToChart(ByVal chart As AxBchartLib.AxBchart, ByVal point As BchartLib.IbcPointItem)
-        Dim pointId As Integer = Solrato.S200.SharedModules.BChart5.cPointAdd(chart.lChart, point)
+        Dim pointId As Integer = BChart5.cPointAdd(chart.lChart, point)
         If pointId < 0 Then
             Throw New BChartException("cPointAdd", pointId)
         End If

@@ -50,3 +50,10 @@ Public Enum InjectionEventType
     AtStop
     AtDissociationEnd
 End Enum
+
+''' <summary>
+''' Response type of no report point: None matches no ResponseType value.
+''' </summary>
+Public Enum ReportType
+    None = -1
+End Enum

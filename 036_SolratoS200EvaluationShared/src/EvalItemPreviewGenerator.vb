@@ -127,7 +127,7 @@ Public Class EvalItemPreviewGenerator
             n = -1
             Do
                 s = _table.Item(row + col)
-                n = Math.Max(n, s.Length)
+                n = System.Math.Max(n, s.Length)
                 row = row + _tableCols
             Loop Until row >= _table.Count
             maxLengths.Add(n)

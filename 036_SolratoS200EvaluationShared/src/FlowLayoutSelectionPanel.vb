@@ -387,7 +387,7 @@ Partial Public Class FlowLayoutSelectionPanel
         If index = CurrentIndex Then
           ' If deselecting of an item and the item has the focus, we set the focus on an item
           ' in the displayed control hierarchie
-          Dim selectionsWithDist = From s In newSelection.Cast(Of Boolean)().Select(Function(b, i) New With {b, i, .Dist = Math.Abs(i - index)}) _
+          Dim selectionsWithDist = From s In newSelection.Cast(Of Boolean)().Select(Function(b, i) New With {b, i, .Dist = System.Math.Abs(i - index)}) _
             Where s.b
 
           If selectionsWithDist.Count > 0 Then

@@ -41,7 +41,7 @@ Partial Class MedianFilteringSettingsForm
         Me.Label4 = New System.Windows.Forms.Label
         Me._messageTextBox = New System.Windows.Forms.TextBox
         Me._adjustedChart = New AxBchartLib.AxBchart
-        Me._verticalSplitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter
+        Me._verticalSplitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Me._originalChartPanel = New System.Windows.Forms.Panel
         Me.Label10 = New System.Windows.Forms.Label
         Me.Label5 = New System.Windows.Forms.Label
@@ -262,7 +262,7 @@ Partial Class MedianFilteringSettingsForm
         '
         '_verticalSplitter
         '
-        Me._verticalSplitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.Dotted
+        Me._verticalSplitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.Dotted
         Me._verticalSplitter.Location = New System.Drawing.Point(387, 17)
         Me._verticalSplitter.Name = "_verticalSplitter"
         Me._verticalSplitter.Size = New System.Drawing.Size(6, 486)
@@ -480,7 +480,7 @@ Partial Class MedianFilteringSettingsForm
     Friend WithEvents _adjustedChartPanel As System.Windows.Forms.Panel
     Friend WithEvents _messageTextBox As System.Windows.Forms.TextBox
     Friend WithEvents _adjustedChart As AxBchartLib.AxBchart
-    Friend WithEvents _verticalSplitter As SharedModules.Splitter.SolratoSplitter
+    Friend WithEvents _verticalSplitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents Label1 As System.Windows.Forms.Label

@@ -477,7 +477,7 @@ Friend Class MedianFilteringSettingsForm
                 For Each point As PointItem In pointItems
                     ' Excluded or invalid points are not plotted.
                     If point.IsIncluded AndAlso point.IsValid Then
-                        Dim newPoint As New PlotPoint(point.FileNumber, point.CycleNumber, point.CurveName, Solrato.Data.EvaluationDataManagement.SortOrder.AsDefined)
+                        Dim newPoint As New PlotPoint(point.FileNumber, point.CycleNumber, point.CurveName, SortOrder.AsDefined)
                         newPoint.x = CSng(point.XValue)
                         newPoint.y = CSng(point.YValue)
                         newPoint.Data.Label = point.ToolTip
@@ -823,7 +823,7 @@ Friend Class MedianFilteringSettingsForm
                     End If
                 ElseIf Not activeBcPoint Is Nothing AndAlso activeBcPoint.ItemData = 1 Then
                     If Not (lastOriginalMouseMoveX = e.x AndAlso lastOriginalMouseMoveY = e.y) Then
-                        _tooltip.SetToolTip(chart, (CType(activeBcPoint.Data, KeyEnabledPointIdentifier)).Label)
+                        _tooltip.SetToolTip(chart, (CType(activeBcPoint.Data, bcPointData)).Label)
                         lastOriginalMouseMoveX = e.x
                         lastOriginalMouseMoveY = e.y
                     End If
@@ -880,7 +880,7 @@ Friend Class MedianFilteringSettingsForm
                     End If
                 ElseIf Not activeBcPoint Is Nothing AndAlso activeBcPoint.ItemData = 1 Then
                     If Not (lastAdjustedMouseMoveX = e.x AndAlso lastAdjustedMouseMoveY = e.y) Then
-                        _tooltip.SetToolTip(chart, (CType(activeBcPoint.Data, KeyEnabledPointIdentifier)).Label)
+                        _tooltip.SetToolTip(chart, (CType(activeBcPoint.Data, bcPointData)).Label)
                         lastAdjustedMouseMoveX = e.x
                         lastAdjustedMouseMoveY = e.y
                     End If

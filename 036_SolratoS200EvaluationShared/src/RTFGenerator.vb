@@ -61,7 +61,7 @@ Public Class RTFGenerator
         For Each line As RTFLine In _rtfLines
             If line.Type = LineType.Item Then
                 size = g.MeasureString(line.Key, regularFont)
-                maxKeyWidth = Math.Max(size.Width, maxKeyWidth)
+                maxKeyWidth = System.Math.Max(size.Width, maxKeyWidth)
             End If
         Next
 

@@ -1,7 +1,7 @@
 Imports Solrato.Data
 Imports Solrato.Data.DataManagementBase
 Imports Solrato.Data.EvaluationDataManagement
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 
 ''' <summary>
 ''' A SensorgramCurveItem is a curve that displays the response vs time.
@@ -205,12 +205,12 @@ Public Class SensorgramCurveItem
 
         _bDataCurve.GetArrays(False, xData, yData)
         Try
-            CurveMath.ZapXRange(xData, yData, doKeep, fromX, toX)
+            CurveMathUtil.ZapXRange(xData, yData, doKeep, fromX, toX)
             _bDataCurve.SetArrays(xData, yData)
-        Catch e As SolratoMath.SolratoMathException
+        Catch e As SolratoMathException
             ' Cutting away every point is an expected result and leaves an empty curve. Any
             ' other math error still propagates to the caller.
-            If e.ExceptionType = SolratoMath.SolratoMathExceptionType.XRangeRemovedAllPoints Then
+            If e.Type = SolratoMathExceptionType.NoPointsLeftInCurve Then
                 _bDataCurve.Clear()
             Else
                 Throw
@@ -236,7 +236,7 @@ Public Class SensorgramCurveItem
         _bDataCurve.GetArrays(False, xData, yData)
         ' The Y expression is applied to the raw arrays before the X shift, and the Y offset
         ' passed to the base Transform is 0.
-        Solrato.SolratoMath.CurveMath.CurveTransform(xData, yData, yExpression)
+        CurveMathUtil.CurveTransform(xData, yData, yExpression)
         _bDataCurve.SetArrays(xData, yData)
         Transform(xOffset, 0)
     End Sub
@@ -301,7 +301,7 @@ Public Class SensorgramCurveItem
         End Try
 
         ' The operator is spliced into the expression. For example, op "-" gives "Y-Y_Crv2".
-        CurveMath.CurveCalcMath(xData, yData, crv2YData, "Y" & op & "Y_Crv2")
+        CurveMathUtil.CurveMath(xData, yData, crv2YData, "Y" & op & "Y_Crv2")
         _bDataCurve.SetArrays(xData, yData)
     End Sub
 

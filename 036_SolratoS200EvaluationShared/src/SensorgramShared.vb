@@ -176,7 +176,7 @@ Public Module SensorgramShared
     Public Function PerformBlankSubtraction(ByVal dataReader As DataReader, ByVal dataCurve As CurveItem, ByVal curve As SensorgramCurveItem, ByVal adjustmentSettings As IAdjustmentSettings, ByRef xAdjustmentPerformed As Boolean) As SensorgramCurveItem
         Try
             xAdjustmentPerformed = False
-            If adjustmentSettings.BlankSubtractionType = BlankSubtractionType.BySpecificCurve Then
+            If adjustmentSettings.BlankSubtractionType = BlankSubtractionType.UseSubtractionCurve Then
                 Return PerformBlankSubtractionUsingSpecificCurve(dataReader, dataCurve, curve, adjustmentSettings, xAdjustmentPerformed)
             End If
 
@@ -243,7 +243,7 @@ Public Module SensorgramShared
                      Where fileCycle.CycleNumber >= currentCycleNumber
                      Select fileCycle.CycleNumber).Min
                     End If
-                    If adjustmentSettings.BlankSubtractionMode = BlankSubtractionMode.Automatic Then
+                    If adjustmentSettings.BlankSubtractionMode = BlankSubtractionMode.NearestBlank Then
                         If nearestPrecedingBlankCycleNumber > -1 AndAlso nearestFollowingBlankCycleNumber > -1 Then
                             ' Ties go to the preceding blank: cycle 5 with blanks 3 and 7
                             ' picks 3.
@@ -346,7 +346,7 @@ Public Module SensorgramShared
         _blankCyclesList.Clear()
         For Each cycle As CycleItem In dataReader.Cycles
             Dim blankConcentration As Double
-            If adjustmentSettings.BlankType = BlankSubtractionBlankType.SampleNameBased Then
+            If adjustmentSettings.BlankType = BlankType.SubtractOnSample Then
                 Dim firstCurveBlankSampleNameKeyword As KeywordItem
                 Dim blankSampleName = ""
                 firstCurveBlankSampleNameKeyword = cycle.Curves.AnyCurve.GetKeyword(KeywordType.SampleName)

@@ -83,6 +83,7 @@ namespace AxBchartLib
 		readonly Dictionary<int, AxisState> axes = new Dictionary<int, AxisState>();
 		readonly Dictionary<short, string> labels = new Dictionary<short, string>();
 		readonly Dictionary<short, short> labelOrientations = new Dictionary<short, short>();
+		readonly HashSet<short> hiddenLabels = new HashSet<short>();
 		short mousePointer, axisId;
 		int dragCursor;
 		Point? zoomFrom;
@@ -150,6 +151,11 @@ namespace AxBchartLib
 		{
 			get { string s; return labels.TryGetValue(LabelId, out s) ? s : ""; }
 			set { labels[LabelId] = value ?? ""; if (AutoRedraw) Invalidate(); }
+		}
+		public bool LabelVisible
+		{
+			get { return !hiddenLabels.Contains(LabelId); }
+			set { if (value) hiddenLabels.Remove(LabelId); else hiddenLabels.Add(LabelId); if (AutoRedraw) Invalidate(); }
 		}
 		public short LabelOrientation
 		{
@@ -429,6 +435,7 @@ namespace AxBchartLib
 			g.DrawString(ymin.ToString("G4"), Font, Brushes.Black, 2, plot.Bottom - 12);
 			g.DrawString(ymax.ToString("G4"), Font, Brushes.Black, 2, plot.Top);
 			foreach (KeyValuePair<short, string> l in labels) {
+				if (hiddenLabels.Contains(l.Key)) continue;
 				int col = l.Key == 0 || l.Key == 3 || l.Key == 5 ? 0 : l.Key == 1 || l.Key == 6 || l.Key == 8 ? 1 : 2;
 				int row = l.Key <= 2 ? 0 : l.Key == 5 || l.Key == 6 || l.Key == 7 ? 2 : 1;
 				SizeF size = g.MeasureString(l.Value, LabelFont);

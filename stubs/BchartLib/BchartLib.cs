@@ -27,6 +27,7 @@ namespace BchartLib {
         int LabelVisible { get; set; }
         int AllowExport { get; set; }
         piAxisId YAxisId { get; set; }
+        string TooltipText { get; set; }
     }
 
     public partial interface IbcPointData {
@@ -69,6 +70,7 @@ namespace BchartLib {
         public virtual int LabelVisible { get; set; }
         public virtual int AllowExport { get; set; }
         public virtual piAxisId YAxisId { get; set; } = piAxisId.bcaxY;
+        public virtual string TooltipText { get; set; }
     }
 
     public partial class bcPointDataClass {
