@@ -25,7 +25,7 @@ Public Class CustomReportPointsHandler
     Return _customReportPoints.ShowDialog(parent, removeEvaluationItems)
   End Function
 
-  Friend Sub ShowHelpTopic(ByVal owner As Form, ByVal topic As CustomReportPointsHelpTopic) Handles _customReportPoints.ShowCustomReportPointsHelpTopic
+  Friend Sub ShowHelpTopic(ByVal owner As Form, ByVal topic As CustomReportPointsHelpTopic, ByVal fromButton As Boolean) Handles _customReportPoints.ShowCustomReportPointsHelpTopic
 
     Try
       ' Help errors are shown to the user instead of propagating out of the dialog's event.

@@ -616,7 +616,7 @@ Public MustInherit Class EvaluationItemBase
     ''' <summary>
     ''' Export the item data to the export file.
     ''' </summary>
-    Friend Sub ExportToExcel(ByVal workSheet As SharedModules.ExportToExcel.ExcelWorkSheet)
+    Friend Sub ExportToExcel(ByVal workSheet As X100.SharedModules.ExportToExcel.ExcelWorkSheet)
         ' The header rows with type and name always come before the item rows.
         workSheet.InsertTextRow("Evaluation:", _classDisplayName)
         workSheet.InsertTextRow("Name:", _name)
@@ -791,7 +791,7 @@ Public MustInherit Class EvaluationItemBase
     ''' IncludeInExportToExcel function. When that function returns true (default is false) this 
     ''' function should be implemeted to export the data represented by this class. 
     ''' </summary>
-    Protected Friend Overridable Sub ExportToExcelItem(ByVal workSheet As SharedModules.ExportToExcel.ExcelWorkSheet)
+    Protected Friend Overridable Sub ExportToExcelItem(ByVal workSheet As X100.SharedModules.ExportToExcel.ExcelWorkSheet)
     End Sub
 
     Protected Friend Overridable Function ValidateExcelExportDataLimit() As ExcelExportValidationResult
@@ -811,7 +811,7 @@ Public MustInherit Class EvaluationItemBase
     ''' <summary>
     ''' Save the item data to the XMLSection
     ''' </summary>
-    Protected Overridable Sub SaveItemSpecific(section As XmlSection, writer As IO.BinaryWriter)
+    Protected Overridable Sub SaveItemSpecific(section As XmlSection, writer As System.IO.BinaryWriter)
         ' Subclasses that write binary data override this overload. Otherwise the writer is
         ' ignored.
         SaveItemSpecific(section)
@@ -820,7 +820,7 @@ Public MustInherit Class EvaluationItemBase
     ''' <summary>
     ''' Open the item data based on data from the XMLSection
     ''' </summary>
-    Protected Overridable Sub OpenItemSpecific(section As XmlSection, reader As IO.BinaryReader)
+    Protected Overridable Sub OpenItemSpecific(section As XmlSection, reader As System.IO.BinaryReader)
         ' Subclasses that read binary data override this overload. Otherwise the reader is
         ' ignored.
         OpenItemSpecific(section)
@@ -1235,7 +1235,7 @@ Public Class EvaluationItemCreator
     ''' counts as a missing key.
     ''' </summary>
     Private Function GetSettings() As Dictionary(Of String, Object)
-        Dim xmlStream As IO.Stream
+        Dim xmlStream As System.IO.Stream
         Dim returnValue As New Dictionary(Of String, Object)(StringComparer.InvariantCultureIgnoreCase)
 
         xmlStream = _dll.GetManifestResourceStream(Me._fullClassName & ".xml")

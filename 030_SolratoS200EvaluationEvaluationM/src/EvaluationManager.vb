@@ -14,6 +14,7 @@ Imports System.IO
 Imports System.Text
 Imports System.Text.RegularExpressions
 Imports System.Xml
+Imports Util = Solrato.S200.Evaluation.[Shared].Util
 
 ''' <summary>
 ''' Manages one open evaluation session: the result data, the evaluation items built on it, the
@@ -150,6 +151,24 @@ Public Class EvaluationManager
         AppData
         System
         Current
+        ''' <summary>
+        ''' The folders other parts ask for: the report store, Annotations.ini, the preference
+        ''' files, user models and column templates all live in AppData.
+        ''' </summary>
+        ReportLayouts = AppData
+        PrintSection = AppData
+        ReportManagerSource = AppData
+        EvaluationFiles = AppData
+        Runs = AppData
+        Data = AppData
+        Main = AppData
+        UserSettings = AppData
+        CommonCodes = AppData
+        CommonSettings = AppData
+        UserApplicationDataFolder = AppData
+        Models = AppData
+        Templates = AppData
+        Template = AppData
     End Enum
 
     Sub New(mainForm As MdiParentBaseForm, applicationName As String, applicationVersion As String, _
@@ -776,7 +795,7 @@ Public Class EvaluationManager
                 Return res
             End If
 
-            Dim annotationStream As String = AnnotationHandler.SaveAnnotations(AnnotationHandler.LocalAnnotations).ToString()
+            Dim annotationStream As String = AnnotationHandler.SaveAnnotations(AnnotationHandler.LocalAnnotations, Nothing).ToString()
             res = Bdata2.dStmSave(evalStorageHandle, _STORAGE_ANNOTATIONS, annotationStream, annotationStream.Length)
             If res <> Bdata.RES_SUCCESS Then
                 Return res
@@ -2205,7 +2224,7 @@ Public Class EvaluationManager
             document.LoadXml(documentSection.ToXml(True))
             document.Save(fileName)
 
-        Catch ioe As IO.IOException
+        Catch ioe As System.IO.IOException
             Util.EvalMessageBox(ioe.Message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Catch uae As UnauthorizedAccessException
             Util.EvalMessageBox(uae.Message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -2274,7 +2293,7 @@ Public Class EvaluationManager
                 excelApplication.Save(fileName)
             End If
 
-        Catch ioe As IO.IOException
+        Catch ioe As System.IO.IOException
             Util.EvalMessageBox(ioe.Message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Catch uae As UnauthorizedAccessException
             Util.EvalMessageBox(uae.Message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -2464,7 +2483,7 @@ Public Class EvaluationManager
         ' the cost of building it. An existing file is overwritten.
         Try
             outFile = New StreamWriter(fileName, False)
-        Catch ioe As IO.IOException
+        Catch ioe As System.IO.IOException
             Util.EvalMessageBox(ioe.Message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         Catch uae As UnauthorizedAccessException

@@ -241,7 +241,7 @@ Friend Class FileItem
             If openFileAsReadOnly Then
                 _transactionReader = New TransactedFileReader(fileName)
             Else
-                _transactionWriter = New TransactedFileWriter(fileName, TransactedFileWriterModes.OverwriteWhenClosed)
+                _transactionWriter = New TransactedFileWriter(fileName, TransactedFileWriterModes.OpenExisting)
             End If
         Catch ex As TransactedFileException
             If Util.EvalMessageBox("The file is in use by another instance of the software." & vbLf & "Do you want to open a read-only snapshot of the file?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
@@ -386,7 +386,7 @@ Friend Class FileItem
         Dim writer As TransactedFileWriter
         Try
             If _transactionWriter Is Nothing Then
-                writer = New TransactedFileWriter(fileName, TransactedFileWriterModes.Create)
+                writer = New TransactedFileWriter(fileName, TransactedFileWriterModes.CreateNew)
             Else
                 ' Saving to the same file (full paths compared case-insensitively) reuses the
                 ' open writer. The field is cleared so the close block below does not close
@@ -395,7 +395,7 @@ Friend Class FileItem
                     writer = _transactionWriter
                     _transactionWriter = Nothing
                 Else
-                    writer = New TransactedFileWriter(fileName, TransactedFileWriterModes.Create)
+                    writer = New TransactedFileWriter(fileName, TransactedFileWriterModes.CreateNew)
                 End If
             End If
             _evaluationFileName = fileName

@@ -631,7 +631,7 @@ Public Class FileProperties
         worksheet.GotoNextRow()
 
         ' Name and Path
-        Dim info As New IO.FileInfo(evalFile.EvaluationFileName)
+        Dim info As New System.IO.FileInfo(evalFile.EvaluationFileName)
         worksheet.InsertTextRow("Name:", info.Name)
         worksheet.InsertTextRow("Path:", info.DirectoryName)
         worksheet.InsertTextRow("Size: (bytes)", info.Length.ToString("### ### ### ###").Trim & " bytes")

@@ -14,4 +14,15 @@ Public Enum FitStatistics
 	''' </summary>			
 	''' <remarks></remarks>
 	TValue
+
+	''' <summary>
+	'''	The names other parts use for the same two choices (S200 settings, kinetics models,
+	'''	Kinetics Summary), so that a value stored under one name reads back under the other.
+	''' </summary>
+	StdError = StandardError
+	T = TValue
+	Sevcik = StandardError
+	Shukla = TValue
+	noFitStatistics = StandardError
+	ChiSqrFitStat = TValue
 End Enum

@@ -28,7 +28,7 @@ Friend Class InstrumentIdHandler
     ''' <summary>
     ''' Returns Nothing for a file number that is not in the map.
     ''' </summary>
-    Default Public ReadOnly Property InstrumentId(ByVal fileNumber As Integer) As String
+    Default Public ReadOnly Property Item(ByVal fileNumber As Integer) As String
         Get
             Dim instrumentIdAsString As String = ""
             If _fileNumberToInstrumentIdMap.TryGetValue(fileNumber, instrumentIdAsString) = True Then

@@ -24,7 +24,7 @@ Public Class KeywordTableHandler
         Return _keywordTable.ShowKeywordTableForm(parent)
     End Function
 
-    Friend Shadows Sub ShowHelpTopic(ByVal owner As Form, ByVal topic As KeywordTableHelpTopic) Handles _keywordTable.ShowKeywordTableHelpTopic
+    Friend Shadows Sub ShowHelpTopic(ByVal owner As Form, ByVal topic As KeywordTableHelpTopic, ByVal fromButton As Boolean) Handles _keywordTable.ShowKeywordTableHelpTopic
         Try
             ' Errors are shown to the owner here, so they do not reach KeywordTable.
             HelpManager.Instance.ShowHelp(owner, HelpNavigator.Topic, HelpTopicToString(topic))

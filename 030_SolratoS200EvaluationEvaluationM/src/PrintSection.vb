@@ -20,6 +20,18 @@ Public Enum PrintInclusionStatus
 	''' The checkbox in the GUI is invisible and always existing sections are printed
 	''' </summary>
 	InvisibleAndYes
+	''' <summary>
+	''' The names the printer dialog and the evaluation items use: a visible section is
+	''' unchecked (No) or checked (Yes); the others are always printed, with or without checkbox.
+	''' </summary>
+	Visible = No
+	Printed = Yes
+	Included = Yes
+	AlwaysChecked = Yes
+	DefaultChecked = Yes
+	ResultsAlwaysIncludeInMethod = Yes
+	InclusiveNoSelect = InvisibleAndYes
+	ForcedIn = InvisibleAndYes
 End Enum
 
 ''' <summary>The class holding the printing section status information.</summary>

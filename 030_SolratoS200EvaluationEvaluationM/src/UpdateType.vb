@@ -21,4 +21,25 @@ Public Enum UpdateType
 	''' <summary>The Open file is renamed</summary>
 	OpenFileName = 32
 
+	''' <summary>The names the evaluation items raise and test for the changes above</summary>
+	Data = Curves
+	Cycles = CycleIncludeState
+	CycleIncludedState = CycleIncludeState
+	CycleIncludeStateChanged = CycleIncludeState
+	CycleIsIncludedChanged = CycleIncludeState
+	RePrepareReportPointsAndClearData = Curves Or ReportPoints Or CycleIncludeState
+
+	''' <summary>Item settings, item name, results and their views</summary>
+	Settings = 64
+	Name = 128
+	ResultChanged = 256
+	SubstanceAmount = 512
+	RankingView = 1024
+	Thumbnail = 2048
+	ChartLabelOptions = 4096
+	UnitUpdateAllGrids = 8192
+
+	''' <summary>The main window title has changed</summary>
+	SystemActivityIndicator = 16384
+
 End Enum

@@ -1,0 +1,118 @@
+Imports System.Windows.Forms
+Imports System.Xml
+Imports Solrato.S200.Evaluation.EvaluationManagement
+
+Public Class S200EvaluationManagementTests
+    Implements IDisposable
+
+    ' Two sample cycles of flow cells 1 and 2 from an S200 instrument.
+    Private Const Description As String =
+        "desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoS200" & vbLf & "env ProcessingUnit=SolratoS200" & vbLf & "env ResulfFileTime=46005.25" & vbLf &
+        "cycle 1" & vbLf & "event 10 33 iSample 1;F30" & vbLf & "event 20 34 F30" & vbLf & "run 1 Cycle: 1" & vbLf &
+        "curve Sensorgram Fc=1" & vbLf & "sampled" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf &
+        "rpoint 25 2 0 Binding" & vbLf & "data" & vbLf & "0 100" & vbLf & "10 100" & vbLf & "20 160" & vbLf & "30 150" & vbLf & "end" & vbLf &
+        "curve Sensorgram Fc=2" & vbLf & "sampled" & vbLf & "data" & vbLf & "0 200" & vbLf & "30 230" & vbLf & "end" & vbLf &
+        "cycle 2" & vbLf & "event 10 33 iSample 1;F30" & vbLf & "run 1 Cycle: 2" & vbLf &
+        "curve Sensorgram Fc=1" & vbLf & "sampled" & vbLf & "data" & vbLf & "0 100" & vbLf & "30 190" & vbLf & "end" & vbLf
+
+    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
+    End Sub
+
+    ' Writes name.blr with the BData2 stand-in's tool (bin/native/mkblr).
+    Private Function MakeResultFile(name As String) As String
+        Directory.CreateDirectory(_folder)
+        Dim text = Path.Combine(_folder, name & ".txt"), blr = Path.Combine(_folder, name & ".blr")
+        File.WriteAllText(text, Description)
+        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(S200EvaluationManagementTests).Assembly.Location), "native", "mkblr"),
+                                                      """" & text & """ """ & blr & """") With {.UseShellExecute = False})
+        tool.WaitForExit()
+        Assert.Equal(0, tool.ExitCode)
+        Return blr
+    End Function
+
+    ' Runs action with a main window; every dialog it shows is noted and answered with the button named answer (else closed).
+    Private Shared Function Run(action As Action(Of EvaluationManager, MdiParentBaseForm), Optional answer As String = "") As List(Of String)
+        Dim shown As New List(Of String)
+        Using main As New MdiParentBaseForm(), timer As New Timer With {.Interval = 100}
+            main.Show()
+            AddHandler timer.Tick, Sub()
+                                       For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                                           shown.Add(dialog.Text)
+                                           If answer <> "" Then dialog.Controls.Find(answer, True).OfType(Of Button)().Single().PerformClick() Else dialog.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+            Dim manager As New EvaluationManager(main, "S200Eval", "1.0", 1, 0, False, FitStatistics.StandardError, True)
+            action(manager, main)
+            manager.CloseFile()
+        End Using
+        Return shown
+    End Function
+
+    <Fact>
+    Public Sub OpensResultFile()
+        Dim blr = MakeResultFile("run")
+        Dim dialogs = Run(Sub(manager, main)
+                              manager.OpenFile(main, blr)
+                              Assert.True(manager.IsFileOpen)
+                              Assert.Equal("run.blr", manager.OpenFileName)
+                              Assert.Equal("", manager.OpenEvaluationFileName)
+                              Assert.True(manager.KeywordTableAvailable)
+                              Assert.False(manager.IsDirty)
+                          End Sub)
+        Assert.Empty(dialogs)
+    End Sub
+
+    <Fact>
+    Public Sub AppendsResultFileAfterAsking()
+        Dim first = MakeResultFile("first"), second = MakeResultFile("second")
+        Dim dialogs = Run(Sub(manager, main)
+                              manager.OpenFile(main, first)
+                              manager.OpenOrAppendFiles(main, {second})
+                              Assert.Equal("Multiple result files", manager.OpenFileName)
+                          End Sub, "_okButton")
+        Assert.Equal(New String() {"Solrato S200 Evaluation"}, dialogs.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub SavesEvaluationFileAndReopensIt()
+        Dim blr = MakeResultFile("run"), bme = Path.Combine(_folder, "run.bme")
+        Dim dialogs = Run(Sub(manager, main)
+                              manager.OpenFile(main, blr)
+                              manager.EvaluationFileNotebook = "Checked by A."
+                              Assert.True(manager.SaveFileAs(bme))
+                              Assert.False(manager.IsDirty)
+                              manager.CloseFile()
+
+                              manager.OpenFile(main, bme)
+                              Assert.Equal(bme, manager.OpenFileName)
+                              Assert.Equal(bme, manager.OpenEvaluationFileName)
+                              Assert.Equal("Checked by A.", manager.EvaluationFileNotebook)
+                              Assert.Contains(manager.GetResultFileProperties().Cast(Of String)(), Function(line) line.Contains("run.blr"))
+                          End Sub)
+        Assert.Empty(dialogs)
+    End Sub
+
+    <Fact>
+    Public Sub SavesEvaluationMethodAndAppliesIt()
+        Dim blr = MakeResultFile("run"), method = Path.Combine(_folder, "run.evalmethod")
+        Dim dialogs = Run(Sub(manager, main)
+                              manager.OpenFile(main, blr)
+                              manager.SaveMethod(method)
+                              Dim document As New XmlDocument()
+                              document.Load(method)
+                              Assert.Equal("Evaluation Method", document.SelectSingleNode("EvaluationMethod/Properties/TypeName").InnerText)
+                              Assert.NotNull(document.SelectSingleNode("EvaluationMethod/EvaluationItems"))
+                              Assert.True(manager.CheckEvaluationMethodCompatibility(method))
+
+                              manager.OpenMethod(main, method, False)
+                              Assert.True(manager.IsFileOpen)
+                              Assert.Equal(0, manager.EvaluationItems.Count)
+                          End Sub)
+        Assert.Empty(dialogs)
+    End Sub
+
+End Class
