@@ -1,6 +1,10 @@
 Public Class ExtendedToolStrip
     Inherits ToolStrip
 
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
     ''' <summary>
     ''' Method should be = OnMouseLeave, but that method is protected and I am not able to change the ToolStrip source code
     ''' </summary>

@@ -24,9 +24,9 @@ Public Class IndicatorStatusBarPanel
         _statusIndicator = indicator
 
         Select Case indicator.Type
-            Case StatusIndicatorType.Text
+            Case StatusIndicatorType.Info
                 AutoSize = StatusBarPanelAutoSize.Contents
-            Case StatusIndicatorType.Checkbox
+            Case StatusIndicatorType.OnOff
                 AutoSize = StatusBarPanelAutoSize.Contents
                 Style = StatusBarPanelStyle.OwnerDraw
             Case StatusIndicatorType.Progress
@@ -61,9 +61,9 @@ Public Class IndicatorStatusBarPanel
     Private Sub UpdateIndicator()
 
         Select Case _statusIndicator.Type
-            Case StatusIndicatorType.Text
+            Case StatusIndicatorType.Info
                 Text = _statusIndicator.Text
-            Case StatusIndicatorType.Checkbox
+            Case StatusIndicatorType.OnOff
                 Text = _statusIndicator.Text
             Case StatusIndicatorType.Progress
                 ' Progress shows its value as plain text. Unrecognised types leave Text

@@ -471,7 +471,7 @@ getSaveFileName:
                 Else
                     ' GetDirectoryName gives Nothing or empty when the default name has no folder
                     ' part; the manager's default path is used then.
-                    saveEvaluationFileDialog.InitialDirectory = IO.Path.GetDirectoryName(fileName)
+                    saveEvaluationFileDialog.InitialDirectory = Path.GetDirectoryName(fileName)
                     If String.IsNullOrEmpty(saveEvaluationFileDialog.InitialDirectory) Then
                         saveEvaluationFileDialog.InitialDirectory = _evaluationManager.GetDefaultFilePath
                     End If
@@ -480,7 +480,7 @@ getSaveFileName:
                 saveEvaluationFileDialog.Filter = "Solrato S200 Evaluation Files (*.bme)|*.bme"
 
                 ' Configure the save file dialog
-                saveEvaluationFileDialog.FileName = IO.Path.GetFileName(fileName)
+                saveEvaluationFileDialog.FileName = Path.GetFileName(fileName)
                 If S200EvalSettings.GxpPackageInstalled Then
                     ' Existing files are rejected in saveEvaluationFileDialog_FileOk instead, so
                     ' the standard overwrite prompt is switched off.
@@ -555,7 +555,7 @@ getSaveFileName:
         fileName = saveEvaluationFileDialog.FileName
 
         ' Does the file already exist?
-        If IO.File.Exists(fileName) Then
+        If File.Exists(fileName) Then
             ' Yes it exists, so don't allow to overwrite it.
             Util.EvalMessageBox("Existing evaluation files may not be overwritten.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
@@ -586,7 +586,7 @@ getSaveFileName:
             Select Case ex.Type
                 Case FileIOExceptionType.FileLocked
                     Util.EvalMessageBox("The file is exclusively locked by another software and cannot be saved.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                Case FileIOExceptionType.LowPriv
+                Case FileIOExceptionType.UnauthorizedAccess
                     Util.EvalMessageBox("You don't have enough priviligies to access this folder/file", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
                 Case Else
@@ -620,7 +620,7 @@ getSaveFileName:
                     Case Util.Export.XML
                         ext = ".xml"
                 End Select
-                basePath = Path.Combine(IO.Path.GetDirectoryName(fileName), Path.GetFileNameWithoutExtension(fileName))
+                basePath = Path.Combine(Path.GetDirectoryName(fileName), Path.GetFileNameWithoutExtension(fileName))
                 exportFileName = basePath & ext
                 ' Only existing names are skipped; the suffix restarts at 1 on every save.
                 While File.Exists(exportFileName)
@@ -1144,7 +1144,7 @@ getSaveFileName:
     ''' </summary>
     Private Shared Function GetKineticsAffinityAssemblyType() As Type
         Dim cfi As New System.IO.FileInfo(GetType(MainForm).Assembly.Location)
-        Dim kineticsAssembly As Assembly = System.Reflection.Assembly.LoadFrom(cfi.DirectoryName & "\" & _KINETICS_AFFINITY_ASSEMBLY_NAME)
+        Dim kineticsAssembly As Assembly = System.Reflection.Assembly.LoadFrom(cfi.DirectoryName & Path.DirectorySeparatorChar & _KINETICS_AFFINITY_ASSEMBLY_NAME)
         Return kineticsAssembly.GetType(_KINETICS_AFFINITY_MODEL_ADMINISTRATION_CLASS)
     End Function
 
@@ -1672,7 +1672,7 @@ getSaveFileName:
                 If saveAPI.ShowAPIDialogIfNecessary(Me, exportFileDialog, _
                     Sub(okSender As Object, okEventArgs As System.ComponentModel.CancelEventArgs)
                         If S200EvalSettings.GxpPackageInstalled Then
-                            If IO.File.Exists(CType(okSender, SaveFileDialog).FileName) Then
+                            If File.Exists(CType(okSender, SaveFileDialog).FileName) Then
                                 Util.EvalMessageBox("Existing export files may not be overwritten.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                                 okEventArgs.Cancel = True
                             End If
@@ -2233,11 +2233,11 @@ getSaveFileName:
             Dim sbPanel As IndicatorStatusBarPanel = CType(e.Panel, IndicatorStatusBarPanel)
             ' Progress is a percentage of the panel width: 200 px at 35 gives 70 px. CInt rounds
             ' half to even, so 150 px at 33 gives 49.5 and then 50.
-            If sbPanel.StatusIndicator.Type = StatusIndicatorType.SystemActivity Then
+            If sbPanel.StatusIndicator.Type = StatusIndicatorType.Progress Then
                 ' The text should be drawn in left aligned style
                 Dim progressRect As New System.Drawing.Rectangle(e.Bounds.Location, New Size(CInt(e.Bounds.Size.Width * sbPanel.StatusIndicator.Progress / 100), e.Bounds.Size.Height))
                 e.Graphics.FillRectangle(New SolidBrush(SystemColors.ActiveCaption), progressRect)
-            ElseIf sbPanel.StatusIndicator.Type = StatusIndicatorType.EvaluationSystemProtocol Then
+            ElseIf sbPanel.StatusIndicator.Type = StatusIndicatorType.OnOff Then
                 ' The text should be drawn in centered style
                 Dim clonedFont As Font = CType(Me.Font.Clone, Font)
                 ' An activated protocol indicator is drawn in dark grey, otherwise in black.

@@ -605,8 +605,8 @@ Partial Friend Class NavigationPanel
                 _oldItemName, e.Label))
             CType(Me._treeview.SelectedNode.Tag, EvaluationItemUIProperties).EvaluationItemName = e.Label
         Catch ex As EvaluationManagementException
-            If ex.Type = EvaluationManagementExceptionType.BadName _
-            Or ex.Type = EvaluationManagementExceptionType.DuplicateName Then
+            If ex.Type = EvaluationManagementExceptionType.InvalidEvaluationItemName _
+            Or ex.Type = EvaluationManagementExceptionType.EvaluationItemNameAllreadyExists Then
                 ' Cancelling the edit makes the node show its previous text again.
                 e.CancelEdit = True
             End If
@@ -672,7 +672,7 @@ Partial Friend Class NavigationPanel
         Try
             ' The selected node is established when the mouse is clicked
             _mySelectedNode = _treeview.GetNodeAt(e.X, e.Y)
-            If (e.Button = Windows.Forms.MouseButtons.Right) Then
+            If (e.Button = MouseButtons.Right) Then
                 _rightMouseButtonDown = True
                 'If a right click selects a treenode, make sure to select it
                 Me._treeview.SelectedNode = Me._treeview.GetNodeAt(e.X, e.Y)
@@ -705,7 +705,7 @@ Partial Friend Class NavigationPanel
         ' reset the field _rightMouseButtonDown to false when user releases 
         ' the right mouse button
         Try
-            If e.Button = Windows.Forms.MouseButtons.Right Then
+            If e.Button = MouseButtons.Right Then
                 ' AfterSelect reads this flag. It stays True until the right button is
                 ' released over the tree.
                 _rightMouseButtonDown = False

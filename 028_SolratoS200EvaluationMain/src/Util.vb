@@ -15,6 +15,11 @@ Friend Module Util
         RptTable = 2
     End Enum
 
+    ' The shared module's message box, which this module's name hides from the callers here.
+    Friend Function EvalMessageBox(ByVal prompt As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
+        Return Solrato.S200.Evaluation.Shared.Util.EvalMessageBox(prompt, buttons, icon)
+    End Function
+
 #Region "Help"
 
     Friend Enum HelpTopic

@@ -29,9 +29,8 @@ Namespace My
     Private Sub MyApplication_Startup(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles Me.Startup
       Try
 
-        ' .NET 3.5 runs on CLR 2.0, so the major runtime version must be 2; a later CLR fails this
-        ' check.
-        If Environment.Version.Major <> 2 Then
+        ' .NET 3.5 runs on CLR 2.0, so the major runtime version must be at least 2.
+        If Environment.Version.Major < 2 Then
           MessageBox.Show("Solrato S200 Evaluation Software requires .NET Framework 3.5" &
                Environment.NewLine & "Microsoft .NET Framework 3.5 is not installed on this computer." &
                Environment.NewLine & Environment.NewLine &

@@ -1,0 +1,39 @@
+Imports System.Reflection
+Imports System.Runtime.Serialization
+Imports Solrato.S200.Evaluation.Main
+
+Public Class S200MainTests
+
+    Private Shared Function Invoke(typeName As String, target As Object, method As String, ParamArray args As Object()) As Object
+        Dim t = GetType(MainForm).Assembly.GetType("Solrato.S200.Evaluation.Main." & typeName)
+        Return t.GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance).Invoke(target, args)
+    End Function
+
+    ' A command-line file name in quotes keeps its spaces; the rest of the line stays for the next token.
+    <Fact>
+    Public Sub CommandLineTokenHonoursQuotes()
+        Dim form = FormatterServices.GetUninitializedObject(GetType(MainForm))
+        Dim args As Object() = {"""/data/My Run/a.blr"" -s"}
+        Dim token = GetType(MainForm).GetMethod("GetQuotedString", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, args)
+        Assert.Equal("/data/My Run/a.blr", token)
+        Assert.Equal(" -s", args(0))
+    End Sub
+
+    ' A second backup of the same file gets the _b2 suffix instead of overwriting the first.
+    <Fact>
+    Public Sub BackupKeepsEarlierCopies()
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+        Dim backup = Path.Combine(folder, "backup")
+        Directory.CreateDirectory(backup)
+        Try
+            Dim bme = Path.Combine(folder, "run.bme")
+            File.WriteAllText(bme, "1")
+            Invoke("Util", Nothing, "Backup", backup, bme, Nothing)
+            Invoke("Util", Nothing, "Backup", backup, bme, Nothing)
+            Assert.Equal({"run.bme", "run_b2.bme"}, Directory.GetFiles(backup).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+End Class
