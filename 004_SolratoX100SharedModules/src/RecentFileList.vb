@@ -59,9 +59,10 @@ Namespace Global.Solrato.S200.SharedModules
         Private Sub UpdateMenuItems()
             For i As Integer = 0 To _menuItems.Count - 1
                 Dim item As ToolStripMenuItem = _menuItems(i)
-                item.Visible = i < _files.Count
-                item.Enabled = item.Visible
-                item.Text = If(item.Visible, "&" & (i + 1).ToString & ". " & _files(i), "")
+                Dim used As Boolean = i < _files.Count
+                item.Visible = used
+                item.Enabled = used
+                item.Text = If(used, "&" & (i + 1).ToString & ". " & _files(i), "")
             Next
         End Sub
 

@@ -390,9 +390,9 @@ Public Class FileProperties
         Dim variableCount As Integer
 
         Dim xmlSectionFileProperties As New XmlSection("<ResultFile></ResultFile>")
-        xmlSectionFileProperties.AddChildNode("Name", _dataReader.ResultFileName(resultFileNumber))
-        xmlSectionFileProperties.AddChildNode("Path", _dataReader.ResultFilePath(resultFileNumber))
-        xmlSectionFileProperties.AddChildNode("Size", _dataReader.ResultFileSize(resultFileNumber).ToString("### ### ### ###").Trim & " bytes")
+        xmlSectionFileProperties.AddChildNode("Name", _dataReader.ResultFileName(resultFileNumber), XmlSectionValueNodeType.Text)
+        xmlSectionFileProperties.AddChildNode("Path", _dataReader.ResultFilePath(resultFileNumber), XmlSectionValueNodeType.Text)
+        xmlSectionFileProperties.AddChildNode("Size", _dataReader.ResultFileSize(resultFileNumber).ToString("### ### ### ###").Trim & " bytes", XmlSectionValueNodeType.Text)
         ' The nested section is attached before its siblings, so it comes first among the
         ' result's children.
         section.AddChildSection(xmlSectionFileProperties)
@@ -400,66 +400,66 @@ Public Class FileProperties
         Dim xmlSectionRunInfo As New XmlSection("<RunInformation></RunInformation>")
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.RunTypeName)
         If Not environmentVariableValue Is Nothing Then _
-           xmlSectionRunInfo.AddChildNode("Type", environmentVariableValue)
+           xmlSectionRunInfo.AddChildNode("Type", environmentVariableValue, XmlSectionValueNodeType.Text)
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.SchedulerMethod)
         If Not environmentVariableValue Is Nothing Then _
-           xmlSectionRunInfo.AddChildNode("Method", environmentVariableValue)
+           xmlSectionRunInfo.AddChildNode("Method", environmentVariableValue, XmlSectionValueNodeType.Text)
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.BatchScheduler)
         If Not environmentVariableValue Is Nothing Then _
-           xmlSectionRunInfo.AddChildNode("Template", environmentVariableValue)
+           xmlSectionRunInfo.AddChildNode("Template", environmentVariableValue, XmlSectionValueNodeType.Text)
         ' In published mode the three procedure nodes are always added, even when their
         ' variables are absent.
         If publishedMode Then
-            xmlSectionRunInfo.AddChildNode("PublishedProcedure", _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.ProcedureName))
-            xmlSectionRunInfo.AddChildNode("PublishedProcedureVersion", _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.ProcedureVersion))
-            xmlSectionRunInfo.AddChildNode("PublishedProcedureFile", _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.ProcedureFile))
+            xmlSectionRunInfo.AddChildNode("PublishedProcedure", _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.ProcedureName), XmlSectionValueNodeType.Text)
+            xmlSectionRunInfo.AddChildNode("PublishedProcedureVersion", _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.ProcedureVersion), XmlSectionValueNodeType.Text)
+            xmlSectionRunInfo.AddChildNode("PublishedProcedureFile", _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.ProcedureFile), XmlSectionValueNodeType.Text)
         End If
-        xmlSectionRunInfo.AddChildNode("Cycles", _dataReader.NumberOfCyclesInResultFile(resultFileNumber).ToString)
+        xmlSectionRunInfo.AddChildNode("Cycles", _dataReader.NumberOfCyclesInResultFile(resultFileNumber).ToString, XmlSectionValueNodeType.Text)
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.RunStart)
         If Not environmentVariableValue Is Nothing Then _
-           xmlSectionRunInfo.AddChildNode("Start", DateTime.FromOADate(Double.Parse(environmentVariableValue, NumberFormatInfo.InvariantInfo)).ToString)
+           xmlSectionRunInfo.AddChildNode("Start", DateTime.FromOADate(Double.Parse(environmentVariableValue, NumberFormatInfo.InvariantInfo)).ToString, XmlSectionValueNodeType.Text)
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.RunEnd)
         ' A missing end is omitted rather than written as "N/A", unlike in the print and
         ' spreadsheet output.
         If Not environmentVariableValue Is Nothing Then _
-           xmlSectionRunInfo.AddChildNode("End", DateTime.FromOADate(Double.Parse(environmentVariableValue, NumberFormatInfo.InvariantInfo)).ToString)
+           xmlSectionRunInfo.AddChildNode("End", DateTime.FromOADate(Double.Parse(environmentVariableValue, NumberFormatInfo.InvariantInfo)).ToString, XmlSectionValueNodeType.Text)
         section.AddChildSection(xmlSectionRunInfo)
 
         ' Instrument
         Dim xmlSectionInstrument As New XmlSection("<Instrument></Instrument>")
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.InstrumentName)
         If Not environmentVariableValue Is Nothing Then _
-            xmlSectionInstrument.AddChildNode("InstrumentType", environmentVariableValue)
+            xmlSectionInstrument.AddChildNode("InstrumentType", environmentVariableValue, XmlSectionValueNodeType.Text)
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.InstrumentNumber)
         If Not environmentVariableValue Is Nothing Then _
-            xmlSectionInstrument.AddChildNode("InstrumentId", environmentVariableValue)
+            xmlSectionInstrument.AddChildNode("InstrumentId", environmentVariableValue, XmlSectionValueNodeType.Text)
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.IFC)
         If Not environmentVariableValue Is Nothing Then _
-            xmlSectionInstrument.AddChildNode("IFC", environmentVariableValue)
+            xmlSectionInstrument.AddChildNode("IFC", environmentVariableValue, XmlSectionValueNodeType.Text)
         section.AddChildSection(xmlSectionInstrument)
 
         ' User information
         Dim xmlSectionUser As New XmlSection("<UserInformation></UserInformation>")
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.UserName)
         If Not environmentVariableValue Is Nothing Then _
-           xmlSectionUser.AddChildNode("RunPerformedBy", environmentVariableValue)
+           xmlSectionUser.AddChildNode("RunPerformedBy", environmentVariableValue, XmlSectionValueNodeType.Text)
         section.AddChildSection(xmlSectionUser)
 
         ' Created with software
         Dim xmlSectionCreatedWith As New XmlSection("<CreatedWithSoftware></CreatedWithSoftware>")
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.Application)
         If Not environmentVariableValue Is Nothing Then _
-            xmlSectionCreatedWith.AddChildNode("Name", environmentVariableValue)
+            xmlSectionCreatedWith.AddChildNode("Name", environmentVariableValue, XmlSectionValueNodeType.Text)
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.Version)
         If Not environmentVariableValue Is Nothing Then _
-            xmlSectionCreatedWith.AddChildNode("Version", environmentVariableValue)
+            xmlSectionCreatedWith.AddChildNode("Version", environmentVariableValue, XmlSectionValueNodeType.Text)
 
         environmentVariableValue = _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.ModuleCnt)
         If Not environmentVariableValue Is Nothing Then
             Dim xmlSectionModules As New XmlSection("<Modules></Modules>")
             variableCount = CInt(environmentVariableValue)
             For variableIndex As Integer = 1 To variableCount
-                xmlSectionModules.AddChildNode("Module", _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.ModuleInx, variableIndex))
+                xmlSectionModules.AddChildNode("Module", _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.ModuleInx, variableIndex), XmlSectionValueNodeType.Text)
             Next
             xmlSectionCreatedWith.AddChildSection(xmlSectionModules)
         End If
@@ -472,7 +472,7 @@ Public Class FileProperties
             ' below.
             If variableCount >= 1 Then
                 For variableIndex As Integer = 1 To variableCount
-                    xmlSectionUpdates.AddChildNode("Update", _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.UpdateInx, variableIndex))
+                    xmlSectionUpdates.AddChildNode("Update", _dataReader.GetEnvironmentVariableValue(resultFileNumber, EnvironmentVariableKeys.UpdateInx, variableIndex), XmlSectionValueNodeType.Text)
                 Next
             End If
             xmlSectionCreatedWith.AddChildSection(xmlSectionUpdates)
@@ -482,22 +482,22 @@ Public Class FileProperties
         Dim chipInformation As ChipInformation = _dataReader.GetChipInformation(resultFileNumber)
         If Not chipInformation.Empty Then
             Dim xmlSectionChipInformation As New XmlSection("<ChipInformation></ChipInformation>")
-            xmlSectionChipInformation.AddChildNode("ChipId", chipInformation.ChipId)
-            xmlSectionChipInformation.AddChildNode("ChipLotNo", chipInformation.ChipLotNumber)
-            xmlSectionChipInformation.AddChildNode("ChipName", chipInformation.ChipName)
-            xmlSectionChipInformation.AddChildNode("FirstDockDate", chipInformation.FirstDockDate.ToString)
-            xmlSectionChipInformation.AddChildNode("LastModificationDate", chipInformation.LastModificationDate.ToString)
-            xmlSectionChipInformation.AddChildNode("LastUseDate", chipInformation.LastUseDate.ToString)
+            xmlSectionChipInformation.AddChildNode("ChipId", chipInformation.ChipId, XmlSectionValueNodeType.Text)
+            xmlSectionChipInformation.AddChildNode("ChipLotNo", chipInformation.ChipLotNumber, XmlSectionValueNodeType.Text)
+            xmlSectionChipInformation.AddChildNode("ChipName", chipInformation.ChipName, XmlSectionValueNodeType.Text)
+            xmlSectionChipInformation.AddChildNode("FirstDockDate", chipInformation.FirstDockDate.ToString, XmlSectionValueNodeType.Text)
+            xmlSectionChipInformation.AddChildNode("LastModificationDate", chipInformation.LastModificationDate.ToString, XmlSectionValueNodeType.Text)
+            xmlSectionChipInformation.AddChildNode("LastUseDate", chipInformation.LastUseDate.ToString, XmlSectionValueNodeType.Text)
             section.AddChildSection(xmlSectionChipInformation)
 
             For Each spot As SpotInformationItem In chipInformation.SpotInformations
                 ' One <Immobilization> section is added per spot, directly under the result
                 ' section rather than inside <ChipInformation>.
                 Dim xmlSectionImmobilizationInformation As New XmlSection("<Immobilization></Immobilization>")
-                xmlSectionImmobilizationInformation.AddChildNode("FlowCell", spot.Name)
-                xmlSectionImmobilizationInformation.AddChildNode("ImmobilizationDate", spot.ImmobilizationDate)
-                xmlSectionImmobilizationInformation.AddChildNode("ImmobilizationResultFile", spot.ImmobilizationResultFile)
-                xmlSectionImmobilizationInformation.AddChildNode("Ligand", spot.LigandName)
+                xmlSectionImmobilizationInformation.AddChildNode("FlowCell", spot.Name, XmlSectionValueNodeType.Text)
+                xmlSectionImmobilizationInformation.AddChildNode("ImmobilizationDate", spot.ImmobilizationDate, XmlSectionValueNodeType.Text)
+                xmlSectionImmobilizationInformation.AddChildNode("ImmobilizationResultFile", spot.ImmobilizationResultFile, XmlSectionValueNodeType.Text)
+                xmlSectionImmobilizationInformation.AddChildNode("Ligand", spot.LigandName, XmlSectionValueNodeType.Text)
                 If spot.LigandMolecularWeightIsDefined Then
                     ' The molecular weight is passed without culture formatting, unlike the
                     ' print and spreadsheet output.
@@ -505,7 +505,7 @@ Public Class FileProperties
                 End If
                 ' The invariant culture keeps the decimal separator fixed in the exported XML,
                 ' independent of the user's locale.
-                xmlSectionImmobilizationInformation.AddChildNode("FinalResponse", spot.LigandLevel(NumberFormatInfo.InvariantInfo))
+                xmlSectionImmobilizationInformation.AddChildNode("FinalResponse", spot.LigandLevel(NumberFormatInfo.InvariantInfo), XmlSectionValueNodeType.Text)
                 section.AddChildSection(xmlSectionImmobilizationInformation)
             Next
         End If
@@ -693,30 +693,30 @@ Public Class FileProperties
         ' structure stays the same.
         If evalFile.IsEvaluationFile Then
             info = New System.IO.FileInfo(evalFile.EvaluationFileName)
-            xmlSectionEvaluationFile.AddChildNode("Name", info.Name)
-            xmlSectionEvaluationFile.AddChildNode("Path", info.DirectoryName)
+            xmlSectionEvaluationFile.AddChildNode("Name", info.Name, XmlSectionValueNodeType.Text)
+            xmlSectionEvaluationFile.AddChildNode("Path", info.DirectoryName, XmlSectionValueNodeType.Text)
             ' The size is written as plain digits, without grouping spaces or a unit, unlike
             ' every other output.
-            xmlSectionEvaluationFile.AddChildNode("Size", info.Length.ToString)
+            xmlSectionEvaluationFile.AddChildNode("Size", info.Length.ToString, XmlSectionValueNodeType.Text)
         End If
         xmlSectionEvaluationFileProperties.AddChildSection(xmlSectionEvaluationFile)
 
         ' <User information>
         Dim xmlSectionUserInformation As New XmlSection("<UserInformation></UserInformation>")
         If environmentVariables.Contains(EnvironmentVariableKey.UserName) Then
-            xmlSectionUserInformation.AddChildNode("PerformedBy", environmentVariables.GetValue(EnvironmentVariableKey.UserName))
+            xmlSectionUserInformation.AddChildNode("PerformedBy", environmentVariables.GetValue(EnvironmentVariableKey.UserName), XmlSectionValueNodeType.Text)
         End If
         ' This is the account exporting now, not the one recorded in the file.
-        xmlSectionUserInformation.AddChildNode("CurrentUser", Environment.UserName)
+        xmlSectionUserInformation.AddChildNode("CurrentUser", Environment.UserName, XmlSectionValueNodeType.Text)
         xmlSectionEvaluationFileProperties.AddChildSection(xmlSectionUserInformation)
 
         ' <Created with software>
         Dim xmlSectionCreatedWithSoftware As New XmlSection("<CreatedWithSoftware></CreatedWithSoftware>")
         If environmentVariables.Contains(EnvironmentVariableKey.Application) Then
-            xmlSectionCreatedWithSoftware.AddChildNode("Name", environmentVariables.GetValue(EnvironmentVariableKey.Application))
+            xmlSectionCreatedWithSoftware.AddChildNode("Name", environmentVariables.GetValue(EnvironmentVariableKey.Application), XmlSectionValueNodeType.Text)
         End If
         If environmentVariables.Contains(EnvironmentVariableKey.Version) Then
-            xmlSectionCreatedWithSoftware.AddChildNode("Version", environmentVariables.GetValue(EnvironmentVariableKey.Version))
+            xmlSectionCreatedWithSoftware.AddChildNode("Version", environmentVariables.GetValue(EnvironmentVariableKey.Version), XmlSectionValueNodeType.Text)
         End If
 
         If environmentVariables.Contains(EnvironmentVariableKey.ModuleCnt) Then
@@ -725,7 +725,7 @@ Public Class FileProperties
             ' empty <Modules> section.
             Dim variableCount As Integer = CInt(environmentVariables.GetValue(EnvironmentVariableKey.ModuleCnt))
             For variableIndex As Integer = 1 To variableCount
-                xmlSectionModules.AddChildNode("Module", environmentVariables.GetValue(EnvironmentVariableKey.ModuleInx, variableIndex))
+                xmlSectionModules.AddChildNode("Module", environmentVariables.GetValue(EnvironmentVariableKey.ModuleInx, variableIndex), XmlSectionValueNodeType.Text)
             Next
             xmlSectionCreatedWithSoftware.AddChildSection(xmlSectionModules)
         End If
@@ -734,7 +734,7 @@ Public Class FileProperties
             Dim variableCount As Integer = CInt(environmentVariables.GetValue(EnvironmentVariableKey.UpdateCnt))
             Dim xmlSectionUpdates As New XmlSection("<Updates></Updates>")
             For variableIndex As Integer = 1 To variableCount
-                xmlSectionUpdates.AddChildNode("Update", environmentVariables.GetValue(EnvironmentVariableKey.UpdateInx, variableIndex))
+                xmlSectionUpdates.AddChildNode("Update", environmentVariables.GetValue(EnvironmentVariableKey.UpdateInx, variableIndex), XmlSectionValueNodeType.Text)
             Next
             xmlSectionCreatedWithSoftware.AddChildSection(xmlSectionUpdates)
         End If
