@@ -36,7 +36,7 @@ bash run.sh --exec mono bin/ReportStore.exe 014_SolratoWindowsFormsReportControl
 runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 2>/dev/null || true)
 [ -n "$runner" ] || { dotnet restore tests/Solrato.Tests.vbproj -nologo -v:q >/dev/null; runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48; }
 set +e
-timeout 1800 bash run.sh --exec mono "$runner/xunit.console.exe" bin/Solrato.Tests.dll -noshadow -parallel none -noappdomain > bin/tests.log 2>&1
+timeout 1200 bash run.sh --exec mono "$runner/xunit.console.exe" bin/Solrato.Tests.dll -noshadow -parallel none -noappdomain -verbose > bin/tests.log 2>&1
 status=$?
 set -e
 grep -vE '^\s*$' bin/tests.log | tail -40

@@ -29,5 +29,48 @@ Public Enum ParameterFit As Short
 	FitLocal = 1
 	
 	FitGlobal = 2
-	
+
+	' S200 names of the same three modes (031 KineticsAffinity: model files, parameter dialogs).
+	Constant = Fixed
+	NoFit = Fixed
+	NotFit = Fixed
+	Fix = Fixed
+	Unknown = Fixed
+	Local = FitLocal
+	Fit = FitLocal
+	Lin = FitLocal
+	[Global] = FitGlobal
+	Global_ = FitGlobal
+	Fit_Infinite = FitGlobal
+	Log = FitGlobal
+
+End Enum
+
+''' <summary>
+''' Model kinds as the S200 models name them (ExpressionType in their files): Expression, ODESimplex
+''' and RIODE2 are fitted through Expression, ODE and RIODE; the others only mark a model's kind.
+''' </summary>
+Public Enum MathModelType
+	Bivariate = 1
+	Analytic = 2
+	Linear = 3
+	Implicit = 4
+	Expression
+	ODESimplex
+	RIODE2
+	CONC
+	Kinetics
+	KineticsRmaxMultipleRmax
+	Kinetics_single_cycle_model
+	KineticFunction
+	AffinityFunction
+	CustomExpression
+	ExpressionEvaluatorModel
+	BuildYourOwn
+	Interaction
+	Conformational
+	' What the model editor writes: a standalone (rate equation) model, a calibration curve.
+	matStandalone = RIODE2
+	matCalibrationCurve = Expression
+	Statistics
 End Enum

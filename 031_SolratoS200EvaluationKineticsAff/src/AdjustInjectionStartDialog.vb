@@ -123,7 +123,7 @@ Friend Class AdjustInjectionStartDialog
                     _stopPanel.Visible = True
                     ' Double.Epsilon is the smallest positive double, so any nonzero earlier
                     ' adjustment is cleared.
-                    If Math.Abs(settings.StopAdjustment) > Double.Epsilon Then
+                    If System.Math.Abs(settings.StopAdjustment) > Double.Epsilon Then
                         ' Zero any previous adjustment
                         settings.StopAdjustment = 0
                         _removeStopAdjustment = True

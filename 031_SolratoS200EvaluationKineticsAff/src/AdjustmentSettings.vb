@@ -1,7 +1,7 @@
 Imports System.Xml
 Imports System.Xml.Linq
 Imports Solrato.XmlManagement
-Imports Solrato.SolratoMath.Expressions
+Imports Solrato.Math.Expression
 Imports Solrato.Data.DataManagementBase
 Imports Solrato.Data.EvaluationDataManagement
 Imports System.Globalization
@@ -108,6 +108,27 @@ Implements IAdjustmentSettings
             Else
                 Return 0
             End If
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The settings form's variable, y axis unit and number format: the control curves' Rmax in RU.
+    ''' </summary>
+    Public ReadOnly Property XAxisName As String Implements IAdjustmentSettings.XAxisName
+        Get
+            Return "Rmax"
+        End Get
+    End Property
+
+    Public ReadOnly Property YAxisName As String Implements IAdjustmentSettings.YAxisName
+        Get
+            Return "RU"
+        End Get
+    End Property
+
+    Public ReadOnly Property YAxisFormat As String Implements IAdjustmentSettings.YAxisFormat
+        Get
+            Return "0.0"
         End Get
     End Property
 
@@ -257,7 +278,7 @@ Implements IAdjustmentSettings
             ' A zero value at cycle 1 would divide by zero, so no result is returned.
             ' Double.Epsilon is the smallest positive double, so this rejects only zero and
             ' subnormal values.
-            If Math.Abs(fac) < Double.Epsilon Then Return Nothing
+            If System.Math.Abs(fac) < Double.Epsilon Then Return Nothing
             ' The trend is normalised to cycle 1, so Rmax is scaled by the control response at the
             ' average cycle relative to cycle 1. For example, with f(1) = 50, f(avg) = 45 and
             ' initialRmax = 100, the result is 90.
@@ -486,9 +507,9 @@ Implements IAdjustmentSettings
             ' whole section fails to load.
             Select Case expressionSection.GetAttribute(_TYPE_ATTRIBUTE).Value
                 Case "LinearRegression"
-                    expression = New LinearRegressionExpression(XElement.Parse(expressionSection.ToXml()))
+                    expression = New LinearRegressionExpression(expressionSection)
                 Case GetType(SecondDegreePolynomial).Name
-                    expression = New SecondDegreePolynomial(XElement.Parse(expressionSection.ToXml()))
+                    expression = New SecondDegreePolynomial(expressionSection)
                 Case Else
                     Throw New InvalidOperationException("Cannot open expression.")
             End Select

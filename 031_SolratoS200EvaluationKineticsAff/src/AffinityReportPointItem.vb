@@ -167,12 +167,12 @@ Friend Class AffinityReportPointItem
 
 	Friend Sub DisplayRpt(ByVal chart As KinChartControl)
 		Dim chartId As Integer = chart.ChartId
-		Dim crvIdx As Integer = cCrvCreate(chartId, "RPoint", -1, CRVSHOW_IN_LEGEND, BCHART_CRVTYPE_DRAW, 0, 0)
-		Dim dlgStatus As Integer = cCrvSetAllowExport(chart.ChartId, crvIdx, BCHART_CRVALLOW_NOEXPORT)
+		Dim crvIdx As Integer = cCrvCreate(chartId, "RPoint", -1, 0, PS_SOLID, 0, 0)
+		Dim dlgStatus As Integer = cCrvSetAllowExport(chart.ChartId, crvIdx, 0)
 		' Markers are drawn only if the chart curve was created, export was turned off and a
 		' source curve exists.
 		If crvIdx >= 0 AndAlso dlgStatus >= 0 AndAlso _curve IsNot Nothing Then
-			dlgStatus = cCrvSetMarker(chart.ChartId, crvIdx, BCHART_STYLE_SPLINE, 20, 0)
+			dlgStatus = cCrvSetMarker(chart.ChartId, crvIdx, BCMS_3PT_RPOINT, 20, 0)
 			dlgStatus = cGrpAssign(chart.ChartId, 1, crvIdx, 0, OID_RPOINT)
 			dlgStatus = cCrvEnable(chart.ChartId, crvIdx, 0)
 			dlgStatus = cCrvShowInLegend(chart.ChartId, crvIdx, 0)

@@ -3,7 +3,7 @@ Imports System.Collections.Specialized
 Imports System.ComponentModel
 Imports System.Windows.Forms
 
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Syncfusion.Windows.Forms.Grid
 
 Friend Class AppearanceForm

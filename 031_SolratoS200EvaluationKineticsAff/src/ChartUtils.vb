@@ -58,11 +58,11 @@ Public NotInheritable Class ChartUtils
         Dim log10 As Double = 0
 
         'Get logarithm with decimal give us opportunity to adjust needed limit.
-        log10 = Math.Log(value, 10)
+        log10 = System.Math.Log(value, 10)
         If limitType = LimitTypeE.Min Then
-            limit = Math.Floor(log10 - 0.1)
+            limit = System.Math.Floor(log10 - 0.1)
         Else
-            limit = Math.Ceiling(log10 + 0.1)
+            limit = System.Math.Ceiling(log10 + 0.1)
         End If
 
         Return limit
@@ -91,8 +91,8 @@ Public NotInheritable Class ChartUtils
         End If
         '\\ Counted in such way : negative decimal part is meens that limit will increase,
         ' fraction part to integer part. And vice verca in positive case.
-        Dim classMin As Double = Math.Pow(10, GetChartLimitLogarithm(min, LimitTypeE.Min))
-        Dim classMax As Double = Math.Pow(10, GetChartLimitLogarithm(max, LimitTypeE.Max))
+        Dim classMin As Double = System.Math.Pow(10, GetChartLimitLogarithm(min, LimitTypeE.Min))
+        Dim classMax As Double = System.Math.Pow(10, GetChartLimitLogarithm(max, LimitTypeE.Max))
 
         '\\ The parameter provide that we'll change limits only is situation
         '\\ when user change limits manually

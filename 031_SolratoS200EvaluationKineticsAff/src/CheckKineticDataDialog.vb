@@ -265,7 +265,7 @@ Friend Class CheckKineticDataDialog
         For Each existingTime As Single In injectionList
             ' The first time seen is kept. For example, with 120.0 stored, 120.5 is dropped
             ' and 121.0 is added.
-            If Math.Abs(injectionTime - existingTime) < 0.8! Then
+            If System.Math.Abs(injectionTime - existingTime) < 0.8! Then
                 ' Time is already added
                 Return
             End If

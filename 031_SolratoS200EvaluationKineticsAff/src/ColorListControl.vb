@@ -17,7 +17,7 @@ Friend Class ColorListControl
 
 		' Owner drawing lets OnDrawItem paint a swatch beside each name; the two extra pixels of
 		' height make room for the swatch, which starts 2 pixels below the item's top.
-		Me.DrawMode = Windows.Forms.DrawMode.OwnerDrawFixed
+		Me.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawFixed
 		Me.ItemHeight += 2
 		Me.Items.AddRange(ColorRenderer.CreateColorArray())
 	End Sub

@@ -184,7 +184,7 @@ Public Class ColumnDefinition
     ''' delegates before calling GetValue or GetFormattedValue.
     ''' </summary>
     Public Sub New()
-        Me.ColumnType = KineticsAffinity.ColumnType.General
+        Me.ColumnType = ColumnType.General
         Me.Predefined = False
         Me.Visible = False
         Me.CellType = ColumnCellType.Static
@@ -196,7 +196,7 @@ Public Class ColumnDefinition
     ''' ColumnType.
     ''' </summary>
     Public Sub New(ByVal section As XmlSection, ByVal predefinedColumns As ColumnDefinitionList)
-        Me.ColumnType = KineticsAffinity.ColumnType.General
+        Me.ColumnType = ColumnType.General
         Me.Predefined = False
         Me.Visible = False
         Me.CellType = ColumnCellType.Static
@@ -241,12 +241,12 @@ Public Class ColumnDefinition
             ' constructor default) that is not predefined falls through to Case Else and
             ' cannot be loaded.
             Select Case Me.ColumnType
-                Case KineticsAffinity.ColumnType.ParameterValue : AssignParameterValueColumnDelegates(Me)
-                Case KineticsAffinity.ColumnType.ParameterStandardError : AssignParameterStandardErrorColumnDelegates(Me)
-                Case KineticsAffinity.ColumnType.ParameterTValue : AssignParameterTValueColumnDelegates(Me)
-                Case KineticsAffinity.ColumnType.Annotation : AssignAnnotationCommentColumnDelegates(Me)
-                Case KineticsAffinity.ColumnType.RmaxCurve : AssignRmaxCurveColumnDelegates(Me)
-                Case KineticsAffinity.ColumnType.ReportParameterValue : AssignReportParameterValueColumnDelegates(Me)
+                Case ColumnType.ParameterValue : AssignParameterValueColumnDelegates(Me)
+                Case ColumnType.ParameterStandardError : AssignParameterStandardErrorColumnDelegates(Me)
+                Case ColumnType.ParameterTValue : AssignParameterTValueColumnDelegates(Me)
+                Case ColumnType.Annotation : AssignAnnotationCommentColumnDelegates(Me)
+                Case ColumnType.RmaxCurve : AssignRmaxCurveColumnDelegates(Me)
+                Case ColumnType.ReportParameterValue : AssignReportParameterValueColumnDelegates(Me)
                 Case Else : Throw New InvalidOperationException("Invalid column type.")
             End Select
         End If
@@ -309,7 +309,7 @@ Public Class ColumnDefinition
 
     Public Shared Function CreateParameterValueColumn(ByVal name As String, ByVal unit As String) As ColumnDefinition
         Dim newColumn As ColumnDefinition = New ColumnDefinition() With { _
-            .ColumnType = KineticsAffinity.ColumnType.ParameterValue, _
+            .ColumnType = ColumnType.ParameterValue, _
             .Name = name, _
             .Unit = unit, _
             .Alignment = ColumnAlignment.Right}
@@ -319,7 +319,7 @@ Public Class ColumnDefinition
 
     Public Shared Function CreateReportParameterValueColumn(ByVal name As String) As ColumnDefinition
         Dim newColumn As ColumnDefinition = New ColumnDefinition() With { _
-            .ColumnType = KineticsAffinity.ColumnType.ReportParameterValue, _
+            .ColumnType = ColumnType.ReportParameterValue, _
             .Name = name, _
             .Unit = String.Empty, _
             .Alignment = ColumnAlignment.Right}
@@ -330,7 +330,7 @@ Public Class ColumnDefinition
     Public Shared Function CreateParameterStandardErrorColumn(ByVal internalName As String, ByVal unit As String) As ColumnDefinition
         Dim column As New ColumnDefinition
         With column
-            .ColumnType = KineticsAffinity.ColumnType.ParameterStandardError
+            .ColumnType = ColumnType.ParameterStandardError
             ' Example: internal name "ka" gives the display name "SE(ka)". The value lookup
             ' still uses "ka" through InternalName.
             .Name = String.Format(NumberFormatInfo.InvariantInfo, "SE({0})", internalName)
@@ -346,7 +346,7 @@ Public Class ColumnDefinition
     Public Shared Function CreateParameterTValueColumn(ByVal internalName As String, ByVal internalUnit As String) As ColumnDefinition
         Dim column As New ColumnDefinition
         With column
-            .ColumnType = KineticsAffinity.ColumnType.ParameterTValue
+            .ColumnType = ColumnType.ParameterTValue
             ' Unit stays Nothing, so NameAndUnit is just "T(ka)". The unit is kept only in
             ' InternalUnit, and the T-value delegate does not pass it on.
             .Name = String.Format(NumberFormatInfo.InvariantInfo, "T({0})", internalName)
@@ -362,7 +362,7 @@ Public Class ColumnDefinition
     Public Shared Function CreateAnnotationColumn(ByVal annotationName As String) As ColumnDefinition
         Dim column As New ColumnDefinition
         With column
-            .ColumnType = KineticsAffinity.ColumnType.Annotation
+            .ColumnType = ColumnType.Annotation
             ' Example: "Comment" gives "Annot:Comment". Unit stays Nothing, so this text alone
             ' identifies the column.
             .Name = String.Format(NumberFormatInfo.InvariantInfo, "Annot:{0}", annotationName)
@@ -377,7 +377,7 @@ Public Class ColumnDefinition
 
     Public Shared Function CreateRmaxCurveColumn(ByVal curveNumber As Integer) As ColumnDefinition
         Dim newColumn As ColumnDefinition = New ColumnDefinition() With { _
-            .ColumnType = KineticsAffinity.ColumnType.RmaxCurve, _
+            .ColumnType = ColumnType.RmaxCurve, _
             .Name = "Rmax, curve " + curveNumber.ToString(NumberFormatInfo.InvariantInfo), _
             .Unit = "RU", _
             .Alignment = ColumnAlignment.Right}

@@ -109,7 +109,7 @@ Public Class ColumnDefinitionList
     ''' </summary>
     Public Property DefaultColumnNameAndUnit As String = "Sample"
 
-    Public Property DisplayDataPointLabels As Boolean = False
+    Public Property DisplayDataPointLabels As Boolean = False Implements IPlotColumnSettings.DisplayDataPointLabels
 
     Friend ReadOnly Property PredefinedType As PredefinedColumnsType
         Get
@@ -1153,7 +1153,7 @@ Public Class ColumnDefinitionList
                     If m.ModelBase.IsParameterUnique(rmaxParam) Then
                         hasUniqueParameter = True
                     ElseIf m.CurveSet.NoSubsets >= 2 AndAlso TypeOf m.ModelBase Is ModelAffinity Then
-                        maxCurves = Math.Max(m.CurveSet.NoSubsets, maxCurves)
+                        maxCurves = System.Math.Max(m.CurveSet.NoSubsets, maxCurves)
                     End If
                 End If
             Next

@@ -176,7 +176,7 @@ Public Class ColumnDialog
     grid.DefaultRowHeight += 2
 
     ' Single line border.
-    grid.BorderStyle = Windows.Forms.BorderStyle.FixedSingle
+    grid.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
 
     ' Letter column headers. (Number row headers.)
     grid.NumberedColHeaders = False
@@ -470,7 +470,7 @@ Public Class ColumnDialog
   Private Sub _helpButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _helpButton.Click
     Try
       KineticsSummaryHelp = _isKineticSummary
-      ShowHelpTopic(Me, If(_isKineticSummary, EnumsAndHelp.HelpTopic.dppCustomSummary, EnumsAndHelp.HelpTopic.dppResultTable))
+      ShowHelpTopic(Me, If(_isKineticSummary, EnumsAndHelp.HelpTopic.EditColumns, EnumsAndHelp.HelpTopic.ScreeningEditColumns))
       UpdateView()
     Catch ex As Exception
       ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.FindForm, ex)
@@ -496,7 +496,7 @@ Public Class ColumnDialog
         If _templateCheckBox.Checked Then
           _cols.SaveTemplateColumns()
         End If
-        DialogResult = Windows.Forms.DialogResult.OK
+        DialogResult = System.Windows.Forms.DialogResult.OK
       End If
 
     Catch ex As Exception
@@ -509,7 +509,7 @@ Public Class ColumnDialog
       ' Columns returns Nothing after Cancel and after an unchanged OK, so callers check for
       ' Nothing before using it.
       _cols = Nothing
-      DialogResult = Windows.Forms.DialogResult.Cancel
+      DialogResult = System.Windows.Forms.DialogResult.Cancel
 
     Catch ex As Exception
       ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.FindForm, ex)

@@ -140,11 +140,11 @@ Friend Class ComponentsDialog
         Try
 
             Select Case clickType
-                Case ItemPreviousNextClickType.NextClicked
-                    _curveSelectBox.SetSelection(ItemPreviousNextSelectType.SelectNextItem, newSelection)
-                Case ItemPreviousNextClickType.PrevClicked
-                    _curveSelectBox.SetSelection(ItemPreviousNextSelectType.SelectPrevItem, newSelection)
-                Case ItemPreviousNextClickType.ShowSelectBox
+                Case ItemPreviousNextClickType.NextClick
+                    _curveSelectBox.SetSelection(ItemPreviousNextSelectType.SelectNext, newSelection)
+                Case ItemPreviousNextClickType.PreviousClick
+                    _curveSelectBox.SetSelection(ItemPreviousNextSelectType.SelectPrevious, newSelection)
+                Case ItemPreviousNextClickType.DropDownClick
                     _curveSelectBox.DoModeless(_curveSelector.AlignmentControl, newSelection, caller.MinWidth)
             End Select
 

@@ -60,7 +60,7 @@ Friend Class CreateScreeningForm
     End Sub
 
     Private Shared Sub InitGridSettings(ByVal grid As GridControl)
-        Dim gridWrapper = New Solrato.S200.SharedModules.Grid.GridWrapper(grid, Nothing)
+        Dim gridWrapper = New Solrato.X100.SharedModules.Grid.GridWrapper(grid, Nothing)
         gridWrapper.RemoveYellowishColorToneInHeaders()
         gridWrapper.AddCopyPasteMenu(grid.ContextMenu, True, False, False, False, True)
         gridWrapper.ColumnsResizePreventZeroSizeColumns = True
@@ -503,7 +503,7 @@ Friend Class CreateScreeningForm
                 Me._samplesGrid(0, c).CellType = "Header"
             Next
 
-            If Me._sortColumn.HasValue AndAlso Math.Abs(Me._sortColumn.Value) = e.ColIndex Then
+            If Me._sortColumn.HasValue AndAlso System.Math.Abs(Me._sortColumn.Value) = e.ColIndex Then
                 'Clicked the same header as last time, change sort direction. 
                 Me._sortColumn = -Me._sortColumn.Value
             Else
@@ -511,7 +511,7 @@ Friend Class CreateScreeningForm
                 Me._sortColumn = New Integer?(e.ColIndex)
             End If
 
-            Dim columnIndexForSorting As Integer = Math.Abs(Me._sortColumn.Value)
+            Dim columnIndexForSorting As Integer = System.Math.Abs(Me._sortColumn.Value)
             Me._samplesGrid(0, columnIndexForSorting).CellType = "SortColumnHeader"
 
             Dim columnSelector As Func(Of SampleRow, String)

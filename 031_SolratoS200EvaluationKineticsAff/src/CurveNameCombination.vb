@@ -46,6 +46,13 @@ Public Class CurveNameCombination
         _combinedValue = String.Join(" & ", _value.ToArray())
     End Sub
 
+    ''' <summary>
+    ''' Reads the names Save wrote; the constructor above sorts them again.
+    ''' </summary>
+    Public Sub New(ByVal section As XmlSection)
+        Me.New(section.GetChildNodes().Cast(Of System.Xml.XmlNode)().Select(Function(node) node.InnerText))
+    End Sub
+
     Public Sub Save(ByVal section As XmlSection)
         Dim index As Integer = 0
         For Each curveName As String In _value

@@ -430,7 +430,7 @@ Public Class CurveSetItem
             ' Returns -1 when there are no subsets.
             Dim maxinjections As Integer = -1
             For Each subSet As SampleSubSetItem In _subSets
-                maxinjections = Math.Max(maxinjections, subSet.MaxNoInjections)
+                maxinjections = System.Math.Max(maxinjections, subSet.MaxNoInjections)
             Next
             Return maxinjections
         End Get
@@ -469,7 +469,7 @@ Public Class CurveSetItem
     Friend Function GetAverageCycleNumber() As Integer
         ' Needs at least one curve, because Average fails on an empty sequence. AwayFromZero
         ' rounds 2.5 to 3 instead of the default 2.
-        Return CInt(Math.Round(_subSets.SelectMany(Function(s) s).Average(Function(c) c.CycleNumber), MidpointRounding.AwayFromZero))
+        Return CInt(System.Math.Round(_subSets.SelectMany(Function(s) s).Average(Function(c) c.CycleNumber), MidpointRounding.AwayFromZero))
     End Function
 
     Friend Function GetFirstFileNumber() As Integer

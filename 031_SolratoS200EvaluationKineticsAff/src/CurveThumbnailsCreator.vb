@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports System.drawing.imaging
 Imports System.Runtime.InteropServices
 Imports Solrato.Math.CommonTypes
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports System.Windows.Forms
 
 Public Class CurveThumbnailsCreator
@@ -15,10 +15,16 @@ Public Class CurveThumbnailsCreator
     ''' Only in a second run the thumbnails can be cropped by specifying a certain scale (e.g. from -10RU to 100RU).
     ''' </summary>
     ''' <param name="createAll">Specifies if all thumbnails shall be created from scratch (the only way when the scale is changed)</param>
+    ''' <summary>
+    ''' Space between neighbouring thumbnails (their margins) in the view and its exported picture.
+    ''' </summary>
+    Friend Const ThumbnailXOffset As Integer = 6
+    Friend Const ThumbnailYOffset As Integer = 6
+
     Public Sub CreateThumbnails(ByVal settings As ThumbnailSettings, ByVal fits As IEnumerable(Of ModelFit), ByVal createAll As Boolean)
         ' Fixed or shared axis scales depend on the preferred scales of every fit of a plot type,
         ' so any non-Auto axis forces a full rebuild.
-        If fits.Select(Function(f) f.ThumbnailPlotType).Distinct().Select(Function(p) settings.GetScaleSettings(p)).Any(Function(s) s.XScaleMode <> ThumbnailScaleMode.Auto OrElse s.YScaleMode <> ThumbnailScaleMode.Auto) Then
+        If fits.Select(Function(f) f.ThumbnailPlotType).Distinct().Select(Function(p) settings.GetScaleSettings(p)).Any(Function(s) s.XScaleMode <> ThumbnailScaleMode.Individual OrElse s.YScaleMode <> ThumbnailScaleMode.Individual) Then
             createAll = True
         End If
         If createAll Then

@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 Imports Solrato.ExceptionManagement
-Imports SolratoMath
+Imports Solrato.Math
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.Evaluation.Shared
 Imports Syncfusion.Windows.Forms.grid

@@ -16,7 +16,7 @@ Partial Class CutCurvesControl
 
 	Friend WithEvents _chart As KinChartControl
 	Friend WithEvents _upperPanel As System.Windows.Forms.Panel
-	Friend WithEvents _splitter As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+	Friend WithEvents _splitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
 	Friend WithEvents _topPanel As System.Windows.Forms.Panel
 	Friend WithEvents _curvesGb As System.Windows.Forms.GroupBox
        Friend WithEvents _grid As WizardGridControl
@@ -44,7 +44,7 @@ Partial Class CutCurvesControl
            Me._buttonPanel = New System.Windows.Forms.Panel
            Me._undoBtn = New System.Windows.Forms.Button
            Me._removeSelectionBtn = New System.Windows.Forms.Button
-           Me._splitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter()
+           Me._splitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter()
            Me._labelControl = New Solrato.S200.Evaluation.KineticsAffinity.LabelControl()
            Me._upperPanel.SuspendLayout()
            Me._topPanel.SuspendLayout()
@@ -165,7 +165,7 @@ Partial Class CutCurvesControl
            '
            '_splitter
            '
-           Me._splitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.None
+           Me._splitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.None
            Me._splitter.Dock = System.Windows.Forms.DockStyle.Top
            Me._splitter.Location = New System.Drawing.Point(0, 240)
            Me._splitter.Name = "_splitter"

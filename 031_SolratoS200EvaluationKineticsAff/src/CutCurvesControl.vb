@@ -1,5 +1,5 @@
 Imports System.Collections.Specialized
-Imports Solrato.S200.SharedModules.Splitter
+Imports Solrato.X100.SharedModules.Splitter
 Imports Solrato.S200.Evaluation.[Shared]
 Imports Solrato.ExceptionManagement
 Imports Syncfusion.Grid.Windows

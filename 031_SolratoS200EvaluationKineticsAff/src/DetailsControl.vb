@@ -96,7 +96,7 @@ Friend Class DetailsControl
         _emptyPanel.SetBounds(0, 0, Width, Height)
     End Sub
 
-    Public ReadOnly Property Chart As KinChartControl
+    Public ReadOnly Property Chart As KinChartControl Implements IKineticAndAffinityFitView.Chart
         Get
             ' Affinity modes use the upper chart for results; all other modes use the lower
             ' sensorgram chart.
@@ -108,19 +108,19 @@ Friend Class DetailsControl
         End Get
     End Property
 
-    Public ReadOnly Property Sensogram As KinChartControl
+    Public ReadOnly Property Sensogram As KinChartControl Implements IKineticAndAffinityFitView.Sensogram
         Get
             Return _chartLower
         End Get
     End Property
 
-    Public ReadOnly Property ParametersGrid As Syncfusion.Windows.Forms.Grid.GridControl
+    Public ReadOnly Property ParametersGrid As Syncfusion.Windows.Forms.Grid.GridControl Implements IKineticAndAffinityFitView.ParametersGrid
         Get
             Return _resultAndParametersControl.ParametersGrid
         End Get
     End Property
 
-    Public ReadOnly Property ReportGrid As Syncfusion.Windows.Forms.Grid.GridControl
+    Public ReadOnly Property ReportGrid As Syncfusion.Windows.Forms.Grid.GridControl Implements IKineticAndAffinityFitView.ReportGrid
         Get
             Return _resultAndParametersControl.ReportGrid
         End Get
@@ -132,7 +132,7 @@ Friend Class DetailsControl
         End Get
     End Property
 
-    Public ReadOnly Property QCResultControl(index As Integer) As QCResultControl
+    Public ReadOnly Property QCResultControl(index As Integer) As QCResultControl Implements IKineticAndAffinityFitView.QCResultControl
         Get
             Return _resultAndParametersControl.QCResultControl(index)
         End Get
@@ -144,7 +144,7 @@ Friend Class DetailsControl
         End Set
     End Property
 
-    Public WriteOnly Property ShowResidualsTab As Boolean
+    Public WriteOnly Property ShowResidualsTab As Boolean Implements IKineticAndAffinityFitView.ShowResidualsTab
         Set(value As Boolean)
             _resultAndParametersControl.ShowResidualsTab = value
         End Set
@@ -160,7 +160,7 @@ Friend Class DetailsControl
         End Select
     End Sub
 
-    Public ReadOnly Property ExportDataGrid As Syncfusion.Windows.Forms.Grid.GridControl
+    Public ReadOnly Property ExportDataGrid As Syncfusion.Windows.Forms.Grid.GridControl Implements IKineticAndAffinityFitView.ExportDataGrid
         Get
             Return _resultAndParametersControl.ExportDataGrid
         End Get
@@ -226,7 +226,7 @@ Friend Class DetailsControl
 
         'Get component and QC data if kinetic
         If Mode = EnumsAndHelp.KineticsAffinityMode.KineticScreen AndAlso Model.HasResults Then
-            _componentsMenuItem.Enabled = Model.ModelBase.SolratoMathModelType = SolratoMath.MathModelType.KineticsRmaxMultipleRmax
+            _componentsMenuItem.Enabled = Model.ModelBase.SolratoMathModelType = Solrato.Math.MathModelType.KineticsRmaxMultipleRmax
             ' In KineticScreen mode with results, ModelBase is expected to be a ModelKinetics;
             ' CType throws otherwise.
             _checkKineticDataMenuItem.Enabled = CType(Model.ModelBase, ModelKinetics).HasQC()
@@ -359,9 +359,9 @@ Friend Class DetailsControl
         If (numberOfExpandedAreas > 0) Then
             ' Height left after the headers and top offset is split evenly among expanded
             ' areas. Example: Height 886, 4 headers of 30, top 67, 4 expanded areas gives (886
-            ' - 120 - 67) \ 4 = 174. Math.Max keeps a small control from producing negative
+            ' - 120 - 67) \ 4 = 174. System.Math.Max keeps a small control from producing negative
             ' heights, and the count check avoids division by zero.
-            expandedHeight = Math.Max(0, availableExpandableAreasHeight - (heightOfAHeader * _ACCOMODATION_FOR_HEADERS) - expandedAreasSeparation * (_ACCOMODATION_FOR_HEADERS * 2 + 1) - topDistance) \ numberOfExpandedAreas
+            expandedHeight = System.Math.Max(0, availableExpandableAreasHeight - (heightOfAHeader * _ACCOMODATION_FOR_HEADERS) - expandedAreasSeparation * (_ACCOMODATION_FOR_HEADERS * 2 + 1) - topDistance) \ numberOfExpandedAreas
         Else
             expandedHeight = 0
         End If

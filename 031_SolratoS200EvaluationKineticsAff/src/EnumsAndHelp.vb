@@ -74,6 +74,7 @@ Public Module EnumsAndHelp
   Response
   User
   StdErr
+  ThreeDecimal
  End Enum
 
 #Region " PrmMapTo "

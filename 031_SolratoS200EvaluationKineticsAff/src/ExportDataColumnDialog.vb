@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports Syncfusion.Windows.Forms.Grid
 Imports Solrato.S200.SharedModules
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Solrato.ExceptionManagement
 
 Public Class ExportDataColumnDialog

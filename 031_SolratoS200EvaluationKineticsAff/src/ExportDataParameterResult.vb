@@ -1,6 +1,6 @@
 Imports Solrato.S200.SharedModules.Parameters
 Imports Solrato.S200.Evaluation.Shared
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 
 
 ''' <summary>

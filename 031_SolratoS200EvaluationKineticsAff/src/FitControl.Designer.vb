@@ -23,7 +23,7 @@ Partial Class FitControl
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me._chart = New KinChartControl()
-        Me._splitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter()
+        Me._splitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter()
         Me._resultAndParametersControl = New Solrato.S200.Evaluation.KineticsAffinity.ResultAndParametersControl()
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me._displayPanel = New System.Windows.Forms.Panel()
@@ -43,7 +43,7 @@ Partial Class FitControl
         '
         '_splitter
         '
-        Me._splitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.BottomBorder
+        Me._splitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.BottomBorder
         Me._splitter.Dock = System.Windows.Forms.DockStyle.Bottom
         Me._splitter.Location = New System.Drawing.Point(0, 199)
         Me._splitter.Name = "_splitter"
@@ -119,7 +119,7 @@ Partial Class FitControl
 
     End Sub
     Friend WithEvents _chart As KinChartControl
-    Friend WithEvents _splitter As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Friend WithEvents _splitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Friend WithEvents _resultAndParametersControl As ResultAndParametersControl
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Private WithEvents _displayPanel As System.Windows.Forms.Panel

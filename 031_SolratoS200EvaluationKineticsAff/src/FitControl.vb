@@ -2,8 +2,8 @@ Imports Syncfusion.Windows.Forms.Grid
 Imports System.Drawing.Imaging
 Imports Solrato.S200.SharedModules
 Imports Solrato.ExceptionManagement
-Imports Solrato.SolratoMath
-Imports Solrato.S200.SharedModules.Splitter
+Imports Solrato.Math
+Imports Solrato.X100.SharedModules.Splitter
 
 Public Class FitControl
     Implements IKineticAndAffinityFitView, IFitView
@@ -61,7 +61,7 @@ Public Class FitControl
         _resultAndParametersControl.SelectedIndex = 0
     End Sub
 
-    Friend WriteOnly Property ShowResidualsTab() As Boolean
+    Friend WriteOnly Property ShowResidualsTab() As Boolean Implements IKineticAndAffinityFitView.ShowResidualsTab
         Set(ByVal value As Boolean)
             _resultAndParametersControl.ShowResidualsTab = value
         End Set
@@ -153,13 +153,13 @@ Public Class FitControl
         Return Me.FindParentForm()
     End Function
 
-    Public ReadOnly Property Chart() As KinChartControl
+    Public ReadOnly Property Chart() As KinChartControl Implements IKineticAndAffinityFitView.Chart, IFitView.Chart
         Get
             Return _chart
         End Get
     End Property
 
-    Public ReadOnly Property Sensogram() As KinChartControl
+    Public ReadOnly Property Sensogram() As KinChartControl Implements IKineticAndAffinityFitView.Sensogram
         Get
             Return _chart
         End Get
@@ -177,19 +177,19 @@ Public Class FitControl
         End Get
     End Property
 
-    Friend ReadOnly Property ParametersGrid() As GridControl
+    Friend ReadOnly Property ParametersGrid() As GridControl Implements IKineticAndAffinityFitView.ParametersGrid
         Get
             Return _resultAndParametersControl.ParametersGrid
         End Get
     End Property
 
-    Friend ReadOnly Property ReportGrid() As GridControl
+    Friend ReadOnly Property ReportGrid() As GridControl Implements IKineticAndAffinityFitView.ReportGrid
         Get
             Return _resultAndParametersControl.ReportGrid
         End Get
     End Property
 
-    Friend ReadOnly Property ExportDataGrid() As GridControl
+    Friend ReadOnly Property ExportDataGrid() As GridControl Implements IKineticAndAffinityFitView.ExportDataGrid
         Get
             Return _resultAndParametersControl.ExportDataGrid
         End Get
@@ -228,7 +228,7 @@ Public Class FitControl
         End Set
     End Property
 
-    Friend ReadOnly Property IsVisible() As Boolean
+    Friend ReadOnly Property IsVisible() As Boolean Implements IFitView.IsVisible
         Get
             Return Me.Visible
         End Get
@@ -252,7 +252,7 @@ Public Class FitControl
         End Set
     End Property
 
-    Public ReadOnly Property QCResultControl(ByVal index As Integer) As QCResultControl
+    Public ReadOnly Property QCResultControl(ByVal index As Integer) As QCResultControl Implements IKineticAndAffinityFitView.QCResultControl
         Get
             Return _resultAndParametersControl(index)
         End Get

@@ -203,14 +203,14 @@ Friend Class FitMethodSelectionForm
             Me.FindForm().Cursor = Cursors.WaitCursor
 
             With Me.AdjustmentSettings
-                ' More than one result file labels the X axis by curve set cycle. For example,
-                ' 2 files gives CurveSetCycle and 1 file gives Concentration.
+                ' More than one result file labels the X axis by file and cycle. For example,
+                ' 2 files gives FileAndCycle and 1 file gives Cycle.
                 Dim result = .AdjustmentForControls.OpenSettingsForm( _
                     Me.FindForm(), _
                     Me.FindForm().Icon, _
                     New ArrayList(.CurveNames), _
                     .XAxisName, _
-                    If(.NumberOfResultFiles > 1, XAxisLabel.CurveSetCycle, XAxisLabel.Concentration), _
+                    If(.NumberOfResultFiles > 1, XAxisLabel.FileAndCycle, XAxisLabel.Cycle), _
                     .YAxisName, _
                     .YAxisFormat, _
                     .AdjustmentEnabled, _
@@ -220,7 +220,7 @@ Friend Class FitMethodSelectionForm
                     .Model, _
                     Me.ViewMode = ScreeningViewMode.Results, _
                     Nothing, _
-                    AdjustmentForControlsMode.Screening, _
+                    AdjustmentForControlsMode.RmaxAdjustment, _
                     Nothing, _
                     Me.ConfirmAdjustmentDelegate)
 

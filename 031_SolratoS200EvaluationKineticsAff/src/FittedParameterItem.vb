@@ -70,13 +70,13 @@ Public Class FittedParameterItem
 
   Friend ReadOnly Property FormattedValue(ByVal format As EnumsAndHelp.PrmFormat) As String
         Get
-            Return FormatParameterValue.FormatParameterValue(_value, format)
+            Return FormatParameterValue.FormatValue(_value, format)
         End Get
     End Property
 
   Friend ReadOnly Property FormattedStandardError() As String
         Get
-            Return FormatParameterValue.FormatParameterValue(_stdErr, EnumsAndHelp.PrmFormat.StdErr)
+            Return FormatParameterValue.FormatValue(_stdErr, EnumsAndHelp.PrmFormat.StdErr)
         End Get
     End Property
 
@@ -86,7 +86,7 @@ Public Class FittedParameterItem
   Friend ReadOnly Property FormattedTValue() As String
         Get
             ' Uses the standard-error format for the t value as well.
-            Return FormatParameterValue.FormatParameterValue(Me.TValue(), EnumsAndHelp.PrmFormat.StdErr)
+            Return FormatParameterValue.FormatValue(Me.TValue(), EnumsAndHelp.PrmFormat.StdErr)
         End Get
     End Property
 

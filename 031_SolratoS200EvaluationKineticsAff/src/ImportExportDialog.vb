@@ -4,7 +4,7 @@ Imports Gb = Solrato.S200.SharedModules.Gui.ButtonsAndBoxes
 Imports Solrato.S200.Evaluation.[Shared]
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.XmlManagement
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 
 Partial Friend Class ImportExportDialog
     Inherits Windows.Forms.CloseableBaseForm
@@ -13,8 +13,8 @@ Partial Friend Class ImportExportDialog
     Private _available As ArrayList
     Private _selected As ArrayList
     Private _import As Boolean
-    Private _availableGridWrapper As S200.SharedModules.Grid.GridWrapper
-    Private _selectedGridWrapper As S200.SharedModules.Grid.GridWrapper
+    Private _availableGridWrapper As X100.SharedModules.Grid.GridWrapper
+    Private _selectedGridWrapper As X100.SharedModules.Grid.GridWrapper
     Private _parent As Form
     Private _mode As EnumsAndHelp.KineticsAffinityMode
 
@@ -33,9 +33,9 @@ Partial Friend Class ImportExportDialog
         _selected = New ArrayList
         _import = import
 
-        _availableGridWrapper = New S200.SharedModules.Grid.GridWrapper( _
+        _availableGridWrapper = New X100.SharedModules.Grid.GridWrapper( _
             _availableGrid, Nothing)
-        _selectedGridWrapper = New S200.SharedModules.Grid.GridWrapper( _
+        _selectedGridWrapper = New X100.SharedModules.Grid.GridWrapper( _
             _selectedGrid, Nothing)
         _parent = parent
         _mode = mode
@@ -167,7 +167,7 @@ Partial Friend Class ImportExportDialog
         Return True
     End Function
 
-    Private Sub InitGrid(ByVal wrapper As S200.SharedModules.Grid.GridWrapper)
+    Private Sub InitGrid(ByVal wrapper As X100.SharedModules.Grid.GridWrapper)
         Dim grid As GridControl = wrapper.Grid
         wrapper.BeginUpdate()
 
@@ -216,7 +216,7 @@ Partial Friend Class ImportExportDialog
 
 #Region "Private methods: Other"
 
-    Private Sub UpdateGrid(ByVal wrapper As S200.SharedModules.Grid.GridWrapper, ByVal contents As ArrayList)
+    Private Sub UpdateGrid(ByVal wrapper As X100.SharedModules.Grid.GridWrapper, ByVal contents As ArrayList)
         Dim grid As GridControl = wrapper.Grid
 
         wrapper.BeginUpdate()
@@ -379,7 +379,7 @@ Partial Friend Class ImportExportDialog
     Private Sub _importExportButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _importExportButton.Click
         Try
             Dim type As String
-            Dim affinityModels As Collections.Specialized.StringCollection
+            Dim affinityModels As System.Collections.Specialized.StringCollection
 
             ' On export the dialog closes at once. The file is chosen afterwards in ExportModels.
             If Not _import Then
@@ -389,9 +389,9 @@ Partial Friend Class ImportExportDialog
 
             ' Figure out which models are affinity and kinetics
             affinityModels = New _
-                Collections.Specialized.StringCollection
+                System.Collections.Specialized.StringCollection
             Dim kineticsModels As New _
-                Collections.Specialized.StringCollection
+                System.Collections.Specialized.StringCollection
 
             Dim entry As XmlSection
             For Each entry In _selected

@@ -81,7 +81,7 @@ Friend Class IncludeExcludeCurvesMultipleRmaxControl
     ''' </summary>
     Private Sub VerifyInjectionStopAdjustment()
         Dim adjusted As Boolean = False
-        For Each subset As CurveSetItem.SampleSubSetItem In Me.CurveSet
+        For Each subset As SampleSubSetItem In Me.CurveSet
             ' Only an adjustment whose magnitude is below Double.Epsilon counts as no adjustment.
             If ((subset.MaxNoInjections <= 1) AndAlso (Not (System.Math.Abs(subset.InjectionStopAdjustment) < Double.Epsilon)) AndAlso (Not (subset.IsMaxInjectionStopTimeDifferenceValid(0)))) Then
                 subset.UpdateInjectionStartAndStopAdjustment(subset.InjectionStartAdjustment, 0.0)

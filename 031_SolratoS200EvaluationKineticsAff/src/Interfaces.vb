@@ -12,10 +12,19 @@ Public Interface IKineticAndAffinityFitView
     Sub SetChartMode(ByVal mode As EnumsAndHelp.KineticsAffinityMode)
     Sub ShowExportDataGrid(ByVal show As Boolean)
     Function CreateGraphics() As Graphics
+    ReadOnly Property Chart() As KinChartControl
+    ReadOnly Property Sensogram() As KinChartControl
+    ReadOnly Property ParametersGrid() As Syncfusion.Windows.Forms.Grid.GridControl
+    ReadOnly Property ReportGrid() As Syncfusion.Windows.Forms.Grid.GridControl
+    ReadOnly Property ExportDataGrid() As Syncfusion.Windows.Forms.Grid.GridControl
+    WriteOnly Property ShowResidualsTab() As Boolean
+    Default ReadOnly Property QCResultControl(ByVal index As Integer) As QCResultControl
 End Interface
 
 Public Interface IFitView
     Function FindParentForm() As Form
+    ReadOnly Property Chart() As KinChartControl
+    ReadOnly Property IsVisible() As Boolean
 End Interface
 
 ''' <summary>
@@ -31,6 +40,7 @@ End Interface
 
 Public Interface IPlotColumnSettings
     Function GetValues(ByVal modelFits As IEnumerable(Of ModelFit)) As IEnumerable(Of String)
+    Property DisplayDataPointLabels() As Boolean
 End Interface
 
 Public Interface IKineticData
@@ -105,6 +115,12 @@ Friend Interface IAdjustmentSettings
     ReadOnly Property CurveNames() As String()
 
     ReadOnly Property NumberOfResultFiles() As Integer
+
+    ReadOnly Property XAxisName() As String
+
+    ReadOnly Property YAxisName() As String
+
+    ReadOnly Property YAxisFormat() As String
 
     Sub ApplyAdjustment()
 

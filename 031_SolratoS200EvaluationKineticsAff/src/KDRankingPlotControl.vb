@@ -30,8 +30,8 @@ Partial Public Class KDRankingPlotControl
             ' then widened to at least KD_Max and KD_Min.
             Dim yMax As Double = DetermineYMax(PlotItems) * 1.2 * ZoomOutFactor
             Dim yMin As Double = DetermineYMin(PlotItems) / 1.2 / ZoomOutFactor
-            yMax = Math.Max(KD_Max, yMax)
-            yMin = Math.Min(KD_Min, yMin)
+            yMax = System.Math.Max(KD_Max, yMax)
+            yMin = System.Math.Min(KD_Min, yMin)
             Dim xMax As Double = DetermineXMax(PlotItems)
             SetAxis(_chart, Convert.ToInt32(xMax), yMax, yMin)
 

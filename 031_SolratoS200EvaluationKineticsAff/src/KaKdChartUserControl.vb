@@ -123,7 +123,7 @@ Public Class KaKdChartUserControl
             ' extract values from each PI, if this point curve is included
             ' (even in Show all Performed Fits : Exclude hides the data)
             With currentModelFit
-                If .ParameterType = ParameterType.EquilibriumType Then
+                If .ParameterType = ModelType.SINGLE_KAKD Then
                     Dim ka As Double = .ParameterValueOrNaN(ParamName.KA)
                     Dim kd As Double = .ParameterValueOrNaN(ParamName.KD)
                     If Not Double.IsNaN(ka) And Not Double.IsNaN(kd) Then
@@ -132,14 +132,14 @@ Public Class KaKdChartUserControl
                         dataPoints.Add(New PlotItem(CType(kd, Single), CType(ka, Single), Util.FitToTooltip(currentModelFit), currentModelFit.ID, currentModelFit.Included, currentModelFit))
 
                         ' Calculate min/max values for the current data points
-                        _kaMaxValue = Math.Max(_kaMaxValue, ka)
+                        _kaMaxValue = System.Math.Max(_kaMaxValue, ka)
                         ' 0 means unset, so the first value always wins and a ka of exactly 0
                         ' never holds the minimum. If no fit qualifies, all four fields stay 0.
                         If _kaMinValue = 0 OrElse ka < _kaMinValue Then
                             _kaMinValue = ka
                         End If
 
-                        _kdMaxValue = Math.Max(_kdMaxValue, kd)
+                        _kdMaxValue = System.Math.Max(_kdMaxValue, kd)
                         If _kdMinValue = 0 OrElse kd < _kdMinValue Then
                             _kdMinValue = kd
                         End If
@@ -155,10 +155,10 @@ Public Class KaKdChartUserControl
         ChartUtils.FixMinMaxValues(_kdMinValue / ZoomOutFactor, _kdMaxValue * ZoomOutFactor)
 
         ' Calculate overall min and max values for the ka/kd chart
-        ChartUtils.FixMinMaxValues(Math.Min(KaMin, _kaMinValue / ZoomOutFactor), Math.Max(KaMax, _kaMaxValue * ZoomOutFactor))
+        ChartUtils.FixMinMaxValues(System.Math.Min(KaMin, _kaMinValue / ZoomOutFactor), System.Math.Max(KaMax, _kaMaxValue * ZoomOutFactor))
         ' Each argument pair spans the wider of KaMin..KaMax (or KdMin..KdMax) and the widened
         ' data range.
-        ChartUtils.FixMinMaxValues(Math.Min(KdMin, _kdMinValue / ZoomOutFactor), Math.Max(KdMax, _kdMaxValue * ZoomOutFactor))
+        ChartUtils.FixMinMaxValues(System.Math.Min(KdMin, _kdMinValue / ZoomOutFactor), System.Math.Max(KdMax, _kdMaxValue * ZoomOutFactor))
 
         Return dataPoints
     End Function
@@ -200,12 +200,12 @@ Public Class KaKdChartUserControl
         Dim yOrg As Double = -1.0
         ' The x axis takes the kd range and the y axis the ka range, matching the point
         ' coordinates.
-        BChart5.cAxisSetScaleEx(_chart.lChart, AxisPosition.XAxis, Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kdMinValue, LimitTypeE.Min)), _
-            Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kdMaxValue, LimitTypeE.Max)), xOrg, yOrg, [Step], Mode)
+        BChart5.cAxisSetScaleEx(_chart.lChart, AxisPosition.XAxis, System.Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kdMinValue, LimitTypeE.Min)), _
+            System.Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kdMaxValue, LimitTypeE.Max)), xOrg, yOrg, [Step], Mode)
 
         BChart5.cAxisAdjustScale(_chart.lChart, AxisPosition.XAxis, CInt(AxisAutoScaleStyle.InitializeAutoScale Or AxisAutoScaleStyle.PointLabel) Or &H200)
-        BChart5.cAxisSetScaleEx(_chart.lChart, AxisPosition.YAxis, Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kaMinValue, LimitTypeE.Min)), _
-            Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kaMaxValue, LimitTypeE.Max)), xOrg, yOrg, [Step], Mode)
+        BChart5.cAxisSetScaleEx(_chart.lChart, AxisPosition.YAxis, System.Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kaMinValue, LimitTypeE.Min)), _
+            System.Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kaMaxValue, LimitTypeE.Max)), xOrg, yOrg, [Step], Mode)
         BChart5.cAxisAdjustScale(_chart.lChart, AxisPosition.YAxis, CInt(AxisAutoScaleStyle.InitializeAutoScale Or AxisAutoScaleStyle.PointLabel) Or &H200)
 
         ShowStandardLabels(True) 'Show standard labels
@@ -270,10 +270,10 @@ Public Class KaKdChartUserControl
         Dim dYMin As Integer
         ' CType rounds to the nearest integer (ties to even), so the lines sit on whole decades.
         ' log10 of 3e4 is about 4.48 and gives 4.
-        dXMin = CType(Math.Log(Xmin, 10), Integer)
-        dXMax = CType(Math.Log(Xmax, 10), Integer)
-        dYMin = CType(Math.Log(Ymin, 10), Integer)
-        dYMax = CType(Math.Log(Ymax, 10), Integer)
+        dXMin = CType(System.Math.Log(Xmin, 10), Integer)
+        dXMax = CType(System.Math.Log(Xmax, 10), Integer)
+        dYMin = CType(System.Math.Log(Ymin, 10), Integer)
+        dYMax = CType(System.Math.Log(Ymax, 10), Integer)
 
         Dim Max As Integer
         Dim Min As Integer
@@ -296,12 +296,12 @@ Public Class KaKdChartUserControl
             Log_Y = Log_Y + 1
             sLabel = GetCurveName(dXMax, Log_Y)
             intLcurveId = BChart5.cCrvCreate(chart.lChart, sLabel, Max, Min, CType(lineStyle, Integer), IndexLine, ColorTranslator.ToWin32(Color.Black))
-            BChart5.cCrvXYAdd(chart.lChart, intLcurveId, Math.Pow(10, Log_X), Math.Pow(10, dYMin))
+            BChart5.cCrvXYAdd(chart.lChart, intLcurveId, System.Math.Pow(10, Log_X), System.Math.Pow(10, dYMin))
 
-            BChart5.cCrvXYAdd(chart.lChart, intLcurveId, Math.Pow(10, dXMax), Math.Pow(10, Log_Y))
+            BChart5.cCrvXYAdd(chart.lChart, intLcurveId, System.Math.Pow(10, dXMax), System.Math.Pow(10, Log_Y))
             ' The label sits 0.15 decade below the line's right end, at about 0.71 times its y
             ' value.
-            labelPoints.Add(ComparePlot.CreateLabelAtPoint(sLabel, piLabelPlacement.piLabelRight, Math.Pow(10, dXMax), Math.Pow(10, Log_Y - 0.15), piLabelOrientation.piLabelHorizontal))
+            labelPoints.Add(ComparePlot.CreateLabelAtPoint(sLabel, piLabelPlacement.piLabelRight, System.Math.Pow(10, dXMax), System.Math.Pow(10, Log_Y - 0.15), piLabelOrientation.piLabelHorizontal))
         Next
 
         Log_X = dXMin
@@ -311,9 +311,9 @@ Public Class KaKdChartUserControl
             Log_X = Log_X + 1
             sLabel = GetCurveName(Log_X, dYMax)
             intLcurveId = BChart5.cCrvCreate(chart.lChart, sLabel, Max, Min, CType(lineStyle, Integer), IndexLine, ColorTranslator.ToWin32(Color.Black))
-            BChart5.cCrvXYAdd(chart.lChart, intLcurveId, Math.Pow(10, dXMin), Math.Pow(10, Log_Y))
-            BChart5.cCrvXYAdd(chart.lChart, intLcurveId, Math.Pow(10, Log_X), Math.Pow(10, dYMax))
-            labelPoints.Add(ComparePlot.CreateLabelAtPoint(sLabel, piLabelPlacement.piLabelRight, Math.Pow(10, Log_X), Math.Pow(10, dYMax - 0.15), piLabelOrientation.piLabelHorizontal))
+            BChart5.cCrvXYAdd(chart.lChart, intLcurveId, System.Math.Pow(10, dXMin), System.Math.Pow(10, Log_Y))
+            BChart5.cCrvXYAdd(chart.lChart, intLcurveId, System.Math.Pow(10, Log_X), System.Math.Pow(10, dYMax))
+            labelPoints.Add(ComparePlot.CreateLabelAtPoint(sLabel, piLabelPlacement.piLabelRight, System.Math.Pow(10, Log_X), System.Math.Pow(10, dYMax - 0.15), piLabelOrientation.piLabelHorizontal))
         Next
 
         Return labelPoints

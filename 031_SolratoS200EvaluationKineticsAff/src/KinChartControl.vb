@@ -5,7 +5,7 @@ Imports AxBchartLib
 
 Imports Solrato.ExceptionManagement
 Imports Solrato.S200.Evaluation.Shared
-Imports BChart5 = Solrato.S200.SharedModules.BChart5
+Imports BChart5 = Solrato.Data.DataManagementBase.BChart5
 
 ''' <summary>
 ''' Control to display quantities over time in the Interactive Analysis Kinetics/Affinity user interface.
@@ -1381,7 +1381,7 @@ Partial Public Class KinChartControl
                    ' gives Max(8, 2) \ 2 = 4, and 12 gives 6. The color read above is written
                    ' back unchanged. With thick False, the stored Width value itself is written,
                    ' not the width read before the copy.
-                   BChart5.cCrvSetAttr(_chart.lChart, appearanceSettings.ChartId, curveType, CInt(If(thick, CType(Math.Max(8, CInt(appearanceSettings.Width)) \ 2, AppearanceWidth), appearanceSettings.Width)), color)
+                   BChart5.cCrvSetAttr(_chart.lChart, appearanceSettings.ChartId, curveType, CInt(If(thick, CType(System.Math.Max(8, CInt(appearanceSettings.Width)) \ 2, AppearanceWidth), appearanceSettings.Width)), color)
                End If
            Next
        End Sub

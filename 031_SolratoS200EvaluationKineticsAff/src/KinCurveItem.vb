@@ -5,7 +5,7 @@ Imports Solrato.Data.DataManagementBase
 Imports Solrato.Data.EvaluationDataManagement
 Imports Solrato.S200.SharedModules
 Imports Solrato.S200.Evaluation.Shared
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 
 Public Class KinCurveItem
     Implements IComparable, IDisposable
@@ -166,10 +166,10 @@ Public Class KinCurveItem
                 ' These are the indices of the points nearest to 15 s and 5 s before the first
                 ' start. Every point between them, both ends included, goes into the baseline
                 ' mean.
-                curve.GetPointFromX(first - 15, ind1)
-                curve.GetPointFromX(first - 5, ind2)
+                curve.GetPointFromX(first - 15, ind1, Nothing, Nothing)
+                curve.GetPointFromX(first - 5, ind2, Nothing, Nothing)
                 For ii As Integer = ind1 To ind2
-                    curve.GetPoint(ii, , yTerm)
+                    curve.GetPoint(ii, Nothing, yTerm)
                     ySum += yTerm
                     n = n + 1
                 Next
@@ -305,7 +305,7 @@ Public Class KinCurveItem
 
         ' RGB packs the colour as R + G*256 + B*65536 for the chart library.
         Dim col2 As Integer = RGB(col.R, col.G, col.B)
-        Return _bDataCurve.CreateLinkedBChartCurve(chartId, ToolTip, False, col2, 0, False)
+        Return _bDataCurve.CreateLinkedBChartCurve(chartId, ToolTip, False, col2, 0, False, PS_SOLID)
     End Function
 
     Public Function DisplayInChart(ByVal chart As AxBchartLib.AxBchart, ByVal curveName As String, ByVal color As Color) As Integer
@@ -373,7 +373,7 @@ Public Class KinCurveItem
         Dim y As Double() = Nothing
         _bDataCurve.GetArrays(True, x, y)
 
-        Dim result As Double = CurveMath.CurveCalcChar(expression, x, y)
+        Dim result As Double = CurveMathUtil.CurveCalcChar(expression, x, y)
         Return result
     End Function
 
@@ -602,7 +602,7 @@ Public Class KinCurveItem
             y1.Free()
             y2.Free()
         End Try
-        CurveMath.CurveCalcMath(x1Array, y1Array, y2Array, "Y" & op & "Y_" & curve2Name)
+        CurveMathUtil.CurveMath(x1Array, y1Array, y2Array, "Y" & op & "Y_" & curve2Name)
         _bDataCurve.SetArrays(x1Array, y1Array)
     End Sub
 
@@ -616,7 +616,7 @@ Public Class KinCurveItem
         Const curve2Name As String = "Crv2"
 
         _bDataCurve.GetArrays(False, x1Array, y1Array)
-        CurveMath.CurveCalcMath(x1Array, y1Array, y2Array, "Y" & op & "Y_" & curve2Name)
+        CurveMathUtil.CurveMath(x1Array, y1Array, y2Array, "Y" & op & "Y_" & curve2Name)
         _bDataCurve.SetArrays(x1Array, y1Array)
     End Sub
 
@@ -716,14 +716,14 @@ Public Class KinCurveItem
         _bDataCurve.GetArrays(False, xArray, yArray)
 
         Try
-            CurveMath.ZapXRange(xArray, yArray, keepInside, fromX, toX)
+            CurveMathUtil.ZapXRange(xArray, yArray, keepInside, fromX, toX)
             _bDataCurve.SetArrays(xArray, yArray)
 
         Catch bme As SolratoMathException
 
             ' When every point is removed, the curve is emptied instead of the exception being
             ' passed on.
-            If bme.ExceptionType = SolratoMathExceptionType.AllPointsRemoved Then  ' cut away everything
+            If bme.Type = SolratoMathExceptionType.NoPointsLeftInCurve Then  ' cut away everything
                 _bDataCurve.Clear()
             Else
                 Throw
@@ -990,7 +990,7 @@ Public Class KinCurveItem
     ''' </summary>
     Private Shared Sub Save(ByVal section As XmlManagement.XmlSection, ByVal writer As System.IO.BinaryWriter, ByVal singleArray As Single(), ByVal sectionName As String)
         Dim childSection As XmlManagement.XmlSection
-        writer.Seek(0, IO.SeekOrigin.End)
+        writer.Seek(0, System.IO.SeekOrigin.End)
         childSection = Util.CreateSection(section.AddChildNode(sectionName))
         childSection.AddAttribute(_ATTRIBUTE_POSITION, writer.BaseStream.Position.ToString(Globalization.NumberFormatInfo.InvariantInfo))
         childSection.AddAttribute(_ATTRIBUTE_LENGTH, singleArray.Length.ToString(Globalization.NumberFormatInfo.InvariantInfo))

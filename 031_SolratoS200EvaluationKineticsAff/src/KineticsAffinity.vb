@@ -100,7 +100,7 @@ Public Class KineticsAffinity
         Dim r As Integer
         ' Only a zero or positive index gives a valid position: DivRem takes the sign of the
         ' dividend, so -1 gives -1.
-        Math.DivRem(index, aColors.Length, r)
+        System.Math.DivRem(index, aColors.Length, r)
 
         Return (aColors(r))
     End Function

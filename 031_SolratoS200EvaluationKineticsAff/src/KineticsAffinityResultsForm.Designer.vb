@@ -37,7 +37,7 @@ Partial Class KineticsAffinityResultsForm
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(KineticsAffinityResultsForm))
         Me._fitsPanel = New System.Windows.Forms.Panel
         Me._fitCb = New System.Windows.Forms.ComboBox
-        Me._toolsMenuButton = New Solrato.S200.SharedModules.MenuButton
+        Me._toolsMenuButton = New Solrato.X100.SharedModules.MenuButton
         Me._fitsLabel = New System.Windows.Forms.Label
         Me._bottomPanel = New System.Windows.Forms.Panel
         Me._fitControl = New FitControl

@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On 
 
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.Framework.Commands.SharedModules
 Imports Solrato.S200.SharedModules
 Imports Solrato.S200.Evaluation.EvaluationManagement

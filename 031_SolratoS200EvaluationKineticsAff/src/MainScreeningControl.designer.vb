@@ -26,7 +26,7 @@ Partial Class MainScreeningControl
         Me._detailsPanel = New System.Windows.Forms.Panel
         Me._detailsSpacePanel = New System.Windows.Forms.Panel
         Me._detailsControl = New Solrato.S200.Evaluation.KineticsAffinity.DetailsControl
-        Me._splitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter
+        Me._splitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Me._masterPanel = New System.Windows.Forms.Panel
         Me._masterSpacePanel = New System.Windows.Forms.Panel
         Me._masterControl = New Solrato.S200.Evaluation.KineticsAffinity.MasterControl
@@ -87,7 +87,7 @@ Partial Class MainScreeningControl
         '_splitter
         '
         Me._splitter.BackColor = System.Drawing.SystemColors.ControlDarkDark
-        Me._splitter.BorderStyle = CType(0, Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border)
+        Me._splitter.BorderStyle = CType(0, Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border)
         Me._splitter.Location = New System.Drawing.Point(400, 0)
         Me._splitter.Name = "_splitter"
         Me._splitter.Size = New System.Drawing.Size(6, 730)
@@ -152,7 +152,7 @@ Partial Class MainScreeningControl
     Private WithEvents _topPanel As System.Windows.Forms.Panel
     Private WithEvents _masterControl As MasterControl
     Private WithEvents _detailsPanel As System.Windows.Forms.Panel
-    Private WithEvents _splitter As SharedModules.Splitter.SolratoSplitter
+    Private WithEvents _splitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Private WithEvents _masterPanel As System.Windows.Forms.Panel
     Private WithEvents _masterSpacePanel As System.Windows.Forms.Panel
     Private WithEvents _detailsSpacePanel As System.Windows.Forms.Panel

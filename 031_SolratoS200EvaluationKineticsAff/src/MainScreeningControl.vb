@@ -120,7 +120,7 @@ Partial Class MainScreeningControl
         Dim numberofcolumns As Integer = (totaldistance - detailspanelwidth - distancefromright) \ masterthumbnailwidth
         ' When the control is narrower than the details area plus margin, the column count drops
         ' to zero or below; Max still keeps one column visible (163 in the example).
-        splitpos = CInt(Math.Max(masterthumbnailwidth * numberofcolumns + distancefromright, masterthumbnailwidth + distancefromright))
+        splitpos = CInt(System.Math.Max(masterthumbnailwidth * numberofcolumns + distancefromright, masterthumbnailwidth + distancefromright))
 
         _splitter.SplitPosition = splitpos
 

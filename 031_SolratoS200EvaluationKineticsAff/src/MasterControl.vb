@@ -318,7 +318,7 @@ Friend Class MasterControl
         Select Case Util.EvalMessageBox("Adjustments will apply to all series that use Control Rmax. " & vbNewLine & _
         "Existing fits that use Control Rmax will be removed." & vbNewLine & _
         "Do you want to continue?", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-          Case Windows.Forms.DialogResult.Yes
+          Case System.Windows.Forms.DialogResult.Yes
             Return True
           Case Else
             Return False
@@ -383,7 +383,7 @@ Friend Class MasterControl
       Using dlg As New SimpleSelectApplyToForm()
         dlg.Icon = FindForm.Icon
         SetFormLocation(dlg)
-        If dlg.ShowDialog(ParentForm) = Windows.Forms.DialogResult.OK Then
+        If dlg.ShowDialog(ParentForm) = System.Windows.Forms.DialogResult.OK Then
           Dim modelFits As ModelFit() = KinData.FitsQuery(dlg.ApplyTo, True).ToArray()
           If modelFits.Any() Then
             ' If any chosen fit uses Control Rmax with an empty expression, no fit runs at all.
@@ -558,7 +558,7 @@ Friend Class MasterControl
       Dim templateColumns As ExportDataColumnDefinitionList = ExportDataColumnDefinitionList.CreateTemplateColumns(baseModel.ModelType, baseModel)
       Using dlg As New ExportDataColumnDialog(curProviderColumns, factoryColumns, templateColumns, True, baseModel.ModelName)
         dlg.Icon = FindForm.Icon
-        If dlg.ShowDialog(FindForm) <> Windows.Forms.DialogResult.OK Then
+        If dlg.ShowDialog(FindForm) <> System.Windows.Forms.DialogResult.OK Then
           Return
         End If
         For Each fit As ModelFit In KinData.FitsQuery(dlg.ApplyTo, Nothing)
@@ -590,7 +590,7 @@ Friend Class MasterControl
         modelTemplate.AddCurveSet(Model.CurveSet, String.Empty)
       End If
       Dim modelAvailable As Boolean = True
-      If Not ModelCreators.VerifyModelAvailable(modelTemplate, Me.Mode) Then
+      If Not KineticsAffinity.ModelCreators.VerifyModelAvailable(modelTemplate, Me.Mode) Then
         modelAvailable = False
         ' In Edit mode the dialog opens anyway with the default model. In Results mode nothing
         ' more happens.
@@ -620,12 +620,12 @@ Friend Class MasterControl
         .ConfirmAdjustmentDelegate = confirmdelegate, _
         .SupportConstRmax = KinData.ModelFits.All(Function(m As ModelFit) m.CurveSet.NoSubsets = 1)}
         SetFormLocation(dlg)
-        If dlg.ShowDialog(FindForm()) <> Windows.Forms.DialogResult.OK Then
+        If dlg.ShowDialog(FindForm()) <> System.Windows.Forms.DialogResult.OK Then
           Exit Sub
         End If
         ' The event is raised only when the dialog applies to some fits and something actually
         ' changed.
-        If dlg.ApplyTo <> FitResultsDlgApplyToOptions.None AndAlso (dlg.IsModelChanged OrElse dlg.IsParametersChanged OrElse dlg.AddNewModel) Then
+        If dlg.ApplyTo <> ApplyTo.None AndAlso (dlg.IsModelChanged OrElse dlg.IsParametersChanged OrElse dlg.AddNewModel) Then
           RaiseEvent PropertiesChanged(Me, New PropertiesChangedEventArgs(dlg.ApplyTo, dlg.Model, dlg.AddNewModel, dlg.AdjustmentsModified, adjSettingsClone))
         End If
       End Using
@@ -640,7 +640,7 @@ Friend Class MasterControl
         SetFormLocation(dlg)
         ' ReportPointChanged carries this clone, never Model.ReportPointSettings itself.
         Dim newSettings As ReportPointSettings = Model.ReportPointSettings.Clone()
-        If dlg.DoModal(FindForm, True, ViewMode = ScreeningViewMode.Results, newSettings.Position, newSettings.Relative, newSettings.Window) = Windows.Forms.DialogResult.OK Then
+        If dlg.DoModal(FindForm, True, ViewMode = ScreeningViewMode.Results, newSettings.Position, newSettings.Relative, newSettings.Window) = System.Windows.Forms.DialogResult.OK Then
           RaiseEvent ReportPointChanged(Me, New ReportPointChangedEventArgs(dlg.ApplyTo, newSettings))
         End If
       End Using

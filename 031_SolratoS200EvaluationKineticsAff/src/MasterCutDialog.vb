@@ -94,7 +94,7 @@ Partial Friend Class MasterCutDialog
     ''' magnitude after the dash, so -25 becomes "–2.5".
     ''' </summary>
     Private Shared Function RefreshTrackBar(ByVal trackBar As TrackBar, ByVal label As Label, ByVal isPositive As Boolean) As Single
-        Dim value As Single = CSng(Math.Round((trackBar.Value / _UNITS_PER_SLIDER_POSITION), 1))
+        Dim value As Single = CSng(System.Math.Round((trackBar.Value / _UNITS_PER_SLIDER_POSITION), 1))
         If isPositive Then
             label.Text = "+" & value.ToString("f1", Globalization.CultureInfo.CurrentCulture)
         Else

@@ -19,24 +19,24 @@ Public Class ModalFormFooterControl
         End Set
     End Property
 
-    Friend ReadOnly Property OKButton() As Windows.Forms.Button
+    Friend ReadOnly Property OKButton() As System.Windows.Forms.Button
         Get
             Return Me._okButton
         End Get
     End Property
 
-    Friend ReadOnly Property CancelButton() As Windows.Forms.Button
+    Friend ReadOnly Property CancelButton() As System.Windows.Forms.Button
         Get
             Return Me._cancelButton
         End Get
     End Property
 
     Private Sub RaiseCloseFormEvent(ByVal isOk As Boolean)
-        Dim dialogResult As Windows.Forms.DialogResult
+        Dim dialogResult As System.Windows.Forms.DialogResult
         If isOk Then
-            dialogResult = Windows.Forms.DialogResult.OK
+            dialogResult = System.Windows.Forms.DialogResult.OK
         Else
-            dialogResult = Windows.Forms.DialogResult.Cancel
+            dialogResult = System.Windows.Forms.DialogResult.Cancel
         End If
         RaiseEvent CloseForm(Me, New CloseFormEventArgs(dialogResult))
     End Sub
@@ -76,17 +76,17 @@ End Class
 Public Class CloseFormEventArgs
     Inherits EventArgs
 
-    Private _DialogResult As Windows.Forms.DialogResult
-    Public Property DialogResult() As Windows.Forms.DialogResult
+    Private _DialogResult As System.Windows.Forms.DialogResult
+    Public Property DialogResult() As System.Windows.Forms.DialogResult
         Get
             Return Me._DialogResult
         End Get
-        Set(ByVal value As Windows.Forms.DialogResult)
+        Set(ByVal value As System.Windows.Forms.DialogResult)
             Me._DialogResult = value
         End Set
     End Property
 
-    Friend Sub New(ByVal dialogResult As Windows.Forms.DialogResult)
+    Friend Sub New(ByVal dialogResult As System.Windows.Forms.DialogResult)
         Me.DialogResult = dialogResult
     End Sub
 End Class

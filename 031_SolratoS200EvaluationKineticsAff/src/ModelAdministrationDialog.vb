@@ -1,5 +1,5 @@
 Imports Solrato.Math.ExpressionEvaluator
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.XmlManagement
 Imports Solrato.S200.Evaluation.[Shared]
 
@@ -9,7 +9,7 @@ Partial Friend Class ModelAdministrationDialog
     Dim _mode As EnumsAndHelp.KineticsAffinityMode
     Dim _preDefinedModels As ModelCreatorCollection
     Dim _userDefinedModels As UserDefinedModels
-    Dim _gridWrapper As Solrato.S200.SharedModules.Grid.GridWrapper
+    Dim _gridWrapper As Solrato.X100.SharedModules.Grid.GridWrapper
 
     ''' <summary>
     ''' Column 1 is hidden. It holds _PRE_DEFINED or _USER_DEFINED, which the handlers use to
@@ -159,7 +159,7 @@ Partial Friend Class ModelAdministrationDialog
 
     Private Sub InitGrid()
         'load the small images that is used as bullets (without a number)
-        Dim stream As IO.Stream
+        Dim stream As System.IO.Stream
         Dim formType As Type = Me.GetType
         'small red dot indicating that the instance has reference curves
         stream = formType.Assembly.GetManifestResourceStream(formType, "LittleRedDot.bmp")
@@ -178,7 +178,7 @@ Partial Friend Class ModelAdministrationDialog
         readygoStyle.CellType = "Image"
         readygoStyle.ImageSizeMode = Syncfusion.Windows.Forms.Grid.GridImageSizeMode.Stretch
 
-        _gridWrapper = New S200.SharedModules.Grid.GridWrapper(_grid, Nothing)
+        _gridWrapper = New X100.SharedModules.Grid.GridWrapper(_grid, Nothing)
 
         With _grid
             _gridWrapper.BeginUpdate()

@@ -1,8 +1,8 @@
 Imports System.Collections.Specialized
 Imports System.Globalization
 Imports System.Threading
-Imports Solrato.SolratoMath
-Imports Solrato.SolratoMath.ModelFit
+Imports Solrato.Math
+Imports Solrato.Math.ModelFit
 Imports Solrato.Math.ExpressionEvaluator
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.SharedModules
@@ -21,7 +21,7 @@ Public MustInherit Class ModelAffinity
         MyBase.New()
         ' This is a concentration model whose independent variable is "Conc". The variable name is
         ' also the first item of every curve qualifier.
-        _modelType = Solrato.SolratoMath.MathModelType.CONC
+        _modelType = Solrato.Math.MathModelType.CONC
         _variable = "Conc"
         DisplayQualityIndicators = True
         DisplayResultIndicators = True
@@ -72,7 +72,7 @@ Public MustInherit Class ModelAffinity
                         subset.GetResponseVsMolarConcentration(xArray, yArray)
                         ' CurveCalcChar takes the responses before the concentrations. The data is
                         ' read only when an expression needs it.
-                        evaluatedValue = CurveMath.CurveCalcChar(startValueExpression, yArray, xArray)
+                        evaluatedValue = CurveMathUtil.CurveCalcChar(startValueExpression, yArray, xArray)
                     End If
                 End If
 
@@ -217,11 +217,11 @@ Public MustInherit Class ModelAffinity
         Try
             expr.BeginFit()
         Catch ex As SolratoMathException
-            Select Case ex.ExceptionType
-                Case SolratoMathExceptionType.FITPARAMETERS_EXCEED_MAX
+            Select Case ex.Type
+                Case SolratoMathExceptionType.TooManyParameters
                     message = "There are too many parameters for kinetics evaluation."
                     Return False
-                Case SolratoMathExceptionType.FITCURVES_EXCEED_MAX
+                Case SolratoMathExceptionType.TooManyCurves
                     message = "The maximum number of curves for kinetics evaluation is <VAR>." _
                         .Replace("<VAR>", (64).ToString)
                     Return False
@@ -265,7 +265,7 @@ Public MustInherit Class ModelAffinity
         Catch ex As SolratoMathException
             ' Only a math error becomes a user message. Any other exception type propagates, after
             ' EndFit has run in Finally.
-            If (ex.ExceptionType = SolratoMathExceptionType.MATH_FUNCTION_ERROR) Then
+            If (ex.Type = SolratoMathExceptionType.FloatingPointException) Then
                 message = "Calculating fit failed due to a math error." & vbCrLf & _
                     "Please check initial values for parameters."
                 _fitSuccessful = False
@@ -461,7 +461,7 @@ Public MustInherit Class ModelAffinity
         Next
 
         ' This qualifier uses ';' between entries, whereas the chart qualifier uses '|'.
-        outFitArray = CurveMath.CurveCalculateExpression(_model, qualifier, outXArray)
+        outFitArray = CurveMathUtil.CurveCalculateExpression(_model, qualifier, outXArray)
     End Sub
 
     Protected Overrides Sub DisplayParameters(ByVal reportGrid As GridControl)
@@ -537,7 +537,7 @@ Public MustInherit Class ModelAffinity
                         ' subsets only step past its two columns.
                         If xRow = 2 Then
                             parameter = GetParameter(subsetNo, tmpParameter.Name)
-                            .Item(1, yRow).Text = parameter(CType(.Item(0, yRow).Tag, EnumsAndHelp.PrmFormat))
+                            .Item(1, yRow).Text = parameter.FormattedValue(CType(.Item(0, yRow).Tag, EnumsAndHelp.PrmFormat))
                             ' The unformatted value is kept in Tag next to the formatted text.
                             .Item(1, yRow).Tag = parameter.Value
                             .Item(1, yRow).BackColor = Color.White
@@ -557,7 +557,7 @@ Public MustInherit Class ModelAffinity
                     Else
                         parameter = GetParameter(subsetNo, tmpParameter.Name)
                         If tmpParameter.IsLocal Then
-                            .Item(xRow, yRow).Text = parameter(CType(.Item(0, yRow).Tag, EnumsAndHelp.PrmFormat))
+                            .Item(xRow, yRow).Text = parameter.FormattedValue(CType(.Item(0, yRow).Tag, EnumsAndHelp.PrmFormat))
                             .Item(xRow, yRow).Tag = parameter.Value
                             .Item(xRow, yRow).BackColor = Color.White
                             yRow += 1
@@ -573,7 +573,7 @@ Public MustInherit Class ModelAffinity
                             End Select
                             .Item(xRow, yRow).BackColor = Color.White
                         ElseIf tmpParameter.IsConstant Then
-                            .Item(xRow, yRow).Text = parameter(CType(.Item(0, yRow).Tag, EnumsAndHelp.PrmFormat))
+                            .Item(xRow, yRow).Text = parameter.FormattedValue(CType(.Item(0, yRow).Tag, EnumsAndHelp.PrmFormat))
                             .Item(xRow, yRow).Tag = parameter.Value
                             .Item(xRow, yRow).BackColor = Color.White
                         End If
@@ -707,7 +707,7 @@ Public MustInherit Class ModelAffinity
                         tmpValue = expr.EvaluateNumber(reportParameter.Definition)
                         If CType(.Item(0, xRow).Tag, ParameterFit) = ParameterFit.Global Then
                             'Constant or SR or R0
-                            .Item(1, xRow).Text = reportParameter(tmpValue)
+                            .Item(1, xRow).Text = reportParameter.FormatValue(tmpValue)
                             .Item(1, xRow).Tag = tmpValue
                             .Item(1, xRow).BackColor = Color.White
                             ' A Global column is evaluated with the first subset's parameters
@@ -715,7 +715,7 @@ Public MustInherit Class ModelAffinity
                             Exit For
                         Else
                             'Local parameter
-                            .Item(curveRow, xRow).Text = reportParameter(tmpValue)
+                            .Item(curveRow, xRow).Text = reportParameter.FormatValue(tmpValue)
                             .Item(curveRow, xRow).Tag = tmpValue
                             .Item(curveRow, xRow).BackColor = Color.White
                         End If

@@ -8,7 +8,7 @@ Imports Solrato.S200.SharedModules
 Imports Solrato.XmlManagement
 Imports Syncfusion.Windows.Forms.Grid
 Imports Solrato.S200.Evaluation.KineticsAffinity.EnumsAndHelp
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 
 ''' <summary>
 ''' Base for every kinetics and affinity fit model. It keeps the template parameters, the fitted
@@ -1019,7 +1019,7 @@ Public MustInherit Class ModelBase
                 col.Add(tp.FitAsString)
             End If
             ' Parameters mapped to another quantity show the mapping instead of a start value.
-            If tp.MapTo = KineticsAffinityMapTo.MapNone Then
+            If tp.MapTo = PrmMapTo.Nada Then
                 col.Add(tp.StartValueExpression)
                 col.Add("")
             Else

@@ -12,8 +12,8 @@ Friend Class ModelControl
 
     Public Sub Display()
         Dim fitAccepted As Boolean = ModelFit.FitStatus = FitStatus.Accepted
-        ' Changes are allowed only in Review mode and only while the fit is not accepted.
-        Dim fitEditable As Boolean = ViewMode = ScreeningViewMode.Review AndAlso Not fitAccepted
+        ' Changes are allowed only in Edit mode and only while the fit is not accepted.
+        Dim fitEditable As Boolean = ViewMode = ScreeningViewMode.Edit AndAlso Not fitAccepted
         _modelComboBox.BeginUpdate()
         _modelComboBox.Items.Clear()
         Dim index As Integer = 1

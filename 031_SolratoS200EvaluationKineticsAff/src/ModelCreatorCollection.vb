@@ -49,7 +49,7 @@ Public Class ModelCreatorCollection
     ''' </summary>
     Private Sub ReadPreDefinedModels()
         Dim path As String = Me.GetType().Assembly.Location
-        path = path.Substring(0, path.LastIndexOf("\"))
+        path = System.IO.Path.GetDirectoryName(path)
         Dim dir As New DirectoryInfo(path)
         If dir.Exists Then
             For Each file As FileInfo In dir.GetFiles("Solrato.S200.Evaluation.KineticsAffinity.Models*")

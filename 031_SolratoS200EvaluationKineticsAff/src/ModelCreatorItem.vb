@@ -18,7 +18,7 @@ Public Class ModelCreatorItem
     Private _modelType As EnumsAndHelp.KineticsAffinityMode
     Private _preDefined As Boolean
     Private _modelDescripton As String
-    Private _mathModelType As Solrato.SolratoMath.MathModelType
+    Private _mathModelType As Solrato.Math.MathModelType
     Private _hashValue As String
 
 #End Region
@@ -53,9 +53,9 @@ Public Class ModelCreatorItem
         ' Modes other than Kinetics and Affinity keep the default MathModelType.
         Select Case _modelType
             Case EnumsAndHelp.KineticsAffinityMode.Kinetics
-                _mathModelType = SolratoMath.MathModelType.KineticFunction
+                _mathModelType = Solrato.Math.MathModelType.KineticFunction
             Case EnumsAndHelp.KineticsAffinityMode.Affinity
-                _mathModelType = SolratoMath.MathModelType.AffinityFunction
+                _mathModelType = Solrato.Math.MathModelType.AffinityFunction
         End Select
 
         model = Nothing
@@ -203,7 +203,7 @@ Public Class ModelCreatorItem
         End Get
     End Property
 
-    Friend ReadOnly Property MathModelType() As SolratoMath.MathModelType
+    Friend ReadOnly Property MathModelType() As Solrato.Math.MathModelType
         Get
             Return _mathModelType
         End Get

@@ -1,19 +1,19 @@
 Imports System
 Imports System.Text
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.S200.Evaluation.Shared
 Imports Syncfusion.Windows.Forms.Grid
 Imports Solrato.XmlManagement
 Imports Solrato.S200.SharedModules
 Imports Solrato.Windows.Forms
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Syncfusion.Windows.Forms
 
 Partial Friend Class ModelEditingDialog
     Inherits CloseableBaseForm
 
 #Region "Public methods and properties"
-    Friend Function DoModal(ByVal parent As System.Windows.Forms.Form, ByVal mode As EnumsAndHelp.KineticsAffinityMode, ByVal editingMode As EnumsAndHelp.ModelEditingMode, ByRef modelSection As XmlSection, ByVal asTemplate As Boolean, ByVal usedModelNames As Collections.Specialized.StringCollection) As System.Windows.Forms.DialogResult
+    Friend Function DoModal(ByVal parent As System.Windows.Forms.Form, ByVal mode As EnumsAndHelp.KineticsAffinityMode, ByVal editingMode As EnumsAndHelp.ModelEditingMode, ByRef modelSection As XmlSection, ByVal asTemplate As Boolean, ByVal usedModelNames As System.Collections.Specialized.StringCollection) As System.Windows.Forms.DialogResult
         ' Viewmode Variables
         _mode = mode
         ' A Nothing section means a new model is being created. On OK, the section passed in
@@ -117,7 +117,7 @@ Partial Friend Class ModelEditingDialog
             .ColWidths(4) = 55
             ' Column 4 is a check box. UpdateParameters stores "1" for a checked cell and "0"
             ' for an unchecked one.
-            _parameterGridWrapper.SetColumnCellType(4, GridCellType.CheckBox)
+            _parameterGridWrapper.SetColumnCellType(4, GridCellType.checkBoxCell)
             .ColStyles(4).HorizontalAlignment = GridHorizontalAlignment.Center
             .Item(0, 5).Text = "Description"
             .ColWidths(5) = 200
@@ -186,7 +186,7 @@ Partial Friend Class ModelEditingDialog
         For Each item In _parameters
             gcb(row, 1).Text = item.Name
             gcb(row, 2).Text = item.FitAsString
-            If item.MapTo = EnumsAndHelp.KineticsAffinityMapTo.InitialValue Then
+            If item.MapTo = EnumsAndHelp.PrmMapTo.Nada Then
                 gcb(row, 3).Text = item.StartValueExpression
             Else
                 gcb(row, 3).Text = item.MapToAsString
@@ -736,7 +736,7 @@ Partial Friend Class ModelEditingDialog
             _formulaTextBox.Focus()
             Return False
         ElseIf _formulaTextBox.Text.IndexOf("=") >= 0 Then
-            If Not SolratoMath.SyntaxCheck.SyntaxCheckODE(_formulaTextBox.Text, parameters, errorMessage) Then
+            If Not Solrato.Math.SyntaxCheck.SyntaxCheckODE(_formulaTextBox.Text, parameters, errorMessage) Then
                 Util.EvalMessageBox("Failed to compile model: " & errorMessage, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End If

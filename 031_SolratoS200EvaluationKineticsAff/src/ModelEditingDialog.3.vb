@@ -1,6 +1,6 @@
 Option Explicit On 
 
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.Math.ExpressionEvaluator
 Imports Solrato.S200.Evaluation.Shared
 Imports Syncfusion.Windows.Forms.Grid
@@ -19,48 +19,48 @@ Partial Friend Class ModelEditingDialog
   Private Function SaveAsXML() As Solrato.XmlManagement.XmlSection
     Dim xmoddoc As New System.Xml.XmlDocument
     Dim xmodel As Solrato.XmlManagement.XmlSection
-    xmodel = Util.CreateSection(XmodelCEle, xmoddoc)
-    xmodel.AddAttribute(NameAtt, _modelNameTextBox.Text.Trim)
-    xmodel.AddAttribute(TypeAtt, _mode.ToString)
-    xmodel.AddAttribute(EditModeAttr, _editingMode.ToString)
-    xmodel.AddChildNode(ModelVersion, "1")
-    xmodel.AddChildNode(DescriptionCEle, _descriptionTextBox.Text.Trim)
+    xmodel = Util.CreateSection(SECTION_MODEL, xmoddoc)
+    xmodel.AddAttribute(ATTRIBUTE_NAME, _modelNameTextBox.Text.Trim)
+    xmodel.AddAttribute(ATTRIBUTE_TYPE, _mode.ToString)
+    xmodel.AddAttribute(ATTRIBUTE_EDIT_MODE, _editingMode.ToString)
+    xmodel.AddChildNode(SECTION_VERSION, "1")
+    xmodel.AddChildNode(NODE_DESCRIPTION, _descriptionTextBox.Text.Trim)
     If _editingMode = EnumsAndHelp.ModelEditingMode.Equation Then
-      xmodel.AddChildNode(ExpressionCEle, _formulaTextBox.Text.Trim)
+      xmodel.AddChildNode(NODE_EXPRESSION, _formulaTextBox.Text.Trim)
     End If
     If _editingMode = EnumsAndHelp.ModelEditingMode.Interaction Then
       ' _expression is assigned only by VerifyInteractionModel after the ODE passes the syntax
       ' check, so this writes the last verified expression, not one built from the current
       ' control contents.
-      xmodel.AddChildNode(ExpressionCEle, _expression)
+      xmodel.AddChildNode(NODE_EXPRESSION, _expression)
     End If
     If _editingMode = EnumsAndHelp.ModelEditingMode.Interaction Then
       ' verified model
-      xmodel.AddChildNode(XExpressionTypeCele, MathModelType.matStandalone.ToString) ' kinetic model is always standalone
+      xmodel.AddChildNode(NODE_EXPRESSION_TYPE, MathModelType.matStandalone.ToString) ' kinetic model is always standalone
     End If
     If _editingMode = EnumsAndHelp.ModelEditingMode.Equation Then
-      ' The formula type is chosen by where the first '=' falls relative to PositionFirst. Past
-      ' it the formula is saved as standalone, otherwise as a calibration curve.
-      If _formulaTextBox.Text.IndexOf("=") > PositionFirst Then
+      ' A formula with an '=' (rate equations, as VerifyEquationModel checks it) is saved as
+      ' standalone, otherwise as a calibration curve.
+      If _formulaTextBox.Text.IndexOf("=") > -1 Then
         ' differential equation
-        xmodel.AddChildNode(XExpressionTypeCele, SolratoMath.MathModelType.matStandalone.ToString)
+        xmodel.AddChildNode(NODE_EXPRESSION_TYPE, Solrato.Math.MathModelType.matStandalone.ToString)
       Else
         ' non differential equation
-        xmodel.AddChildNode(XExpressionTypeCele, SolratoMath.MathModelType.matCalibrationCurve.ToString)
+        xmodel.AddChildNode(NODE_EXPRESSION_TYPE, Solrato.Math.MathModelType.matCalibrationCurve.ToString)
       End If
     End If
     ' Only Kinetics and Affinity write an independent variable element. Any other mode saves
     ' none.
     Select Case _mode
       Case Solrato.S200.Evaluation.KineticsAffinity.EnumsAndHelp.KineticsAffinityMode.Kinetics
-        xmodel.AddChildNode(VarChildCEle, "t")
+        xmodel.AddChildNode(NODE_VARIABLE, "t")
       Case Solrato.S200.Evaluation.KineticsAffinity.EnumsAndHelp.KineticsAffinityMode.Affinity
-        xmodel.AddChildNode(VarChildCEle, "Conc")
+        xmodel.AddChildNode(NODE_VARIABLE, "Conc")
     End Select
     If _editingMode = EnumsAndHelp.ModelEditingMode.Interaction Then
       ' fill components section
       Dim xcomp As Solrato.XmlManagement.XmlSection
-      xcomp = Util.CreateSection(ComponentsCEle, xmoddoc)
+      xcomp = Util.CreateSection(NODE_COMPONENTS, xmoddoc)
       ' Ligands and analytes never appear as components; a complex is listed only while
       ' GeneratesResponse is set.
       For Each reactant As ReactantItem In _reactants
@@ -68,7 +68,7 @@ Partial Friend Class ModelEditingDialog
           ' only complex will generate response
           Dim complex As ComplexItem = CType(reactant, ComplexItem)
           If complex.GeneratesResponse Then
-            xcomp.AddChildNode(ComponentCEle, complex.Name)
+            xcomp.AddChildNode(NODE_COMPONENT, complex.Name)
           End If
         End If
       Next
@@ -76,12 +76,12 @@ Partial Friend Class ModelEditingDialog
       ' interactions
       Dim xinteractions As Solrato.XmlManagement.XmlSection
       Dim xinteraction As Solrato.XmlManagement.XmlSection
-      xinteractions = Util.CreateSection(InteractionsCEle, xmoddoc)
+      xinteractions = Util.CreateSection(SECTION_INTERACTIONS, xmoddoc)
       Dim i As Integer = 0
       For Each interaction As InteractionItem In _interactions
         ' Element names carry the list index, for example Interaction0, Interaction1, so each
         ' child name is unique and the saved order follows _interactions.
-        xinteraction = Util.CreateSection(InteractionCEle & i.ToString, xmoddoc)
+        xinteraction = Util.CreateSection(SECTION_INTERACTION & i.ToString, xmoddoc)
         interaction.SaveAsXML(xinteraction)
         xinteractions.AddChildSection(xinteraction)
         i += 1
@@ -90,18 +90,18 @@ Partial Friend Class ModelEditingDialog
       ' reactants
       Dim xreactants As Solrato.XmlManagement.XmlSection
       Dim xreactant As Solrato.XmlManagement.XmlSection
-      xreactants = Util.CreateSection(ReactantsCEle, xmoddoc)
+      xreactants = Util.CreateSection(SECTION_REACTANTS, xmoddoc)
       i = 0
       For Each reactant As ReactantItem In _reactants
-        xreactant = Util.CreateSection(ReactantCEle & i.ToString, xmoddoc)
+        xreactant = Util.CreateSection(SECTION_REACTANT & i.ToString, xmoddoc)
         ' LigandItem is tested before AnalyteItem, and every other reactant type is tagged as a
         ' complex. The type attribute is added before the item writes its own content.
         If TypeOf reactant Is LigandItem Then
-          xreactant.AddAttribute(TypeAtt, _LIGAND)
+          xreactant.AddAttribute(ATTRIBUTE_TYPE, _LIGAND)
         ElseIf TypeOf reactant Is AnalyteItem Then
-          xreactant.AddAttribute(TypeAtt, _ANALYTE)
+          xreactant.AddAttribute(ATTRIBUTE_TYPE, _ANALYTE)
         Else
-          xreactant.AddAttribute(TypeAtt, _COMPLEX)
+          xreactant.AddAttribute(ATTRIBUTE_TYPE, _COMPLEX)
         End If
         reactant.SaveAsXML(xreactant)
         xreactants.AddChildSection(xreactant)
@@ -113,19 +113,19 @@ Partial Friend Class ModelEditingDialog
       Dim xartefact As Solrato.XmlManagement.XmlSection
       ' The artefacts section is always written, even when empty. An artefact that is Nothing
       ' (unchecked or not yet validated) is left out.
-      xartefacts = Util.CreateSection(ArtefactsCEle, xmoddoc)
+      xartefacts = Util.CreateSection(SECTION_ARTEFACTS, xmoddoc)
       If Not _bulk1 Is Nothing Then
-        xartefact = Util.CreateSection(Bulk1CEle, xmoddoc)
+        xartefact = Util.CreateSection(SECTION_ARTEFACTS_BULK1, xmoddoc)
         _bulk1.SaveAsXML(xartefact)
         xartefacts.AddChildSection(xartefact)
       End If
       If Not _bulk2 Is Nothing Then
-        xartefact = Util.CreateSection(Bulk2CEle, xmoddoc)
+        xartefact = Util.CreateSection(SECTION_ARTEFACTS_BULK2, xmoddoc)
         _bulk2.SaveAsXML(xartefact)
         xartefacts.AddChildSection(xartefact)
       End If
       If Not _drift Is Nothing Then
-        xartefact = Util.CreateSection(DriftCEle, xmoddoc)
+        xartefact = Util.CreateSection(SECTION_ARTEFACTS_DRIFT, xmoddoc)
         _drift.SaveAsXML(xartefact)
         xartefacts.AddChildSection(xartefact)
       End If

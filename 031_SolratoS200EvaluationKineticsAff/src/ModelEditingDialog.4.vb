@@ -1,7 +1,7 @@
 Imports Solrato.Windows.Forms
 Imports Solrato.S200.SharedModules
 Imports Solrato.S200.Evaluation.Shared
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 
 Partial Friend Class ModelEditingDialog
     Inherits CloseableBaseForm
@@ -305,7 +305,7 @@ Partial Friend Class ModelEditingDialog
     ''' later calls no longer ask and create the parameter directly. A No leaves the flag unset,
     ''' so the question is asked again next time.
     ''' </summary>
-    Private Function AutoCreateNewVar(ByVal name As String, ByVal fit As SolratoMath.ParameterFit, _
+    Private Function AutoCreateNewVar(ByVal name As String, ByVal fit As Solrato.Math.ParameterFit, _
        ByVal positive As Boolean, ByVal startValue As String, ByVal description As String) As Boolean
         Dim param As TemplateParameterItem
         Dim isValidName As Boolean
@@ -341,7 +341,7 @@ Partial Friend Class ModelEditingDialog
         ElseIf _mode = EnumsAndHelp.KineticsAffinityMode.Kinetics Then
             If _editingMode = EnumsAndHelp.ModelEditingMode.Equation Then
                 helpTopic = EnumsAndHelp.HelpTopic.EditEquationModelKinetics
-            ElseIf _editingMode = EnumsAndHelp.ModelEditingMode.InteractionModeling Then
+            ElseIf _editingMode = EnumsAndHelp.ModelEditingMode.Interaction Then
                 helpTopic = EnumsAndHelp.HelpTopic.EditInteractionModel
             End If
         End If

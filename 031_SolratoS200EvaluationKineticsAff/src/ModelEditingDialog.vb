@@ -2,7 +2,7 @@ Imports Solrato.S200.SharedModules.DataTypes
 
 Imports Syncfusion.Windows.Forms.Grid
 Imports System.Collections
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Syncfusion.Grid
 Imports Solrato.Windows.Forms.InputControls
 Imports System.Windows.Forms

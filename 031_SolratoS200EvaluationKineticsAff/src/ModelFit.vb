@@ -255,11 +255,11 @@ Public Class ModelFit
         ' With no method, the model is the default for the mode, created by display name.
         ' GetDefaultModel gives Nothing for modes it does not list, such as Undefined.
         If methodSection Is Nothing Then
-            defaultModel = CreateModelFromDisplayName(_mode, GetDefaultModel(_mode))
+            defaultModel = KineticsAffinity.CreateModelFromDisplayName(_mode, GetDefaultModel(_mode))
 
         Else
             'add the previously used model
-            defaultModel = CreateModelFromModelSection(methodSection.GetSection("Model"))
+            defaultModel = KineticsAffinity.CreateModelFromModelSection(methodSection.GetSection("Model"))
         End If
 
         _models = New List(Of ModelBaseExtended)(New ModelBaseExtended() {New ModelBaseExtended(defaultModel)})
@@ -1784,7 +1784,7 @@ Public Class ModelFit
         If KD.HasValue AndAlso KD.Value > 0 Then
             ' t 1/2 = ln 2 / kd. Example: kd = 1e-3 gives about 693. A kd of zero or below
             ' gives ParameterNotAvailable instead of an infinite or negative value.
-            Return New ParameterResult(Math.Log(2) / KD.Value, PrmFormat.Exponential)
+            Return New ParameterResult(System.Math.Log(2) / KD.Value, PrmFormat.Exponential)
         Else
             Return New ParameterResult(ParameterResultStatus.ParameterNotAvailable)
         End If
@@ -1885,7 +1885,7 @@ Public Class ModelFit
                 createdModel = New ModelKineticsUserDefined(modelName)
 
             Case Else
-                createdModel = ModelCreators.CreateModelFromClassName(className)
+                createdModel = KineticsAffinity.ModelCreators.CreateModelFromClassName(className)
         End Select
 
         Dim affinityModel = TryCast(createdModel, ModelAffinity)

@@ -6,7 +6,7 @@ Imports System.Xml
 Imports Solrato.XmlManagement
 Imports Solrato.Data.EvaluationDataManagement
 Imports Solrato.S200.Evaluation.EvaluationManagement
-Imports Solrato.S200.SharedModules.ExportToExcel
+Imports Solrato.X100.SharedModules.ExportToExcel
 Imports Solrato.S200.Evaluation.Shared
 
 ''' <summary>
@@ -104,7 +104,7 @@ Friend Class ModelFitCollection
     End Sub
 
     Public Sub New(ByVal section As XmlSection, ByVal names As ItemAndEvaluationName, ByVal columnDefinitionList As ColumnDefinitionList,
-                   ByVal adjustmentSettings As IAdjustmentSettings, ByVal reader As IO.BinaryReader, ByVal dataReader As DataReader)
+                   ByVal adjustmentSettings As IAdjustmentSettings, ByVal reader As System.IO.BinaryReader, ByVal dataReader As DataReader)
 
         With section
             _sortHandler = New ModelFitComparer(.GetSection(_SORT_HANDLER_SECTION), columnDefinitionList)
@@ -242,7 +242,7 @@ Friend Class ModelFitCollection
 
 #Region "Save XML"
 
-    Public Sub Save(ByVal section As XmlSection, ByVal writer As IO.BinaryWriter)
+    Public Sub Save(ByVal section As XmlSection, ByVal writer As System.IO.BinaryWriter)
         Dim xmlDoc As XmlDocument = section.Document
 
         Dim thisSection As XmlSection = Util.CreateSection(_SORT_HANDLER_SECTION, xmlDoc)

@@ -1,6 +1,6 @@
-Imports Solrato.SolratoMath
-Imports Solrato.SolratoMath.CurveMath
-Imports Solrato.SolratoMath.ModelFit
+Imports Solrato.Math
+Imports Solrato.Math.CurveMathUtil
+Imports Solrato.Math.ModelFit
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.Collections.Generic
@@ -356,7 +356,7 @@ Public MustInherit Class ModelKinetics
 
 #Region " Fit()"
     Protected Friend Overrides Function Fit(ByVal fitModel As IFitModelView, ByRef message As String) As Boolean
-        Dim mathModel As ModelFit.ModelBase = Nothing
+        Dim mathModel As Solrato.Math.ModelFit.ModelBase = Nothing
         Dim subset As SampleSubSetItem
         Dim fitPar As FittedParameterItem
         Dim curveItem As KinCurveItem
@@ -424,7 +424,7 @@ Public MustInherit Class ModelKinetics
             Try
                 mathModel.BeginFit()
             Catch ex As SolratoMathException
-                Select Case ex.ExceptionType
+                Select Case ex.Type
                     ' Too many parameters or curves is reported through message and returns
                     ' False. Any other math error is thrown again and handled by the outer
                     ' Catch.
@@ -501,7 +501,7 @@ Public MustInherit Class ModelKinetics
                         System.Threading.Thread.Sleep(100)
                     Loop
                 Catch bmex As SolratoMathException
-                    If bmex.ExceptionType = SolratoMathExceptionType.SearchMatrixError Then
+                    If bmex.Type = SolratoMathExceptionType.FloatingPointException Then
                         message = "Calculating fit failed due to a math error." + ControlChars.NewLine + "Please check initial values for parameters."
                         _fitSuccessful = False
                     Else
@@ -585,7 +585,7 @@ Public MustInherit Class ModelKinetics
     ''' Expression and ODE curves are drawn from the model's chart expression. RIODE curves come
     ''' from the segmented expression.
     ''' </summary>
-    Private Sub DrawCurvesInChart(ByVal chart As KinChartControl, ByVal mathModel As ModelFit.ModelBase)
+    Private Sub DrawCurvesInChart(ByVal chart As KinChartControl, ByVal mathModel As Solrato.Math.ModelFit.ModelBase)
 
         'For the OnLine fit podel there is not chart in the fit control
         If chart Is Nothing Then Return
@@ -1100,7 +1100,7 @@ Public MustInherit Class ModelKinetics
                             ' format for the column.
                             Dim templateParameter As TemplateParameterItem = CType(.Item(0, col).Tag, TemplateParameterItem)
 
-                            .Item(1, col).Text = par.Format(templateParameter.Format)
+                            .Item(1, col).Text = par.FormattedValue(templateParameter.Format)
                             .Item(1, col).Tag = par.Value
 
                             Select Case EvaluationItemBase.FitStatistics
@@ -1163,7 +1163,7 @@ Public MustInherit Class ModelKinetics
                                 par = GetParameter(s, cycle, paraName)
                                 Dim templateParameter As TemplateParameterItem = CType(.Item(0, col).Tag, TemplateParameterItem)
                                 ' Text is appended to cells that were cleared at the start.
-                                .Item(row + injections, col).Text += par.Format(templateParameter.Format)
+                                .Item(row + injections, col).Text += par.FormattedValue(templateParameter.Format)
                                 .Item(row + injections, col).Tag = par.Value
                                 If t.IsLocal OrElse t.IsGlobal Then
                                     Select Case EvaluationItemBase.FitStatistics
@@ -1299,7 +1299,7 @@ Public MustInherit Class ModelKinetics
                     Next
                     If add Then
                         value = expressionEval.EvaluateNumber(report.Definition)
-                        .Item(1, col).Text = report.Format(value)
+                        .Item(1, col).Text = report.FormatValue(value)
                         .Item(1, col).Tag = value
                     End If
                     col = col + 1
@@ -1398,7 +1398,7 @@ Public MustInherit Class ModelKinetics
                                         expressionEval.SetVariableValue(parameterName, par.Value)
                                     Next
                                     value = expressionEval.EvaluateNumber(report.Definition)
-                                    .Item(row + injection - 1, col).Text = report.Format(value)
+                                    .Item(row + injection - 1, col).Text = report.FormatValue(value)
                                     .Item(row + injection - 1, col).Tag = value
                                 Next
                                 ' The curve takes as many rows as the report that needs the
@@ -1406,7 +1406,7 @@ Public MustInherit Class ModelKinetics
                                 injections = System.Math.Max(injections, c.NoInjections)
                             ElseIf l_list.Count >= 1 Then
                                 value = expressionEval.EvaluateNumber(report.Definition)
-                                .Item(row, col).Text = report.Format(value)
+                                .Item(row, col).Text = report.FormatValue(value)
                                 .Item(row, col).Tag = value
                                 injections = System.Math.Max(injections, 1)
                             End If

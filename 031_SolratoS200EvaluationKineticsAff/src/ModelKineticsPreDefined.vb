@@ -1,6 +1,6 @@
 Imports System.IO
 Imports Solrato.XmlManagement
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 
 ''' <summary>
 ''' Predefined kinetic model that expands its single Rmax into one Rmax_n per sample subset,
@@ -185,7 +185,7 @@ Public MustInherit Class ModelKineticsPreDefined
 						Catch ex As SolratoMathException
 							' Only a singular matrix makes the result unavailable; other math
 							' errors propagate.
-							If ex.ExceptionType = SolratoMathExceptionType.Exception_SingularMatrix Then
+							If ex.Type = SolratoMathExceptionType.FloatingPointException Then
 								Return False
 							Else
 								Throw
@@ -266,7 +266,7 @@ Finished:
 					Try
 						squaredResidualSum = CalculateSquaredResidualSum()
 					Catch ex As SolratoMathException
-						If ex.ExceptionType = SolratoMathExceptionType.Exception_SingularMatrix Then
+						If ex.Type = SolratoMathExceptionType.FloatingPointException Then
 							Return False
 						Else
 							Throw
@@ -318,7 +318,7 @@ Finished:
 			subSet = _curveSet.GetSubset(subSetIndex)
 			For Each cycleName As String In subSet.SortedIncludedCycleNames
 				subSet.GetCurve(cycleName).GetDoubleArrays(True, t, RU)
-				ruTemplate = SolratoMath.CurveMath.CurveCalculateRIODE(GetRIODEExpression(subSetIndex, cycleName), t)
+				ruTemplate = Solrato.Math.CurveMathUtil.CurveCalculateRIODE(GetRIODEExpression(subSetIndex, cycleName), t)
 				For i As Integer = 0 To t.Length - 1
 					result += (RU(i) - ruTemplate(i)) ^ 2
 				Next

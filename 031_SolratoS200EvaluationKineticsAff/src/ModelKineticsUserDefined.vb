@@ -47,7 +47,7 @@ Public Class ModelKineticsUserDefined
 		End If
 
 		' This model type is refused if any included curve has more than one injection.
-		If _modelType = Solrato.SolratoMath.MathModelType.Kinetics_single_cycle_model Then
+		If _modelType = Solrato.Math.MathModelType.Kinetics_single_cycle_model Then
 			For Each curve As KinCurveItem In _curveSet.IncludedCurves
 				If curve.NoInjections > 1 Then
 					message = "The model does not support single-cycle kinetics."

@@ -16,11 +16,8 @@ Public Class ParallelFit
 
     Private Shared ReadOnly Property PhysicalCoreCount() As Integer
         Get
-            ' Win32_Processor has one instance per processor socket, so the counts are added up,
-            ' e.g. two sockets of 4 cores give 8.
-            Dim result As IEnumerable(Of ManagementBaseObject) = New ManagementObjectSearcher("Select * from Win32_Processor").[Get]().Cast(Of ManagementBaseObject)()
-            Dim count As Integer = result.Sum(Function(item) Integer.Parse(item("NumberOfCores").ToString()))
-            Return count
+            ' There is no WMI here: the processor count of the runtime plays the core count.
+            Return Environment.ProcessorCount
         End Get
     End Property
 
@@ -46,7 +43,7 @@ Public Class ParallelFit
         Dim arguments As New List(Of ParallelFitArgument)
         ' One thread per model up to the core count, e.g. 3 models on 8 cores start 3 threads;
         ' with no models none start.
-        For i = 0 To Math.Min(_queue.Count, ParallelFit.PhysicalCoreCount) - 1
+        For i = 0 To System.Math.Min(_queue.Count, ParallelFit.PhysicalCoreCount) - 1
             Dim workerThread As New Thread(New ParameterizedThreadStart(AddressOf ThreadMethod))
             Dim argument = New ParallelFitArgument()
             threads.Add(workerThread)

@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 Imports System.Windows.Forms
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.ChartAdvanced
 Imports Solrato.EvaluationFramework
 
@@ -10,7 +10,7 @@ Imports Solrato.EvaluationFramework
 Public Class ParallelFitView
     Implements IFitView
 
-    Public ReadOnly Property Chart() As KinChartControl
+    Public ReadOnly Property Chart() As KinChartControl Implements IFitView.Chart
         Get
             Return Nothing
         End Get
@@ -20,7 +20,7 @@ Public Class ParallelFitView
         Return Nothing
     End Function
 
-    Public ReadOnly Property IsVisible() As Boolean
+    Public ReadOnly Property IsVisible() As Boolean Implements IFitView.IsVisible
         Get
             Return False
         End Get

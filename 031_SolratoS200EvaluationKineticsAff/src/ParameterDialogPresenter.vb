@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.ComponentModel
 
 Imports Solrato.S200.Evaluation.KineticsAffinity.Extensions.CurveSetItemExtension
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 
 ''' <summary>
 ''' Chooses the parameter dialog by model kind and fills the model combo boxes.

@@ -2,8 +2,8 @@ Option Explicit On
 Option Strict On
 
 Imports System.Collections.Generic
-Imports Solrato.S200.SharedModules.Grid
-Imports Solrato.SolratoMath
+Imports Solrato.X100.SharedModules.Grid
+Imports Solrato.Math
 Imports Solrato.ExceptionManagement
 Imports Solrato.Windows.Forms
 Imports Solrato.S200.Evaluation.[Shared]
@@ -241,7 +241,7 @@ Friend Class ParameterFitDialog
             Else
                 emptyInitialValueIsPermitted = False
             End If
-            If Not emptyInitialValueIsPermitted AndAlso Not CurveMath.CurveCalcCharSyntaxCheck(initialValueExpression) Then
+            If Not emptyInitialValueIsPermitted AndAlso Not CurveMathUtil.CurveCalcCharSyntaxCheck(initialValueExpression) Then
                 Util.EvalMessageBox("Invalid initial value", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 _grid.Focus()
                 _grid.CurrentCell.MoveTo(row, _COL_INIT_VAL)

@@ -1,6 +1,6 @@
 Imports Solrato.Windows.Forms
 Imports Solrato.S200.Evaluation.Shared
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 
 ''' <summary>
 ''' Modal editor for one template parameter. The layout depends on the mode, and the caller's item
@@ -63,7 +63,7 @@ Friend Class ParameterSettingsDialog
         _descriptionTextBox.Text = parameter.description
 
         'Set the radiobutton state
-        If parameter.MapTo = PrmMapTo.Value Then
+        If parameter.MapTo = PrmMapTo.Nada Then
             ' This comes after both inputs are filled because checking a radio button runs the
             ' handler that blanks the unused input. Choosing Value leaves _attachToCombo at index
             ' -1, which the OK branch reads as value mode.
@@ -139,7 +139,7 @@ Friend Class ParameterSettingsDialog
         Dim maptoValue As PrmMapTo
         ' Value is left out because the Value radio button stands for it.
         For Each maptoValue In System.Enum.GetValues(GetType(PrmMapTo))
-            If maptoValue <> PrmMapTo.Value Then
+            If maptoValue <> PrmMapTo.Nada Then
                 _attachToCombo.Items.Add(MapToToString(maptoValue))
             End If
         Next
@@ -216,7 +216,7 @@ Friend Class ParameterSettingsDialog
         Dim initialValue As String = initialCombo.Text.Trim
         'Only a syntax test is done on the curve choicebox
         If Not initialValue = "" Then
-            If Not CurveMath.CurveCalcCharSyntaxCheck(initialValue) Then
+            If Not CurveMathUtil.CurveCalcCharSyntaxCheck(initialValue) Then
                 EvalMessageBox("Invalid initial value", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 initialCombo.SelectAll()
                 initialCombo.Focus()

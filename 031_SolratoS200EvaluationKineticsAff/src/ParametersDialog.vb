@@ -1,8 +1,8 @@
 Imports Solrato.S200.Evaluation.Shared
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Syncfusion.Windows.Forms.Grid
 Imports Solrato.Windows.Forms
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 
 ''' <summary>
 ''' Lists one column per fitted parameter and one row per curve (kinetics) or per subset

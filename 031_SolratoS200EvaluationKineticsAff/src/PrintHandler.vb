@@ -3,8 +3,8 @@ Imports System.Drawing.Imaging
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.Evaluation.Shared
 Imports Solrato.S200.SharedModules
-Imports Solrato.S200.SharedModules.BChart5
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.Data.DataManagementBase.BChart5
+Imports Solrato.X100.SharedModules.Grid
 Imports Solrato.Windows.Forms.ReportControl
 Imports log4net
 
@@ -148,7 +148,7 @@ Friend Module PrintHandler
                     add.Invoke(_PRINT_KINETICS_PAGE_1, classDisplayName + ": " + name + " Page1 Index" + fitindex.ToString(), PrintInclusionStatus.InclusiveNoSelect)
                     ' The QC page is added only when the fit has QC, is not a statistics
                     ' model, and quality control display is switched on.
-                    If fit.HasQC AndAlso fit.SolratoMathModelType <> SolratoMath.MathModelType.Statistics AndAlso EvaluationManager.ShowQualityControl Then
+                    If fit.HasQC AndAlso fit.SolratoMathModelType <> Solrato.Math.MathModelType.Statistics AndAlso EvaluationManager.ShowQualityControl Then
                         add.Invoke(_PRINT_KINETICS_PAGE_2, classDisplayName + ": " + name + " Page2 Index" + fitindex.ToString(), PrintInclusionStatus.InclusiveNoSelect)
                     End If
 
@@ -368,7 +368,7 @@ Friend Module PrintHandler
                 For Each fit As ModelFit In filteredFits
                     ' An accepted fit contributes only its chosen model base. Any other status
                     ' contributes every model base, each with its own pages.
-                    For Each sp As Solrato.S200.Evaluation.EvaluationManagement.ModelBase In If(fit.FitStatus = FitStatus.Accepted, {fit.ModelBase}, fit.AllModelBase.ToArray())
+                    For Each sp As ModelBase In If(fit.FitStatus = FitStatus.Accepted, {fit.ModelBase}, fit.AllModelBase.ToArray())
                         ' fitindex counts model bases, not fits. It must match the order of
                         ' bases and curves, because PrintDetails looks both up by this index.
                         Dim indexHeader As String = " Index" & fitindex.ToString()
@@ -407,7 +407,7 @@ Friend Module PrintHandler
 
                 Dim fitindex As Integer = 0
                 For Each fit As ModelFit In filteredFits
-                    For Each sp As Solrato.S200.Evaluation.EvaluationManagement.ModelBase In If(fit.FitStatus = FitStatus.Accepted, {fit.ModelBase}, fit.AllModelBase.ToArray())
+                    For Each sp As ModelBase In If(fit.FitStatus = FitStatus.Accepted, {fit.ModelBase}, fit.AllModelBase.ToArray())
                         ' In kinetic screens every model base is expected to be a
                         ' ModelKinetics. DirectCast throws otherwise.
                         Dim indexModelkint As ModelKinetics = DirectCast(sp, ModelKinetics)
@@ -633,7 +633,7 @@ Friend Module PrintHandler
         Dim metafileHeight As Integer = e.GetColumnVariableProperty(variableName, VariableProperties.MetafileHeight)
         ' A large grid is split into several metafiles of the template size, one table row
         ' each.
-        Dim mfl As ArrayList = GridWrapper.CreateMetafiles(grid, metafileWidth, metafileHeight)
+        Dim mfl As ArrayList = New GridWrapper(grid).CreateMetafiles(metafileWidth, metafileHeight)
         Dim metafileIndex As Integer = 0
         For Each m As Metafile In mfl
             Dim currentRow As TableRowItem = e.TableRows.AddTableRow()

@@ -2,7 +2,7 @@ Imports System.Xml
 Imports Solrato.UserApplication
 Imports Solrato.LogManagement
 Imports Solrato.XmlManagement
-Imports Solrato.SolratoMath.Statistics
+Imports Solrato.Math.Statistics
 Imports Solrato.S200.SharedModules.Controls.KinKitLimits
 
 ''' <summary>
@@ -49,11 +49,11 @@ Public Class QualityControl
 #End Region
 
 #Region "private variables "
-    Private _fit As Solrato.Math.ModelKineticsPreDefined
+    Private _fit As ModelKineticsPreDefined
     Private _mode As EnumsAndHelp.KineticsMode
 
     Private _uValue As Double
-    Private _uValueDirection As KineticsAffinity.UValueDirection
+    Private _uValueDirection As UValueDirection
     Private _typicalSignal As Double
 
     Private _responseLevels As List(Of Double)
@@ -77,9 +77,9 @@ Public Class QualityControl
 #End Region
 
 #Region " Testing "
-    Public Sub Test(ByVal fit As Solrato.Math.ModelKineticsPreDefined)
+    Public Sub Test(ByVal fit As ModelKineticsPreDefined)
         ' Parameters are read from the copy, while the curves are the caller's CurveSet object.
-        _fit = CType(fit.Clone, Solrato.Math.ModelKineticsPreDefined)
+        _fit = CType(fit.Clone, ModelKineticsPreDefined)
         _fit.CurveSet = fit.CurveSet
         _responseLevels = New List(Of Double)
 
@@ -215,7 +215,7 @@ Public Class QualityControl
                             _responseLevels.Add(1)
                         Else
                             ReDim Preserve yReduced(j - 1)
-                            _responseLevels.Add(yReduced.Average + yReduced.Median)
+                            _responseLevels.Add(yReduced.Average + Median(yReduced))
                         End If
                 End Select
             Next
@@ -237,7 +237,7 @@ Public Class QualityControl
                     End If
                 Next
                 Dim arr As Double() = responseLevels.ToArray
-                _typicalSignal = arr.Average + arr.Median
+                _typicalSignal = arr.Average + Median(arr)
 
             Case EnumsAndHelp.KineticsMode.Titration
                 Dim arr As Double() = _responseLevels.ToArray
@@ -338,23 +338,23 @@ Public Class QualityControl
 
         ' interval starts at UValueStart, and each CalculateUValue call overwrites it. Each
         ' direction therefore starts from the previous direction's result, not from UValueStart.
-        For Each uDir As KineticsAffinity.UValueDirection In System.Enum.GetValues(GetType(KineticsAffinity.UValueDirection))
+        For Each uDir As UValueDirection In System.Enum.GetValues(GetType(UValueDirection))
             included.Clear()
             excluded.Clear()
             Select Case uDir
-                Case KineticsAffinity.UValueDirection.ka
+                Case UValueDirection.ka
                     included.Add("ka")
-                Case KineticsAffinity.UValueDirection.kd
+                Case UValueDirection.kd
                     included.Add("kd")
-                Case KineticsAffinity.UValueDirection.Rmax
+                Case UValueDirection.Rmax
                     included.AddRange(RmaxParameterNames())
-                Case KineticsAffinity.UValueDirection.kakd
+                Case UValueDirection.kakd
                     included.Add("ka")
                     excluded.Add("kd")
-                Case KineticsAffinity.UValueDirection.kaRmax
+                Case UValueDirection.kaRmax
                     included.Add("ka")
                     excluded.AddRange(RmaxParameterNames())
-                Case KineticsAffinity.UValueDirection.kdRmax
+                Case UValueDirection.kdRmax
                     included.Add("kd")
                     excluded.AddRange(RmaxParameterNames())
             End Select

@@ -133,9 +133,9 @@ Partial Class RankingScreeningControl
 
     End Sub
     Private WithEvents _tableScreeningControl As Solrato.S200.Evaluation.KineticsAffinity.TableScreeningControl
-    Private WithEvents _kdRankingPlot As KineticsAffinity.KDRankingPlotControl
-    Private WithEvents _kadkdRankingPlot As KineticsAffinity.KaKdChartUserControl
-    Private WithEvents _chartHeader As KineticsAffinity.HeaderControl
+    Private WithEvents _kdRankingPlot As KDRankingPlotControl
+    Private WithEvents _kadkdRankingPlot As KaKdChartUserControl
+    Private WithEvents _chartHeader As HeaderControl
     Private WithEvents _toolStrip As System.Windows.Forms.ToolStrip
     Private WithEvents _displaySettingsButton As System.Windows.Forms.ToolStripButton
     Private WithEvents _separatorPanel As System.Windows.Forms.Panel

@@ -50,7 +50,7 @@ Friend Module ModelEditHelp
     ''' The checker takes the position before the message, which is the reverse of this signature.
     ''' </summary>
     Friend Function ValidateExpr(ByVal expression As String, ByVal parameters As String, ByRef errorMessage As String, ByRef errorPosition As Integer) As Boolean
-        Return Solrato.SolratoMath.SyntaxCheck.SyntaxCheckExpression(expression, parameters, errorPosition, errorMessage)
+        Return Solrato.Math.SyntaxCheck.SyntaxCheckExpression(expression, parameters, errorPosition, errorMessage)
     End Function
 End Module
 

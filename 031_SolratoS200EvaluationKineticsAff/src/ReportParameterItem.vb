@@ -216,7 +216,7 @@ Public Class ReportParameterItem
 
     Friend ReadOnly Property FormatValue(ByVal prmValue As Double) As String
         Get
-            Return FormatParameterValue.fb(prmValue, _format)
+            Return FormatParameterValue.FormatValue(prmValue, _format)
         End Get
     End Property
 
@@ -256,28 +256,30 @@ End Class
 ' </summary>
 ' -----------------------------------------------------------------------------
 Friend Module FormatParameterValue
-    Friend Function fb(ByVal value As Double, ByVal format As EnumsAndHelp.PrmFormat) As String
+    Friend Function FormatValue(ByVal value As Double, ByVal format As EnumsAndHelp.PrmFormat) As String
         Select Case format
             Case EnumsAndHelp.PrmFormat.Fitted
                 ' Four significant digits; Unknown uses the same rule.
-                Return Solrato.S200.SharedModules.NumberFormatter.FormatToSignificantDigits(value, 4, Nothing)
+                Return Solrato.X100.SharedModules.NumberFormatter.FormatToSignificantDigits(value, 4, Nothing)
             Case EnumsAndHelp.PrmFormat.Exponential
                 ' Always two decimals in the mantissa, e.g. 12345 gives "1.23e+04" with the
                 ' current culture's decimal separator.
                 Return String.Format(NumberFormatInfo.CurrentInfo, "{0:0.00e+00}", value)
             Case EnumsAndHelp.PrmFormat.Response
-                Return NumberFormatter.FormatDecimals(value, 1, Nothing)
+                Return Solrato.X100.SharedModules.NumberFormatter.FormatDecimals(value, 1, Nothing)
             Case EnumsAndHelp.PrmFormat.StdErr
                 ' Standard errors get two significant digits.
-                Return Solrato.S200.SharedModules.NumberFormatter.FormatToSignificantDigits(value, 2, Nothing)
+                Return Solrato.X100.SharedModules.NumberFormatter.FormatToSignificantDigits(value, 2, Nothing)
+            Case EnumsAndHelp.PrmFormat.ThreeDecimal
+                Return Solrato.X100.SharedModules.NumberFormatter.FormatDecimals(value, 3, Nothing)
             Case EnumsAndHelp.PrmFormat.Time
-                Return NumberFormatter.FormatDecimals(value, 1, Nothing)
+                Return Solrato.X100.SharedModules.NumberFormatter.FormatDecimals(value, 1, Nothing)
             Case EnumsAndHelp.PrmFormat.User
                 ' Current culture, up to four significant digits, e.g. 12345.678 gives
                 ' "1.235E+04".
                 Return value.ToString("G4")
             Case EnumsAndHelp.PrmFormat.Unknown
-                Return Solrato.S200.SharedModules.NumberFormatter.FormatToSignificantDigits(value, 4, Nothing)
+                Return Solrato.X100.SharedModules.NumberFormatter.FormatToSignificantDigits(value, 4, Nothing)
         End Select
         ' Reached only for a value outside the listed formats.
         Return Nothing

@@ -1,5 +1,5 @@
 Imports Solrato.ExceptionManagement
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Syncfusion.Windows.Forms.Grid
 
 Public Class ResultAndParametersControl

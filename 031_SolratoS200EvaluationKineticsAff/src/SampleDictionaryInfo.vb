@@ -55,7 +55,7 @@ Friend Class SampleDictionaryInfo
 
         ' Names are grouped by curve type in this fixed order and sorted within each type.
         ' Names whose type is none of these three are left out of the result.
-        Dim curvetypes As CurveType() = New CurveType() {CurveType.ConcentrationSeries, CurveType.BaseLine, CurveType.ManualInjectionSeries}
+        Dim curvetypes As CurveType() = New CurveType() {Solrato.Data.EvaluationDataManagement.CurveType.ConcentrationSeries, Solrato.Data.EvaluationDataManagement.CurveType.BaseLine, Solrato.Data.EvaluationDataManagement.CurveType.ManualInjectionSeries}
 
         For Each curvetype As CurveType In curvetypes
             If ht.TryGetValue(curvetype, curveNameHt) Then
@@ -434,7 +434,7 @@ Friend Class SampleDictionaryInfo
         Dim curveTypesInQkeys As IEnumerable(Of CurveType) = qkeys.Select(Function(k) dataReader.GetCurveTypeFromCurveName(k.CurveName)).Distinct().ToArray()
         Dim curveType As CurveType? = Nothing
 
-        Dim curveTypesToTry As CurveType() = New CurveType() {CurveType.ConcentrationSeries, CurveType.BaseLine, CurveType.ManualInjectionSeries}
+        Dim curveTypesToTry As CurveType() = New CurveType() {Solrato.Data.EvaluationDataManagement.CurveType.ConcentrationSeries, Solrato.Data.EvaluationDataManagement.CurveType.BaseLine, Solrato.Data.EvaluationDataManagement.CurveType.ManualInjectionSeries}
 
         ' The first type found in this order wins and keys of the other types are left out, so
         ' the result only ever holds one curve type.

@@ -81,11 +81,11 @@ Friend Class SampleInjectionItem
 
         Dim concKeyword, mwKeyword As KeywordItem
         If index = 0 Then
-            concKeyword = curve.GetKeyword(KeywordType.BiaInjectionKeywords, injectionName)
+            concKeyword = curve.GetKeyword(KeywordType.SampleConc, injectionName)
         Else
             concKeyword = curve.GetKeyword(injectionName, "CONC", index)
         End If
-        mwKeyword = curve.GetKeyword(KeywordType.MaterialKeywords, injectionName)
+        mwKeyword = curve.GetKeyword(KeywordType.SampleMW, injectionName)
 
         Dim concStatus, conc2Status As CurveStatus
         ' First try the single-analyte keywords. On failure, fall back to the CONC1/MW1 and

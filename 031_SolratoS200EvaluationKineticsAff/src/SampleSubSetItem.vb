@@ -103,7 +103,7 @@ Public Class SampleSubSetItem : Inherits SubSetItem
 
   Friend Sub Init(ByVal key As SampleDictionaryKey, ByVal dataReader As DataReader, ByRef message As String)
     Dim keywordSampleName As String = ""
-    Init(key.CurveName)
+    MyBase.Init(key.CurveName)
     ' Blank groups from an earlier Init are disposed before the list is cleared.
     For Each blank As BlankSubSetItem In _blanks
       blank.Dispose()
@@ -197,7 +197,7 @@ Public Class SampleSubSetItem : Inherits SubSetItem
         Dim includedCurve As KinCurveItem = Nothing
         Dim smallestDifference As Double = Double.MaxValue
         For Each baseLineCurve As KinCurveItem In blank
-          Dim difference As Double = Math.Abs(CalculateCumulativeCycleNumber(dataReader, baseLineCurve) - averageCycleNumber)
+          Dim difference As Double = System.Math.Abs(CalculateCumulativeCycleNumber(dataReader, baseLineCurve) - averageCycleNumber)
           ' The strict comparison keeps the first blank on a tie. For example, with an average
           ' of 14.5, blanks at 10 and 16 differ by 4.5 and 1.5, so the blank at cycle 16 is
           ' included. If no sample curve is accepted by the group, no blank is included.

@@ -24,7 +24,7 @@ Partial Class ScreeningExportControl
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me._tableView = New Solrato.S200.Evaluation.Shared.SelectionViewUserControl
+        Me._tableView = New SelectionViewUserControl
         Me.SuspendLayout()
         '
         '_tableView
@@ -47,6 +47,6 @@ Partial Class ScreeningExportControl
         Me.ResumeLayout(False)
 
     End Sub
-    Private WithEvents _tableView As Solrato.S200.Evaluation.Shared.SelectionViewUserControl
+    Private WithEvents _tableView As SelectionViewUserControl
 
 End Class

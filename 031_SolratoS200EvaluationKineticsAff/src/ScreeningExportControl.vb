@@ -113,7 +113,7 @@ Public Class ScreeningExportControl
         section.AddChildSection(curveSetsSection)
     End Sub
 
-    Public Sub ExportToExcel(ByVal workSheet As Solrato.S200.SharedModules.ExportToExcel.ExcelWorkSheet)
+    Public Sub ExportToExcel(ByVal workSheet As Solrato.X100.SharedModules.ExportToExcel.ExcelWorkSheet)
         ' Export the grid data to excel.
         ExportTableToExcel(workSheet)
         ' One blank row separates the table from the details block.
@@ -283,11 +283,11 @@ Public Class ScreeningExportControl
 
         Dim sb As StringBuilder = ExportTableToStringBuilder(False)
 
-        Dim tableNode As XmlElement = Solrato.S200.SharedModules.Table2ExportXML.Table2XML(_TABLE_NAME, colNames, Nothing, sb.ToString)
+        Dim tableNode As XmlElement = Solrato.X100.SharedModules.Table2ExportXML.Table2XML(_TABLE_NAME, colNames, Nothing, sb.ToString)
         section.AddChildSection(Util.CreateSection(tableNode))
     End Sub
 
-    Private Sub ExportTableToExcel(ByVal workSheet As Solrato.S200.SharedModules.ExportToExcel.ExcelWorkSheet)
+    Private Sub ExportTableToExcel(ByVal workSheet As Solrato.X100.SharedModules.ExportToExcel.ExcelWorkSheet)
         workSheet.InsertTextRow(_TABLE_NAME)
 
         ' Row 0 is included to write the header row. The check-box mapping is skipped for it, so
@@ -365,14 +365,14 @@ Public Class ScreeningExportControl
         ' for the matching mode: affinity for response versus concentration, kinetics for
         ' sensorgrams. Any other plot type throws.
         Select Case thumbnailSettings.ThumbnailPlotType
-            Case ThumbnailPlotType.RespVsConc
+            Case Global.Solrato.S200.Evaluation.KineticsAffinity.ThumbnailPlotType.RespVsConc
                 If thumbnailSettings.RespVsConcScale.ShowFits AndAlso _
                         (isAffinity AndAlso modelFits.Any(Function(m) m.HasResults)) Then
                     thumbnailPlottype = "PWF"
                 Else
                     thumbnailPlottype = "PPF"
                 End If
-            Case ThumbnailPlotType.Sensorgram
+            Case Global.Solrato.S200.Evaluation.KineticsAffinity.ThumbnailPlotType.Sensorgram
                 If thumbnailSettings.SensorgramScale.ShowFits AndAlso _
                         (isAffinity = False AndAlso modelFits.Any(Function(m) m.HasResults)) Then
                     thumbnailPlottype = "SWF"
@@ -451,7 +451,7 @@ Public Class ScreeningExportControl
         Try
             ' CreateDirectory also returns an existing folder without error, so a repeated export
             ' reuses it. CreateFileName then adds " (n)" to avoid overwriting files.
-            Return IO.Directory.CreateDirectory(path)
+            Return System.IO.Directory.CreateDirectory(path)
         Catch uae As UnauthorizedAccessException
             Solrato.S200.Evaluation.Shared.Util.EvalMessageBox(owner, "Cannot create the export folder. You may not have the privileges to create a new folder in this location.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return Nothing
@@ -474,7 +474,7 @@ Public Class ScreeningExportControl
         ' Tries "name.ext", then "name (1).ext", "name (2).ext" and so on until a free name is
         ' found.
         Do
-            filename = IO.Path.Combine(path, currentBaseFileName + extension)
+            filename = System.IO.Path.Combine(path, currentBaseFileName + extension)
             If Not System.IO.File.Exists(filename) Then
                 Exit Do
             End If
@@ -493,7 +493,7 @@ Public Class ScreeningExportControl
         Dim output As StringBuilder = New StringBuilder
         For Each c As Char In input
             ' Each invalid character becomes one "_", so the length is unchanged.
-            If Not IO.Path.GetInvalidFileNameChars.Contains(c) Then
+            If Not System.IO.Path.GetInvalidFileNameChars.Contains(c) Then
                 output.Append(c)
             Else
                 output.Append("_")

@@ -4,7 +4,7 @@ Imports Solrato.ExceptionManagement
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.Evaluation.Shared
 Imports Solrato.S200.Evaluation.KineticsAffinity.EnumsAndHelp
-Imports Solrato.S200.SharedModules.ExportToExcel
+Imports Solrato.X100.SharedModules.ExportToExcel
 Imports Solrato.Windows.Forms.ReportControl
 Imports Solrato.XmlManagement
 Imports System.ComponentModel
@@ -21,7 +21,7 @@ Public MustInherit Class ScreeningItemBase
         ' Lambdas are used so the item name and evaluation file name are read at each use, not
         ' fixed at construction, and later renames are seen.
         _names = New ItemAndEvaluationName(Function() _name,
-                                           Function() IO.Path.GetFileNameWithoutExtension(_evaluationManager.OpenEvaluationFileName))
+                                           Function() System.IO.Path.GetFileNameWithoutExtension(_evaluationManager.OpenEvaluationFileName))
     End Sub
 
     Public ReadOnly Property Fits As List(Of ModelFit)
@@ -111,7 +111,7 @@ Public MustInherit Class ScreeningItemBase
         KinAffSettings.Initialize(_dataReader, False, Me.IsKineticSummary)
         ' PrintHandler.PrintGlobal is shared state and is replaced with a new copy of the
         ' manager's print variables on each Initialize.
-        PrintHandler.PrintGlobal = New PrintGlobalVariables(_evaluationManager.PrintGlobalVariables)
+        PrintHandler.PrintGlobal = New PrintGlobalVariables(AddressOf _evaluationManager.PrintGlobalVariables)
     End Sub
 
     Protected Overrides Sub OnClose()
@@ -323,7 +323,7 @@ Public MustInherit Class ScreeningItemBase
                 settings = Nothing
                 ' Only the model of the first fit is checked; the item is still created and
                 ' the user is only informed.
-                If Not ModelCreators.VerifyModelAvailable(_settings.ModelFits.First().ModelBase, KineticsAffinityMode) Then
+                If Not KineticsAffinity.ModelCreators.VerifyModelAvailable(_settings.ModelFits.First().ModelBase, KineticsAffinityMode) Then
                     infoMessage = String.Format("The '{0}' evaluation was created but the fitting model included in the method is not available on this computer. Parameter settings cannot be displayed or modified for the model.", Name)
                 End If
                 _settings.ColumnDefinitions = ColumnDefinitionList.CreateForMode(KineticsAffinityMode, _settings.ModelFits, _settings.ModelFits.MarkerNames)
@@ -345,7 +345,7 @@ Public MustInherit Class ScreeningItemBase
     Protected Overrides Sub OpenItemSpecific(ByVal section As XmlSection)
     End Sub
 
-    Protected Overrides Sub OpenItemSpecific(ByVal section As XmlSection, ByVal reader As IO.BinaryReader)
+    Protected Overrides Sub OpenItemSpecific(ByVal section As XmlSection, ByVal reader As System.IO.BinaryReader)
         ' Same rule as OpenFromMethodItemSpecific: settings may be loaded only once per item.
         If _settings IsNot Nothing Then
             Throw New InvalidOperationException("Settings already initialized.")
@@ -394,7 +394,7 @@ Public MustInherit Class ScreeningItemBase
     Protected Overrides Sub SaveItemSpecific(ByRef section As XmlSection)
     End Sub
 
-    Protected Overrides Sub SaveItemSpecific(ByVal section As XmlSection, ByVal writer As IO.BinaryWriter)
+    Protected Overrides Sub SaveItemSpecific(ByVal section As XmlSection, ByVal writer As System.IO.BinaryWriter)
         If _settings Is Nothing Then
             Throw New InvalidOperationException("Settings not initialized.")
         End If

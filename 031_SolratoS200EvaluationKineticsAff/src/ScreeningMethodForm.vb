@@ -3,7 +3,7 @@ Option Strict On
 Imports Syncfusion.Windows.Forms.Grid
 Imports System.Collections.Specialized
 Imports System.Globalization
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 
 Friend Class ScreeningMethodForm
     Inherits System.Windows.Forms.Form
@@ -242,7 +242,7 @@ Friend Class ScreeningMethodForm
     Private Sub _okButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _okButton.Click
         Try
             ' Setting DialogResult on a modal form closes it.
-            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm(), ex)
         End Try
@@ -250,7 +250,7 @@ Friend Class ScreeningMethodForm
 
     Private Sub _skipButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _skipButton.Click
         Try
-            Me.DialogResult = Windows.Forms.DialogResult.Cancel
+            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm(), ex)
         End Try

@@ -185,7 +185,7 @@ Friend Class ScreeningSettings
     Me.MainScreeningFormSettings = New MainScreeningFormSettings
   End Sub
 
-  Public Sub New(ByVal section As XmlManagement.XmlSection, ByVal reader As IO.BinaryReader, ByVal mode As EnumsAndHelp.KineticsAffinityMode, ByVal names As ItemAndEvaluationName, ByVal dataReader As Solrato.Data.EvaluationDataManagement.DataReader, ByVal preferences As S200.Evaluation.EvaluationManagement.Preferences)
+  Public Sub New(ByVal section As XmlManagement.XmlSection, ByVal reader As System.IO.BinaryReader, ByVal mode As EnumsAndHelp.KineticsAffinityMode, ByVal names As ItemAndEvaluationName, ByVal dataReader As Solrato.Data.EvaluationDataManagement.DataReader, ByVal preferences As S200.Evaluation.EvaluationManagement.Preferences)
     Dim subSection As XmlManagement.XmlSection = section.GetSection(_THUMBNAIL_SETTINGS_SECTION)
     Me.ThumbnailSettings = New ThumbnailSettings(subSection, preferences)
 
@@ -254,7 +254,7 @@ Friend Class ScreeningSettings
   ''' ColumnDefinitions are used without checks and must all be set. Only AdjustmentSettings may
   ''' be Nothing.
   ''' </summary>
-  Public Sub Save(ByVal section As XmlManagement.XmlSection, ByVal writer As IO.BinaryWriter)
+  Public Sub Save(ByVal section As XmlManagement.XmlSection, ByVal writer As System.IO.BinaryWriter)
     Dim doc As System.Xml.XmlDocument = section.Document
 
     Dim subSection As XmlManagement.XmlSection = Util.CreateSection(_THUMBNAIL_SETTINGS_SECTION, doc)
@@ -364,7 +364,7 @@ Friend Class ScreeningSettings
     End If
   End Sub
 
-  Public Sub ExportToExcel(ByVal workSheet As S200.SharedModules.ExportToExcel.ExcelWorkSheet)
+  Public Sub ExportToExcel(ByVal workSheet As X100.SharedModules.ExportToExcel.ExcelWorkSheet)
     If ModelFits IsNot Nothing Then
       ModelFits.ExportToExcel(workSheet)
     End If

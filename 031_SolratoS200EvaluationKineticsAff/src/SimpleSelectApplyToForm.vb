@@ -28,7 +28,7 @@ Public Class SimpleSelectApplyToForm
   Private Sub footer_closeForm(ByVal sender As Object, ByVal e As CloseFormEventArgs) Handles _modalFormFooterControl.CloseForm
     Try
       If _applyToControl.ApplyTo = ApplyTo.Selected Then
-        DialogResult = Windows.Forms.DialogResult.Cancel
+        DialogResult = System.Windows.Forms.DialogResult.Cancel
       End If
       ' The result shown to the caller is whatever the footer reports.
       DialogResult = e.DialogResult

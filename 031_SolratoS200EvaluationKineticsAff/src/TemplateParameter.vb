@@ -1,6 +1,6 @@
 Imports Solrato.XmlManagement
 Imports Solrato.S200.Evaluation.KineticsAffinity.EnumsAndHelp
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports System.Xml
 
 ''' <summary>

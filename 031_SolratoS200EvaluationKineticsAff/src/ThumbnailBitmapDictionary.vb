@@ -90,8 +90,8 @@ Friend Class ThumbnailBitmapDictionary : Implements IDisposable
         Dim dictionary As New BitmapDictionary()
 
         'reset axix labeling to default values, as may be modified in Advanced
-        Call Solrato.S200.SharedModules.BChart5.cTickSetLabelFormat(chart.lChart, 0, 0)
-        Call Solrato.S200.SharedModules.BChart5.cTickSetLabelFormat(chart.lChart, 2, 0)
+        Call Solrato.Data.DataManagementBase.BChart5.cTickSetLabelFormat(chart.lChart, 0, 0)
+        Call Solrato.Data.DataManagementBase.BChart5.cTickSetLabelFormat(chart.lChart, 2, 0)
 
         Dim bitmap As Drawing.Bitmap
 
@@ -99,8 +99,8 @@ Friend Class ThumbnailBitmapDictionary : Implements IDisposable
         bitmap = Util.CreateBitmap(chart, settings.ThumbNailHeight, settings.ThumbNailWidth)
         dictionary.Add(ThumbnailBitmapType.Standard, bitmap)
 
-        Call Solrato.S200.SharedModules.BChart5.cTickSetLabelFormat(chart.lChart, 0, 1)
-        Call Solrato.S200.SharedModules.BChart5.cTickSetLabelFormat(chart.lChart, 2, 1)
+        Call Solrato.Data.DataManagementBase.BChart5.cTickSetLabelFormat(chart.lChart, 0, 1)
+        Call Solrato.Data.DataManagementBase.BChart5.cTickSetLabelFormat(chart.lChart, 2, 1)
 
         bitmap = Util.CreateBitmap(chart, settings.SmallThumbNailHeight, settings.SmallThumbNailWidth)
         dictionary.Add(ThumbnailBitmapType.Small, bitmap)

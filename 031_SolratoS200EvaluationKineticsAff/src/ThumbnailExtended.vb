@@ -122,7 +122,7 @@ Public Class ThumbnailExtended
       g.DrawString("File:", boldFont, fontBrush, labelXPos, 9)
       ' Only the file name is shown, without its folder. Text is clipped at 66 + 223 = 289
       ' pixels, inside the border.
-      g.DrawString(IO.Path.GetFileName(_fit.FileName), normalFont, fontBrush, New RectangleF(valueXPos, 9, 223, 14))
+      g.DrawString(System.IO.Path.GetFileName(_fit.FileName), normalFont, fontBrush, New RectangleF(valueXPos, 9, 223, 14))
       g.DrawString("Item:", boldFont, fontBrush, labelXPos, 28)
       g.DrawString(_fit.Item, normalFont, fontBrush, New RectangleF(valueXPos, 28, 223, 14))
       g.DrawString("Ligand:", boldFont, fontBrush, labelXPos, 47)

@@ -43,9 +43,9 @@ Friend Class ThumbnailScreeningControl
         End Get
         Set(ByVal value As ScreeningViewMode)
             _thumbnailView.ViewMode = value
-            ' The status display is enabled only in ScreeningFit mode; every other mode disables
+            ' The status display is enabled only in Edit mode; every other mode disables
             ' it.
-            If value = ScreeningViewMode.ScreeningFit Then
+            If value = ScreeningViewMode.Edit Then
                 _thumbnailView.DisplayStatusDefault = StatusDisplayMode.Enabled
             Else
                 _thumbnailView.DisplayStatusDefault = StatusDisplayMode.Disabled

@@ -337,7 +337,7 @@ Public NotInheritable Class ThumbnailSettings
   Private _sensorgramScale As ThumbnailScaleSettings = New ThumbnailScaleSettings
   Private _thumbnailViewType As Util.ViewType = Util.ViewType.ThumbStandard
   Private _latestThumbnailSize As Util.ViewType = Util.ViewType.ThumbStandard
-  Private _thumbnailPlotType As ThumbnailPlotType = Kineticsaffinity.ThumbnailPlotType.RespVsConc
+  Private _thumbnailPlotType As ThumbnailPlotType = ThumbnailPlotType.RespVsConc
   ''' <summary>
   ''' The compact factor is written by Save, but the XML constructor never reads it, so it always
   ''' stays 0.7. The small factor is neither saved nor loaded.
@@ -565,7 +565,7 @@ Public NotInheritable Class ThumbnailSettings
       _latestThumbnailSize = CType([Enum].Parse(GetType(Util.ViewType), .GetString(_LATEST_THUMBNAIL_SIZE_NODE)), Util.ViewType)
       _thumbnailPlotType = CType([Enum].Parse(GetType(ThumbnailPlotType), .GetString(_THUMBNAIL_PLOT_TYPE_NODE)), ThumbnailPlotType)
       ' Clamps a stored zero or negative value to 1, for example -5 loads as 1.
-      _nextExportSerialNumber = Math.Max(.GetInteger(_NEXT_EXPORT_SERIAL_NUMBER_NODE), 1)
+      _nextExportSerialNumber = System.Math.Max(.GetInteger(_NEXT_EXPORT_SERIAL_NUMBER_NODE), 1)
       _preferences = preferences
 
     End With
@@ -621,9 +621,9 @@ Public NotInheritable Class ThumbnailSettings
     ' Returns Nothing for any plot type other than the two with stored settings, so callers must
     ' check the result.
     Select Case plotType
-      Case Kineticsaffinity.ThumbnailPlotType.RespVsConc
+      Case ThumbnailPlotType.RespVsConc
         Return Me.RespVsConcScale
-      Case Kineticsaffinity.ThumbnailPlotType.Sensorgram
+      Case ThumbnailPlotType.Sensorgram
         Return Me.SensorgramScale
       Case Else
         Return Nothing

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports AxBchartLib
 Imports System.Drawing
 Imports Solrato.S200.Evaluation.Kinetics
-Imports Solrato.S200.SharedModules.BChart5
+Imports Solrato.Data.DataManagementBase.BChart5
 Imports Solrato.Windows.Forms.ReportControl
 Imports Solrato.S200.Evaluation.Shared
 
@@ -181,7 +181,7 @@ Public Class ThumbnailViewUserControl
                     Me._summaryFlowLayoutPanel.Initialize()
                 Else
                     Dim curveThumbNailsCreator = New CurveThumbnailsCreator()
-                    curveThumbNailsCreator.CreateThumbnails(Settings, modelFitsToUpdate.ToArray())
+                    curveThumbNailsCreator.CreateThumbnails(Settings, modelFitsToUpdate.ToArray(), False)
                     For Each thumbnailControl As FlowLayoutSelectionItem In thumbnailControls
                         Dim thumbnail = CType(thumbnailControl, IThumbnail)
                         thumbnail.UpdateDataHasChanged()
@@ -386,7 +386,7 @@ Public Class ThumbnailViewUserControl
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             Dim curveThumbNailsCreator As New CurveThumbnailsCreator()
-            curveThumbNailsCreator.CreateThumbnails(thumbnailSettings, ModelFits)
+            curveThumbNailsCreator.CreateThumbnails(thumbnailSettings, ModelFits, True)
 
             Dim thumbnails = From p As IThumbnail In controls.OfType(Of IThumbnail)() Where p IsNot Nothing AndAlso ModelFits.Contains(p.Fit)
             For Each thumb In thumbnails
@@ -403,25 +403,25 @@ Public Class ThumbnailViewUserControl
         Dim maxPreferredConcScale = GetMaxPreferredScale(thumbnailSettings, (From m As ModelFit In modelFits Where m.ThumbnailPlotType = ThumbnailPlotType.RespVsConc).ToArray())
         Dim sensoCurScale As RectangleF = thumbnailSettings.SensorgramScale.CurrentScales
         Dim rvcCurScale As RectangleF = thumbnailSettings.RespVsConcScale.CurrentScales
-        If thumbnailSettings.RespVsConcScale.XScaleMode <> ScaleMode.Auto Then
+        If thumbnailSettings.RespVsConcScale.XScaleMode <> ThumbnailScaleMode.Individual Then
             If (Not Double.IsNaN(maxPreferredConcScale.Left) AndAlso maxPreferredConcScale.Left <> rvcCurScale.Left) _
                 OrElse (Not Double.IsNaN(maxPreferredConcScale.Right) AndAlso maxPreferredConcScale.Right <> rvcCurScale.Right) Then
                 refreshNeeded = True
             End If
         End If
-        If thumbnailSettings.SensorgramScale.XScaleMode <> ScaleMode.Auto Then
+        If thumbnailSettings.SensorgramScale.XScaleMode <> ThumbnailScaleMode.Individual Then
             If (Not Double.IsNaN(maxPreferredScale.Left) AndAlso maxPreferredScale.Left <> sensoCurScale.Left) _
                OrElse (Not Double.IsNaN(maxPreferredScale.Right) AndAlso maxPreferredScale.Right <> sensoCurScale.Right) Then
                 refreshNeeded = True
             End If
         End If
-        If thumbnailSettings.RespVsConcScale.YScaleMode <> ScaleMode.Auto Then
+        If thumbnailSettings.RespVsConcScale.YScaleMode <> ThumbnailScaleMode.Individual Then
             If (Not Double.IsNaN(maxPreferredConcScale.Top) AndAlso maxPreferredConcScale.Top <> rvcCurScale.Top) _
                OrElse (Not Double.IsNaN(maxPreferredConcScale.Bottom) AndAlso maxPreferredConcScale.Bottom <> rvcCurScale.Bottom) Then
                 refreshNeeded = True
             End If
         End If
-        If thumbnailSettings.SensorgramScale.YScaleMode <> ScaleMode.Auto Then
+        If thumbnailSettings.SensorgramScale.YScaleMode <> ThumbnailScaleMode.Individual Then
             If (Not Double.IsNaN(maxPreferredScale.Top) AndAlso maxPreferredScale.Top <> sensoCurScale.Top) _
                OrElse (Not Double.IsNaN(maxPreferredScale.Bottom) AndAlso maxPreferredScale.Bottom <> sensoCurScale.Bottom) Then
                 refreshNeeded = True
@@ -702,7 +702,7 @@ Public Class ThumbnailViewUserControl
 
             Dim thumbnailAvailable = Me.KinData.ModelFits.Any(Function(m) m.HasResults)
             For Each col In Me._cols.GetVisibleColumns()
-                If thumbnailAvailable OrElse (col.ColumnType = ColumnType.Normal OrElse col.ColumnType = ColumnType.Annotation) Then
+                If thumbnailAvailable OrElse (col.ColumnType = ColumnType.General OrElse col.ColumnType = ColumnType.Annotation) Then
                     menu.DropDownItems.Add(col.NameAndUnit, Nothing, AddressOf Me.ArrangeMenuClick)
                 End If
             Next

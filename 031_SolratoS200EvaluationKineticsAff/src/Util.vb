@@ -11,6 +11,27 @@ Imports Solrato.S200.SharedModules
 Imports Solrato.XmlManagement
 
 Public Module Util
+    ' The message and name helpers of the S200 shared part, under this part's Util.
+    Public Function EvalMessageBox(ByVal prompt As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
+        Return [Shared].Util.EvalMessageBox(prompt, buttons, icon)
+    End Function
+
+    Public Function EvalMessageBox(ByVal owner As IWin32Window, ByVal prompt As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
+        Return [Shared].Util.EvalMessageBox(owner, prompt, buttons, icon)
+    End Function
+
+    Public Function IsNameValid(ByVal entryName As String, ByVal name As String, ByVal maxLength As Integer) As Boolean
+        Return [Shared].Util.IsNameValid(entryName, name, maxLength)
+    End Function
+
+    Public Function ValidateItemName(ByVal entryName As String, ByRef tb As TextBox, ByVal nameService As IVerifyItemName) As Boolean
+        Return [Shared].Util.ValidateItemName(entryName, tb, nameService)
+    End Function
+
+    Public Function ColorToUint32(ByVal color As Color) As UInt32
+        Return [Shared].Util.ColorToUint32(color)
+    End Function
+
     ''' <summary>
     ''' Shared by SaveRectangleF and OpenRectangleF; renaming one stops saved settings from loading.
     ''' </summary>
@@ -26,6 +47,7 @@ Public Module Util
         ThumbExtended
         kakd
         KD
+        None
     End Enum
 
 #Region " Structures and Constants "

@@ -1,5 +1,5 @@
 Imports Solrato.ExceptionManagement
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 
 Partial Public Class WizardGridControl
     Inherits UserControl

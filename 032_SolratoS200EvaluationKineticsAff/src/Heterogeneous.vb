@@ -1,4 +1,4 @@
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.Framework
 Imports Solrato.S200.SharedModules
 Imports System.Drawing
@@ -200,7 +200,7 @@ Public Class HeterogeneousLigand
 
         'i1...
         For i As Integer = 1 To _curveSet.NoSubsets
-            Dim l As TemplateParameterItem = New TemplateParameterItem("i" & i.ToString, ParameterFit.Global, False, "0", PrmFormat.Individual, "", PrmInjection.UseDefaultValue, True)
+            Dim l As TemplateParameterItem = New TemplateParameterItem("i" & i.ToString, ParameterFit.Constant, False, "0", PrmFormat.User, "", PrmInjection.Always, True)
             _parametersTemplate.Add(l)
         Next
 
@@ -300,7 +300,7 @@ Public Class HeterogeneousAnalyte
 
         'i1...
         For i As Integer = 1 To _curveSet.NoSubsets
-            Dim l As TemplateParameterItem = New TemplateParameterItem("i" & i.ToString, ParameterFit.Global, False, "0", PrmFormat.Individual, "", PrmInjection.UseDefaultValue, True)
+            Dim l As TemplateParameterItem = New TemplateParameterItem("i" & i.ToString, ParameterFit.Constant, False, "0", PrmFormat.User, "", PrmInjection.Always, True)
             _parametersTemplate.Add(l)
         Next
 

@@ -1,4 +1,4 @@
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.Framework
 Imports Solrato.S200.SharedModules
 Imports System.Drawing

@@ -1,7 +1,7 @@
 Option Explicit On 
 Option Strict On
 
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Syncfusion.Windows.Forms.Grid
 Imports Solrato.Framework
 Imports Solrato.ExceptionManagement

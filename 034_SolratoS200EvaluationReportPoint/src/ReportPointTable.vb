@@ -1,6 +1,6 @@
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.SharedModules
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Solrato.Data.EvaluationDataManagement
 Imports Solrato.Windows.Forms.ReportControl
 Imports System.Collections.Specialized
@@ -25,7 +25,7 @@ Public Class ReportPointTable
        '
        '-----------------------------------------------------------------------------------------
        Private WithEvents _reportPointTableForm As ReportPointTableForm
-       Private WithEvents _gridWrapperForm As Solrato.S200.SharedModules.Grid.GridDataBoundWrapper
+       Private WithEvents _gridWrapperForm As Solrato.X100.SharedModules.Grid.GridDataBoundWrapper
        Private _theDataSet As DataSet
        ''' <summary>
        ''' Decides whether the File column is created. This class only ever sets it to False (when
@@ -473,8 +473,8 @@ Public Class ReportPointTable
                ' where no previous span exists yet.
                If currentInjection = previousInjection Then
                    'Still the same tag, merge
-                   firstInjectionColumnPosition = Math.Min(firstInjectionColumnPosition, currentColumn)
-                   lastInjectionColumnPostion = Math.Max(lastInjectionColumnPostion, currentColumn)
+                   firstInjectionColumnPosition = System.Math.Min(firstInjectionColumnPosition, currentColumn)
+                   lastInjectionColumnPostion = System.Math.Max(lastInjectionColumnPostion, currentColumn)
                ElseIf currentColumn <> firstInjectionColumn Then
                    'End of current tag merge
                    gridWrapper.MergeColumns(ROW_FOR_TAG_NUMBER - 1, firstInjectionColumnPosition + 1, lastInjectionColumnPostion + 1)

@@ -179,7 +179,7 @@ Public Class ReferenceLine
                     ' Y. A cursor X more than 0.0001 away from that point's X is shown in brackets
                     ' as interpolated.
                     Call _activeCurve.GetPointFromX(referenceLineX, curveX, curveY)
-                    If Math.Abs(referenceLineX - curveX) > 0.0001 Then
+                    If System.Math.Abs(referenceLineX - curveX) > 0.0001 Then
                         bIsInterpolated = True
                     End If
 

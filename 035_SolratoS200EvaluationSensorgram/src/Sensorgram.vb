@@ -19,6 +19,7 @@ Public Class Sensorgram
 
 #Region "Members declaration"
     Private _sensorgramForm As SensorgramForm
+    Private _sensorgramSetting As SensorgramSettings
     Private _keyWordNames As Specialized.StringCollection
     Private _curvesHaveBeenChanged As Boolean = False
     Private _doNotShowAdjustSensorgramMessage As Boolean
@@ -121,7 +122,7 @@ Public Class Sensorgram
         ' All cycle types start selected.
         _sensorgramSetting.SelectedCycleTypes = _sensorgramSetting.CycleTypes
         _sensorgramSetting.ShowLegend = True
-        _sensorgramSetting.LegendPos = Solrato.S200.Evaluation.EvaluationManagement.LegendLocation.TopRight
+        _sensorgramSetting.LegendPos = Drawing.ContentAlignment.TopRight
 
         ' Get sensorgram form
         _sensorgramForm = New SensorgramForm(Me, _dataReader)
@@ -329,7 +330,7 @@ Public Class Sensorgram
 
         Select Case _sensorgramSetting.YAdjustmentType
 
-            Case SensorgramAdjustmentType.ReportPoint
+            Case SensorgramAdjustmentType.ZeroAtReportPoint
                 rp = curve.Reportpoints.Item(_sensorgramSetting.YReportPointName)
                 If (rp Is Nothing) Then
                     failedToAdjust = True
@@ -337,16 +338,16 @@ Public Class Sensorgram
                 End If
                 Call curve.GetPointFromX(curve.Reportpoints.Item(_sensorgramSetting.YReportPointName).Time, 0, referenceValue)
 
-            Case SensorgramAdjustmentType.Injection
+            Case SensorgramAdjustmentType.ZeroAtInjection
                 inj = curve.Injections.Item(_sensorgramSetting.YInjectionName)
                 If (inj Is Nothing) Then
                     failedToAdjust = True
                     Return Nothing
                 End If
                 Select Case _sensorgramSetting.YInjectionEvent
-                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.Start : Call curve.InterpolateY(inj.StartTime, referenceValue)
-                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.[Stop] : Call curve.InterpolateY(inj.StopTime, referenceValue)
-                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.DissociationEnd : Call curve.InterpolateY(inj.DissociationEndTime, referenceValue)
+                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.AtStart : Call curve.InterpolateY(inj.StartTime, referenceValue)
+                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.AtStop : Call curve.InterpolateY(inj.StopTime, referenceValue)
+                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.AtDissociationEnd : Call curve.InterpolateY(inj.DissociationEndTime, referenceValue)
                 End Select
 
         End Select
@@ -357,7 +358,7 @@ Public Class Sensorgram
 
         Select Case y2AdjType
 
-            Case SensorgramAdjustmentType.ReportPoint
+            Case SensorgramAdjustmentType.ZeroAtReportPoint
                 rp = curve.Reportpoints.Item(_sensorgramSetting.Y2ReportPointName)
                 If (rp Is Nothing) Then
                     failedToAdjust = True
@@ -365,30 +366,30 @@ Public Class Sensorgram
                 End If
                 Call curve.GetPointFromX(rp.Time, 0, secondReferenceValue)
 
-            Case SensorgramAdjustmentType.Injection
+            Case SensorgramAdjustmentType.ZeroAtInjection
                 inj = curve.Injections.Item(_sensorgramSetting.Y2InjectionName)
                 If (inj Is Nothing) Then
                     failedToAdjust = True
                     Return Nothing
                 End If
                 Select Case _sensorgramSetting.Y2InjectionEvent
-                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.Start : Call curve.InterpolateY(inj.StartTime, secondReferenceValue)
-                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.[Stop] : Call curve.InterpolateY(inj.StopTime, secondReferenceValue)
-                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.DissociationEnd : Call curve.InterpolateY(inj.DissociationEndTime, secondReferenceValue)
+                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.AtStart : Call curve.InterpolateY(inj.StartTime, secondReferenceValue)
+                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.AtStop : Call curve.InterpolateY(inj.StopTime, secondReferenceValue)
+                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.AtDissociationEnd : Call curve.InterpolateY(inj.DissociationEndTime, secondReferenceValue)
                 End Select
 
         End Select
 
         Select Case _sensorgramSetting.XAdjustmentType
             Case SensorgramAdjustmentType.None : xOffset = 0
-            Case SensorgramAdjustmentType.ReportPoint
+            Case SensorgramAdjustmentType.ZeroAtReportPoint
                 rp = curve.Reportpoints.Item(_sensorgramSetting.XReportPointName)
                 If (rp Is Nothing) Then
                     failedToAdjust = True
                     Return Nothing
                 End If
                 xOffset = rp.Time
-            Case SensorgramAdjustmentType.Injection
+            Case SensorgramAdjustmentType.ZeroAtInjection
                 inj = curve.Injections.Item(_sensorgramSetting.XInjectionName)
                 If (inj Is Nothing) Then
                     failedToAdjust = True
@@ -397,9 +398,9 @@ Public Class Sensorgram
                 Select Case _sensorgramSetting.XInjectionEvent
                     ' Injection times are shifted by the data curve's time correction at that time
                     ' before they become the X offset. Report point times are used as stored.
-                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.Start : xOffset = inj.StartTime + dataCurve.TimeCorrectionDeltaTime(inj.StartTime)
-                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.[Stop] : xOffset = inj.StopTime + dataCurve.TimeCorrectionDeltaTime(inj.StopTime)
-                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.DissociationEnd : xOffset = inj.DissociationEndTime + dataCurve.TimeCorrectionDeltaTime(inj.DissociationEndTime)
+                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.AtStart : xOffset = inj.StartTime + dataCurve.TimeCorrectionDeltaTime(inj.StartTime)
+                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.AtStop : xOffset = inj.StopTime + dataCurve.TimeCorrectionDeltaTime(inj.StopTime)
+                    Case Solrato.S200.Evaluation.Shared.InjectionEventType.AtDissociationEnd : xOffset = inj.DissociationEndTime + dataCurve.TimeCorrectionDeltaTime(inj.DissociationEndTime)
                 End Select
         End Select
 

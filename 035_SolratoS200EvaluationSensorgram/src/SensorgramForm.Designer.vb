@@ -16,7 +16,7 @@ Partial Class SensorgramForm
        Friend WithEvents Panel2 As System.Windows.Forms.Panel
        Friend WithEvents _cycleItemPreviousNext As Solrato.S200.Evaluation.Shared.ItemPreviousNext
        Friend WithEvents _bChart As AxBchartLib.AxBchart
-       Friend WithEvents _toolMenuButton As Solrato.S200.SharedModules.MenuButton
+       Friend WithEvents _toolMenuButton As Solrato.X100.SharedModules.MenuButton
        Friend WithEvents _zoomLockCheckBox As System.Windows.Forms.CheckBox
        Friend WithEvents _cycleASPItemPreviousNext As Solrato.S200.Evaluation.Shared.ItemPreviousNext
        Friend WithEvents _statusLabel As System.Windows.Forms.Label
@@ -28,7 +28,7 @@ Partial Class SensorgramForm
            Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(SensorgramForm))
            Me._itemPreviousNextPanel = New System.Windows.Forms.Panel
            Me._cycleASPItemPreviousNext = New Solrato.S200.Evaluation.Shared.ItemPreviousNext
-           Me._toolMenuButton = New Solrato.S200.SharedModules.MenuButton
+           Me._toolMenuButton = New Solrato.X100.SharedModules.MenuButton
            Me._curveItemPreviousNext = New Solrato.S200.Evaluation.Shared.ItemPreviousNext
            Me._cycleItemPreviousNext = New Solrato.S200.Evaluation.Shared.ItemPreviousNext
            Me.Panel2 = New System.Windows.Forms.Panel

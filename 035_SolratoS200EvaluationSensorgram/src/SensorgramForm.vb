@@ -177,7 +177,7 @@ Friend Class SensorgramForm
             selectedCurvesAsArrayList = New ArrayList(_sensorgramInstance.SensorgramSetting.SelectedCurveNames.ToArray)
             ' With no stored curve selection, the box falls back to its default selection.
             If selectedCurvesAsArrayList.Count = 0 Then
-                   _sensorgramSelectBox.SetSelection(ItemPreviousNextSelectType.Default)
+                   _sensorgramSelectBox.SetSelection(Solrato.X100.Evaluation.Shared.ItemPreviousNextSelectType.SelectFirst)
                Else
                 _sensorgramSelectBox.SetSelection(selectedCurvesAsArrayList)
             End If
@@ -288,7 +288,7 @@ Friend Class SensorgramForm
                If selectedCycleTypes.Count > 0 Then
                    .SetSelection(selectedCycleTypes)
                Else
-                   _cycleTypeSelectBox.SetSelection(ItemPreviousNextSelectType.Default)
+                   _cycleTypeSelectBox.SetSelection(Solrato.X100.Evaluation.Shared.ItemPreviousNextSelectType.SelectFirst)
                End If
 
            End With
@@ -479,7 +479,7 @@ Friend Class SensorgramForm
 
 		Dim tmpSelection As New ArrayList(_sensorgramInstance.SensorgramSetting.SelectedCycles.ToArray)
 		If tmpSelection.Count = 0 Then
-               _cycleSelectBox.SetSelection(ItemPreviousNextSelectType.Default)
+               _cycleSelectBox.SetSelection(Solrato.X100.Evaluation.Shared.ItemPreviousNextSelectType.SelectFirst)
 		Else
 			_cycleSelectBox.SetSelection(tmpSelection)
 		End If
@@ -717,10 +717,10 @@ Friend Class SensorgramForm
 			If _sensorgramInstance.SensorgramSetting.SelectedCurveNames.Count > 0 Then
 				_sensorgramSelectBox.SetSelection(New ArrayList(_sensorgramInstance.SensorgramSetting.SelectedCurveNames.ToArray))
 			Else
-                   _sensorgramSelectBox.SetSelection(ItemPreviousNextSelectType.Default)
+                   _sensorgramSelectBox.SetSelection(Solrato.X100.Evaluation.Shared.ItemPreviousNextSelectType.SelectFirst)
                End If
 		Catch exp As Exception
-               _sensorgramSelectBox.SetSelection(ItemPreviousNextSelectType.Default)
+               _sensorgramSelectBox.SetSelection(Solrato.X100.Evaluation.Shared.ItemPreviousNextSelectType.SelectFirst)
            End Try
 
        End Sub
@@ -842,7 +842,7 @@ RetryUpdate:
                            ' so the chart paints behind the message box.
                            If Not mixedAxesMessageHasBeenShown And Not _sensorgramInstance.DoNotShowAdjustSensorgramMessage And _sensorgramInstance.CurvesHaveBeenChanged Then
                                _bChart.AutoRedraw = True
-                               If System.Windows.Forms.DialogResult.No = Util.EvalMessageBox("You have selected a reference point for adjustment that is not present in all selected sensorgrams. Do you want to continue with the adjustment?" & vbCrLf & "Sensorgrams that cannot be adjusted will not be shown. ", MessageBoxButtons.YesNo, MessageBoxIcon.Question) Then
+                               If System.Windows.Forms.DialogResult.No = [Shared].Util.EvalMessageBox("You have selected a reference point for adjustment that is not present in all selected sensorgrams. Do you want to continue with the adjustment?" & vbCrLf & "Sensorgrams that cannot be adjusted will not be shown. ", MessageBoxButtons.YesNo, MessageBoxIcon.Question) Then
                                    ' Declining switches off X, Y and blank adjustment and starts
                                    ' the whole update again from the label at the top.
                                    _sensorgramInstance.SensorgramSetting.XAdjustmentType = SensorgramAdjustmentType.None
@@ -1202,19 +1202,19 @@ RetryUpdate:
                Select Case _sensorgramInstance.SensorgramSetting.YAdjustmentType
                    Case SensorgramAdjustmentType.None
                        yLabel = "Response"
-                   Case SensorgramAdjustmentType.ReportPoint
+                   Case SensorgramAdjustmentType.ZeroAtReportPoint
                        yLabel = "Response (0 = " & _sensorgramInstance.SensorgramSetting.YReportPointName & ")"
-                   Case SensorgramAdjustmentType.Injection
+                   Case SensorgramAdjustmentType.ZeroAtInjection
                        ' Start and Stop read as start and stop; every other event reads as
                        ' dissociation end.
-                       yLabel = "Response (0 = " & _sensorgramInstance.SensorgramSetting.YInjectionName & " " & IIf(_sensorgramInstance.SensorgramSetting.YInjectionEvent = InjectionEventType.Start, "start", IIf(_sensorgramInstance.SensorgramSetting.YInjectionEvent = InjectionEventType.Stop, "stop", "dissociation end")).ToString & ")"
+                       yLabel = "Response (0 = " & _sensorgramInstance.SensorgramSetting.YInjectionName & " " & IIf(_sensorgramInstance.SensorgramSetting.YInjectionEvent = InjectionEventType.AtStart, "start", IIf(_sensorgramInstance.SensorgramSetting.YInjectionEvent = InjectionEventType.AtStop, "stop", "dissociation end")).ToString & ")"
                End Select
 
                Select Case _sensorgramInstance.SensorgramSetting.Y2AdjustmentType
-                   Case SensorgramAdjustmentType.ReportPoint
+                   Case SensorgramAdjustmentType.ZeroAtReportPoint
                        yLabel = yLabel & ", (100 = " & _sensorgramInstance.SensorgramSetting.Y2ReportPointName & ")"
-                   Case SensorgramAdjustmentType.Injection
-                       yLabel = yLabel & ",(100 = " & _sensorgramInstance.SensorgramSetting.Y2InjectionName & " " & IIf(_sensorgramInstance.SensorgramSetting.Y2InjectionEvent = InjectionEventType.Start, "start", IIf(_sensorgramInstance.SensorgramSetting.Y2InjectionEvent = InjectionEventType.Stop, "stop", "dissociation end")).ToString & ")"
+                   Case SensorgramAdjustmentType.ZeroAtInjection
+                       yLabel = yLabel & ",(100 = " & _sensorgramInstance.SensorgramSetting.Y2InjectionName & " " & IIf(_sensorgramInstance.SensorgramSetting.Y2InjectionEvent = InjectionEventType.AtStart, "start", IIf(_sensorgramInstance.SensorgramSetting.Y2InjectionEvent = InjectionEventType.AtStop, "stop", "dissociation end")).ToString & ")"
 
                End Select
            Else
@@ -1231,10 +1231,10 @@ RetryUpdate:
                Select Case _sensorgramInstance.SensorgramSetting.XAdjustmentType
                    Case SensorgramAdjustmentType.None
                        _bChart.LabelText = "Time"
-                   Case SensorgramAdjustmentType.ReportPoint
+                   Case SensorgramAdjustmentType.ZeroAtReportPoint
                        _bChart.LabelText = "Time (0 = " & _sensorgramInstance.SensorgramSetting.XReportPointName & ")"
-                   Case SensorgramAdjustmentType.Injection
-                       _bChart.LabelText = "Time (0 = " & _sensorgramInstance.SensorgramSetting.XInjectionName & " " & IIf(_sensorgramInstance.SensorgramSetting.XInjectionEvent = InjectionEventType.Start, "start", IIf(_sensorgramInstance.SensorgramSetting.XInjectionEvent = InjectionEventType.Stop, "stop", "dissociation end")).ToString & ")"
+                   Case SensorgramAdjustmentType.ZeroAtInjection
+                       _bChart.LabelText = "Time (0 = " & _sensorgramInstance.SensorgramSetting.XInjectionName & " " & IIf(_sensorgramInstance.SensorgramSetting.XInjectionEvent = InjectionEventType.AtStart, "start", IIf(_sensorgramInstance.SensorgramSetting.XInjectionEvent = InjectionEventType.AtStop, "stop", "dissociation end")).ToString & ")"
                End Select
            Else
                _bChart.LabelText = "Time"
@@ -1382,7 +1382,7 @@ RetryUpdate:
 				_adjustSensorgramDialog = New AdjustSensorgramDialog
 			End If
 
-			Select Case _adjustSensorgramDialog.DoModal(Me, _sensorgramInstance.TheDataReader, _sensorgramInstance.SensorgramSetting, SettingsMode.SettingSingleTraceBlank)
+			Select Case _adjustSensorgramDialog.DoModal(Me, _sensorgramInstance.TheDataReader, _sensorgramInstance.SensorgramSetting, SettingsMode.AllSettings)
 				Case System.Windows.Forms.DialogResult.OK
 					UpdateChart()
 				Case Else
@@ -1626,7 +1626,7 @@ RetryUpdate:
 
                bChartErr = BChart5.cSelDelete(_bChart.lChart, _selectionId)
                If Not bChartErr = 0 Then
-                   Util.EvalMessageBox("CCWizardBase:DeleteSelection" & " " & "Failed to delete selection. cSelDelete returned BCE=" & bChartErr, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                   [Shared].Util.EvalMessageBox("CCWizardBase:DeleteSelection" & " " & "Failed to delete selection. cSelDelete returned BCE=" & bChartErr, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                End If
 
                ' Reset even when the delete reports an error, so the form never refers to that
@@ -1752,7 +1752,7 @@ RetryUpdate:
                        curveName = ""
                        curveId = _chartIdToCurveId.Item(tooltipQuery)
                        ParseCurveId(curveId, fileNumber, cycleNumber, curveName)
-                       tooltipMessage = Util.GetTooltipText(_dataReader, fileNumber, cycleNumber, curveName)
+                       tooltipMessage = [Shared].Util.GetTooltipText(_dataReader, fileNumber, cycleNumber, curveName)
                    End If
 
                    Static tooltipPositionX As Integer = Integer.MinValue
@@ -1876,7 +1876,7 @@ RetryUpdate:
                    If Not bchartErr = 0 Then
                        bchartErr = BChart5.cSelDelete(_bChart.lChart, _trackSelectionId)
                        If Not bchartErr = 0 Then
-                           Util.EvalMessageBox("Failed to Del Main ch Sel BCE=" & bchartErr, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                           [Shared].Util.EvalMessageBox("Failed to Del Main ch Sel BCE=" & bchartErr, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                        End If
                        _trackSelectionId = 0
                        _bChart.AutoZoom = True
@@ -2090,11 +2090,11 @@ RetryUpdate:
                End If
 
                Select Case clickType
-                   Case ItemPreviousNextClickType.Reset
-                       itemPreviousNextSelectBox.SetSelection(ItemPreviousNextSelectType.Default)
-                   Case ItemPreviousNextClickType.All
-                       itemPreviousNextSelectBox.SetSelection(ItemPreviousNextSelectType.All)
-                   Case ItemPreviousNextClickType.Custom
+                   Case ItemPreviousNextClickType.PreviousClick
+                       itemPreviousNextSelectBox.SetSelection(Solrato.X100.Evaluation.Shared.ItemPreviousNextSelectType.SelectPrevious)
+                   Case ItemPreviousNextClickType.NextClick
+                       itemPreviousNextSelectBox.SetSelection(Solrato.X100.Evaluation.Shared.ItemPreviousNextSelectType.SelectNext)
+                   Case ItemPreviousNextClickType.DropDownClick
                        If Object.ReferenceEquals(caller, _curveItemPreviousNext) Then
                            currentSelection = _sensorgramInstance.SensorgramSetting.SelectedCurveNames
                        ElseIf Object.ReferenceEquals(caller, _cycleASPItemPreviousNext) Then
@@ -2196,7 +2196,7 @@ RetryUpdate:
                Next
                .Variables.SetVariable("DataSelection.CycleASP", selectedCycleTypes)
 
-               If _sensorgramInstance.SensorgramSetting.BlankSubtractionType = BlankSubtractionType.Curve Then
+               If _sensorgramInstance.SensorgramSetting.BlankSubtractionType = BlankSubtractionType.UseSubtractionCurve Then
                    If _sensorgramInstance.SensorgramSetting.BlankSubCycleName = "" Or _sensorgramInstance.SensorgramSetting.BlankSubCurveName = "" Then
                        .Variables.SetVariable("BlankCurve", "")
                    Else

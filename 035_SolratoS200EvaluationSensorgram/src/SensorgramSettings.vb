@@ -35,13 +35,13 @@ Friend Class SensorgramSettings
         Me._blankSubCycleName = ""
         Me._blankSubCurveName = ""
 
-        Me._xAdjustmentType = SensorgramAdjustmentType.NoAdjustment
-        Me._yAdjustmentType = SensorgramAdjustmentType.NoAdjustment
-        Me._y2AdjustmentType = SensorgramAdjustmentType.NoAdjustment
+        Me._xAdjustmentType = SensorgramAdjustmentType.None
+        Me._yAdjustmentType = SensorgramAdjustmentType.None
+        Me._y2AdjustmentType = SensorgramAdjustmentType.None
 
-        Me._xInjectionName = "" : Me._xInjectionEvent = InjectionEventType.NoEvent
-        Me._yInjectionName = "" : Me._yInjectionEvent = InjectionEventType.NoEvent
-        Me._y2InjectionName = "" : Me._y2InjectionEvent = InjectionEventType.NoEvent
+        Me._xInjectionName = "" : Me._xInjectionEvent = InjectionEventType.None
+        Me._yInjectionName = "" : Me._yInjectionEvent = InjectionEventType.None
+        Me._y2InjectionName = "" : Me._y2InjectionEvent = InjectionEventType.None
 
         Me._xReportPointName = ""
         Me._yReportPointName = ""
@@ -73,7 +73,7 @@ Friend Class SensorgramSettings
         ' added inside it.
         sensorgramSection = New XmlSection("<" & SENSORGRAM_XML_SECTION & "></" & SENSORGRAM_XML_SECTION & ">")
 
-        sensorgramSection.AddChildNode(SENSORGRAM_NAME_XML_NODE, sensorgramName)
+        sensorgramSection.AddChildNode(SENSORGRAM_NAME_XML_NODE, sensorgramName, XmlSectionValueNodeType.String)
 
         ' the type and index saving is to handle changes in the CurveType/names when opening old settings
         If isTemplate Then
@@ -89,7 +89,7 @@ Friend Class SensorgramSettings
                 ' SELECTED_CURVE_TYPE_XML_NODE & "1" and SELECTED_CURVE_INDEX_XML_NODE & "1".
                 ' LoadSettings stops at the first missing number, so the numbering must have
                 ' no gaps.
-                subSection.AddChildNode(SELECTED_CURVE_TYPE_XML_NODE & curveAndIndexCounter, cutType.ToString())
+                subSection.AddChildNode(SELECTED_CURVE_TYPE_XML_NODE & curveAndIndexCounter, cutType.ToString(), XmlSectionValueNodeType.String)
                 subSection.AddChildNode(SELECTED_CURVE_INDEX_XML_NODE & curveAndIndexCounter, index)
                 curveAndIndexCounter += 1
             Next
@@ -99,15 +99,15 @@ Friend Class SensorgramSettings
 
         ' Enum.Parse in LoadSettings reads back whatever ToString writes here for a combined
         ' purpose value.
-        sensorgramSection.AddChildNode(SELECTED_CYCLE_TYPES_XML_NODE, _selectedCycleTypes.ToString())
+        sensorgramSection.AddChildNode(SELECTED_CYCLE_TYPES_XML_NODE, _selectedCycleTypes.ToString(), XmlSectionValueNodeType.String)
         If Not isTemplate Then
             ' Written from the field, not from CycleTypes, whose getter would rescan the
             ' opened file first.
-            sensorgramSection.AddChildNode(CYCLE_TYPES_XML_NODE, _cycleTypes.ToString())
+            sensorgramSection.AddChildNode(CYCLE_TYPES_XML_NODE, _cycleTypes.ToString(), XmlSectionValueNodeType.String)
         End If
 
         ' add color by
-        sensorgramSection.AddChildNode(COLOR_BY_XML_NODE, SensorgramConfigSettings.GetRealKeywordName(_colorBy))
+        sensorgramSection.AddChildNode(COLOR_BY_XML_NODE, SensorgramConfigSettings.GetRealKeywordName(_colorBy), XmlSectionValueNodeType.String)
 
         ' add show report point markers
         sensorgramSection.AddChildNode(SHOW_REPORTPOINT_MARKERS_XML_NODE, _showReportPointMarkers)
@@ -119,7 +119,7 @@ Friend Class SensorgramSettings
         'add show caption mark up
         sensorgramSection.AddChildNode(SHOW_CAPTION, _showCaption)
         sensorgramSection.AddChildNode(SHOW_CUSTOM_CAPTION, _showCustomCaption)
-        sensorgramSection.AddChildNode(CUSTOM_CAPTION, _customCaption)
+        sensorgramSection.AddChildNode(CUSTOM_CAPTION, _customCaption, XmlSectionValueNodeType.String)
 
         ' add show legend mark up
         sensorgramSection.AddChildNode(SHOW_LEGEND, _showLegend)
@@ -133,7 +133,7 @@ Friend Class SensorgramSettings
             ' Selected cycle nodes are numbered from 1. LoadSettings reads every child in
             ' document order and ignores the numbers.
             For Each name In _selectedCycles
-                subSection.AddChildNode(CYCLE_NAME_XML_NODE & curveAndIndexCounter, name)
+                subSection.AddChildNode(CYCLE_NAME_XML_NODE & curveAndIndexCounter, name, XmlSectionValueNodeType.String)
                 curveAndIndexCounter += 1
             Next
 
@@ -145,7 +145,7 @@ Friend Class SensorgramSettings
         curveAndIndexCounter = 1
 
         For Each name In _selectedCurveNames
-            subSection.AddChildNode(CURVE_NAME_XML_NODE & curveAndIndexCounter, name)
+            subSection.AddChildNode(CURVE_NAME_XML_NODE & curveAndIndexCounter, name, XmlSectionValueNodeType.String)
             curveAndIndexCounter += 1
         Next
 
@@ -155,7 +155,7 @@ Friend Class SensorgramSettings
         If _allowFilter Then
             ' Written only when filtering is on; files saved with filtering off have neither
             ' this node nor the filtered section.
-            sensorgramSection.AddChildNode(_ALLOW_FILTER, _allowFilter.ToString)
+            sensorgramSection.AddChildNode(_ALLOW_FILTER, _allowFilter.ToString, XmlSectionValueNodeType.String)
 
             subSection = New XmlSection("<" & _FILTERED_CYCLE_TYPES_XML_SECTION & "></" & _FILTERED_CYCLE_TYPES_XML_SECTION & ">")
             curveAndIndexCounter = 1
@@ -163,7 +163,7 @@ Friend Class SensorgramSettings
             For Each name In _filteredCycleASPs
                 ' Items reuse the cycle type node name with a counter. LoadSettings reads
                 ' every child of the section and does not look at the names.
-                subSection.AddChildNode(CYCLE_TYPES_XML_NODE & curveAndIndexCounter, name)
+                subSection.AddChildNode(CYCLE_TYPES_XML_NODE & curveAndIndexCounter, name, XmlSectionValueNodeType.String)
                 curveAndIndexCounter += 1
             Next
 
@@ -173,42 +173,42 @@ Friend Class SensorgramSettings
         ' add x adjustment
         subSection = New XmlSection("<" & X_ADJUSTMENT_XML_REGION & "></" & X_ADJUSTMENT_XML_REGION & ">")
 
-        subSection.AddChildNode(ADJUSTMENT_TYPE_XML_NODE, _xAdjustmentType.ToString)
-        subSection.AddChildNode(INJECTION_NAME_XML_NODE, _xInjectionName)
-        subSection.AddChildNode(INJECTION_EVENT_XML_NODE, _xInjectionEvent.ToString)
-        subSection.AddChildNode(REPORT_POINT_NAME_XML_NODE, _xReportPointName)
+        subSection.AddChildNode(ADJUSTMENT_TYPE_XML_NODE, _xAdjustmentType.ToString, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(INJECTION_NAME_XML_NODE, _xInjectionName, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(INJECTION_EVENT_XML_NODE, _xInjectionEvent.ToString, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(REPORT_POINT_NAME_XML_NODE, _xReportPointName, XmlSectionValueNodeType.String)
         sensorgramSection.AddChildSection(subSection)
 
         ' add y adjustment
         subSection = New XmlSection("<" & Y_ADJUSTMENT_XML_REGION & "></" & Y_ADJUSTMENT_XML_REGION & ">")
 
-        subSection.AddChildNode(ADJUSTMENT_TYPE_XML_NODE, _yAdjustmentType.ToString)
-        subSection.AddChildNode(INJECTION_NAME_XML_NODE, _yInjectionName)
-        subSection.AddChildNode(INJECTION_EVENT_XML_NODE, _yInjectionEvent.ToString)
-        subSection.AddChildNode(REPORT_POINT_NAME_XML_NODE, _yReportPointName)
+        subSection.AddChildNode(ADJUSTMENT_TYPE_XML_NODE, _yAdjustmentType.ToString, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(INJECTION_NAME_XML_NODE, _yInjectionName, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(INJECTION_EVENT_XML_NODE, _yInjectionEvent.ToString, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(REPORT_POINT_NAME_XML_NODE, _yReportPointName, XmlSectionValueNodeType.String)
         sensorgramSection.AddChildSection(subSection)
 
         ' add y2 adjustment
         subSection = New XmlSection("<" & Y2_ADJUSTMENT_XML_REGION & "></" & Y2_ADJUSTMENT_XML_REGION & ">")
 
-        subSection.AddChildNode(ADJUSTMENT_TYPE_XML_NODE, _y2AdjustmentType.ToString)
-        subSection.AddChildNode(INJECTION_NAME_XML_NODE, _y2InjectionName)
-        subSection.AddChildNode(INJECTION_EVENT_XML_NODE, _y2InjectionEvent.ToString)
-        subSection.AddChildNode(REPORT_POINT_NAME_XML_NODE, _y2ReportPointName)
+        subSection.AddChildNode(ADJUSTMENT_TYPE_XML_NODE, _y2AdjustmentType.ToString, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(INJECTION_NAME_XML_NODE, _y2InjectionName, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(INJECTION_EVENT_XML_NODE, _y2InjectionEvent.ToString, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(REPORT_POINT_NAME_XML_NODE, _y2ReportPointName, XmlSectionValueNodeType.String)
         sensorgramSection.AddChildSection(subSection)
 
         ' add Y Blank Sub Section
         subSection = New XmlSection("<" & BLANK_ADJUSTMENT_XML_REGION & "></" & BLANK_ADJUSTMENT_XML_REGION & ">")
 
-        subSection.AddChildNode(BLANK_ENABLED_XML_NODE, _blankSubtractionEnabled.ToString)
+        subSection.AddChildNode(BLANK_ENABLED_XML_NODE, _blankSubtractionEnabled.ToString, XmlSectionValueNodeType.String)
         ' Stored under the same node name as the axis adjustment types, but inside the blank
         ' section, so the names do not clash.
-        subSection.AddChildNode(ADJUSTMENT_TYPE_XML_NODE, _blankSubtractionType.ToString)
-        subSection.AddChildNode(BLANK_CYCLE_NAME_XML_NODE, _blankSubCycleName)
-        subSection.AddChildNode(BLANK_CURVE_NAME_XML_NODE, _blankSubCurveName)
-        subSection.AddChildNode(BLANK_SAMPLE_NAME_XML_NODE, _blankSample)
-        subSection.AddChildNode(BLANK_TYPE_XML_NODE, _blankType.ToString)
-        subSection.AddChildNode(BLANK_SUBTRACTION_MODE_XML_NODE, _blankSubtractionMode.ToString)
+        subSection.AddChildNode(ADJUSTMENT_TYPE_XML_NODE, _blankSubtractionType.ToString, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(BLANK_CYCLE_NAME_XML_NODE, _blankSubCycleName, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(BLANK_CURVE_NAME_XML_NODE, _blankSubCurveName, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(BLANK_SAMPLE_NAME_XML_NODE, _blankSample, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(BLANK_TYPE_XML_NODE, _blankType.ToString, XmlSectionValueNodeType.String)
+        subSection.AddChildNode(BLANK_SUBTRACTION_MODE_XML_NODE, _blankSubtractionMode.ToString, XmlSectionValueNodeType.String)
         sensorgramSection.AddChildSection(subSection)
 
         If Not isTemplate Then
@@ -230,11 +230,11 @@ Friend Class SensorgramSettings
                     ' The file number is always written, which sends LoadSettings down its
                     ' file-number branch. The combined cycle name branch there reads settings
                     ' that lack this node.
-                    cutSubSection.AddChildNode(FILE_NAME_XML_NODE, curveProperty.FileNumber.ToString)
-                    cutSubSection.AddChildNode(CYCLE_NAME_XML_NODE, curveProperty.CycleNumber.ToString)
-                    cutSubSection.AddChildNode(CURVE_NAME_XML_NODE, curveProperty.CurveName)
-                    cutSubSection.AddChildNode(CUT_FROM_X_XML_NODE, curveProperty.FromX.ToString)
-                    cutSubSection.AddChildNode(CUT_TO_X_XML_NODE, curveProperty.ToX.ToString)
+                    cutSubSection.AddChildNode(FILE_NAME_XML_NODE, curveProperty.FileNumber.ToString, XmlSectionValueNodeType.String)
+                    cutSubSection.AddChildNode(CYCLE_NAME_XML_NODE, curveProperty.CycleNumber.ToString, XmlSectionValueNodeType.String)
+                    cutSubSection.AddChildNode(CURVE_NAME_XML_NODE, curveProperty.CurveName, XmlSectionValueNodeType.String)
+                    cutSubSection.AddChildNode(CUT_FROM_X_XML_NODE, curveProperty.FromX.ToString, XmlSectionValueNodeType.String)
+                    cutSubSection.AddChildNode(CUT_TO_X_XML_NODE, curveProperty.ToX.ToString, XmlSectionValueNodeType.String)
                     subSection.AddChildSection(cutSubSection)
                 Next
                 cutSection.AddChildSection(subSection)
@@ -249,7 +249,7 @@ Friend Class SensorgramSettings
 
     ''' <summary>
     ''' Builds the readable summary: caption, color by, axis adjustments, blank subtraction,
-    ''' selected curves and selected purposes. Adjustments set to NoAdjustment add no row.
+    ''' selected curves and selected purposes. Adjustments set to None add no row.
     ''' </summary>
     Friend Function SaveSettingsPreview(ByVal name As String, ByVal dataReader As DataReader) As String
         Dim ipg As New EvalItemPreviewGenerator
@@ -283,38 +283,38 @@ Friend Class SensorgramSettings
         Select Case XAdjustmentType
             ' X adjustments move the chosen point to time 0, Y adjustments to response 0 and
             ' Y2 adjustments to response 100, as the texts state.
-            Case SensorgramAdjustmentType.NoAdjustment
+            Case SensorgramAdjustmentType.None
                 'no text to add
-            Case SensorgramAdjustmentType.ReportPointAdjustment
+            Case SensorgramAdjustmentType.ZeroAtReportPoint
                 ipg.AddRow("X adjustment:", GetAdjustmentString(XReportPointName, "(time=0)"))
-            Case SensorgramAdjustmentType.InjectionAdjustment
+            Case SensorgramAdjustmentType.ZeroAtInjection
                 ipg.AddRow("X adjustment:", GetAdjustmentString(XInjectionName, XInjectionEvent, "(time=0)"))
         End Select
 
         'y adjustment
         Select Case YAdjustmentType
-            Case SensorgramAdjustmentType.NoAdjustment
+            Case SensorgramAdjustmentType.None
                 'no text to add
-            Case SensorgramAdjustmentType.ReportPointAdjustment
+            Case SensorgramAdjustmentType.ZeroAtReportPoint
                 ipg.AddRow("Y adjustment:", GetAdjustmentString(YReportPointName, "(response=0)"))
-            Case SensorgramAdjustmentType.InjectionAdjustment
+            Case SensorgramAdjustmentType.ZeroAtInjection
                 ipg.AddRow("Y adjustment:", GetAdjustmentString(YInjectionName, YInjectionEvent, "(response=0)"))
         End Select
 
         'y2 adjustment
         Select Case Y2AdjustmentType
-            Case SensorgramAdjustmentType.NoAdjustment
+            Case SensorgramAdjustmentType.None
                 'no text to add
-            Case SensorgramAdjustmentType.ReportPointAdjustment
+            Case SensorgramAdjustmentType.ZeroAtReportPoint
                 ipg.AddRow("Y2 adjustment:", GetAdjustmentString(Y2ReportPointName, "(response=100)"))
-            Case SensorgramAdjustmentType.InjectionAdjustment
+            Case SensorgramAdjustmentType.ZeroAtInjection
                 ipg.AddRow("Y2 adjustment:", GetAdjustmentString(Y2InjectionName, Y2InjectionEvent, "(response=100)"))
         End Select
 
         If BlankSubtractionEnabled Then
             'blank subtraction: curve x and cycle y
-            If BlankSubtractionType = Global.Solrato.S200.Evaluation.Shared.BlankSubtractionType.SameCycleOtherCurve Then
-                ' SameCycleOtherCurve names the blank cycle and curve. Every other type names
+            If BlankSubtractionType = Global.Solrato.S200.Evaluation.Shared.BlankSubtractionType.UseSubtractionCurve Then
+                ' UseSubtractionCurve names the blank cycle and curve. Every other type names
                 ' the blank sample and subtraction mode instead.
                 ipg.AddRow("Blank subtraction", "Cycle: " + BlankSubCycleName + ", Curve: " + BlankSubCurveName)
             Else
@@ -354,19 +354,19 @@ Friend Class SensorgramSettings
     End Function
 
     ''' <summary>
-    ''' Example: "Inj1", StartOfInjection and "(time=0)" give "Start of injection 'Inj1'
-    ''' (time=0)". StartOfDissociation is shown as "Stop of injection". Any other event, such as
-    ''' NoEvent, adds no prefix, so the text begins with the name itself: "Inj1' (time=0)".
+    ''' Example: "Inj1", AtStart and "(time=0)" give "Start of injection 'Inj1'
+    ''' (time=0)". AtStop is shown as "Stop of injection". Any other event, such as
+    ''' None, adds no prefix, so the text begins with the name itself: "Inj1' (time=0)".
     ''' </summary>
     Private Function GetAdjustmentString(ByVal injectionName As String, ByVal injectionEvent As InjectionEventType, ByVal adjustment As String) As String
         Dim ret As String = ""
 
         Select Case injectionEvent
-            Case InjectionEventType.StartOfInjection
+            Case InjectionEventType.AtStart
                 ret = "Start of injection '"
-            Case InjectionEventType.StartOfDissociation
+            Case InjectionEventType.AtStop
                 ret = "Stop of injection '"
-            Case InjectionEventType.EndOfDissociation
+            Case InjectionEventType.AtDissociationEnd
                 ret = "End of dissociation of injection '"
         End Select
 
@@ -995,7 +995,7 @@ Friend Class SensorgramSettings
         End Set
     End Property
 
-    Friend Property SelectedCycleTypes() As CycleASP
+    Friend Property SelectedCycleTypes() As CycleASP Implements IAdjustmentSettings.SelectedCycleTypes
         Get
             Return _selectedCycleTypes
         End Get
@@ -1131,7 +1131,7 @@ Friend Class SensorgramSettings
         End Set
     End Property
 
-    Friend Property BlankSubtractionEnabled() As Boolean
+    Friend Property BlankSubtractionEnabled() As Boolean Implements IAdjustmentSettings.BlankSubtractionEnabled
         Get
             Return _blankSubtractionEnabled
         End Get
@@ -1140,7 +1140,7 @@ Friend Class SensorgramSettings
         End Set
     End Property
 
-    Friend Property BlankSubtractionMode() As BlankSubtractionMode
+    Friend Property BlankSubtractionMode() As BlankSubtractionMode Implements IAdjustmentSettings.BlankSubtractionMode
         Get
             Return _blankSubtractionMode
         End Get
@@ -1149,7 +1149,7 @@ Friend Class SensorgramSettings
         End Set
     End Property
 
-    Friend Property BlankSubtractionType() As BlankSubtractionType
+    Friend Property BlankSubtractionType() As BlankSubtractionType Implements IAdjustmentSettings.BlankSubtractionType
         Get
             Return _blankSubtractionType
         End Get
@@ -1158,7 +1158,7 @@ Friend Class SensorgramSettings
         End Set
     End Property
 
-    Friend Property BlankType() As BlankType
+    Friend Property BlankType() As BlankType Implements IAdjustmentSettings.BlankType
         Get
             Return _blankType
         End Get
@@ -1169,7 +1169,7 @@ Friend Class SensorgramSettings
 
     Private _blankType As BlankType
 
-    Friend Property BlankSample() As String
+    Friend Property BlankSample() As String Implements IAdjustmentSettings.BlankSample
         Get
             Return _blankSample
         End Get
@@ -1180,7 +1180,7 @@ Friend Class SensorgramSettings
 
     Private _blankSample As String
 
-    Friend ReadOnly Property Cycles() As ArrayList
+    Friend ReadOnly Property Cycles() As ArrayList Implements IAdjustmentSettings.Cycles
         Get
             Return _cycles
         End Get
@@ -1188,7 +1188,7 @@ Friend Class SensorgramSettings
 
 
     ' the value of x-reportpoint name
-    Friend Property XReportPointName() As String
+    Friend Property XReportPointName() As String Implements IAdjustmentSettings.XReportPointName
         Get
             Return _xReportPointName
         End Get
@@ -1198,7 +1198,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' the value of y-reportpoint name
-    Friend Property YReportPointName() As String
+    Friend Property YReportPointName() As String Implements IAdjustmentSettings.YReportPointName
         Get
             Return _yReportPointName
         End Get
@@ -1208,7 +1208,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' the value of y2-reportpoint name
-    Friend Property Y2ReportPointName() As String
+    Friend Property Y2ReportPointName() As String Implements IAdjustmentSettings.Y2ReportPointName
         Get
             Return _y2ReportPointName
         End Get
@@ -1218,7 +1218,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' the value of x-injection event
-    Friend Property XInjectionEvent() As InjectionEventType
+    Friend Property XInjectionEvent() As InjectionEventType Implements IAdjustmentSettings.XInjectionEvent
         Get
             Return _xInjectionEvent
         End Get
@@ -1228,7 +1228,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' the value of y-injection event
-    Friend Property YInjectionEvent() As InjectionEventType
+    Friend Property YInjectionEvent() As InjectionEventType Implements IAdjustmentSettings.YInjectionEvent
         Get
             Return _yInjectionEvent
         End Get
@@ -1238,7 +1238,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' the value of y2-injection event
-    Friend Property Y2InjectionEvent() As InjectionEventType
+    Friend Property Y2InjectionEvent() As InjectionEventType Implements IAdjustmentSettings.Y2InjectionEvent
         Get
             Return _y2InjectionEvent
         End Get
@@ -1248,7 +1248,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' the value of x-injection name
-    Friend Property XInjectionName() As String
+    Friend Property XInjectionName() As String Implements IAdjustmentSettings.XInjectionName
         Get
             Return _xInjectionName
         End Get
@@ -1258,7 +1258,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' the value of y-injection name
-    Friend Property YInjectionName() As String
+    Friend Property YInjectionName() As String Implements IAdjustmentSettings.YInjectionName
         Get
             Return _yInjectionName
         End Get
@@ -1268,7 +1268,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' the value of y2-injection name
-    Friend Property Y2InjectionName() As String
+    Friend Property Y2InjectionName() As String Implements IAdjustmentSettings.Y2InjectionName
         Get
             Return _y2InjectionName
         End Get
@@ -1278,7 +1278,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' the value of x-adjustment type
-    Friend Property XAdjustmentType() As SensorgramAdjustmentType
+    Friend Property XAdjustmentType() As SensorgramAdjustmentType Implements IAdjustmentSettings.XAdjustmentType
         Get
             Return _xAdjustmentType
         End Get
@@ -1288,7 +1288,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' the value of y-adjustment type
-    Friend Property YAdjustmentType() As SensorgramAdjustmentType
+    Friend Property YAdjustmentType() As SensorgramAdjustmentType Implements IAdjustmentSettings.YAdjustmentType
         Get
             Return _yAdjustmentType
         End Get
@@ -1298,7 +1298,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' the value of y2-adjustment type
-    Friend Property Y2AdjustmentType() As SensorgramAdjustmentType
+    Friend Property Y2AdjustmentType() As SensorgramAdjustmentType Implements IAdjustmentSettings.Y2AdjustmentType
         Get
             Return _y2AdjustmentType
         End Get
@@ -1307,7 +1307,7 @@ Friend Class SensorgramSettings
         End Set
     End Property
 
-    Friend Property BlankSubCurveName() As String
+    Friend Property BlankSubCurveName() As String Implements IAdjustmentSettings.BlankSubCurveName
         Get
             Return _blankSubCurveName
         End Get
@@ -1317,7 +1317,7 @@ Friend Class SensorgramSettings
     End Property
 
     ' blank subtraction related
-    Friend Property BlankSubCycleName() As String
+    Friend Property BlankSubCycleName() As String Implements IAdjustmentSettings.BlankSubCycleName
         Get
             Return _blankSubCycleName
         End Get

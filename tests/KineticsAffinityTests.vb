@@ -1,0 +1,81 @@
+Imports Solrato.Data.EvaluationDataManagement
+Imports Solrato.S200.Evaluation.KineticsAffinity
+
+Public Class KineticsAffinityTests
+    Implements IDisposable
+
+    Private Const Rmax As Double = 80.0
+
+    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
+    End Sub
+
+    ' One cycle per concentration (nM) of analyte "A" over ligand "L" on Fc=2-1, injected from 60 s to stopTime:
+    ' 1:1 binding with ka, kd and Rmax, a point every 0.5 s, written with the BData2 stand-in's tool (bin/native/mkblr).
+    Private Function MakeResultFile(ka As Double, kd As Double, concentrations As Double(), stopTime As Integer) As String
+        Dim text As New Text.StringBuilder("desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoS200" & vbLf & "filetag ConcUnit=nM" & vbLf)
+        For c As Integer = 0 To concentrations.Length - 1
+            Dim conc As Double = concentrations(c) * 0.000000001, kobs As Double = ka * conc + kd, req As Double = ka * conc * Rmax / kobs
+            text.Append(String.Format("cycle {0}" & vbLf & "event 60 33 iSample 1;F30" & vbLf & "event {1} 34 F30" & vbLf & "event {2} 37 F30" & vbLf &
+                                      "run 1 Cycle: {0}" & vbLf & "curve Fc=2-1" & vbLf & "sampled" & vbLf & "keyword Fc = 2-1" & vbLf & "data" & vbLf, c + 1, stopTime, stopTime + 220))
+            For t As Double = 0 To stopTime + 220 Step 0.5
+                Dim y As Double = If(t <= 60, 0, req * (1 - System.Math.Exp(-kobs * (System.Math.Min(t, stopTime) - 60))) * System.Math.Exp(-kd * System.Math.Max(0, t - stopTime)))
+                text.Append(t.ToString(Globalization.CultureInfo.InvariantCulture) & " " & y.ToString("R", Globalization.CultureInfo.InvariantCulture) & vbLf)
+            Next
+            text.Append("end" & vbLf)
+        Next
+        Directory.CreateDirectory(_folder)
+        Dim description = Path.Combine(_folder, "screen.txt"), blr = Path.Combine(_folder, "screen.blr")
+        File.WriteAllText(description, text.ToString())
+        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(KineticsAffinityTests).Assembly.Location), "native", "mkblr"),
+                                                      """" & description & """ """ & blr & """") With {.UseShellExecute = False})
+        tool.WaitForExit()
+        Assert.Equal(0, tool.ExitCode)
+        Return blr
+    End Function
+
+    ' Opens the result file and sets it up as the Keyword Table does (the cycles are sample cycles of a ligand/analyte
+    ' assay, each curve with the sample name, concentration and ligand of its injection), reads the part's settings as
+    ' a screen item does, makes the screen's curve set of sample A over ligand L and fits it as the Fit command does
+    ' (parallel fit).
+    Private Function Screen(mode As EnumsAndHelp.KineticsAffinityMode, ka As Double, kd As Double, concentrations As Double(), stopTime As Integer) As ModelFit
+        Dim data As New EvaluationDataManager()
+        data.OpenResultFile(MakeResultFile(ka, kd, concentrations, stopTime))
+        Dim modifier = data.GetKeywordTableDataModifier()
+        For c As Integer = 0 To concentrations.Length - 1
+            Dim curve As CurveItem = data.GetDataReader().GetCurve(1, c + 1, "Fc=2-1")
+            modifier.SetCycleASP(curve.Cycle, CycleASP.GeneralLigAnalyte)
+            modifier.AddKeyword(curve, "Sample_1_Sample", "A", KeywordType.SampleName)
+            modifier.AddKeyword(curve, "Sample_1_Conc", concentrations(c).ToString(Globalization.CultureInfo.InvariantCulture), KeywordType.SampleConc)
+            modifier.AddKeyword(curve, "Sample_1_Ligand", "L", KeywordType.SampleLigand)
+        Next
+        KinAffSettings.Initialize(data.GetDataReader(), False, False)
+        Dim key As New SampleMultipleRmaxKey(1, "A", 0, "L", New CurveNameCombination({"Fc=2-1"}))
+        Dim fits As New ModelFitCollection(data.GetDataReader(), mode, New ItemAndEvaluationName(Function() "Screen", Function() "screen"), Nothing,
+                                           ThumbnailPlotType.Sensorgram, {key})
+        Assert.True(String.IsNullOrEmpty(fits.AllMessages), fits.AllMessages)
+        Dim fit As ModelFit = Assert.Single(fits)
+        Dim parallelFit As New ParallelFit({New ParallelFitModel(fit)}, New ParallelFitProgress(Sub(m)
+                                                                                                 End Sub), New ParallelFitCancellation())
+        parallelFit.Run()
+        Assert.True(fit.HasResults, fit.Message)
+        Return fit
+    End Function
+
+    <Fact>
+    Public Sub KineticScreenFitRecoversRateConstants()
+        Dim fit = Screen(EnumsAndHelp.KineticsAffinityMode.KineticScreen, 100000.0, 0.001, {12.5, 25, 50, 100, 200}, 180)
+        Assert.InRange(fit.ParameterValue(ParamName.KA).Value, 98000.0, 102000.0)
+        Assert.InRange(fit.ParameterValue(ParamName.KD).Value, 0.00098, 0.00102)
+        Assert.InRange(fit.ParameterValue(ParamName.KD_AFFINITY).Value, 0.0000000096, 0.0000000104)
+    End Sub
+
+    <Fact>
+    Public Sub AffinityScreenGivesKDFromSteadyStateResponses()
+        Dim fit = Screen(EnumsAndHelp.KineticsAffinityMode.AffinityScreen, 1000000.0, 0.01, {2.5, 5, 10, 20, 40, 80}, 360)
+        Assert.InRange(fit.ParameterValue(ParamName.KD_AFFINITY).Value, 0.0000000095, 0.0000000105)
+    End Sub
+
+End Class

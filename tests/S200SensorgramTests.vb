@@ -1,0 +1,84 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Solrato.S200.Evaluation.EvaluationManagement
+
+' Runs S200 evaluation items as the program does: the manager finds them by globbing the program folder, here bin/.
+Friend Module S200ItemTestRunner
+
+    ' Two sample cycles of flow cell 1 with a report point "Binding" in cycle 1.
+    Friend Const Description As String =
+        "desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoS200" & vbLf & "env ProcessingUnit=SolratoS200" & vbLf & "env ResulfFileTime=46005.25" & vbLf &
+        "cycle 1" & vbLf & "event 10 33 iSample 1;F30" & vbLf & "event 20 34 F30" & vbLf & "run 1 Cycle: 1" & vbLf &
+        "curve Sensorgram Fc=1" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf &
+        "rpoint 25 2 0 Binding" & vbLf & "data" & vbLf & "0 100" & vbLf & "10 100" & vbLf & "20 160" & vbLf & "24 149" & vbLf & "24.5 150" & vbLf & "25 151" & vbLf & "25.5 152" & vbLf & "26 153" & vbLf & "30 150" & vbLf & "end" & vbLf &
+        "cycle 2" & vbLf & "event 10 33 iSample 1;F30" & vbLf & "run 1 Cycle: 2" & vbLf &
+        "curve Sensorgram Fc=1" & vbLf & "sampled" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf & "data" & vbLf & "0 100" & vbLf & "30 190" & vbLf & "end" & vbLf
+
+    ' Writes the description as a .blr in folder with the BData2 stand-in's tool (bin/native/mkblr).
+    Friend Function MakeResultFile(folder As String) As String
+        Directory.CreateDirectory(folder)
+        Dim text = Path.Combine(folder, "run.txt"), blr = Path.Combine(folder, "run.blr")
+        File.WriteAllText(text, Description)
+        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(BinFolder, "native", "mkblr"), """" & text & """ """ & blr & """") With {.UseShellExecute = False})
+        tool.WaitForExit()
+        Assert.Equal(0, tool.ExitCode)
+        Return blr
+    End Function
+
+    Private ReadOnly Property BinFolder As String
+        Get
+            Return Path.GetDirectoryName(GetType(S200ItemTestRunner).Assembly.Location)
+        End Get
+    End Property
+
+    ' Opens blr in a manager whose item creators come from bin/ (the runner's own folder is the startup path here),
+    ' runs action and answers every dialog by closing it; returns the dialogs' titles.
+    Friend Function Run(blr As String, action As Action(Of EvaluationManager, MdiParentBaseForm)) As List(Of String)
+        Dim shown As New List(Of String)
+        Using main As New MdiParentBaseForm(), timer As New Timer With {.Interval = 100}
+            main.IsMdiContainer = True
+            main.Show()
+            AddHandler timer.Tick, Sub()
+                                       For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                                           shown.Add(dialog.Text)
+                                           dialog.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+            Dim manager As New EvaluationManager(main, "S200Eval", "1.0", 1, 0, False, FitStatistics.StandardError, True)
+            GetType(EvaluationManager).GetField("_evaluationItemCreators", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(manager,
+                Activator.CreateInstance(GetType(EvaluationItemCreatorCollection), BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {BinFolder}, Nothing))
+            manager.OpenFile(main, blr)
+            action(manager, main)
+            manager.CloseFile()
+        End Using
+        Return shown
+    End Function
+
+End Module
+
+Public Class S200SensorgramTests
+    Implements IDisposable
+
+    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
+    End Sub
+
+    <Fact>
+    Public Sub ShowsSensorgramOfOpenedResultFile()
+        Dim dialogs = Run(MakeResultFile(_folder), Sub(manager, main)
+                                                       Dim item = manager.CreateEvaluationItem(main, "Sensorgram")
+                                                       Assert.NotNull(item)
+                                                       Assert.Equal("Sensorgram", item.Name)
+                                                       Dim window As Form = Assert.Single(main.MdiChildren)
+                                                       Assert.True(window.Visible)
+                                                       Dim chart = DirectCast(window.Controls.Find("_bChart", True).Single(), AxBchartLib.AxBchart)
+                                                       ' The chart's first curves are the two cycles' sensorgrams, with all their points.
+                                                       Assert.Equal({9, 2}, {Solrato.Data.DataManagementBase.BChart5.cCrvGetNoPts(chart.lChart, 1), Solrato.Data.DataManagementBase.BChart5.cCrvGetNoPts(chart.lChart, 2)})
+                                                   End Sub)
+        Assert.Empty(dialogs)
+    End Sub
+
+End Class
