@@ -10,7 +10,7 @@ Public Class S200SharedTests
     ' cycles 2 and 4 are control sample cycles of the control "Pos".
     Private Shared ReadOnly Cycles As Double(,) = {{10, 0, 0}, {50, 25, 200}, {20, 0, 0}, {90, 50, 200}, {120, 100, 400}, {30, 0, 0}}
 
-    ' Makes the .blr with the BData2 stand-in's tool (bin/native/mkblr) and opens it.
+    ' The six cycles above as a result file, opened.
     Private Shared Function OpenMadeResultFile() As DataReader
         Dim text As New Text.StringBuilder("desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoS200" & vbLf)
         For c = 0 To Cycles.GetLength(0) - 1
@@ -23,9 +23,14 @@ Public Class S200SharedTests
             Next
             text.Append("end" & vbLf)
         Next
+        Return OpenResultFile(text.ToString())
+    End Function
+
+    ' Makes the .blr from its description with the BData2 stand-in's tool (bin/native/mkblr) and opens it.
+    Private Shared Function OpenResultFile(ByVal description As String) As DataReader
         Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
         Directory.CreateDirectory(folder)
-        File.WriteAllText(Path.Combine(folder, "run.txt"), text.ToString())
+        File.WriteAllText(Path.Combine(folder, "run.txt"), description)
         Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(S200SharedTests).Assembly.Location), "native", "mkblr"),
                                                       """" & Path.Combine(folder, "run.txt") & """ """ & Path.Combine(folder, "run.blr") & """") With {.UseShellExecute = False})
         tool.WaitForExit()
@@ -67,21 +72,47 @@ Public Class S200SharedTests
         Return DirectCast(form.Controls.Find(name, True).Single(), T)
     End Function
 
-    <Fact>
-    Public Sub BlankSubtractionDialogSubtractsAverageOfNearestBlanks()
+    ' Blank subtraction turned on in its dialog with the blank (a sample name or "Sample Conc=0") and mode chosen; the adjusted responses.
+    Private Shared Function SubtractBlanksInDialog(ByVal blank As String, ByVal mode As String) As Double()
         Dim adjustment = NewAdjustment()
         WhenShown("BlankSubtractionSettingsForm",
                   Sub(form)
                       Find(Of CheckBox)(form, "_useBlankSubtractionCheckBox").Checked = True
-                      Find(Of ComboBox)(form, "_blankNameComboBox").SelectedItem = "Sample Conc=0"
-                      Find(Of ComboBox)(form, "_blankSubtractionModeComboBox").SelectedItem = "Average Nearest Blanks"
+                      Find(Of ComboBox)(form, "_blankNameComboBox").SelectedItem = blank
+                      Find(Of ComboBox)(form, "_blankSubtractionModeComboBox").SelectedItem = mode
                       Find(Of Button)(form, "_okButton").PerformClick()
                   End Sub)
         Using owner As New Form()
             Assert.Equal(DialogResult.OK, adjustment.OpenBlankSubtractionSettingsForm(owner, Nothing, ""))
         End Using
+        Return Responses(adjustment)
+    End Function
+
+    <Fact>
+    Public Sub BlankSubtractionDialogSubtractsAverageOfNearestBlanks()
         ' Blanks (concentration 0) are cycles 1, 3 and 6; cycle 5 takes the mean of blanks 3 and 6.
-        Assert.Equal(New Double() {0, 35, 0, 65, 95, 0}, Responses(adjustment))
+        Assert.Equal(New Double() {0, 35, 0, 65, 95, 0}, SubtractBlanksInDialog("Sample Conc=0", "Average Nearest Blanks"))
+    End Sub
+
+    <Fact>
+    Public Sub BlankSubtractionBySampleUsesTheCyclesOfThatSample()
+        ' The dialog offers the sample of the control sample cycles; Pos (cycles 2: 50 and 4: 90) is the blank,
+        ' and cycle 1, before every blank, takes the first.
+        Assert.Equal(New Double() {-40, 0, -30, 0, 30, -60}, SubtractBlanksInDialog("Pos", "Preceding Blank"))
+    End Sub
+
+    <Fact>
+    Public Sub CaptureAdjustmentDividesByCaptureLevel()
+        ' Capture 1 captures 300 - 100 = 200 between capture_baseline and Baseline; Binding, after Sample 1 starts, is 50 over Baseline.
+        Dim text As New Text.StringBuilder("desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoS200" & vbLf & "event 4 33 iCapture 1;F30" & vbLf & "event 6 34 F30" & vbLf &
+                                           "event 14 33 iSample 1;F30" & vbLf & "event 20 34 F30" & vbLf & "run 1 Cycle: 1" & vbLf & "curve Sensorgram Fc=2-1" & vbLf & "sampled" & vbLf & "rpoint 3 2 1 capture_baseline" & vbLf &
+                                           "rpoint 12 2 1 Baseline" & vbLf & "rpoint 25 2 0 Binding" & vbLf & "data" & vbLf)
+        For t = 0 To 30
+            text.Append(t & " " & If(t < 6, 100, If(t < 15, 300, 350)) & vbLf)
+        Next
+        Dim adjustment As New ReportPointAdjustment(OpenResultFile(text.ToString() & "end" & vbLf), New DataSelection(), "Binding", ResponseType.RelativeResponse, Nothing)
+        Assert.True(adjustment.PerformCaptureAdjustment(""))
+        Assert.Equal(New Double() {0.25}, Responses(adjustment))
     End Sub
 
     <Fact>

@@ -13,13 +13,13 @@ Public Enum CurveType
     RefSubSensorGramm = ReferenceSubtracted
     Reference_Subtracted = ReferenceSubtracted
     CorrectedSensorgram = Corrected
+    ConcentrationSeries = ReferenceSubtracted ' the reference subtracted curves of a concentration series
     Absolute = 64
     AbsoluteResponse = 128
     Affinity = 256
     AnySensorgram = 512
     BaseLine = 1024
     Concentration = 2048
-    ConcentrationSeries = 4096
     DifferenceResponse = 8192
     Diffusion = 16384
     DoubleReferenced = 32768
@@ -51,6 +51,9 @@ Public Enum CycleASP
     ControlSampleCycle = ControlSample
     Control = ControlSample
     Controls = ControlSample
+    Blank = ControlSample ' blank subtraction by sample name takes its blanks from these cycles
+    GeneralLigAnalyte = Sample ' the ligand/analyte (kinetics and affinity) sample cycles
+    MultipleRmax = Sample
     SolventCorrectionCycle = SolventCorrection
     StartupCycle = StartUp
     UndefinedCycle = Undefined
@@ -60,14 +63,11 @@ Public Enum CycleASP
     ByCycle = 512
     Cutoff = 1024
     Injection = 2048
-    GeneralLigAnalyte = 4096
-    MultipleRmax = 8192
     None = 16384
     SampleAspirate = 32768
     ' Only compared, so consecutive values from 65536:
     ASP200Cycle = 65536
     Affinity
-    Blank
     BulkBuffer
     CleanScreen
     Concentration
@@ -151,14 +151,15 @@ Public Enum InjectionType
     Enhancement = 64
     Other = 128
     General = 256
-    ' Names the callers use; the first two are other names of the types above.
+    ' Names the callers use; the first two are other names of the types above (a sample
+    ' injection is the one followed by a dissociation).
     SampleInjection = Sample
-    CaptureInjection = Capture
+    Dissociation = Sample
     Blank = 512
     Buffer = 1024
     CaptureStarted = 2048
     CaptureEnded = 4096
-    Dissociation = 8192
+    CaptureInjection = 8192
 End Enum
 
 ''' <summary>
@@ -200,6 +201,8 @@ End Enum
     DiffusionCoefficient = SampleD
     Diffusion = SampleD
     Ligand = SampleLigand
+    FIA_NAME = SampleName
+    SAM_Injection = SampleName
     ASSAY_STEP = AssayStep
     ' The type of the "Curve" and "File" variables:
     Variable = 32768
@@ -212,12 +215,10 @@ End Enum
     BiaInjectionKeywords = 524288
     CAL1Concentration = 1048576
     Coupling_VolumeFactor = 2097152
-    FIA_NAME = 4194304
     HideCurveComment = 8388608
     MaterialKeywords = 16777216
     Misc = 33554432
     Numerical = 67108864
-    SAM_Injection = 134217728
     Text = 268435456
     UserControlSampleIDString = 536870912
     cItem = 1073741824
