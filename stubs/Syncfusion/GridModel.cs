@@ -428,7 +428,7 @@ namespace Syncfusion.Windows.Forms.Grid
         public void Clear(bool raiseEvents)
         {
             if (Ranges.Count == 0) return;
-            var all = GridRangeInfo.Table();
+            var all = Ranges[Ranges.Count - 1]; // the range that is cleared last
             if (raiseEvents && !m.RaiseSelectionChanging(new GridSelectionChangingEventArgs(all, GridSelectionReason.Clear))) return;
             Ranges.Clear();
             if (raiseEvents) m.RaiseSelectionChanged(new GridSelectionChangedEventArgs(all, GridSelectionReason.Clear));
