@@ -115,4 +115,72 @@ Public Class S200EvaluationManagementTests
         Assert.Empty(dialogs)
     End Sub
 
+    <Fact>
+    Public Sub OpensSeveralResultFilesWithoutAsking()
+        Dim first = MakeResultFile("first"), second = MakeResultFile("second")
+        Dim dialogs = Run(Sub(manager, main)
+                              manager.OpenOrAppendFiles(main, {first, second})
+                              Assert.Equal("Multiple result files", manager.OpenFileName)
+                              Assert.False(manager.IsDirty)
+                          End Sub)
+        Assert.Empty(dialogs)
+    End Sub
+
+    ' The save question on close rests on IsDirty: an edited notebook asks, an unchanged one does not.
+    <Fact>
+    Public Sub NotebookEditMakesFileDirty()
+        Dim blr = MakeResultFile("run")
+        Run(Sub(manager, main)
+                manager.OpenFile(main, blr)
+                manager.EvaluationFileNotebook = manager.EvaluationFileNotebook
+                Assert.False(manager.IsDirty)
+                manager.EvaluationFileNotebook = "Checked"
+                Assert.True(manager.IsDirty)
+            End Sub)
+    End Sub
+
+    ' A reopened evaluation file exports its stored properties without the line ends they were saved with.
+    <Fact>
+    Public Sub ExportsReopenedEvaluationToXml()
+        Dim blr = MakeResultFile("run"), bme = Path.Combine(_folder, "run.bme"), xml = Path.Combine(_folder, "run.xml")
+        Dim dialogs = Run(Sub(manager, main)
+                              manager.OpenFile(main, blr)
+                              manager.SaveFileAs(bme)
+                              manager.CloseFile()
+                              manager.OpenFile(main, bme)
+                              manager.ExportToXML(xml)
+                          End Sub)
+        Assert.Empty(dialogs)
+        Dim document As New XmlDocument()
+        document.Load(xml)
+        Assert.Equal(Environment.UserName, document.SelectSingleNode("EvaluationFile/FileProperties/EvalFileProperties/UserInformation/PerformedBy").InnerText)
+        Assert.Equal("run.blr", document.SelectSingleNode("EvaluationFile/FileProperties/ResultFiles/ResultFile1/ResultFile/Name").InnerText)
+    End Sub
+
+    <Fact>
+    Public Sub ExportsResultsToExcelAndReportPointTable()
+        Dim blr = MakeResultFile("run"), xls = Path.Combine(_folder, "run.xls"), rpt = Path.Combine(_folder, "run.rpt")
+        Dim dialogs = Run(Sub(manager, main)
+                              manager.OpenFile(main, blr)
+                              manager.ExportToExcel(xls)
+                              manager.ExportReportTable(rpt)
+                          End Sub)
+        Assert.Empty(dialogs)
+        Assert.True(New FileInfo(xls).Length > 0)
+        Assert.Contains(File.ReadAllLines(rpt), Function(line) line.StartsWith("1" & vbTab & "1" & vbTab) AndAlso line.EndsWith("Binding" & vbTab & "Sample"))
+    End Sub
+
+    ' Appending files or applying a method closes the item windows while the main UI has disabled them.
+    <Fact>
+    Public Sub DisabledItemWindowCloses()
+        Using main As New MdiParentBaseForm With {.IsMdiContainer = True}
+            main.Show()
+            Dim window As New MDIChildBaseForm With {.MdiParent = main}
+            window.Show()
+            window.Enabled = False
+            window.Close()
+            Assert.True(window.IsDisposed)
+        End Using
+    End Sub
+
 End Class

@@ -797,7 +797,8 @@ getSaveFileName:
         ' Set focus on the new monitor screen or an evaluation item window
         ' and reset the cursor
         Dim childForm As MDIChildBaseForm = TryCast(Me.Tag, MDIChildBaseForm)
-        If Not childForm Is Nothing Then
+        ' A window closed meanwhile (its item removed) is not focused: Mono's Focus would recreate it.
+        If Not childForm Is Nothing AndAlso childForm.Visible Then
             childForm.Focus()
             MaximizationWorkaround(Me, childForm)
             ' Cleared so the focus hand-off happens only once.

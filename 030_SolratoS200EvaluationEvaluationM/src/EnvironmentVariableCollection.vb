@@ -31,7 +31,7 @@ Class EnvironmentVariableCollection
       For Each key As String In _variables.Keys
         Dim value As String = _variables.Item(key)
         If builder.Length > 0 Then
-          ' Lines are joined with CR LF; Open splits on the line feed alone.
+          ' Lines are joined with CR LF; Open drops the CR and splits on the line feed.
           builder.Append(Ascii.CRLineFeed)
         End If
 
@@ -62,7 +62,7 @@ Class EnvironmentVariableCollection
       data = data.Substring(0, lengthInBytes)
 
       ' Parse the string
-      Dim split As String() = data.Split(Ascii.LineFeed)
+      Dim split As String() = data.Replace(ControlChars.Cr, "").Split(Ascii.LineFeed)
       For Each Something As String In split
         If Something.Length > 0 Then
           index = Something.IndexOf("=")

@@ -179,6 +179,15 @@ Public Class MDIChildBaseForm : Inherits Form
   End Property
 
   ''' <summary>
+  ''' Item windows are closed while the main UI has them disabled (files appended, method applied);
+  ''' Mono ignores Close on a disabled form, so the window is enabled first.
+  ''' </summary>
+  Public Shadows Sub Close()
+    Enabled = True
+    MyBase.Close()
+  End Sub
+
+  ''' <summary>
   ''' Hook for derived forms to detach event handlers when a non-modal form closes.
   ''' </summary>
   Protected Overridable Sub RemoveHandlers()
