@@ -19,7 +19,9 @@ Public Class KineticsAffinityTests
         For c As Integer = 0 To concentrations.Length - 1
             Dim conc As Double = concentrations(c) * 0.000000001, kobs As Double = ka * conc + kd, req As Double = ka * conc * Rmax / kobs
             text.Append(String.Format("cycle {0}" & vbLf & "event 60 33 iSample 1;F30" & vbLf & "event {1} 34 F30" & vbLf & "event {2} 37 F30" & vbLf &
-                                      "run 1 Cycle: {0}" & vbLf & "curve Fc=2-1" & vbLf & "sampled" & vbLf & "keyword Fc = 2-1" & vbLf & "data" & vbLf, c + 1, stopTime, stopTime + 220))
+                                      "run 1 Cycle: {0}" & vbLf & "curve Fc=2-1" & vbLf & "sampled" & vbLf & "keyword Fc = 2-1" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf &
+                                      "keyword Sample_1_Sample = A" & vbLf & "keyword Sample_1_Conc# = {3}" & vbLf & "keyword Sample_1_Ligand = L" & vbLf & "data" & vbLf,
+                                      c + 1, stopTime, stopTime + 220, concentrations(c).ToString(Globalization.CultureInfo.InvariantCulture)))
             For t As Double = 0 To stopTime + 220 Step 0.5
                 Dim y As Double = If(t <= 60, 0, req * (1 - System.Math.Exp(-kobs * (System.Math.Min(t, stopTime) - 60))) * System.Math.Exp(-kd * System.Math.Max(0, t - stopTime)))
                 text.Append(t.ToString(Globalization.CultureInfo.InvariantCulture) & " " & y.ToString("R", Globalization.CultureInfo.InvariantCulture) & vbLf)
@@ -36,21 +38,12 @@ Public Class KineticsAffinityTests
         Return blr
     End Function
 
-    ' Opens the result file and sets it up as the Keyword Table does (the cycles are sample cycles of a ligand/analyte
-    ' assay, each curve with the sample name, concentration and ligand of its injection), reads the part's settings as
-    ' a screen item does, makes the screen's curve set of sample A over ligand L and fits it as the Fit command does
-    ' (parallel fit).
+    ' Opens the result file (sample cycles, each curve with the sample name, concentration and ligand of its injection),
+    ' reads the part's settings as a screen item does, makes the screen's curve set of sample A over ligand L and fits it
+    ' as the Fit command does (parallel fit).
     Private Function Screen(mode As EnumsAndHelp.KineticsAffinityMode, ka As Double, kd As Double, concentrations As Double(), stopTime As Integer) As ModelFit
         Dim data As New EvaluationDataManager()
         data.OpenResultFile(MakeResultFile(ka, kd, concentrations, stopTime))
-        Dim modifier = data.GetKeywordTableDataModifier()
-        For c As Integer = 0 To concentrations.Length - 1
-            Dim curve As CurveItem = data.GetDataReader().GetCurve(1, c + 1, "Fc=2-1")
-            modifier.SetCycleASP(curve.Cycle, CycleASP.GeneralLigAnalyte)
-            modifier.AddKeyword(curve, "Sample_1_Sample", "A", KeywordType.SampleName)
-            modifier.AddKeyword(curve, "Sample_1_Conc", concentrations(c).ToString(Globalization.CultureInfo.InvariantCulture), KeywordType.SampleConc)
-            modifier.AddKeyword(curve, "Sample_1_Ligand", "L", KeywordType.SampleLigand)
-        Next
         KinAffSettings.Initialize(data.GetDataReader(), False, False)
         Dim key As New SampleMultipleRmaxKey(1, "A", 0, "L", New CurveNameCombination({"Fc=2-1"}))
         Dim fits As New ModelFitCollection(data.GetDataReader(), mode, New ItemAndEvaluationName(Function() "Screen", Function() "screen"), Nothing,
@@ -63,6 +56,17 @@ Public Class KineticsAffinityTests
         Assert.True(fit.HasResults, fit.Message)
         Return fit
     End Function
+
+    ' The Create Screen wizard's data: the sample cycles' reference subtracted curves as sample A over ligand L.
+    <Fact>
+    Public Sub ResultFileGivesTheWizardItsSamples()
+        Dim data As New EvaluationDataManager()
+        data.OpenResultFile(MakeResultFile(100000.0, 0.001, {0, 25, 100}, 180))
+        Dim info As New SampleDictionaryInfo(data.GetDataReader())
+        Assert.Equal(CurveType.ConcentrationSeries, Assert.Single(info.GetCurveTypes()))
+        Dim sample As SampleItem = Assert.Single(info.GetSampleNames(curveType:=CurveType.ConcentrationSeries))
+        Assert.Equal({"A", "L", "Fc=2-1"}, {sample.SampleName, sample.LigandName, sample.CurveNameCombination.ToString()})
+    End Sub
 
     <Fact>
     Public Sub KineticScreenFitRecoversRateConstants()

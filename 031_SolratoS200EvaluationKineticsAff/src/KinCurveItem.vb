@@ -925,12 +925,12 @@ Public Class KinCurveItem
 
         curveSection.AddChildNode(_NODE_FILE_INDEX, _fileNumber)
         curveSection.AddChildNode(_NODE_CYCLE_NUMBER, _cycleNumber)
-        curveSection.AddChildNode(_NODE_SAMLE_NAME, _sampleName)
-        curveSection.AddChildNode(_NODE_LIGAND, _ligand)
+        curveSection.AddChildNode(_NODE_SAMLE_NAME, _sampleName, XmlManagement.XmlSectionValueNodeType.valueCDATA)
+        curveSection.AddChildNode(_NODE_LIGAND, _ligand, XmlManagement.XmlSectionValueNodeType.valueCDATA)
         curveSection.AddChildNode(_NODE_LIGAND_LEVEL, _ligandLevel)
         curveSection.AddChildNode(_NODE_FLOW, _flow)
-        curveSection.AddChildNode(_NODE_CONC_UNIT, _concUnit)
-        curveSection.AddChildNode(_NODE_TOOL_TIP, _toolTip)
+        curveSection.AddChildNode(_NODE_CONC_UNIT, _concUnit, XmlManagement.XmlSectionValueNodeType.valueCDATA)
+        curveSection.AddChildNode(_NODE_TOOL_TIP, _toolTip, XmlManagement.XmlSectionValueNodeType.valueCDATA)
 
         injectionsSection = Util.CreateSection(_NODE_INJECTIONS, xmlDoc)
         For Each injection As SampleInjectionItem In _sampleInjections

@@ -1731,7 +1731,7 @@ Public MustInherit Class ModelKinetics
         Dim componentsSection = Util.CreateSection("Components", modelSection.Document)
 
         For Each component As String In _components
-            componentsSection.AddChildNode("Component", component)
+            componentsSection.AddChildNode("Component", component, XmlManagement.XmlSectionValueNodeType.valueCDATA)
         Next
 
         modelSection.AddChildSection(componentsSection)

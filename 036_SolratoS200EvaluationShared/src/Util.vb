@@ -222,7 +222,7 @@ Public Module Util
                 Return Nothing
             End If
 
-            Dim lig As String = spotInfo.LigandLevel(Globalization.CultureInfo.InvariantCulture)
+            Dim lig As String = spotInfo.LigandLevel(Globalization.NumberFormatInfo.InvariantInfo)
 
             If String.IsNullOrEmpty(lig) Then
                 Return Nothing

@@ -378,6 +378,12 @@ namespace AxBchartLib
 			events.PlotAreaResize();
 		}
 
+		// The place of v on an axis from min to max (0 to 1), logarithmic when the axis is.
+		static double Frac(double v, double min, double max, int log)
+		{
+			return log != 0 && min > 0 && v > 0 ? Math.Log10(v / min) / Math.Log10(max / min) : (v - min) / (max - min);
+		}
+
 		// ---- drawing: the plot frame, the labels and the curves on the bottom and left axes ----
 		protected override void OnPaint(PaintEventArgs e)
 		{
@@ -414,10 +420,10 @@ namespace AxBchartLib
 			BchartLib.IbcPointItem item;
 			for (int i = 0; cPointGet(chart, i, out item) == 0; i++) {
 				// Point items: their marker (when it has one) and their label (when shown), on their own y axis.
-				double x0, x1, y0, y1, tick; int lg, m;
-				cAxisGetScaleEx(chart, 0, out x0, out x1, out tick, out tick, out lg, out m);
+				double x0, x1, y0, y1, tick; int xlg, lg, m;
+				cAxisGetScaleEx(chart, 0, out x0, out x1, out tick, out tick, out xlg, out m);
 				cAxisGetScaleEx(chart, (int)item.YAxisId, out y0, out y1, out tick, out tick, out lg, out m);
-				float px = plot.Left + (float)((item.x - x0) / (x1 - x0) * plot.Width), py = plot.Bottom - (float)((item.y - y0) / (y1 - y0) * plot.Height);
+				float px = plot.Left + (float)(Frac(item.x, x0, x1, xlg) * plot.Width), py = plot.Bottom - (float)(Frac(item.y, y0, y1, lg) * plot.Height);
 				BchartLib.IbcPointStyle style = item.Data.Style;
 				int clr = (int)style.Color, size = Math.Max(style.Size / 2, 2);
 				using (Brush brush = new SolidBrush(Color.FromArgb(clr & 0xFF, (clr >> 8) & 0xFF, (clr >> 16) & 0xFF))) {

@@ -35,6 +35,7 @@ typedef struct {
 	char name[128];
 	double *x, *y; int n, cap;
 	int hcrv, usex, xax, yax, show, enable, legend, style, width, color, marker, msize, mcolor, export_, grp;
+	int mtype; char *mtext, *mprms; /* a model curve's text, to calculate it again at another curve's x values */
 } curve_t;
 typedef struct { int id, type, color, show, autocrv; double x, y; } cursor_t;
 typedef struct { int id, show, mark, handle, area, hp, ax, ay; double l, t, r, b, ol, ot, or_, ob; } sel_t;
@@ -167,7 +168,7 @@ int cChartFree(int lCh)
 {
 	int i;
 	CH(lCh);
-	for (i = 0; i < c->ncrv; i++) { free(c->crv[i].x); free(c->crv[i].y); }
+	for (i = 0; i < c->ncrv; i++) { free(c->crv[i].x); free(c->crv[i].y); free(c->crv[i].mtext); free(c->crv[i].mprms); }
 	cPointRemoveAll(lCh);
 	free(c->crv); free(c->cur); free(c->sel); free(c->pt); free(c->zoom); free(c->attr);
 	memset(c, 0, sizeof *c);
@@ -263,17 +264,16 @@ int cCrvLCreate(int lCh, int hSrvInst, int hCrvObj, int style, int width, int cl
 }
 
 /* A curve of an expression (type 0: "expression|variable|name=value|..."), ODE (1: text and
-   parameter description) or RIODE model (2) text, calculated by Bmath2 at 201 x values from x0 to x1. */
-static int model_crv(int lCh, const char *name, int type, const char *text, const char *prms, double x0, double x1, int style, int width, int clr)
+   parameter description) or RIODE model (2) text, calculated by Bmath2 at 201 x values from x0 to x1
+   (or at another curve's x values, cCrvUseXValuesFromCrv). */
+static void model_calc(curve_t *k, const double *xs, int n)
 {
-	enum { N = 201 };
-	curve_t *k;
-	char *copy = strdup(text ? text : ""), *s1 = copy, *s2 = (char *)(prms ? prms : ""), *bar;
+	char *copy = strdup(k->mtext), *s1 = copy, *s2 = k->mprms, *bar;
 	int i, r = -1, hX, hY = 0;
 	double *p;
-	CH(lCh);
-	if (!(k = new_crv(c, name, 0, style, width, clr)) || !copy) { free(copy); return -30; }
-	if (type == 0) {
+	k->n = 0;
+	if (!copy) return;
+	if (k->mtype == 0) {
 		s2 = "x";
 		if ((bar = strchr(copy, '|'))) {
 			*bar = 0;
@@ -281,30 +281,44 @@ static int model_crv(int lCh, const char *name, int type, const char *text, cons
 			while ((bar = strchr(bar + 1, '|'))) *bar = ';';
 		}
 	}
-	if (!(hX = k32_GlobalAlloc(0, N * sizeof(double)))) { free(copy); return k->id; }
+	if (n < 1 || !(hX = k32_GlobalAlloc(0, n * sizeof(double)))) { free(copy); return; }
 	if ((p = k32_GlobalLock(hX))) {
-		for (i = 0; i < N; i++) p[i] = x0 + (x1 - x0) * i / (N - 1);
+		memcpy(p, xs, n * sizeof(double));
 		k32_GlobalUnlock(hX);
-		if (type == 0) {
+		if (k->mtype == 0) {
 			int (*f)(char **, char **, int, double *, int, int, int *) = (int (*)(char **, char **, int, double *, int, int, int *))sibling_sym("libbmath2.so", "mCrvExprCalculate");
-			if (f) r = f(&s1, &s2, 0, NULL, N, hX, &hY);
-		} else if (type == 1) {
+			if (f) r = f(&s1, &s2, 0, NULL, n, hX, &hY);
+		} else if (k->mtype == 1) {
 			int (*f)(char **, char **, int, int, int *, int, int *) = (int (*)(char **, char **, int, int, int *, int, int *))sibling_sym("libbmath2.so", "mCrvODECalculateComp");
-			if (f) r = f(&s1, &s2, N, hX, &hY, 0, NULL);
+			if (f) r = f(&s1, &s2, n, hX, &hY, 0, NULL);
 		} else {
 			int (*f)(char **, int, int, int *) = (int (*)(char **, int, int, int *))sibling_sym("libbmath2.so", "mCrvRIODECalculate");
-			if (f) r = f(&s1, N, hX, &hY);
+			if (f) r = f(&s1, n, hX, &hY);
 		}
 	}
 	if (!r && hY && (p = k32_GlobalLock(hY))) {
-		double *x = k32_GlobalLock(hX);
-		for (i = 0; x && i < N; i++) if (isfinite(p[i])) add_pt(k, x[i], p[i]);
-		k32_GlobalUnlock(hX);
+		for (i = 0; i < n; i++) if (isfinite(p[i])) add_pt(k, xs[i], p[i]);
 		k32_GlobalUnlock(hY);
 	}
 	if (hY) k32_GlobalFree(hY);
 	k32_GlobalFree(hX);
 	free(copy);
+}
+
+static int model_crv(int lCh, const char *name, int type, const char *text, const char *prms, double x0, double x1, int style, int width, int clr)
+{
+	enum { N = 201 };
+	curve_t *k;
+	double xs[N];
+	int i;
+	CH(lCh);
+	if (!(k = new_crv(c, name, 0, style, width, clr))) return -30;
+	k->mtype = type;
+	k->mtext = strdup(text ? text : "");
+	k->mprms = strdup(prms ? prms : "");
+	if (!k->mtext || !k->mprms) return k->id;
+	for (i = 0; i < N; i++) xs[i] = x0 + (x1 - x0) * i / (N - 1);
+	model_calc(k, xs, N);
 	return k->id;
 }
 
@@ -317,7 +331,23 @@ int cCrvRIODECreate(int lCh, const char *name, const char *model, double x0, dou
 
 #define CRV(lCh, id) curve_t *k; CH(lCh); if (!(k = find_crv(c, id))) return BCE_CRVNOTFOUND
 
-int cCrvUseXValuesFromCrv(int lCh, int id, int from) { CRV(lCh, id); if (from && !find_crv(c, from)) return BCE_CRVNOTFOUND; k->usex = from; return BCE_OK; }
+int cCrvUseXValuesFromCrv(int lCh, int id, int from)
+{
+	curve_t *u;
+	double *xs, y;
+	int i, n;
+	CRV(lCh, id);
+	if (from && !(u = find_crv(c, from))) return BCE_CRVNOTFOUND;
+	if (!from || !k->mtext) { k->usex = from; return BCE_OK; }
+	/* a model curve is calculated again at the other curve's x values */
+	n = crv_n(c, u);
+	if (n > 0 && (xs = malloc(n * sizeof(double)))) {
+		for (i = 0; i < n; i++) crv_pt(c, u, i, &xs[i], &y);
+		model_calc(k, xs, n);
+		free(xs);
+	}
+	return BCE_OK;
+}
 int cCrvMapToAxis(int lCh, int id, int xax, int yax) { CRV(lCh, id); if (!axid(c, xax) || !axid(c, yax)) return BCE_AXISID; k->xax = xax; k->yax = yax; return BCE_OK; }
 int cCrvShow(int lCh, int id, int show) { CRV(lCh, id); k->show = show != 0; return BCE_OK; }
 int cCrvShowInLegend(int lCh, int id, int show) { CRV(lCh, id); k->legend = show != 0; return BCE_OK; }
@@ -345,7 +375,7 @@ int cCrvDelete(int lCh, int id)
 {
 	int i;
 	CRV(lCh, id);
-	free(k->x); free(k->y);
+	free(k->x); free(k->y); free(k->mtext); free(k->mprms);
 	i = (int)(k - c->crv);
 	memmove(k, k + 1, sizeof(curve_t) * (c->ncrv - i - 1));
 	c->ncrv--;

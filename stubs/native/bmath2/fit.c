@@ -10,7 +10,7 @@ typedef struct { int n, nrs; double *x, *y, *ym, *rs, *prm; } curve;
 /* A fitted value: parameter j of curve c, or of every curve when c < 0 (global). */
 typedef struct { int j, c, positive; } freeprm;
 
-static struct {
+static __thread struct { /* one fit at a time per thread: the callers fit on several threads */
 	int active, ncrv, added, nprm, nfree, ntot, iter, done, jac_ok;
 	int *flags;
 	model m;
