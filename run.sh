@@ -22,6 +22,11 @@ mkdir -p "$bin"
   echo "</configuration>"
 } > "$bin/mono.config"
 export MONO_CONFIG="$bin/mono.config" MONO_IOMAP=all
+# The registry of these programs is kept beside them; as an installer would, it names the program folder,
+# where the S200 program finds Kinetics Summary.
+export MONO_REGISTRY_PATH="$bin/registry"
+reg="$MONO_REGISTRY_PATH/LocalMachine/software/solrato/solrato s200 evaluation software"
+[ -f "$reg/values.xml" ] || { mkdir -p "$reg"; echo "<values><value name=\"Path\" type=\"string\">$bin/</value></values>" > "$reg/values.xml"; }
 # System.Drawing's printing loads libcups.so.2 by its own config: the printer stand-in is found first here.
 export LD_LIBRARY_PATH="$bin/native${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
 

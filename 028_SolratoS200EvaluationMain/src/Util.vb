@@ -50,7 +50,7 @@ Friend Module Util
 
         ' Shell execution lets a document path open in its associated program.
         processInfo.UseShellExecute = True
-        processInfo.WorkingDirectory = System.IO.Path.GetFullPath(executable)
+        processInfo.WorkingDirectory = System.IO.Path.GetDirectoryName(executable)
         processInfo.FileName = executable
         processInfo.Arguments = commandLineArguments
         processInfo.WindowStyle = ProcessWindowStyle.Normal

@@ -314,8 +314,8 @@ Partial Friend Class ModelAdministrationDialog
             End If
             Dim template As XmlSection = GetUserDefinedModelSection(modelName)
 
-            _userDefinedModels.Remove(template)
             _gridWrapper.ClearSelections()
+            _userDefinedModels.Remove(template)
             UpdateGrid()
             ' Keeps the cursor at the same position, or on the new last row when the last row
             ' was removed. For example, removing row 5 of 5 leaves 4 rows and moves to row 4.

@@ -23,39 +23,39 @@ Partial Friend Class ModelEditingDialog
     xmodel.AddAttribute(ATTRIBUTE_NAME, _modelNameTextBox.Text.Trim)
     xmodel.AddAttribute(ATTRIBUTE_TYPE, _mode.ToString)
     xmodel.AddAttribute(ATTRIBUTE_EDIT_MODE, _editingMode.ToString)
-    xmodel.AddChildNode(SECTION_VERSION, "1")
-    xmodel.AddChildNode(NODE_DESCRIPTION, _descriptionTextBox.Text.Trim)
+    xmodel.AddChildNode(SECTION_VERSION, "1", XmlManagement.XmlSectionValueNodeType.Text)
+    xmodel.AddChildNode(NODE_DESCRIPTION, _descriptionTextBox.Text.Trim, XmlManagement.XmlSectionValueNodeType.Text)
     If _editingMode = EnumsAndHelp.ModelEditingMode.Equation Then
-      xmodel.AddChildNode(NODE_EXPRESSION, _formulaTextBox.Text.Trim)
+      xmodel.AddChildNode(NODE_EXPRESSION, _formulaTextBox.Text.Trim, XmlManagement.XmlSectionValueNodeType.Text)
     End If
     If _editingMode = EnumsAndHelp.ModelEditingMode.Interaction Then
       ' _expression is assigned only by VerifyInteractionModel after the ODE passes the syntax
       ' check, so this writes the last verified expression, not one built from the current
       ' control contents.
-      xmodel.AddChildNode(NODE_EXPRESSION, _expression)
+      xmodel.AddChildNode(NODE_EXPRESSION, _expression, XmlManagement.XmlSectionValueNodeType.Text)
     End If
     If _editingMode = EnumsAndHelp.ModelEditingMode.Interaction Then
       ' verified model
-      xmodel.AddChildNode(NODE_EXPRESSION_TYPE, MathModelType.matStandalone.ToString) ' kinetic model is always standalone
+      xmodel.AddChildNode(NODE_EXPRESSION_TYPE, MathModelType.matStandalone.ToString, XmlManagement.XmlSectionValueNodeType.Text) ' kinetic model is always standalone
     End If
     If _editingMode = EnumsAndHelp.ModelEditingMode.Equation Then
       ' A formula with an '=' (rate equations, as VerifyEquationModel checks it) is saved as
       ' standalone, otherwise as a calibration curve.
       If _formulaTextBox.Text.IndexOf("=") > -1 Then
         ' differential equation
-        xmodel.AddChildNode(NODE_EXPRESSION_TYPE, Solrato.Math.MathModelType.matStandalone.ToString)
+        xmodel.AddChildNode(NODE_EXPRESSION_TYPE, Solrato.Math.MathModelType.matStandalone.ToString, XmlManagement.XmlSectionValueNodeType.Text)
       Else
         ' non differential equation
-        xmodel.AddChildNode(NODE_EXPRESSION_TYPE, Solrato.Math.MathModelType.matCalibrationCurve.ToString)
+        xmodel.AddChildNode(NODE_EXPRESSION_TYPE, Solrato.Math.MathModelType.matCalibrationCurve.ToString, XmlManagement.XmlSectionValueNodeType.Text)
       End If
     End If
     ' Only Kinetics and Affinity write an independent variable element. Any other mode saves
     ' none.
     Select Case _mode
       Case Solrato.S200.Evaluation.KineticsAffinity.EnumsAndHelp.KineticsAffinityMode.Kinetics
-        xmodel.AddChildNode(NODE_VARIABLE, "t")
+        xmodel.AddChildNode(NODE_VARIABLE, "t", XmlManagement.XmlSectionValueNodeType.Text)
       Case Solrato.S200.Evaluation.KineticsAffinity.EnumsAndHelp.KineticsAffinityMode.Affinity
-        xmodel.AddChildNode(NODE_VARIABLE, "Conc")
+        xmodel.AddChildNode(NODE_VARIABLE, "Conc", XmlManagement.XmlSectionValueNodeType.Text)
     End Select
     If _editingMode = EnumsAndHelp.ModelEditingMode.Interaction Then
       ' fill components section
@@ -68,7 +68,7 @@ Partial Friend Class ModelEditingDialog
           ' only complex will generate response
           Dim complex As ComplexItem = CType(reactant, ComplexItem)
           If complex.GeneratesResponse Then
-            xcomp.AddChildNode(NODE_COMPONENT, complex.Name)
+            xcomp.AddChildNode(NODE_COMPONENT, complex.Name, XmlManagement.XmlSectionValueNodeType.Text)
           End If
         End If
       Next

@@ -42,7 +42,7 @@ Friend Class GlobalSettings
     ''' </summary>
     Public Shared Sub LoadSettings()
         Try
-            Dim fn As String = IO.Path.Combine( _
+            Dim fn As String = Path.Combine( _
                     EvaluationManager.GetSpecialFolder( _
                     EvaluationManager.SpecialFolder.UserApplicationDataFolder), _
                     _INI_FILE_NAME)
@@ -70,7 +70,7 @@ Friend Class GlobalSettings
     ''' </summary>
     Public Shared Sub SaveSettings()
         Try
-            Dim fn As String = IO.Path.Combine( _
+            Dim fn As String = Path.Combine( _
                     EvaluationManager.GetSpecialFolder( _
                     EvaluationManager.SpecialFolder.UserApplicationDataFolder), _
                     _INI_FILE_NAME)

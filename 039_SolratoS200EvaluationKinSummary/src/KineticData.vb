@@ -3,6 +3,7 @@ Imports System.IO
 Imports Solrato.IO
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.Evaluation.KineticsAffinity
+Imports Util = Solrato.S200.Evaluation.KineticsAffinity.Util
 Imports Solrato.S200.Evaluation.Shared
 Imports Solrato.S200.SharedModules
 
@@ -254,8 +255,8 @@ Friend Class KineticData
 	End Sub
 
 	Friend Sub InitializeColumnLists()
-		_tableColumnList = New ColumnDefinitionList(PredefinedColumnsType.Kinetic, _modelFits, _markerNames)
-		_kaKdColumnList = New ColumnDefinitionList(PredefinedColumnsType.KaKd, _modelFits, _markerNames)
+		_tableColumnList = New ColumnDefinitionList(PredefinedColumnsType.KineticsSummaryTable, _modelFits, _markerNames)
+		_kaKdColumnList = New ColumnDefinitionList(PredefinedColumnsType.KineticsSummaryKaKd, _modelFits, _markerNames)
 		_KDColumnList = New ColumnDefinitionList(PredefinedColumnsType.Affinity, _modelFits, _markerNames)
 	End Sub
 
@@ -377,8 +378,8 @@ Friend Class KineticData
 
 	Public Sub IncludeAllFits() Implements IKineticData.IncludeAllFits
 		For Each fit As ModelFit In _modelFits
-			If fit.FitStatus = FitStatus.Excluded Then
-				fit.ChangeFitStatus(FitStatus.Included)
+			If fit.FitStatus = FitStatus.Rejected Then
+				fit.ChangeFitStatus(FitStatus.Cleared)
 			End If
 		Next
 	End Sub
@@ -438,9 +439,8 @@ Friend Class KineticData
 		If Util.HasFlag(applyTo, ApplyTo.Accepted) Then
 			modelFitCollection = FitsQuery(isIncluded:=True, isFlagged:=True, isAccepted:=False)
 		End If
-		' Unless Rejected is set, included unflagged fits that are not accepted are always
-		' added.
-		If Not Util.HasFlag(applyTo, ApplyTo.Rejected) Then
+		' Cleared adds included unflagged fits that are not accepted.
+		If Util.HasFlag(applyTo, ApplyTo.Cleared) Then
 			Dim addFitCollection As IEnumerable(Of ModelFit) = FitsQuery(isIncluded:=True, isFlagged:=False, isAccepted:=False)
 			If modelFitCollection Is Nothing Then
 				modelFitCollection = addFitCollection

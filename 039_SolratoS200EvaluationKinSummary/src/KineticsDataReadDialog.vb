@@ -4,6 +4,7 @@ Imports Solrato.ConfigurationManagement
 Imports System.ComponentModel
 Imports System.Text
 Imports Solrato.S200.Evaluation.KineticsAffinity
+Imports Util = Solrato.S200.Evaluation.KineticsAffinity.Util
 Imports System.Xml
 Imports Solrato.XmlManagement
 Imports Solrato.S200.SharedModules
@@ -521,13 +522,13 @@ Friend Class KineticsDataReadDialog
             End If
 
             'Read Table Column List
-            _kinData.TableColumnList = OpenColumnList(storageHandle, My.Resources.STORAGE_TABLE_COLUMNS, PredefinedColumnsType.TableFormat, _kinData)
+            _kinData.TableColumnList = OpenColumnList(storageHandle, My.Resources.STORAGE_TABLE_COLUMNS, PredefinedColumnsType.KineticsSummaryTable, _kinData)
 
             'Read Table Info (Ka Kd Rmax groups)
-            _kinData.KaKdColumnList = OpenColumnList(storageHandle, My.Resources.STORAGE_ON_OFF_COLUMNS, PredefinedColumnsType.KaKdFormat, _kinData)
+            _kinData.KaKdColumnList = OpenColumnList(storageHandle, My.Resources.STORAGE_ON_OFF_COLUMNS, PredefinedColumnsType.KineticsSummaryKaKd, _kinData)
 
             'Read Kd Info (Kd + Niceness)
-            _kinData.KDColumnList = OpenColumnList(storageHandle, My.Resources.STORAGE_KD_COLUMNS, PredefinedColumnsType.KdFormat, _kinData)
+            _kinData.KDColumnList = OpenColumnList(storageHandle, My.Resources.STORAGE_KD_COLUMNS, PredefinedColumnsType.KineticsSummaryKD, _kinData)
 
         Finally
             If storageHandle <> 0 Then Bdata2.dStgFileClose(storageHandle)

@@ -3,6 +3,7 @@ Imports System.Collections.Specialized
 Imports Solrato.S200.SharedModules
 Imports Solrato.Windows.Forms.ReportControl
 Imports Solrato.S200.Evaluation.KineticsAffinity
+Imports Util = Solrato.S200.Evaluation.KineticsAffinity.Util
 Imports Solrato.Help
 Imports Solrato.S200.Evaluation.Shared
 Imports Solrato.S200.Evaluation.Main
@@ -92,24 +93,24 @@ Public Class MainForm
 
             'Do nothing
 
-        ElseIf newType = Util.ViewType.Table Then
-            If _viewType = Util.ViewType.SmallThumbs Or _viewType = Util.ViewType.StandardThumbs Or _viewType = Util.ViewType.ExtendedThumbs Then
+        ElseIf newType = Util.ViewType.List Then
+            If _viewType = Util.ViewType.ThumbSmall Or _viewType = Util.ViewType.ThumbStandard Or _viewType = Util.ViewType.ThumbExtended Then
                 _thumbsViewType = _viewType
             End If
             If _tableNeedsUpdate Then
                 _tableView.UpdateView()
                 _tableNeedsUpdate = False
             End If
-        ElseIf newType = Util.ViewType.KaKdForm Then
-            If _viewType = Util.ViewType.SmallThumbs Or _viewType = Util.ViewType.StandardThumbs Or _viewType = Util.ViewType.ExtendedThumbs Then
+        ElseIf newType = Util.ViewType.kakd Then
+            If _viewType = Util.ViewType.ThumbSmall Or _viewType = Util.ViewType.ThumbStandard Or _viewType = Util.ViewType.ThumbExtended Then
                 _thumbsViewType = _viewType
             End If
             If _kakdNeedsUpdate Then
                 _kakdForm.UpdateView(False)
                 _kakdNeedsUpdate = False
             End If
-        ElseIf newType = Util.ViewType.KDForm Then
-            If _viewType = Util.ViewType.SmallThumbs Or _viewType = Util.ViewType.StandardThumbs Or _viewType = Util.ViewType.ExtendedThumbs Then
+        ElseIf newType = Util.ViewType.KD Then
+            If _viewType = Util.ViewType.ThumbSmall Or _viewType = Util.ViewType.ThumbStandard Or _viewType = Util.ViewType.ThumbExtended Then
                 _thumbsViewType = _viewType
             End If
             If _KDNeedsUpdate Then
@@ -134,7 +135,7 @@ Public Class MainForm
     ''' views.
     ''' </summary>
     Private Sub HandleTableUpdating()
-        If _viewType = Util.ViewType.Table Then
+        If _viewType = Util.ViewType.List Then
             _tableView.UpdateView()
         Else
             _tableNeedsUpdate = True
@@ -142,9 +143,9 @@ Public Class MainForm
     End Sub
 
     Private Sub HandleThumbsUpdating()
-        If _viewType = Util.ViewType.SmallThumbs _
-                OrElse _viewType = Util.ViewType.StandardThumbs _
-                OrElse _viewType = Util.ViewType.ExtendedThumbs Then
+        If _viewType = Util.ViewType.ThumbSmall _
+                OrElse _viewType = Util.ViewType.ThumbStandard _
+                OrElse _viewType = Util.ViewType.ThumbExtended Then
             _thumbNailView.UpdateView(Nothing, False)
         Else
             _thumbsNeedsUpdate = True
@@ -152,7 +153,7 @@ Public Class MainForm
     End Sub
 
     Private Sub HandleKakdUpdating()
-        If _viewType = Util.ViewType.KaKdForm Then
+        If _viewType = Util.ViewType.kakd Then
             _kakdForm.UpdateView(False)
         Else
             _kakdNeedsUpdate = True
@@ -160,7 +161,7 @@ Public Class MainForm
     End Sub
 
     Private Sub HandleKDUpdating()
-        If _viewType = Util.ViewType.KDForm Then
+        If _viewType = Util.ViewType.KD Then
             _kDForm.UpdateView(False)
         Else
             _KDNeedsUpdate = True
@@ -871,21 +872,21 @@ Public Class MainForm
 
 
             If sender Is _tablePanel Then
-                [type] = PredefinedColumnsType.summary
+                [type] = PredefinedColumnsType.KineticsSummaryTable
                 columnDefinitions = _kinData.TableColumnList
                 isKaKd = False
-                tableMode = TableMode.All
+                tableMode = TableMode.Selection
             ElseIf sender Is _kakdPanel Then
-                [type] = PredefinedColumnsType.kaKd
+                [type] = PredefinedColumnsType.KineticsSummaryKaKd
                 columnDefinitions = _kinData.KaKdColumnList
                 isKaKd = True
-                tableMode = TableMode.KaKd
+                tableMode = TableMode.KaKdPlot
 
             ElseIf sender Is _KDPanel Then
-                [type] = PredefinedColumnsType.kd
+                [type] = PredefinedColumnsType.KineticsSummaryKD
                 columnDefinitions = _kinData.KDColumnList
                 isKaKd = True
-                tableMode = TableMode.kd
+                tableMode = TableMode.KDplot
 
             End If
 
@@ -983,28 +984,28 @@ Public Class MainForm
             ' One handler serves both the View menu and the toolbar drop-down, and the sender
             ' picks the view.
             If sender Is _viewTableMenuItem OrElse sender Is _toolViewTableMenuItem Then
-                newType = Util.ViewType.Table
+                newType = Util.ViewType.List
             ElseIf sender Is _viewSmallThumbsMenuItem OrElse sender Is _toolViewSmallThumbsMenuItem Then
-                newType = Util.ViewType.SmallThumbs
+                newType = Util.ViewType.ThumbSmall
             ElseIf sender Is _viewStandardThumbsMenuItem OrElse sender Is _toolViewStandardThumbsMenuItem Then
-                newType = Util.ViewType.StandardThumbs
+                newType = Util.ViewType.ThumbStandard
             ElseIf sender Is _viewExtendedThumbsMenuItem OrElse sender Is _toolViewExtendedThumbsMenuItem Then
-                newType = Util.ViewType.ExtendedThumbs
+                newType = Util.ViewType.ThumbExtended
             ElseIf sender Is _viewKaKdPlotMenuItem OrElse sender Is _toolViewKaKdPlot Then
-                newType = Util.ViewType.KaKdForm
+                newType = Util.ViewType.kakd
             ElseIf sender Is _viewKDPlotMenuItem OrElse sender Is _toolViewKDPlot Then
-                newType = Util.ViewType.KDForm
+                newType = Util.ViewType.KD
             End If
             ' ChangeViewType runs before the tab is switched. Setting SelectedTab raises
             ' Selecting, which on the thumbnails page calls ChangeViewType(_thumbsViewType).
             ' Because _thumbsViewType already holds the new size, that second call does nothing,
             ' so the previous size is not restored.
             ChangeViewType(newType)
-            If newType = Util.ViewType.Table Then
+            If newType = Util.ViewType.List Then
                 _tabControl.SelectedTab = _tableTabPage
-            ElseIf newType = Util.ViewType.KaKdForm Then
+            ElseIf newType = Util.ViewType.kakd Then
                 _tabControl.SelectedTab = _kakdTabPage
-            ElseIf newType = Util.ViewType.KDForm Then
+            ElseIf newType = Util.ViewType.KD Then
                 _tabControl.SelectedTab = _KDTabPage
             Else
                 _tabControl.SelectedTab = _thumbnailsTabPage
@@ -1029,7 +1030,7 @@ Public Class MainForm
             If SoftwareUpdates.KinSummaryIsAvailable Then
                 updates = SoftwareUpdates.KinSummaryUpdates
             End If
-            AboutDialogBox.ShowDialog(Me, "Solrato S200 Kinetics Summary Software", S200KinSummaryGlobal.APPLICATION_VERSION, softwareRegistration, updates, False, AboutDialogBox.AboutImage.S200)
+            AboutDialogBox.ShowDialog(Me, "Solrato S200 Kinetics Summary Software", S200KinSummaryGlobal.APPLICATION_VERSION, softwareRegistration, updates, False, AboutDialogBox.AboutImage.S200KineticsSummary)
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
@@ -1041,11 +1042,11 @@ Public Class MainForm
             ' With no data, the start topic is shown whatever view is current.
             If _kinData Is Nothing OrElse _kinData.Files = 0 Then
                 HelpManager.ShowHelpTopic(Me, HelpTopic.StartView)
-            ElseIf _viewType = Util.ViewType.Table Then
+            ElseIf _viewType = Util.ViewType.List Then
                 HelpManager.ShowHelpTopic(Me, HelpTopic.Table)
-            ElseIf _viewType = Util.ViewType.KaKdForm Then
+            ElseIf _viewType = Util.ViewType.kakd Then
                 HelpManager.ShowHelpTopic(Me, HelpTopic.KaKdForm)
-            ElseIf _viewType = Util.ViewType.KDForm Then
+            ElseIf _viewType = Util.ViewType.KD Then
                 HelpManager.ShowHelpTopic(Me, HelpTopic.KDForm)
             Else
                 HelpManager.ShowHelpTopic(Me, HelpTopic.Thumbnails)
@@ -1219,12 +1220,12 @@ Public Class MainForm
     ''' </summary>
     Private Sub ToolStripDropDownButton1_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles _toolViewButton.DropDownOpening
         Try
-            _toolViewTableMenuItem.Checked = _viewType = Util.ViewType.Table
-            _toolViewSmallThumbsMenuItem.Checked = _viewType = Util.ViewType.SmallThumbs
-            _toolViewStandardThumbsMenuItem.Checked = _viewType = Util.ViewType.StandardThumbs
-            _toolViewExtendedThumbsMenuItem.Checked = _viewType = Util.ViewType.ExtendedThumbs
-            _toolViewKaKdPlot.Checked = _viewType = Util.ViewType.KaKdForm
-            _toolViewKDPlot.Checked = _viewType = Util.ViewType.KDForm
+            _toolViewTableMenuItem.Checked = _viewType = Util.ViewType.List
+            _toolViewSmallThumbsMenuItem.Checked = _viewType = Util.ViewType.ThumbSmall
+            _toolViewStandardThumbsMenuItem.Checked = _viewType = Util.ViewType.ThumbStandard
+            _toolViewExtendedThumbsMenuItem.Checked = _viewType = Util.ViewType.ThumbExtended
+            _toolViewKaKdPlot.Checked = _viewType = Util.ViewType.kakd
+            _toolViewKDPlot.Checked = _viewType = Util.ViewType.KD
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
@@ -1235,12 +1236,12 @@ Public Class MainForm
     ''' </summary>
     Private Sub ViewToolStripMenuItem_DropDownOpening(ByVal sender As Object, ByVal e As EventArgs) Handles _viewToolStripMenuItem.DropDownOpening
         Try
-            _viewTableMenuItem.Checked = _viewType = Util.ViewType.Table
-            _viewSmallThumbsMenuItem.Checked = _viewType = Util.ViewType.SmallThumbs
-            _viewStandardThumbsMenuItem.Checked = _viewType = Util.ViewType.StandardThumbs
-            _viewExtendedThumbsMenuItem.Checked = _viewType = Util.ViewType.ExtendedThumbs
-            _viewKaKdPlotMenuItem.Checked = _viewType = Util.ViewType.KaKdForm
-            _viewKDPlotMenuItem.Checked = _viewType = Util.ViewType.KDForm
+            _viewTableMenuItem.Checked = _viewType = Util.ViewType.List
+            _viewSmallThumbsMenuItem.Checked = _viewType = Util.ViewType.ThumbSmall
+            _viewStandardThumbsMenuItem.Checked = _viewType = Util.ViewType.ThumbStandard
+            _viewExtendedThumbsMenuItem.Checked = _viewType = Util.ViewType.ThumbExtended
+            _viewKaKdPlotMenuItem.Checked = _viewType = Util.ViewType.kakd
+            _viewKDPlotMenuItem.Checked = _viewType = Util.ViewType.KD
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
@@ -1249,11 +1250,11 @@ Public Class MainForm
     Private Sub _tabControl_SelectedIndexChanging(ByVal sender As Object, ByVal e As System.Windows.Forms.TabControlCancelEventArgs) Handles _tabControl.Selecting
         Try
             If e.TabPage Is _tableTabPage Then
-                ChangeViewType(Util.ViewType.Table)
+                ChangeViewType(Util.ViewType.List)
             ElseIf e.TabPage Is _kakdTabPage Then
-                ChangeViewType(Util.ViewType.KaKdForm)
+                ChangeViewType(Util.ViewType.kakd)
             ElseIf e.TabPage Is _KDTabPage Then
-                ChangeViewType(Util.ViewType.KDForm)
+                ChangeViewType(Util.ViewType.KD)
             Else
                 ' The thumbnails page has three sizes, so it reopens in the size last used, which
                 ' _thumbsViewType keeps.
@@ -1301,12 +1302,12 @@ Public Class MainForm
         _thumbNailView.Settings = GlobalSettings.Thumbnails
         _thumbNailView.Columns = _kinData.TableColumnList
         _thumbNailView.KinData = _kinData
-        _thumbNailView.SelectionMode = ThumbnailSelectionMode.Multiple
+        _thumbNailView.SelectionMode = ThumbnailSelectionMode.Click
         _thumbNailPanel = New ToolStripPanel(_thumbNailView)
         _thumbNailPanel.SettingsButtonText = "Display Settings..."
         _thumbnailsTabPage.Controls.Add(_thumbNailPanel)
         _thumbNailPanel.Dock = DockStyle.Fill
-        _thumbNailView.DisplayStatusDefault = StatusDisplayMode.Icon
+        _thumbNailView.DisplayStatusDefault = StatusDisplayMode.Disabled
 
         _kakdForm = New PlotOverviewControl()
         _kakdForm.Columns = _kinData.KaKdColumnList
@@ -1325,7 +1326,7 @@ Public Class MainForm
 
         ' The form starts on standard thumbnails, matching the selected thumbnails tab, and all
         ' views begin without pending refreshes.
-        _viewType = Util.ViewType.StandardThumbs
+        _viewType = Util.ViewType.ThumbStandard
         _tabControl.SelectedTab = _thumbnailsTabPage
         _tableNeedsUpdate = False
         _thumbsNeedsUpdate = False
@@ -1359,7 +1360,7 @@ Public Class MainForm
             If SoftwareUpdates.KinSummaryIsAvailable Then
                 updates = SoftwareUpdates.KinSummaryUpdates
             End If
-            AboutDialogBox.ShowSplashScreen(Me, "Solrato S200 Kinetics Summary Software", S200KinSummaryGlobal.APPLICATION_VERSION, softwareRegistration, updates, False, AboutDialogBox.AboutImage.S200)
+            AboutDialogBox.ShowSplashScreen(Me, "Solrato S200 Kinetics Summary Software", S200KinSummaryGlobal.APPLICATION_VERSION, softwareRegistration, updates, False, AboutDialogBox.AboutImage.S200KineticsSummary)
 
             ' There are eight entries, one for each recent-file menu item.
             _recentFileList = New RecentFileList("Solrato S200 Kinetics Summary Software", 8)

@@ -28,7 +28,7 @@ Partial Class PlotOverviewControl
         Me._kakdChart = New Solrato.S200.Evaluation.KineticsAffinity.KaKdChartUserControl
         Me._kDChart = New Solrato.S200.Evaluation.KineticsAffinity.KDRankingPlotControl
         Me._noEvalSelectedLabel = New System.Windows.Forms.Label
-        Me._splitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter
+        Me._splitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Me._panel2 = New System.Windows.Forms.Panel
         Me._table = New Solrato.S200.Evaluation.KineticsAffinity.SelectionViewUserControl
         Me._panel1.SuspendLayout()
@@ -110,7 +110,7 @@ Partial Class PlotOverviewControl
         '
         '_splitter
         '
-        Me._splitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.Default
+        Me._splitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.Default
         Me._splitter.Dock = System.Windows.Forms.DockStyle.Top
         Me._splitter.Location = New System.Drawing.Point(0, 362)
         Me._splitter.Name = "_splitter"
@@ -157,7 +157,7 @@ Partial Class PlotOverviewControl
     Protected WithEvents _panel1 As System.Windows.Forms.Panel
     Protected WithEvents _kakdChart As Evaluation.KineticsAffinity.KaKdChartUserControl
     Protected WithEvents _kDChart As Evaluation.KineticsAffinity.KDRankingPlotControl
-    Protected WithEvents _splitter As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Protected WithEvents _splitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Protected WithEvents _table As Evaluation.KineticsAffinity.SelectionViewUserControl
     Protected WithEvents _noEvalSelectedLabel As System.Windows.Forms.Label
     Protected WithEvents _currEvalLabel As System.Windows.Forms.Label

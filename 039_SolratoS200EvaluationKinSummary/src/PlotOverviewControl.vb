@@ -11,9 +11,9 @@ Friend Class PlotOverviewControl
     Friend Sub New()
 
         InitializeComponent()
-        ' The thumbnail uses the global thumbnail settings and shows all successful statuses.
+        ' The thumbnail uses the global thumbnail settings and shows the statuses without changing them.
         _thumbnail.Settings = GlobalSettings.Thumbnails
-        _thumbnail.DisplayStatus = StatusDisplayMode.AllSuccessful
+        _thumbnail.DisplayStatus = StatusDisplayMode.Disabled
         ' The thumbnail stays hidden until a fit is selected.
         _thumbnail.Visible = False
 

@@ -137,7 +137,7 @@ Partial Friend Class PrinterDialog
         Try
 
             ' show the help topic
-            Solrato.S200.Evaluation.HelpManager.ShowHelpTopic(Me, HelpTopic.Print)
+            Solrato.S200.Evaluation.KinSummary.HelpManager.ShowHelpTopic(Me, HelpTopic.Print)
 
         Catch ex As System.Exception
 

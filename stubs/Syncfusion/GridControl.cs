@@ -482,6 +482,7 @@ namespace Syncfusion.Windows.Forms.Grid
             if (row <= Rows.HeaderCount && col <= Cols.HeaderCount) { if ((flags & GridSelectionFlags.Table) != 0) range = GridRangeInfo.Table(); }
             else if (row <= Rows.HeaderCount) { if ((flags & GridSelectionFlags.Column) != 0) range = GridRangeInfo.Col(col); }
             else if (col <= Cols.HeaderCount) { if ((flags & GridSelectionFlags.Row) != 0) range = GridRangeInfo.Row(row); }
+            else if (model.Options.ListBoxSelectionMode != SelectionMode.None) { CurrentCell.MoveTo(row, col); range = GridRangeInfo.Row(row); }
             else
             {
                 CurrentCell.MoveTo(row, col);

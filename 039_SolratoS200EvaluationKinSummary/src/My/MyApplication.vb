@@ -11,9 +11,8 @@ Namespace My
             ' so each failed check below sets e.Cancel and exits.
             Try
                 'Make sure that .Net 3.5 is being used
-                If Environment.Version.Major <> 2 Then
-                    ' .NET 3.5 runs on CLR 2.0, so Environment.Version.Major is 2 there; any other
-                    ' runtime is refused.
+                If Environment.Version.Major < 2 Then
+                    ' .NET 3.5 runs on CLR 2.0, so Environment.Version.Major must be at least 2.
                     MessageBox.Show( _
                         "Solrato S200 Kinetics Summary Software requires .NET Framework 3.5." & Environment.NewLine & _
                         "Microsoft .NET Framework 3.5 is not installed on this computer." & _
@@ -60,7 +59,7 @@ Namespace My
                                     "Solrato.S200.Evaluation.KinSummary.kineticsSummaryProduct_256x256.ico"))
                         ' Any result other than OK, including closing the dialog, counts as
                         ' declining.
-                        If diaLicenseAgreement.ShowDialog <> Windows.Forms.DialogResult.OK Then
+                        If diaLicenseAgreement.ShowDialog <> DialogResult.OK Then
                             e.Cancel = True
                             Exit Sub
                         End If
