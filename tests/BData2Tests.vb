@@ -85,6 +85,36 @@ Public Class BData2Tests
     End Sub
 
     <Fact>
+    Public Sub SubStorageKeepsItsOwnCompatibilityAndSaves()
+        ' As 039 saves a .bks: the file's class on the root, each evaluation file's in a sub-storage.
+        Dim file As String = Path.Combine(Path.GetTempPath(), "BData2Tests.bks")
+        Dim storage As Integer = Bdata2.dStgFileCreate(file, -1)
+        Bdata2.dStgFileSetCompability(storage, "KinSummary", 2)
+        Dim evalStorage As Integer = Bdata2.dStgOpen(storage, "Eval0", 3)
+        Bdata2.dStgFileSetCompability(evalStorage, "S200Eval", 5)
+        Assert.Equal(0, Bdata2.dStgFileSave(evalStorage, 0, ""))
+        Bdata2.dStgClose(evalStorage)
+        Assert.Equal(0, Bdata2.dStgFileSave(storage, 0, ""))
+        Bdata2.dStgFileClose(storage)
+
+        storage = Bdata2.dStgFileOpen(file, -1, 0)
+        evalStorage = Bdata2.dStgOpen(storage, "Eval0", 0)
+        Dim compClass As String = Space(64), evalClass As String = Space(64)
+        Dim version, evalVersion As Integer
+        Try
+            Assert.Equal(10, Bdata2.dStgFileGetCompability(storage, compClass, Len(compClass), version))
+            Assert.Equal(8, Bdata2.dStgFileGetCompability(evalStorage, evalClass, Len(evalClass), evalVersion))
+            Assert.Equal("KinSummary", Left(compClass, 10))
+            Assert.Equal(2, version)
+            Assert.Equal("S200Eval", Left(evalClass, 8))
+            Assert.Equal(5, evalVersion)
+        Finally
+            Bdata2.dStgFileClose(storage)
+            System.IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub InterpolationOutsideTheCurveIsReportedNotThrown()
         Using curve As New BDataCurve(BDataCurveType.XY, BDataCurveClass.Sensorgram, BDataCurveDataType.Doubles)
             curve.SetArrays(New Single() {0, 1}, New Single() {5, 6})

@@ -45,6 +45,13 @@ int out_str(char **pp, int maxlen, const char *src); /* at most maxlen character
 char *xstrdup(const char *s);
 
 /* Storage files: a tree of storages and streams kept in memory, written by dStgFileSave. */
+typedef struct {
+	char compat[128];
+	int compver, hascompat;
+	char app[128];
+	int appver;
+} stginfo;
+
 typedef struct node {
 	char *name;
 	int stg;                  /* 1 storage, 0 stream */
@@ -52,15 +59,14 @@ typedef struct node {
 	int size;
 	struct node **kid;        /* storage entries */
 	int nkid;
+	stginfo *info;            /* a sub-storage's own class and app info (the root's is in stgroot) */
 } node;
 
 typedef struct {
 	char *path;
 	node *top;
-	char compat[128];
-	int compver, hascompat;
-	char app[128];
-	int appver, bia;
+	stginfo info;
+	int bia;
 } stgroot;
 
 stgroot *stg_load(const char *path, int *err);

@@ -56,10 +56,10 @@ int main(int argc, char **argv)
 	if (!(rf = rf_parse(text, msg, sizeof msg))) { fprintf(stderr, "%s: %s\n", argv[1], msg); return 1; }
 	memset(&r, 0, sizeof r);
 	r.top = node_add(NULL, "", 1);
-	strcpy(r.compat, "Result File");
-	r.compver = rf_version(rf);
-	r.hascompat = 1;
-	strcpy(r.app, "mkblr");
+	strcpy(r.info.compat, "Result File");
+	r.info.compver = rf_version(rf);
+	r.info.hascompat = 1;
+	strcpy(r.info.app, "mkblr");
 	rf_free(rf);
 	if ((e = stm_put(r.top, "Result", text, (int)strlen(text))) || (e = stg_write(&r, argv[2]))) {
 		fprintf(stderr, "%s: cannot write (BData error %d)\n", argv[2], e);

@@ -285,14 +285,14 @@ int dRFOpen(int *phRBlk, char **lpszFile, int uiFlags)
 	r = stg_load(path, &e);
 	free(path);
 	if (!r) return bd_err(e);
-	if (!r->hascompat || strcasecmp(r->compat, "Result File")) { stg_free(r); return bd_err(BDE_FILETYPE); }
+	if (!r->info.hascompat || strcasecmp(r->info.compat, "Result File")) { stg_free(r); return bd_err(BDE_FILETYPE); }
 	if (!(m = node_find(r->top, "Result")) || m->stg || !(text = malloc(m->size + 1))) { stg_free(r); return bd_err(BDE_FCORRUPT); }
 	memcpy(text, m->data, m->size);
 	text[m->size] = 0;
 	tp = text;
 	f = rf_parse(tp, msg, sizeof msg);
 	free(text);
-	if (f) f->version = r->compver;
+	if (f) f->version = r->info.compver;
 	stg_free(r);
 	if (!f) return bd_err(BDE_FCORRUPT);
 	if (!(h = h_new(&rfs, f))) { rf_free(f); return bd_err(BDE_OOM); }

@@ -136,6 +136,7 @@ static void node_free(node *n)
 	free(n->kid);
 	free(n->data);
 	free(n->name);
+	free(n->info);
 	free(n);
 }
 
@@ -175,17 +176,28 @@ int stm_put(node *parent, const char *name, const void *data, int size)
 }
 
 /* File layout: MAGIC, the root's info (compatibility, app), then the tree: each entry is a type
- * byte (1 storage, 2 stream), its name, then its bytes (stream) or its entries (storage).
+ * byte (1 storage, 2 stream, 3 storage with its own info), its name, the info (type 3), then its
+ * bytes (stream) or its entries (storage).
  * Numbers are 32-bit little endian, texts are a length and their bytes. */
 static void put32(FILE *f, unsigned v) { unsigned char b[4] = {v, v >> 8, v >> 16, v >> 24}; fwrite(b, 1, 4, f); }
 static void putstr(FILE *f, const char *s) { put32(f, strlen(s)); fwrite(s, 1, strlen(s), f); }
 
+static void info_write(FILE *f, stginfo *i)
+{
+	putstr(f, i->compat);
+	put32(f, i->compver);
+	put32(f, i->hascompat);
+	putstr(f, i->app);
+	put32(f, i->appver);
+}
+
 static void node_write(FILE *f, node *n)
 {
 	int i;
-	fputc(n->stg ? 1 : 2, f);
+	fputc(!n->stg ? 2 : n->info ? 3 : 1, f);
 	putstr(f, n->name);
 	if (!n->stg) { put32(f, n->size); fwrite(n->data, 1, n->size, f); return; }
+	if (n->info) info_write(f, n->info);
 	put32(f, n->nkid);
 	for (i = 0; i < n->nkid; i++) node_write(f, n->kid[i]);
 }
@@ -196,11 +208,7 @@ int stg_write(stgroot *r, const char *path)
 	int bad;
 	if (!f) return errno == ENOENT ? -52 : errno == EACCES ? BDE_NACCESS : BDE_FOPEN;
 	fwrite(MAGIC, 1, 8, f);
-	putstr(f, r->compat);
-	put32(f, r->compver);
-	put32(f, r->hascompat);
-	putstr(f, r->app);
-	put32(f, r->appver);
+	info_write(f, &r->info);
 	put32(f, r->bia);
 	node_write(f, r->top);
 	bad = ferror(f);
@@ -230,18 +238,30 @@ static char *getstr(rd *r)
 	return s;
 }
 
+static void info_read(rd *r, stginfo *i)
+{
+	char *s;
+	if ((s = getstr(r))) { snprintf(i->compat, sizeof i->compat, "%s", s); free(s); }
+	i->compver = get32(r);
+	i->hascompat = get32(r);
+	if ((s = getstr(r))) { snprintf(i->app, sizeof i->app, "%s", s); free(s); }
+	i->appver = get32(r);
+}
+
 static node *node_read(rd *r, node *parent, int depth)
 {
 	int type = r->p < r->end ? *r->p++ : 0;
 	char *name = getstr(r);
 	node *n;
 	unsigned i, cnt;
-	if (r->bad || (type != 1 && type != 2) || depth > 64 || !(n = node_add(parent, name, type == 1))) {
+	if (r->bad || type < 1 || type > 3 || depth > 64 || !(n = node_add(parent, name, type != 2))) {
 		free(name);
 		r->bad = 1;
 		return NULL;
 	}
 	free(name);
+	if (type == 3 && (n->info = calloc(1, sizeof(stginfo)))) info_read(r, n->info);
+	else if (type == 3) { r->bad = 1; return n; }
 	cnt = get32(r);
 	if (type == 2) {
 		if (r->bad || (unsigned)(r->end - r->p) < cnt || !(n->data = malloc(cnt ? cnt : 1))) { r->bad = 1; return n; }
@@ -272,17 +292,12 @@ stgroot *stg_load(const char *path, int *err)
 	long len;
 	unsigned char *buf = read_file(path, &len, err);
 	stgroot *r;
-	char *s;
 	rd in;
 	if (!buf) return NULL;
 	if (len < 8 || memcmp(buf, MAGIC, 8)) { free(buf); *err = BDE_BADFMT; return NULL; }
 	in.p = buf + 8; in.end = buf + len; in.bad = 0;
 	r = calloc(1, sizeof *r);
-	if ((s = getstr(&in))) { snprintf(r->compat, sizeof r->compat, "%s", s); free(s); }
-	r->compver = get32(&in);
-	r->hascompat = get32(&in);
-	if ((s = getstr(&in))) { snprintf(r->app, sizeof r->app, "%s", s); free(s); }
-	r->appver = get32(&in);
+	info_read(&in, &r->info);
 	r->bia = get32(&in);
 	r->top = in.bad ? NULL : node_read(&in, NULL, 0);
 	free(buf);
@@ -309,6 +324,15 @@ node *stg_node(int hStg)
 {
 	stgh *s = h_get(&stgs, hStg);
 	return s ? s->node : NULL;
+}
+
+/* Each storage keeps its own class and app info: the root's in the file header, a sub-storage's
+ * in its entry (made on first use). */
+static stginfo *info_of(stgh *s)
+{
+	if (s->isroot) return &s->root->info;
+	if (!s->node->info) s->node->info = calloc(1, sizeof(stginfo));
+	return s->node->info;
 }
 
 static int open_root(stgroot *r)
@@ -348,7 +372,9 @@ int dStgFileSave(int hStg, int bSaveAs, char **lpszSaveAsFName)
 {
 	stgh *s = h_get(&stgs, hStg);
 	char *as;
-	if (!s || !s->isroot) return bd_err(BDE_PRM1);
+	if (!s) return bd_err(BDE_PRM1);
+	/* A sub-storage's entries are already in its file's tree; the root's save writes them. */
+	if (!s->isroot) return bd_err(BDE_OK);
 	as = bSaveAs ? in_path(lpszSaveAsFName) : NULL;
 	if (as && *as) { free(s->root->path); s->root->path = as; as = NULL; }
 	free(as);
@@ -375,19 +401,23 @@ int dStgFileClose(int hStg)
 int dStgFileSetAppInfo(int hStg, char **lpszApp, int uiAppVer)
 {
 	stgh *s = h_get(&stgs, hStg);
+	stginfo *i;
 	if (!s) return bd_err(BDE_PRM1);
-	in_copy(lpszApp, s->root->app, sizeof s->root->app);
-	s->root->appver = uiAppVer;
+	if (!(i = info_of(s))) return bd_err(BDE_OOM);
+	in_copy(lpszApp, i->app, sizeof i->app);
+	i->appver = uiAppVer;
 	return bd_err(BDE_OK);
 }
 
 int dStgFileSetCompability(int hStg, char **lpszType, int uiVer)
 {
 	stgh *s = h_get(&stgs, hStg);
+	stginfo *i;
 	if (!s) return bd_err(BDE_PRM1);
-	in_copy(lpszType, s->root->compat, sizeof s->root->compat);
-	s->root->compver = uiVer;
-	s->root->hascompat = 1;
+	if (!(i = info_of(s))) return bd_err(BDE_OOM);
+	in_copy(lpszType, i->compat, sizeof i->compat);
+	i->compver = uiVer;
+	i->hascompat = 1;
 	return bd_err(BDE_OK);
 }
 
@@ -395,11 +425,13 @@ int dStgFileSetCompability(int hStg, char **lpszType, int uiVer)
 int dStgFileGetCompability(int hStg, char **lpszType, int uiMaxLen, int *puiVer)
 {
 	stgh *s = h_get(&stgs, hStg);
+	stginfo *i;
 	if (!s) return bd_err(BDE_PRM1);
-	if (!s->root->hascompat) return bd_err(BDE_NA);
-	if (puiVer) *puiVer = s->root->compver;
+	i = s->isroot ? &s->root->info : s->node->info;
+	if (!i || !i->hascompat) return bd_err(BDE_NA);
+	if (puiVer) *puiVer = i->compver;
 	bd_err(BDE_OK);
-	return out_str(lpszType, uiMaxLen, s->root->compat);
+	return out_str(lpszType, uiMaxLen, i->compat);
 }
 
 /* uiMode: 0 read (the storage must exist), with bit 2 (create) an absent storage is made. */
