@@ -17,10 +17,10 @@ Public Class EvaluationDataTests
         "data" & vbLf & "0 100" & vbLf & "30 190" & vbLf & "end" & vbLf
 
     ' Makes the .blr with the BData2 stand-in's tool (bin/native/mkblr) and opens it.
-    Private Shared Function OpenMadeResultFile() As EvaluationDataManager
+    Friend Shared Function OpenMadeResultFile(Optional description As String = EvaluationDataTests.Description) As EvaluationDataManager
         Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
         Directory.CreateDirectory(folder)
-        File.WriteAllText(Path.Combine(folder, "run.txt"), Description)
+        File.WriteAllText(Path.Combine(folder, "run.txt"), description)
         Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(EvaluationDataTests).Assembly.Location), "native", "mkblr"),
                                                       """" & Path.Combine(folder, "run.txt") & """ """ & Path.Combine(folder, "run.blr") & """") With {.UseShellExecute = False})
         tool.WaitForExit()

@@ -20,21 +20,6 @@ Public Class EvaluationDataUITests
         "keyword Sample_1_Sample = Analyte C" & vbLf & "keyword Sample_1_Conc# = 50" & vbLf &
         "data" & vbLf & "0 100" & vbLf & "10 100" & vbLf & "20 190" & vbLf & "30 170" & vbLf & "end" & vbLf
 
-    ' Makes the .blr with the BData2 stand-in's tool (bin/native/mkblr) and opens it.
-    Private Shared Function OpenMadeResultFile() As EvaluationDataManager
-        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
-        Directory.CreateDirectory(folder)
-        File.WriteAllText(Path.Combine(folder, "run.txt"), Description)
-        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(EvaluationDataUITests).Assembly.Location), "native", "mkblr"),
-                                                      """" & Path.Combine(folder, "run.txt") & """ """ & Path.Combine(folder, "run.blr") & """") With {.UseShellExecute = False})
-        tool.WaitForExit()
-        Assert.Equal(0, tool.ExitCode)
-        Dim data As New EvaluationDataManager()
-        data.OpenResultFile(Path.Combine(folder, "run.blr"))
-        Directory.Delete(folder, True)
-        Return data
-    End Function
-
     ' Shows a dialog over an owner form and runs each step, in turn, on the shown form whose title starts with the step's text, the way a user
     ' answers the dialogs; after 30 s every open form is closed so that a stuck dialog fails the test.
     Private Shared Function Drive(show As Func(Of Form, Object), ParamArray steps As Tuple(Of String, Action(Of Form))()) As Object
@@ -76,7 +61,7 @@ Public Class EvaluationDataUITests
 
     <Fact>
     Public Sub KeywordTableEditIsSavedToTheCurves()
-        Dim data = OpenMadeResultFile()
+        Dim data = EvaluationDataTests.OpenMadeResultFile(Description)
         Dim table As New KeywordTable("", data.GetDataReader(), data.GetKeywordTableDataModifier(), False, New List(Of ImmobilizedLigand)())
         Dim result = Drive(Function(owner) table.ShowKeywordTableForm(owner),
             [Step]("Keyword Table", Sub(form)
@@ -103,7 +88,7 @@ Public Class EvaluationDataUITests
 
     <Fact>
     Public Sub CustomReportPointIsAddedEditedAndRemovedInTheDialog()
-        Dim data = OpenMadeResultFile()
+        Dim data = EvaluationDataTests.OpenMadeResultFile(Description)
         Dim reader = data.GetDataReader()
         ' Adds "Late", 25 s after cycle start, to cycles 1 and 2 (X100 form of the dialog).
         Dim points As New CustomReportPoints(reader, data.GetCustomRptDataModifier(), "")
