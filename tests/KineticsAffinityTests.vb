@@ -76,10 +76,36 @@ Public Class KineticsAffinityTests
         Assert.InRange(fit.ParameterValue(ParamName.KD_AFFINITY).Value, 0.0000000096, 0.0000000104)
     End Sub
 
+    ' Remove Ranges: 0 to +2 s from injection start is cut out of every curve; the rest of each curve stays.
+    <Fact>
+    Public Sub RemoveRangesCutsOnlyTheRangeFromEachCurve()
+        Dim data As New EvaluationDataManager()
+        data.OpenResultFile(MakeResultFile(100000.0, 0.001, {25, 100}, 180))
+        KinAffSettings.Initialize(data.GetDataReader(), False, False)
+        Dim fits As New ModelFitCollection(data.GetDataReader(), EnumsAndHelp.KineticsAffinityMode.KineticScreen, New ItemAndEvaluationName(Function() "Screen", Function() "screen"), Nothing,
+                                           ThumbnailPlotType.Sensorgram, {New SampleMultipleRmaxKey(1, "A", 0, "L", New CurveNameCombination({"Fc=2-1"}))})
+        Dim subset As SampleSubSetItem = Assert.Single(Assert.Single(fits).CurveSet)
+        MasterCutSettings.CutMasterAndDetail(subset, New MasterCutSettings() With {.StartEnd = 2}, Nothing)
+        For Each curve As KinCurveItem In subset
+            Dim minX, maxX As Double
+            curve.GetXMinMax(minX, maxX)
+            Assert.InRange(maxX - minX, 399.0, 400.0)
+        Next
+    End Sub
+
     <Fact>
     Public Sub AffinityScreenGivesKDFromSteadyStateResponses()
         Dim fit = Screen(EnumsAndHelp.KineticsAffinityMode.AffinityScreen, 1000000.0, 0.01, {2.5, 5, 10, 20, 40, 80}, 360)
         Assert.InRange(fit.ParameterValue(ParamName.KD_AFFINITY).Value, 0.0000000095, 0.0000000105)
+    End Sub
+
+    ' Results to XML: each fitted curve set writes its report table with named columns (Table2XML in 004).
+    <Fact>
+    Public Sub XmlExportOfAScreenFitNamesTheReportColumns()
+        Dim fit = Screen(EnumsAndHelp.KineticsAffinityMode.AffinityScreen, 1000000.0, 0.01, {2.5, 5, 10, 20, 40, 80}, 360)
+        Dim section As New Solrato.XmlManagement.XmlSection("<curveSet></curveSet>")
+        fit.ExportToXML(section)
+        Assert.Contains("<Column1>KD (M)</Column1>", section.ToXml())
     End Sub
 
 End Class

@@ -133,14 +133,14 @@ Public Class Table2ExportXML
         If Not columns Is Nothing Then
             For Each s As String In columns
                 col += 1
-                table.AddChildNode("Column" & col, s)
+                table.AddChildNode("Column" & col, s, XmlSectionValueNodeType.Text)
             Next s
         End If
 
         If Not rows Is Nothing Then
             For Each s As String In rows
                 row += 1
-                table.AddChildNode("Row" & row, s)
+                table.AddChildNode("Row" & row, s, XmlSectionValueNodeType.Text)
             Next s
         End If
 

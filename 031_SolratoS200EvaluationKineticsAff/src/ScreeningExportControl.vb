@@ -230,7 +230,7 @@ Public Class ScreeningExportControl
             End If
 
             ' Create and save image.
-            Using metaFile As Metafile = Util.CreateMetaFile(modelFitChart, 150 + thumbnailSettings.ThumbNailHeight * 3, 150 + thumbnailSettings.ThumbNailWidth * 3)
+            Using metaFile As Bitmap = Util.CreateBitmap(modelFitChart, 150 + thumbnailSettings.ThumbNailHeight * 3, 150 + thumbnailSettings.ThumbNailWidth * 3)
                 metaFile.Save(imageFileName, ImageFormat.Png)
             End Using
             Util.ChartClear(modelFitChart)

@@ -145,12 +145,9 @@ Public Class SelectionViewUserControl
     ''' One report row per table row (headers first), the cell texts separated by tabs.
     ''' </summary>
     Public Sub PrintTable(ByVal e As PrepareReportSectionEventArgs, ByVal variableName As String)
-        For row As Integer = 0 To _grid.RowCount
-            Dim cells As New List(Of String)
-            For col As Integer = 1 To _grid.ColCount
-                cells.Add(_grid(row, col).Text)
-            Next
-            e.TableRows.AddTableRow.SetColumnVariable(variableName, String.Join(ControlChars.Tab, cells))
+        ' The table variable takes pictures of the template's size, one table row each (as PrintHandler's grids).
+        For Each m As System.Drawing.Imaging.Metafile In New Grid.GridWrapper(_grid).CreateMetafiles(e.GetColumnVariableProperty(variableName, VariableProperties.MetafileWidth), e.GetColumnVariableProperty(variableName, VariableProperties.MetafileHeight))
+            e.TableRows.AddTableRow.SetColumnVariable(variableName, m)
         Next
     End Sub
 

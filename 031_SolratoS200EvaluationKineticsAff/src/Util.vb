@@ -53,8 +53,8 @@ Public Module Util
 #Region " Structures and Constants "
 
     Private Declare Function mycChartDraw Lib "BChart5.ocx" _
-    Alias "cChartDraw" (ByVal hMetaDC As Integer, _
-                        ByVal hDC As Integer, _
+    Alias "cChartDraw" (ByVal hMetaDC As IntPtr, _
+                        ByVal hDC As IntPtr, _
                         ByVal lCh As Integer, _
                         ByRef lprcDev As Bchart5.RECT, _
                         ByVal lprcLog As IntPtr, _

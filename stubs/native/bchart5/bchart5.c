@@ -1,4 +1,4 @@
-/* Stand-in for BChart5.ocx (the BChart chart's flat functions): keeps each chart's curves, points, cursors, selections, axes and zoom stack by chart handle and answers reads and hit tests from them; draws nothing. */
+/* Stand-in for BChart5.ocx (the BChart chart's flat functions): keeps each chart's curves, points, cursors, selections, axes and zoom stack by chart handle and answers reads and hit tests from them; draws only the plain curves of cChartDraw. */
 #include "../kernel32/k32.h"
 #include <math.h>
 #include <stdio.h>
@@ -184,7 +184,54 @@ int cChartMaskErrMsgStatus(int lCh, int mask, int enable)
 	return old;
 }
 
-int cChartDraw(int hMetaDC, int hDC, int lCh, void *rcDev, void *rcLog, int bUseCurrentMapping) { CH(lCh); return BCE_OK; }
+/* Draws the frame and the shown curves into the device rectangle. Mono's Graphics.GetHdc hands out the libgdiplus
+   Graphics itself, so the drawing goes through libgdiplus (the context is given back while drawing). */
+static void *gp(const char *name)
+{
+	static void *lib;
+	if (!lib && !(lib = dlopen("libgdiplus.so.0", RTLD_NOW)) && !(lib = dlopen("libgdiplus.so", RTLD_NOW))) return NULL;
+	return dlsym(lib, name);
+}
+
+static void draw_points(chart_t *c, void *g, void *pen, int l, int t, int w, int h);
+int cChartDraw(void *hMetaDC, void *hDC, int lCh, void *rcDev, void *rcLog, int bUseCurrentMapping)
+{
+	int *rc = rcDev, i, j, n, m, l, t, w, h, (*pt)[2];
+	void *pen, *back;
+	int (*rel)(void *, void *) = gp("GdipReleaseDC"), (*get)(void *, void **) = gp("GdipGetDC");
+	int (*mkpen)(unsigned, float, int, void **) = gp("GdipCreatePen1"), (*delpen)(void *) = gp("GdipDeletePen");
+	int (*mkbrush)(unsigned, void **) = gp("GdipCreateSolidFill"), (*delbrush)(void *) = gp("GdipDeleteBrush");
+	int (*fill)(void *, void *, int, int, int, int) = gp("GdipFillRectangleI"), (*frame)(void *, void *, int, int, int, int) = gp("GdipDrawRectangleI");
+	int (*lines)(void *, void *, void *, int) = gp("GdipDrawLinesI");
+	CH(lCh);
+	if (!rc || !hDC || !rel || !get || !mkpen || !mkbrush || !fill || !frame || !lines || rel(hDC, hDC)) return BCE_OK;
+	l = rc[0] + 4; t = rc[1] + 4; w = rc[2] - rc[0] - 9; h = rc[3] - rc[1] - 9;
+	if (w > 0 && h > 0 && !mkbrush(0xFFFFFFFF, &back)) {
+		fill(hDC, back, rc[0], rc[1], rc[2] - rc[0], rc[3] - rc[1]);
+		delbrush(back);
+		if (!mkpen(0xFF000000, 1, 0, &pen)) { frame(hDC, pen, l, t, w, h); delpen(pen); }
+		for (i = 0; i < c->ncrv; i++) {
+			curve_t *k = &c->crv[i];
+			double x, y, fx, fy;
+			if (!k->show || (n = crv_n(c, k)) <= 0 || !(pt = malloc(sizeof *pt * n))) continue;
+			for (j = m = 0; j < n; j++) {
+				crv_pt(c, k, j, &x, &y);
+				fx = frac(&c->ax[k->xax], x); fy = frac(&c->ax[k->yax], y);
+				if (!isfinite(fx) || !isfinite(fy)) continue;
+				pt[m][0] = l + (int)lround(fmin(fmax(fx, -1), 2) * w); pt[m++][1] = t + h - (int)lround(fmin(fmax(fy, -1), 2) * h);
+			}
+			if (!mkpen(0xFF000000 | (k->color & 0xFF) << 16 | (k->color & 0xFF00) | (k->color >> 16 & 0xFF), k->width > 1 ? k->width : 1, 0, &pen)) {
+				if (m > 1 && k->style != 5) lines(hDC, pen, pt, m);
+				else for (j = 0; j < m; j++) frame(hDC, pen, pt[j][0] - 2, pt[j][1] - 2, 4, 4);
+				delpen(pen);
+			}
+			free(pt);
+		}
+		if (!mkpen(0xFF000000, 1, 0, &pen)) { draw_points(c, hDC, pen, l, t, w, h); delpen(pen); }
+	}
+	get(hDC, &hDC);
+	return BCE_OK;
+}
 
 /* ---- curves ---- */
 static curve_t *new_crv(chart_t *c, const char *name, int kind, int style, int width, int color)
@@ -477,6 +524,25 @@ int cPointGet(int lCh, int i, unk_t **out)
 	PT_ADDREF(c->pt[i]);
 	*out = c->pt[i];
 	return BCE_OK;
+}
+
+/* cChartDraw's point items: a small square each, inside the plot. */
+static void draw_points(chart_t *c, void *g, void *pen, int l, int t, int w, int h)
+{
+	int (*frame)(void *, void *, int, int, int, int) = gp("GdipDrawRectangleI");
+	int i, yax;
+	for (i = 0; i < c->npt; i++) {
+		unk_t *p = c->pt[i];
+		float x = 0, y = 0;
+		double fx, fy;
+		yax = 2;
+		((int (*)(unk_t *, float *))p->vt[PT_GETX])(p, &x);
+		((int (*)(unk_t *, float *))p->vt[PT_GETY])(p, &y);
+		((int (*)(unk_t *, int *))p->vt[PT_GETYAXIS])(p, &yax);
+		if (!axid(c, yax)) yax = c->acty;
+		fx = frac(&c->ax[c->actx], x); fy = frac(&c->ax[yax], y);
+		if (fx >= 0 && fx <= 1 && fy >= 0 && fy <= 1) frame(g, pen, l + (int)lround(fx * w) - 2, t + h - (int)lround(fy * h) - 2, 4, 4);
+	}
 }
 
 int cPt2Point(int lCh, int px, int py, unk_t **out)

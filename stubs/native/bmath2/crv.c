@@ -178,7 +178,7 @@ int mCrvMath(int uiDataType, int *lpnNumPts, int hX, int hY, int hY2, char **lps
 	return ymath(uiDataType, *lpnNumPts, hX, hY, hY2, *lpszExpr);
 }
 
-/* Removes the points with rFromX <= x <= rToX, or with bMarkAsBad set keeps only those. */
+/* Removes the points with rFromX <= x <= rToX (bMarkAsBad, set by the callers when the range lies inside the curve, marks them bad: here they go too). */
 int mCrvZapXRange(int uiDT, int *lpnNumPts, int hX, int hY, int bMarkAsBad, double rFromX, double rToX)
 {
 	int n = *lpnNumPts, i, k = 0;
@@ -186,7 +186,7 @@ int mCrvZapXRange(int uiDT, int *lpnNumPts, int hX, int hY, int bMarkAsBad, doub
 	if (!x || !y) { free(x); free(y); return BME_LOCKFAIL; }
 	for (i = 0; i < n; i++) {
 		int inside = x[i] >= rFromX && x[i] <= rToX;
-		if (inside == (bMarkAsBad != 0)) { x[k] = x[i]; y[k] = y[i]; k++; }
+		if (!inside) { x[k] = x[i]; y[k] = y[i]; k++; }
 	}
 	store(uiDT, hX, x, k);
 	store(uiDT, hY, y, k);
