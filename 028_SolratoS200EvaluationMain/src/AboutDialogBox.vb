@@ -133,11 +133,11 @@ Public Class AboutDialogBox
     End Sub
 
     Private Sub _splashTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles _splashTimer.Tick
+        ' A dialog opened meanwhile (e.g. by the file given on the command line) disables the
+        ' splash, and Mono ignores Close on a disabled form: the splash waits for the next tick.
+        If Not Enabled Then Return
         ' The timer is stopped first so that Tick cannot fire again on a closing form.
         _splashTimer.Enabled = False
-        ' A dialog opened meanwhile (e.g. by the file given on the command line) disables the
-        ' splash, and Mono ignores Close on a disabled form.
-        Enabled = True
         Close()
     End Sub
 
