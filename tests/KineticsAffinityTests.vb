@@ -108,4 +108,18 @@ Public Class KineticsAffinityTests
         Assert.Contains("<Column1>KD (M)</Column1>", section.ToXml())
     End Sub
 
+    ' Adjust Rmax for controls: the control trend scaling Rmax (50 RU at cycle 1, 45 at cycle 2: 90%) outlasts the settings' save/open.
+    <Fact>
+    Public Sub ControlTrendOutlastsSaveAndOpenOfAdjustmentSettings()
+        Dim data As New EvaluationDataManager()
+        data.OpenResultFile(MakeResultFile(100000.0, 0.001, {0, 25}, 180))
+        Dim settings As New AdjustmentSettings() With {.AdjustmentEnabled = True}
+        settings.InitializeAdjustmentForControls(data.GetDataReader(), {"Fc=2-1"})
+        Dim trend As New Solrato.Math.Expression.LinearRegressionExpression()
+        trend.Fit({1, 2, 3}, {50, 45, 40})
+        settings.PositiveControlExpressions = New Dictionary(Of String, Solrato.Math.Expression.ExpressionBase) From {{"1-Fc=2-1", trend}}
+        Dim copy = DirectCast(settings.Clone(), AdjustmentSettings)
+        Assert.Equal(90.0, copy.CalculateAdjustedRmax(100, 1, "Fc=2-1", 150000, 2).AdjustedRmax, 6)
+    End Sub
+
 End Class

@@ -482,9 +482,9 @@ Implements IAdjustmentSettings
             ' Types must match exactly, so derived expression types are rejected with an
             ' exception.
             If f.GetType() Is GetType(LinearRegressionExpression) Then
-                tempSection = New XmlSection(DirectCast(f, LinearRegressionExpression).ToXml().ToString(SaveOptions.DisableFormatting))
+                tempSection = New XmlSection(DirectCast(f, LinearRegressionExpression).ToXml().ToXml())
             ElseIf f.GetType() Is GetType(SecondDegreePolynomial) Then
-                tempSection = New XmlSection(DirectCast(f, SecondDegreePolynomial).ToXml().ToString(SaveOptions.DisableFormatting))
+                tempSection = New XmlSection(DirectCast(f, SecondDegreePolynomial).ToXml().ToXml())
             Else
                 Throw New InvalidOperationException("Cannot save expression.")
             End If
