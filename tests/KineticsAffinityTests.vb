@@ -108,6 +108,17 @@ Public Class KineticsAffinityTests
         Assert.Contains("<Column1>KD (M)</Column1>", section.ToXml())
     End Sub
 
+    ' Details > Components: the fitted model's components (AB) are drawn over a curve from the model's RIODE text.
+    <Fact>
+    Public Sub ComponentsOfAKineticFitAreDrawn()
+        Dim fit = Screen(EnumsAndHelp.KineticsAffinityMode.KineticScreen, 100000.0, 0.001, {25, 100}, 120)
+        Using chart As New KinChartControl()
+            chart.Init("Time", "s", "Response", "RU", False)
+            Dim curve As KinCurveItem = fit.CurveSet.GetSubset(0).Cast(Of KinCurveItem)().Last()
+            DirectCast(fit.ModelBase, ModelKinetics).DisplayComponents(chart, 0, curve.FileNumber, curve.CycleNumber)
+        End Using
+    End Sub
+
     ' Adjust Rmax for controls: the control trend scaling Rmax (50 RU at cycle 1, 45 at cycle 2: 90%) outlasts the settings' save/open.
     <Fact>
     Public Sub ControlTrendOutlastsSaveAndOpenOfAdjustmentSettings()

@@ -167,8 +167,9 @@ Public Class ThumbnailStandard
             Me._thumbNailPanel.Margin = New System.Windows.Forms.Padding(diffMargin)
             Me._thumbNailPanel.SetBounds(diffMargin, diffMargin, thumbNailWidth, thumbNailHeight + diffFit)
             ' Toolstrip coordinates are relative to the panel. With height 129 and diffFit 25, the
-            ' top is 129 - 2 - 25 = 102. Only the location is applied.
-            Me._toolStrip.SetBounds(Me._thumbNailPanel.Right - 43, Me.Height - diffMargin - diffFit, 0, 0, BoundsSpecified.Location)
+            ' top is 129 - 2 - 25 = 102. Only the location is applied; the right edge meets the
+            ' panel's inner edge whatever width the runtime gives the strip (48 px under Mono).
+            Me._toolStrip.SetBounds(Me._thumbNailPanel.ClientSize.Width - Me._toolStrip.Width, Me.Height - diffMargin - diffFit, 0, 0, BoundsSpecified.Location)
 
             Me._modelLabel.Visible = False
             Me._sampleInfoLabel.Visible = False
