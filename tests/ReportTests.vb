@@ -89,7 +89,10 @@ Public Class ReportTests
         End Using
         Dim jobs As String() = Directory.GetFiles(spool, "*.ps")
         Assert.Single(jobs)
-        Assert.StartsWith("%!PS", File.ReadAllText(jobs(0)))
+        Dim ps As String = File.ReadAllText(jobs(0))
+        Assert.StartsWith("%!PS", ps)
+        ' The page fills the outlines of the report's text (eofill "f*"), so it does not print blank.
+        Assert.Contains(" f*", ps.Substring(ps.IndexOf("%%EndPageSetup")))
     End Sub
 
     ' Callers ask for Height/Width; the layout keeps hundredths, so 6789 reads as 68 and 12345 as 123.

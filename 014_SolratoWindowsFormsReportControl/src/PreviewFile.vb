@@ -189,21 +189,25 @@ Public Class PreviewPrinter
         Return
       End If
 
+      ' Mono's PostScript page graphics has no bounds, so its VisibleClipBounds is empty: the whole page is visible there.
+      Dim visibleBounds As RectangleF = e.Graphics.VisibleClipBounds
+      If visibleBounds.IsEmpty Then visibleBounds = e.PageBounds
+
       ' Moves the margin origin from page coordinates into the graphics' origin by subtracting
       ' half the non-printable border on each axis. For example, page width 827 and visible
       ' width 787 leave 40, so MarginBounds.Left 100 becomes X 80.
       Dim originalPrintableArea As Rectangle = New Rectangle( _
-        CInt(e.MarginBounds.Left - (e.PageBounds.Width - e.Graphics.VisibleClipBounds.Width) / 2), _
-        CInt(e.MarginBounds.Top - (e.PageBounds.Height - e.Graphics.VisibleClipBounds.Height) / 2), _
+        CInt(e.MarginBounds.Left - (e.PageBounds.Width - visibleBounds.Width) / 2), _
+        CInt(e.MarginBounds.Top - (e.PageBounds.Height - visibleBounds.Height) / 2), _
         e.MarginBounds.Width, _
         e.MarginBounds.Height)
 
       ' Pick up the actual printers printable area and use as defaul values
       Dim printableArea As New Rectangle( _
-        CInt(e.Graphics.VisibleClipBounds.X), _
-        CInt(e.Graphics.VisibleClipBounds.Y), _
-        CInt(e.Graphics.VisibleClipBounds.Width), _
-        CInt(e.Graphics.VisibleClipBounds.Height))
+        CInt(visibleBounds.X), _
+        CInt(visibleBounds.Y), _
+        CInt(visibleBounds.Width), _
+        CInt(visibleBounds.Height))
 
       If _preview.UseMargins Then
         ' Explicit margins are measured inside the visible clip area, not from the paper edge.

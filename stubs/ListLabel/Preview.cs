@@ -2,6 +2,7 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
+using System.Drawing.Drawing2D;
 using System.Drawing.Imaging;
 using System.IO;
 using System.Text;
@@ -17,21 +18,48 @@ namespace combit.ListLabel14
 
         internal List<string> Lines { get; private set; }
 
-        /// <summary>The page as an A4 metafile (0.01 inch units) with its text lines drawn on it.</summary>
+        /// <summary>The page as an A4 enhanced metafile (0.001 inch units) with its text lines as filled glyph outlines:
+        /// Mono's System.Drawing records nothing into a metafile and plays no text records, but it fills paths.</summary>
         public Metafile GetMetafile()
         {
-            var size = Orientation == LlOrientation.Landscape ? new Size(1169, 827) : new Size(827, 1169);
-            Metafile metafile;
-            using (var bitmap = new Bitmap(1, 1))
-            using (var reference = Graphics.FromImage(bitmap))
+            var size = Orientation == LlOrientation.Landscape ? new Size(11690, 8270) : new Size(8270, 11690);
+            var records = new MemoryStream();
+            var writer = new BinaryWriter(records);
+            int count = 0;
+            Action<int, int[]> record = (type, values) => { writer.Write(type); writer.Write(8 + 4 * values.Length); foreach (int value in values) writer.Write(value); count++; };
+            record(39, new[] { 1, 0, 0, 0 });                      // CREATEBRUSHINDIRECT 1: solid black
+            record(37, new[] { 1 });                               // SELECTOBJECT brush 1
+            record(37, new[] { unchecked((int)0x80000008) });     // SELECTOBJECT stock NULL_PEN
+            for (int line = 0; line < Lines.Count; line++)
             {
-                IntPtr hdc = reference.GetHdc();
-                metafile = new Metafile(hdc, new RectangleF(0, 0, size.Width, size.Height), MetafileFrameUnit.Pixel, EmfType.EmfPlusDual);
-                reference.ReleaseHdc(hdc);
+                using (var path = new GraphicsPath())
+                {
+                    path.AddString(Lines[line], FontFamily.GenericSansSerif, 0, 139f, new PointF(500, 500 + 160 * line), StringFormat.GenericDefault);
+                    path.Flatten();
+                    PointF[] points = path.PathPoints;
+                    byte[] types = path.PathTypes;
+                    if (points.Length == 0) continue;
+                    record(59, new int[0]);                        // BEGINPATH
+                    for (int i = 0; i < points.Length; i++)
+                    {
+                        if ((types[i] & 7) == 0 && i > 0) record(61, new int[0]);  // CLOSEFIGURE
+                        record((types[i] & 7) == 0 ? 27 : 54, new[] { (int)points[i].X, (int)points[i].Y });  // MOVETOEX, LINETO
+                    }
+                    record(61, new int[0]);
+                    record(60, new int[0]);                        // ENDPATH
+                    record(62, new[] { 0, 0, size.Width, size.Height });  // FILLPATH
+                }
             }
-            using (var graphics = Graphics.FromImage(metafile))
-                Draw(graphics, size.Width, 1f);
-            return metafile;
+            record(14, new[] { 0, 0, 20 });                        // EOF
+            var emf = new MemoryStream();
+            var header = new BinaryWriter(emf);
+            int frameWidth = (int)(size.Width * 2.54f), frameHeight = (int)(size.Height * 2.54f);
+            foreach (int value in new[] { 1, 88, 0, 0, size.Width, size.Height, 0, 0, frameWidth, frameHeight, 0x464D4520, 0x10000,
+                88 + (int)records.Length, count + 1, 2, 0, 0, 0, size.Width, size.Height, (frameWidth + 50) / 100, (frameHeight + 50) / 100 })
+                header.Write(value);
+            header.Write(records.ToArray());
+            emf.Position = 0;
+            return new Metafile(emf);
         }
 
         internal void Draw(Graphics graphics, int width, float zoom)
