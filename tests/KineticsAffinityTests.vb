@@ -14,8 +14,8 @@ Public Class KineticsAffinityTests
 
     ' One cycle per concentration (nM) of analyte "A" over ligand "L" on Fc=2-1, injected from 60 s to stopTime:
     ' 1:1 binding with ka, kd and Rmax, a point every 0.5 s, written with the BData2 stand-in's tool (bin/native/mkblr).
-    Private Function MakeResultFile(ka As Double, kd As Double, concentrations As Double(), stopTime As Integer) As String
-        Dim text As New Text.StringBuilder("desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoS200" & vbLf & "filetag ConcUnit=nM" & vbLf)
+    Friend Function MakeResultFile(ka As Double, kd As Double, concentrations As Double(), stopTime As Integer) As String
+        Dim text As New Text.StringBuilder("desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoS200" & vbLf & "env ProcessingUnit=SolratoS200" & vbLf & "env ResulfFileTime=46005.25" & vbLf & "filetag ConcUnit=nM" & vbLf)
         For c As Integer = 0 To concentrations.Length - 1
             Dim conc As Double = concentrations(c) * 0.000000001, kobs As Double = ka * conc + kd, req As Double = ka * conc * Rmax / kobs
             text.Append(String.Format("cycle {0}" & vbLf & "event 60 33 iSample 1;F30" & vbLf & "event {1} 34 F30" & vbLf & "event {2} 37 F30" & vbLf &
@@ -41,7 +41,7 @@ Public Class KineticsAffinityTests
     ' Opens the result file (sample cycles, each curve with the sample name, concentration and ligand of its injection),
     ' reads the part's settings as a screen item does, makes the screen's curve set of sample A over ligand L and fits it
     ' as the Fit command does (parallel fit).
-    Private Function Screen(mode As EnumsAndHelp.KineticsAffinityMode, ka As Double, kd As Double, concentrations As Double(), stopTime As Integer) As ModelFit
+    Friend Function Screen(mode As EnumsAndHelp.KineticsAffinityMode, ka As Double, kd As Double, concentrations As Double(), stopTime As Integer) As ModelFit
         Dim data As New EvaluationDataManager()
         data.OpenResultFile(MakeResultFile(ka, kd, concentrations, stopTime))
         KinAffSettings.Initialize(data.GetDataReader(), False, False)

@@ -553,9 +553,9 @@ Public MustInherit Class ScreeningItemBase
         Try
             Dim adapter = New ScreeningResultsAdapter(Me, e.Model)
             Using dialog = New KineticsAffinityResultsForm(adapter, _names) With {.ButtonsVisible = True, .ShowInTaskbar = False, .StartPosition = FormStartPosition.CenterParent}
-                dialog.Text = "Evaluation Details - Item " & e.Model.Item
                 dialog.Size = New Size(800, 609)
                 dialog.UpdateResultsForDialog(e.Model)
+                dialog.Text = "Evaluation Details - Item " & e.Model.Item
                 ' The sender must be a Form; any other sender throws InvalidCastException,
                 ' which is caught and shown below.
                 dialog.ShowDialog(CType(sender, Form))
