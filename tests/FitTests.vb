@@ -97,6 +97,47 @@ Public Class FitTests
         Assert.InRange(model.GetParameterStandardError(0, "ka"), 1, 5000)
     End Sub
 
+    ' Two-state reaction whose second step is fast (ka2, kd2 ~ 10000/s: a stiff ODE): the data are its fast limit, 1:1
+    ' binding with ka1 and kd1/(1+ka2/kd2). The fit must end in seconds and give ka1 and that dissociation rate.
+    <Fact>
+    Public Sub TwoStateFitWithAFastSecondStepEndsAndRecoversKaKd()
+        Const ka As Double = 200000.0, kd As Double = 0.002, rmax As Double = 80
+        Dim model As New ModelFit.RIODE("0 + AB + AB2;$1=ka1*Conc*B - kd1*AB;$2=ka2*AB - kd2*AB2;B=0 - ($1)|RMax;AB=($1) - ($2)|0;AB2=0 + ($2)|0;" & _
+            "@t;ka1;kd1;ka2;kd2;Conc;RMax@ka1=ka1;kd1=kd1;ka2=ka2;kd2=kd2;Conc=Conc#0;RMax=RMax;@Conc=Conc#1;@Conc=Conc#0;")
+        For Each name As String In New String() {"ka1", "kd1", "ka2", "kd2", "RMax"}
+            model.AddParameter(name, ParameterFit.FitGlobal, True)
+        Next
+        model.AddParameter("Conc#0", ParameterFit.Fixed, False)
+        model.AddParameter("Conc#1", ParameterFit.Fixed, False)
+        For Each conc As Double In New Double() {0.0000000125, 0.00000005, 0.0000002}
+            Dim kobs As Double = ka * conc + kd, req As Double = ka * conc * rmax / kobs
+            Dim x(799), y(799) As Double
+            For i As Integer = 0 To 799
+                x(i) = i / 2
+                y(i) = If(x(i) <= 60, 0, req * (1 - System.Math.Exp(-kobs * (System.Math.Min(x(i), 180) - 60))) * System.Math.Exp(-kd * System.Math.Max(0, x(i) - 180))) + Noise(0.3)
+            Next
+            Dim curve As New ModelFit.FitCurve(x, y)
+            For Each start As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"ka1", 100000.0}, {"kd1", 0.001}, {"ka2", 10000}, {"kd2", 10000}, {"RMax", 70}, {"Conc#0", 0}, {"Conc#1", conc}}
+                curve.AddParameter(start.Key, start.Value)
+            Next
+            curve.AddRestartPoint(60)
+            curve.AddRestartPoint(180)
+            model.AddCurve(curve)
+        Next
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        model.BeginFit()
+        Try
+            Dim iterations As Integer
+            Do Until model.DoIteration(iterations)
+            Loop
+        Finally
+            model.EndFit()
+        End Try
+        Assert.InRange(watch.Elapsed.TotalSeconds, 0, 10)
+        Assert.InRange(model.GetParameterValue(0, "ka1"), 194000.0, 206000.0)
+        Assert.InRange(model.GetParameterValue(0, "kd1") / (1 + model.GetParameterValue(0, "ka2") / model.GetParameterValue(0, "kd2")), 0.00194, 0.00206)
+    End Sub
+
     <Fact>
     Public Sub ExpressionSyntaxErrorIsReported()
         Dim wrong As New Expression.Expression("a*x+*b", "x")

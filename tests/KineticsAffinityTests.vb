@@ -116,6 +116,12 @@ Public Class KineticsAffinityTests
             chart.Init("Time", "s", "Response", "RU", False)
             Dim curve As KinCurveItem = fit.CurveSet.GetSubset(0).Cast(Of KinCurveItem)().Last()
             DirectCast(fit.ModelBase, ModelKinetics).DisplayComponents(chart, 0, curve.FileNumber, curve.CycleNumber)
+            ' Curves 1 to 3: Total, AB and Bulk+Drift; AB ends (220 s after the injection) at the 100 nM response, the rest near 0.
+            Dim x, y As Double
+            Assert.Equal(0, Solrato.Data.DataManagementBase.BChart5.cCrvGetXY(chart.ChartId, 2, 199, x, y))
+            Assert.InRange(y, 27.9, 28.5)
+            Assert.Equal(0, Solrato.Data.DataManagementBase.BChart5.cCrvGetXY(chart.ChartId, 3, 199, x, y))
+            Assert.InRange(y, -0.3, 0.3)
         End Using
     End Sub
 

@@ -48,7 +48,8 @@ End Enum
 
 ''' <summary>
 ''' Model kinds as the S200 models name them (ExpressionType in their files): Expression, ODESimplex
-''' and RIODE2 are fitted through Expression, ODE and RIODE; the others only mark a model's kind.
+''' and RIODE2 are fitted through Expression, ODE and RIODE (Kinetics and KineticsRmaxMultipleRmax name the RIODE2
+''' kinetic models, whose components the screens draw); the others only mark a model's kind.
 ''' </summary>
 Public Enum MathModelType
 	Bivariate = 1
@@ -59,9 +60,9 @@ Public Enum MathModelType
 	ODESimplex
 	RIODE2
 	CONC
-	Kinetics
-	KineticsRmaxMultipleRmax
-	Kinetics_single_cycle_model
+	Kinetics = RIODE2
+	KineticsRmaxMultipleRmax = RIODE2
+	Kinetics_single_cycle_model = CONC + 1
 	KineticFunction
 	AffinityFunction
 	CustomExpression

@@ -56,4 +56,6 @@ void model_free(model *m);
 /* Computes y at the n points x with parameter values prm (RIODE: fitted parameter values), restart
    points rs; comp (ncomp arrays) receives the states of an ODE/RIODE model. */
 int model_calc(model *m, const double *prm, int n, const double *x, int nrs, const double *rs, double *y, double **comp, int ncomp);
+/* Solves a x = b (n x n, a overwritten; b may be NULL); with inv set, inv receives the inverse. -1 if singular. */
+int solve(double *a, double *b, int n, double *inv);
 

@@ -131,7 +131,7 @@ static int jacobian(void)
 }
 
 /* Solves a x = b (n x n, a overwritten) by Gauss-Jordan with pivoting; with inv set, a becomes its inverse. */
-static int solve(double *a, double *b, int n, double *inv)
+int solve(double *a, double *b, int n, double *inv)
 {
 	int i, j, k, p;
 	for (i = 0; inv && i < n; i++) for (j = 0; j < n; j++) inv[i * n + j] = i == j;

@@ -248,8 +248,89 @@ static void derivs(model *m, double t, const double *y, double *dy)
 	for (i = 0; i < m->ns; i++) dy[i] = expr_eval(m->deriv[i], m->v);
 }
 
-/* Dormand-Prince 5(4) with step size control, from t0 to t1; *h carries the step size. */
-static int integrate(model *m, double *y, double t0, double t1, double *h, double *ymax, double *w)
+/* out = inv v (+ add when given) */
+static void mul(const double *inv, const double *v, const double *add, double *out, int n)
+{
+	int i, j;
+	for (i = 0; i < n; i++) {
+		double s = add ? add[i] : 0;
+		for (j = 0; j < n; j++) s += inv[i * n + j] * v[j];
+		out[i] = s;
+	}
+}
+
+/* Stiff stretches (fast rate constants): the Rosenbrock 2(3) pair of Shampine and Reichelt with step size control
+   (errors against the largest state: a fast state near zero needs no digits of its own), Jacobian and time
+   derivative by forward differences, from t0 to t1; *h carries the step size. */
+static int integrate_stiff(model *m, double *y, double t0, double t1, double *h, double *ymax, double *w)
+{
+	const double d = 1 / (2 + sqrt(2.0)), e32 = 6 + sqrt(2.0), rtol = 1e-9;
+	int ns = m->ns, i, j, steps = 0;
+	double t = t0, *f0 = w, *f1 = w + ns, *f2 = w + 2 * ns, *k1 = w + 3 * ns, *k2 = w + 4 * ns, *k3 = w + 5 * ns;
+	double *ft = w + 6 * ns, *yt = w + 7 * ns, *v = w + 8 * ns, *jac = w + 9 * ns, *a = jac + ns * ns, *inv = a + ns * ns;
+	if (*h <= 0 || *h > t1 - t0) *h = t1 - t0;
+	while (t < t1) {
+		double hh = *h, last = 0, tend, err = 0, fac, del, sc, big = 0;
+		if (++steps > 1000000) return BME_TOLERANCE;
+		for (i = 0; i < ns; i++) if (ymax[i] > big) big = ymax[i];
+		if (t + 1.01 * hh >= t1) { hh = t1 - t; last = 1; }
+		tend = last ? nextafter(t1, t0) : t + hh;
+		derivs(m, t, y, f0);
+		for (j = 0; j < ns; j++) {
+			double yj = y[j];
+			del = 1e-8 * (fabs(yj) > ymax[j] ? fabs(yj) : ymax[j]);
+			if (del == 0) del = 1e-8;
+			y[j] = yj + del;
+			derivs(m, t, y, v);
+			y[j] = yj;
+			for (i = 0; i < ns; i++) jac[i * ns + j] = (v[i] - f0[i]) / del;
+		}
+		del = 1e-6 * hh;
+		derivs(m, t + del, y, v);
+		for (i = 0; i < ns; i++) ft[i] = (v[i] - f0[i]) / del;
+		for (i = 0; i < ns * ns; i++) a[i] = (i % (ns + 1) == 0) - hh * d * jac[i];
+		if (solve(a, NULL, ns, inv)) return BME_FPE;
+		for (i = 0; i < ns; i++) v[i] = f0[i] + hh * d * ft[i];
+		mul(inv, v, NULL, k1, ns);
+		for (i = 0; i < ns; i++) yt[i] = y[i] + 0.5 * hh * k1[i];
+		derivs(m, t + 0.5 * hh, yt, f1);
+		for (i = 0; i < ns; i++) v[i] = f1[i] - k1[i];
+		mul(inv, v, k1, k2, ns);
+		for (i = 0; i < ns; i++) yt[i] = y[i] + hh * k2[i];
+		derivs(m, tend, yt, f2);
+		for (i = 0; i < ns; i++) v[i] = f2[i] - e32 * (k2[i] - f1[i]) - 2 * (k1[i] - f0[i]) + hh * d * ft[i];
+		mul(inv, v, NULL, k3, ns);
+		for (i = 0; i < ns; i++) {
+			double ei = hh / 6 * (k1[i] - 2 * k2[i] + k3[i]);
+			if (!isfinite(yt[i])) return BME_FPE;
+			sc = fabs(y[i]);
+			if (fabs(yt[i]) > sc) sc = fabs(yt[i]);
+			if (big > sc) sc = big;
+			sc = rtol * sc + 1e-300;
+			if (fabs(ei) / sc > err) err = fabs(ei) / sc;
+		}
+		fac = err > 0 ? 0.9 * pow(err, -1.0 / 3) : 5;
+		if (fac > 5) fac = 5;
+		if (fac < 0.2) fac = 0.2;
+		if (err <= 1) {
+			t = last ? t1 : t + hh;
+			for (i = 0; i < ns; i++) {
+				y[i] = yt[i];
+				if (fabs(y[i]) > ymax[i]) ymax[i] = fabs(y[i]);
+			}
+			if (!last || hh * fac < *h) *h = hh * fac;
+		} else {
+			*h = hh * fac;
+			if (*h < 1e-13 * (fabs(t) + 1)) return BME_TOLERANCE;
+		}
+	}
+	return BME_OK;
+}
+
+/* Dormand-Prince 5(4) with step size control, from t0 to t1; *h carries the step size. *stiff counts the steps in a
+   row that stability rather than accuracy limits (Hairer's estimate of h |lambda| above 2.5, in error-scaled norms);
+   from 15 on the stiff integrator goes on. */
+static int integrate(model *m, double *y, double t0, double t1, double *h, double *ymax, double *w, int *stiff)
 {
 	static const double a[7][6] = {
 		{ 0 }, { 1.0 / 5 }, { 3.0 / 40, 9.0 / 40 }, { 44.0 / 45, -56.0 / 15, 32.0 / 9 },
@@ -260,13 +341,14 @@ static int integrate(model *m, double *y, double t0, double t1, double *h, doubl
 	static const double e[7] = { 71.0 / 57600, 0, -71.0 / 16695, 71.0 / 1920, -17253.0 / 339200, 22.0 / 525, -1.0 / 40 };
 	const double rtol = 1e-9;
 	int ns = m->ns, i, j, s, steps = 0;
-	double t = t0, *k[7], *yt = w + 7 * ns, err, sc, fac;
+	double t = t0, *k[7], *yt = w + 7 * ns, *y6 = w + 8 * ns, err, sc, fac;
 	for (s = 0; s < 7; s++) k[s] = w + s * ns;
 	if (!ns || t1 <= t0) return BME_OK;
+	if (*stiff >= 15) return integrate_stiff(m, y, t0, t1, h, ymax, w);
 	if (*h <= 0 || *h > t1 - t0) *h = t1 - t0;
 	derivs(m, t, y, k[0]);
 	while (t < t1) {
-		double hh = *h, last = 0;
+		double hh = *h, last = 0, num = 0, den = 0;
 		if (++steps > 1000000) return BME_TOLERANCE;
 		if (t + hh >= t1 || t + 1.01 * hh >= t1) { hh = t1 - t; last = 1; }
 		for (s = 1; s < 7; s++) {
@@ -275,6 +357,7 @@ static int integrate(model *m, double *y, double t0, double t1, double *h, doubl
 				for (j = 0; j < s; j++) sum += hh * a[s][j] * k[j][i];
 				yt[i] = sum;
 			}
+			if (s == 5) memcpy(y6, yt, ns * sizeof(double));
 			/* The end of the interval counts from the left: a switch at t1 acts in the next interval. */
 			derivs(m, last && c[s] == 1 ? nextafter(t1, t0) : t + c[s] * hh, yt, k[s]);
 		}
@@ -289,6 +372,8 @@ static int integrate(model *m, double *y, double t0, double t1, double *h, doubl
 			sc = rtol * sc + 1e-300;
 			if (!isfinite(yt[i])) return BME_FPE;
 			if (fabs(ei) / sc > err) err = fabs(ei) / sc;
+			num += (k[6][i] - k[5][i]) * (k[6][i] - k[5][i]) / (sc * sc);
+			den += (yt[i] - y6[i]) * (yt[i] - y6[i]) / (sc * sc);
 		}
 		fac = err > 0 ? 0.9 * pow(err, -0.2) : 5;
 		if (fac > 5) fac = 5;
@@ -301,6 +386,8 @@ static int integrate(model *m, double *y, double t0, double t1, double *h, doubl
 				k[0][i] = k[6][i];
 			}
 			if (!last || hh * fac < *h) *h = hh * fac;
+			*stiff = den > 0 && hh * hh * num > 2.5 * 2.5 * den ? *stiff + 1 : 0;
+			if (*stiff >= 15 && t < t1) return integrate_stiff(m, y, t, t1, h, ymax, w);
 		} else {
 			*h = hh * fac;
 			if (*h < 1e-13 * (fabs(t) + 1)) return BME_TOLERANCE;
@@ -318,7 +405,7 @@ static void apply(model *m, const segment *sg, const double *prm)
 
 int model_calc(model *m, const double *prm, int n, const double *x, int nrs, const double *rs, double *y, double **comp, int ncomp)
 {
-	int i, j, r = BME_OK, nev = 0, next = 0, ns = m->ns;
+	int i, j, r = BME_OK, nev = 0, next = 0, ns = m->ns, stiff = 0;
 	double t, h = 0, *st, *ymax, *w, *evt = NULL;
 	int *evs = NULL;
 	if (m->type == BM_EXPR) {
@@ -352,7 +439,7 @@ int model_calc(model *m, const double *prm, int n, const double *x, int nrs, con
 		}
 	st = calloc(ns + 1, sizeof(double));
 	ymax = calloc(ns + 1, sizeof(double));
-	w = calloc(8 * ns + 1, sizeof(double));
+	w = calloc(9 * ns + 3 * ns * ns + 1, sizeof(double));
 	t = x[0];
 	for (; next < nev && evt[next] <= t; next++) if (evs[next]) apply(m, &m->seg[evs[next]], prm);
 	m->v[0] = t;
@@ -365,7 +452,7 @@ int model_calc(model *m, const double *prm, int n, const double *x, int nrs, con
 	for (i = 0; i < n && !r; i++) {
 		while (t < x[i] && !r) {
 			double t1 = next < nev && evt[next] < x[i] ? evt[next] : x[i];
-			r = integrate(m, st, t, t1, &h, ymax, w);
+			r = integrate(m, st, t, t1, &h, ymax, w, &stiff);
 			t = t1;
 			for (; next < nev && evt[next] <= t; next++) if (evs[next]) apply(m, &m->seg[evs[next]], prm);
 		}
