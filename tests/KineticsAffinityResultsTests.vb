@@ -88,4 +88,15 @@ Public Class KineticsAffinityResultsTests
         Assert.InRange(y.Max(), 68.0, 71.0)
     End Sub
 
+    ' Details > Tools > Adjust Injection Events: a start 2 s later moves a curve 2 s left of where it was (-60 s from its injection).
+    <Fact>
+    Public Sub AdjustInjectionStartMovesTheCurvesFromWhereTheyAre()
+        Dim subset = _files.Screen(EnumsAndHelp.KineticsAffinityMode.KineticScreen, 100000.0, 0.001, {25, 100}, 120).CurveSet.GetSubset(0)
+        Dim before, after, maxX As Double
+        subset.Cast(Of KinCurveItem)().First().GetXMinMax(before, maxX)
+        subset.UpdateInjectionStartAndStopAdjustment(2, 0)
+        subset.Cast(Of KinCurveItem)().First().GetXMinMax(after, maxX)
+        Assert.Equal({-60.0, -62.0}, {System.Math.Round(before, 3), System.Math.Round(after, 3)})
+    End Sub
+
 End Class

@@ -540,6 +540,10 @@ Public Class KinCurveItem
         If _sampleInjections.Count = 1 Then
             Dim injection As SampleInjectionItem = _sampleInjections(0)
             injection.AdjustStopAndDissEndTimes(-1 * startAdjustmentDelta)
+            ' Transform replaces the curve's offset, so the offset set so far is first taken into the points.
+            Dim x As Single() = Nothing, y As Single() = Nothing
+            _bDataCurve.GetArrays(False, x, y)
+            _bDataCurve.SetArrays(x, y)
             _bDataCurve.Transform(-1 * startAdjustmentDelta, 0)
             injection.AdjustStopTime(stopAdjustmentDelta)
         End If

@@ -377,6 +377,14 @@ namespace Syncfusion.Windows.Forms.Grid
                     inner = new Rectangle(box.Right + 2, bounds.Y, Math.Max(0, bounds.Right - box.Right - 2), bounds.Height);
                     DrawText(g, style.Description ?? "", inner, style, textColor);
                 }
+                else if (type == "RadioButton" && row > Rows.HeaderCount)
+                {
+                    // One radio button per ChoiceList entry side by side (a header cell keeps its text); the cell value is the index of the chosen one (-1: none).
+                    int n = Math.Max(1, style.ChoiceList != null ? style.ChoiceList.Count : 0), chosen;
+                    if (!int.TryParse(Convert.ToString(style.CellValue), out chosen)) chosen = -1;
+                    for (int i = 0; i < n; i++)
+                        ControlPaint.DrawRadioButton(g, new Rectangle(bounds.X + (2 * i + 1) * bounds.Width / (2 * n) - 6, bounds.Y + (bounds.Height - 13) / 2, 13, 13), i == chosen ? ButtonState.Checked : ButtonState.Normal);
+                }
                 else if (type == "PushButton")
                 {
                     ControlPaint.DrawButton(g, Rectangle.Inflate(bounds, -1, -1), ButtonState.Normal);
