@@ -99,6 +99,18 @@ Public Class KineticsAffinityTests
         Assert.InRange(fit.ParameterValue(ParamName.KD_AFFINITY).Value, 0.0000000095, 0.0000000105)
     End Sub
 
+    ' Fit Settings > Steady State Affinity Constant Rmax (Rmax fixed at 80 RU): the screen's KD (thumbnails, summary, KD plot).
+    <Fact>
+    Public Sub AffinityScreenWithConstantRmaxGivesKD()
+        Dim fit = Screen(EnumsAndHelp.KineticsAffinityMode.AffinityScreen, 1000000.0, 0.01, {2.5, 5, 10, 20, 40, 80}, 360)
+        Dim model = KineticsAffinity.CreateModelFromDisplayName(EnumsAndHelp.KineticsAffinityMode.AffinityScreen, "Steady State Affinity Constant Rmax")
+        model.GetTemplateParameter("Rmax", False).StartValueExpression = "80"
+        fit.UpdateModel(model, Nothing)
+        Call New ParallelFit({New ParallelFitModel(fit)}, New ParallelFitProgress(Sub(m)
+                                                                                End Sub), New ParallelFitCancellation()).Run()
+        Assert.InRange(fit.ParameterValue(ParamName.KD_AFFINITY).Value, 0.0000000095, 0.0000000105)
+    End Sub
+
     ' Results to XML: each fitted curve set writes its report table with named columns (Table2XML in 004).
     <Fact>
     Public Sub XmlExportOfAScreenFitNamesTheReportColumns()

@@ -88,12 +88,14 @@ namespace AxBchartLib
 		int dragCursor;
 		Point? zoomFrom;
 		Point zoomTo;
+		static readonly System.Collections.Concurrent.ConcurrentQueue<int> finalized = new System.Collections.Concurrent.ConcurrentQueue<int>();
 
 		public AxBchart()
 		{
 			SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.ResizeRedraw | ControlStyles.Selectable, true);
 			BackColor = Color.White;
 			events = new AxBchartEventMulticaster(this);
+			while (finalized.TryDequeue(out int h)) cChartFree(h);
 			chart = cChartNew(Math.Max(Width, 1), Math.Max(Height, 1));
 			CustomMenuVisible = new MenuFlags(true);
 			CustomMenuChecked = new MenuFlags(false);
@@ -356,6 +358,7 @@ namespace AxBchartLib
 		{
 			base.OnMouseUp(e);
 			dragCursor = 0;
+			bool popup = AllowPopupMenu; // as it was when the button went up, before the handlers change it
 			events.MouseUp(Button(e.Button), Shift, e.X, e.Y);
 			if (zoomFrom.HasValue && e.Button == MouseButtons.Left) {
 				Rectangle r = Rectangle.FromLTRB(Math.Min(zoomFrom.Value.X, e.X), Math.Min(zoomFrom.Value.Y, e.Y), Math.Max(zoomFrom.Value.X, e.X), Math.Max(zoomFrom.Value.Y, e.Y));
@@ -363,7 +366,7 @@ namespace AxBchartLib
 				Invalidate();
 				if (AutoZoom && r.Width >= 5 && r.Height >= 5) ZoomTo(r);
 			}
-			if (e.Button == MouseButtons.Right && AllowPopupMenu) ShowMenu(e.Location);
+			if (e.Button == MouseButtons.Right && popup) ShowMenu(e.Location);
 		}
 
 		protected override void OnMouseDoubleClick(MouseEventArgs e) { base.OnMouseDoubleClick(e); events.MouseDblClk(Button(e.Button), Shift, e.X, e.Y); }
@@ -456,7 +459,8 @@ namespace AxBchartLib
 
 		protected override void Dispose(bool disposing)
 		{
-			if (chart != 0 && !IsDisposed) cChartFree(chart);
+			// the finalizer thread may not release the chart's point items (COM references, Mono aborts): a later chart frees it
+			if (chart != 0 && !IsDisposed) { if (disposing) cChartFree(chart); else finalized.Enqueue(chart); }
 			base.Dispose(disposing);
 		}
 	}

@@ -618,6 +618,21 @@ int cAxisAdjustScale(int lCh, int a, int flags)
 			any = 1;
 		}
 	}
+	for (i = 0; i < c->npt; i++) { /* point items: x on the active x axis, y on their own y axis */
+		unk_t *p = c->pt[i];
+		float px = 0, py = 0;
+		int yax = 2;
+		((int (*)(unk_t *, float *))p->vt[PT_GETX])(p, &px);
+		((int (*)(unk_t *, float *))p->vt[PT_GETY])(p, &py);
+		((int (*)(unk_t *, int *))p->vt[PT_GETYAXIS])(p, &yax);
+		if (!axid(c, yax)) yax = c->acty;
+		if (a != (isx ? c->actx : yax)) continue;
+		v = isx ? px : py;
+		if (!isfinite(v) || (c->ax[a].log && v <= 0)) continue;
+		if (!any || v < lo) lo = v;
+		if (!any || v > hi) hi = v;
+		any = 1;
+	}
 	if (!any) return BCE_OK;
 	if (hi <= lo) { m = lo ? fabs(lo) / 10 : 1; lo -= m; hi += m; }
 	if (flags & BCAAS_MARG) {
