@@ -228,7 +228,7 @@ Public Class KineticsAffinityScreenTests
                                         Dim columns = DirectCast(Assert.Single(main.MdiChildren), ScreeningResultsForm).Columns
                                         Assert.True(columns.UpdateAnnotationColumns(item.MarkerNames))
                                         Raise(main, "_masterControl_AnnotationsChanged", New ItemsChangedEventArgs(item.Fits))
-                                        Dim column = columns.Cast(Of ColumnDefinition)().Single(Function(c) c.ColumnType = ColumnType.Annotation)
+                                        Dim column = columns.Cast(Of ColumnDefinition)().Single(Function(c) c.Name = "Annot:Purity")
                                         Assert.Equal("low", column.GetValue(item.ModelFits.Current).Text)
                                     End Sub)
     End Sub
