@@ -1,5 +1,6 @@
 Imports System.Reflection
 Imports System.Runtime.Serialization
+Imports System.Windows.Forms
 Imports Solrato.S200.Evaluation.Main
 
 Public Class S200MainTests
@@ -34,6 +35,27 @@ Public Class S200MainTests
         Finally
             Directory.Delete(folder, True)
         End Try
+    End Sub
+
+    ' A click on the selected item in the Evaluation Explorer starts its rename, also when the node last clicked
+    ' was a folder (Mono's TreeView begins the edit before the panel's own MouseDown handler runs).
+    <Fact>
+    Public Sub ClickOnSelectedItemStartsRename()
+        Dim asm = GetType(MainForm).Assembly
+        Using form As New Form(), panel = CType(Activator.CreateInstance(asm.GetType("Solrato.S200.Evaluation.Main.NavigationPanel"), True), Control)
+            form.Controls.Add(panel)
+            form.Show()
+            Dim tree = CType(panel.Controls.Find("_treeview", True)(0), TreeView)
+            Dim folder As New TreeNode("Kinetics"), item As New TreeNode("Kinetic Screen") With {
+                .Tag = Activator.CreateInstance(asm.GetType("Solrato.S200.Evaluation.Main.EvaluationItemUIProperties"), "Kinetic Screen", "KineticScreen", "Kinetics", True, True, True, True, True)}
+            tree.Nodes.Add(folder)
+            folder.Nodes.Add(item)
+            folder.Expand()
+            panel.GetType().GetField("_mySelectedNode", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(panel, folder)
+            tree.SelectedNode = item
+            GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, {New MouseEventArgs(MouseButtons.Left, 1, item.Bounds.X + 2, item.Bounds.Y + 2, 0)})
+            Assert.True(item.IsEditing)
+        End Using
     End Sub
 
 End Class

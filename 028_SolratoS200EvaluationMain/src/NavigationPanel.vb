@@ -578,10 +578,10 @@ Partial Friend Class NavigationPanel
 
     Private Sub _treeview_BeforeLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles _treeview.BeforeLabelEdit
         Try
-            ' The check uses _mySelectedNode, not e.Node. The mouse and key handlers must have
-            ' set it before an edit begins.
-            If _mySelectedNode.Tag Is Nothing OrElse Not _
-            CType(_mySelectedNode.Tag, EvaluationItemUIProperties).IsRenameAble Then
+            ' The check uses e.Node: Mono's TreeView begins the edit of a click on the selected
+            ' node in its own MouseDown handler, before _treeview_MouseDown sets _mySelectedNode.
+            If e.Node.Tag Is Nothing OrElse Not _
+            CType(e.Node.Tag, EvaluationItemUIProperties).IsRenameAble Then
                 e.CancelEdit = True
             Else
                 ' AfterLabelEdit only gets the new label, so the old name is kept here for the
