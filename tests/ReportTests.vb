@@ -13,8 +13,8 @@ Public Class ReportTests
     Private Declare Function dStgFileClose Lib "BData2.DLL" (ByVal stg As Integer) As Integer
 
     ' The report data is loaded once per process, so every test uses this one store: section
-    ' "Results" (variables Title and Chart, columns Sample and Response) and section "Unlaid"
-    ' without layout text, both in the layout "Default".
+    ' "Results" (variables Title and Chart, columns Sample and Response), section "Unlaid"
+    ' without layout text and section "Summary" (column Mean), all in the layout "Default".
     Private Shared ReadOnly StoreFolder As String = MakeStore()
 
     Private Shared Function MakeStore() As String
@@ -25,12 +25,12 @@ Public Class ReportTests
         Dim parameters As Integer = dStgOpen(root, "Parameters", 3)
         Dim templates As Integer = dStgOpen(dStgOpen(root, "Templates", 3), "Tmpl1", 3)
         Save(templates, "LayoutInformation", "Name=Default")
-        Dim layouts As String() = {"[Layout]" & vbCrLf & "PaperFormat.Orientation=1" & vbCrLf & "[Object]" & vbCrLf & "Variablename=Chart" & vbCrLf & "Position/Width=12345" & vbCrLf & "Position/Height=6789" & vbCrLf, ""}
-        For i As Integer = 1 To 2
+        Dim layouts As String() = {"[Layout]" & vbCrLf & "PaperFormat.Orientation=1" & vbCrLf & "[Object]" & vbCrLf & "Variablename=Chart" & vbCrLf & "Position/Width=12345" & vbCrLf & "Position/Height=6789" & vbCrLf, "", "[Layout]" & vbCrLf}
+        For i As Integer = 1 To 3
             Dim section As Integer = dStgOpen(parameters, "Sect" & i, 3)
-            Save(section, "ParamSectInfo", If(i = 1, "Results", "Unlaid"))
+            Save(section, "ParamSectInfo", {"Results", "Unlaid", "Summary"}(i - 1))
             Save(section, "Variables", "1" & vbLf & "Title" & vbTab & "Text" & vbLf & "Chart" & vbTab & "Drawing_hMeta" & vbLf)
-            Save(section, "ColumnVariables", "1" & vbLf & "Sample" & vbTab & "Text" & vbLf & "Response" & vbTab & "Text" & vbLf)
+            Save(section, "ColumnVariables", "1" & vbLf & If(i = 3, "Mean" & vbTab & "Text" & vbLf, "Sample" & vbTab & "Text" & vbLf & "Response" & vbTab & "Text" & vbLf))
             Dim layout As Integer = dStgOpen(templates, "Sect" & i, 3)
             Save(layout, "LLFile", layouts(i - 1))
             Save(layout, "TmplSectInfo", "Enabled" & vbLf & "Compulsory")
@@ -74,6 +74,24 @@ Public Class ReportTests
             Assert.Contains("(Title=Run 7) '", lines)
             Assert.Contains("Response=12.5", lines.Single(Function(l) l.Contains("Sample=A1")))
             Assert.Contains("Response=7.25", lines.Single(Function(l) l.Contains("Sample=B2")))
+        End Using
+    End Sub
+
+    ' A later section's table rows hold its own columns only, not those of the section printed before.
+    <Fact>
+    Public Sub EachSectionsTableHoldsOnlyItsOwnColumns()
+        Using manager As New ReportManager(StoreFolder, False)
+            AddHandler manager.PrepareReportSection,
+                Sub(sender, e)
+                    If e.ReportSection.ReportSectionName = "Results" Then FillResults(sender, e) Else e.TableRows.AddTableRow().SetColumnVariable("Mean", "9.9")
+                End Sub
+            Dim configuration As ReportConfiguration = Report("Results")
+            configuration.AddReportSection("Summary", "Summary")
+            Dim preview As PreviewFile = manager.PrintReportToPreviewFile(Nothing, PRINTER, configuration)
+            Dim pdf As String = Path.Combine(StoreFolder, "Summary.pdf")
+            preview.SaveAs(pdf, PreviewSaveAsFormats.PDF)
+            preview.Dispose()
+            Assert.DoesNotContain("Sample=", File.ReadAllLines(pdf).Single(Function(l) l.Contains("Mean=9.9")))
         End Using
     End Sub
 

@@ -122,7 +122,7 @@ namespace combit.ListLabel14
         public void Dispose() { Core.Reset(); }
     }
 
-    /// <summary>The print job: LlPrint starts a page with the variables, LlPrintFields adds a table row, LlPrintEnd writes the preview file.</summary>
+    /// <summary>The print job: LlPrint starts a page with the variables, LlPrintFields adds a table row, LlPrintEnd writes the preview file and drops the job's fields.</summary>
     public class LlCore
     {
         private readonly ListLabel _ll;
@@ -189,6 +189,7 @@ namespace combit.ListLabel14
             if (_output.Length == 0) LlPrint();
             File.WriteAllText(_previewFileName, _output.ToString(), Encoding.UTF8);
             _output = null;
+            _ll.Fields.Clear();  // no layout names the table's columns here: the next job's table holds only the fields defined for it
             return 0;
         }
 

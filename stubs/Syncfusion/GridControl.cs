@@ -127,6 +127,8 @@ namespace Syncfusion.Windows.Forms.Grid
         public GridSortBehavior SortBehavior { get; set; }
         public Color GridLineColor { get { return Properties.GridLineColor; } set { Properties.GridLineColor = value; } }
         public Color BackgroundColor { get { return Properties.BackgroundColor; } set { Properties.BackgroundColor = value; } }
+        /// <summary>The grid's BackColor is the cells' default color (the "Standard" base style).</summary>
+        public override Color BackColor { get { return base.BackColor; } set { base.BackColor = value; BaseStylesMap["Standard"].StyleInfo.BackColor = value; } }
         public GridMarginsInfo Margins { get; set; }
         public Size MinResizeColSize { get; set; }
         public int MinResizeRowSize { get; set; }
@@ -366,7 +368,7 @@ namespace Syncfusion.Windows.Forms.Grid
             {
                 var interior = style.Interior;
                 using (var brush = interior.CreateBrush(bounds)) g.FillRectangle(brush, bounds);
-                var textColor = style.Enabled ? style.TextColor : SystemColors.GrayText;
+                var textColor = style.TextColor;  // Enabled only keeps the current cell off a cell; it leaves the look alone
                 var type = style.CellType;
                 var inner = Rectangle.Inflate(bounds, -2, -1);
                 if (type == "CheckBox")

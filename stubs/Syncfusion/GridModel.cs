@@ -391,8 +391,8 @@ namespace Syncfusion.Windows.Forms.Grid
                         bool header = row <= m.Rows.HeaderCount || col <= m.Cols.HeaderCount;
                         if (header && (options & GridResizeToFitOptions.IncludeHeaders) == 0) continue;
                         var st = m[row, col];
-                        var sz = g.MeasureString(st.FormattedText, st.GdipFont);
-                        best = Math.Max(best, (int)Math.Ceiling(rows ? sz.Height : sz.Width) + 6);
+                        var sz = TextRenderer.MeasureText(g, st.FormattedText, st.GdipFont);  // as the cells draw it
+                        best = Math.Max(best, (rows ? sz.Height : sz.Width) + 6);
                     }
                     if (best > 0 && ((options & GridResizeToFitOptions.NoShrinkSize) == 0 || best > this[i])) this[i] = best;
                 }
