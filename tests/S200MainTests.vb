@@ -58,4 +58,27 @@ Public Class S200MainTests
         End Using
     End Sub
 
+    ' After a folder, a click on an editable item shows Remove and Edit side by side (Mono left Edit at its
+    ' overflow bounds, under Remove).
+    <Fact>
+    Public Sub ExplorerRemoveAndEditDoNotOverlap()
+        Dim asm = GetType(MainForm).Assembly
+        Using form As New Form(), panel = CType(Activator.CreateInstance(asm.GetType("Solrato.S200.Evaluation.Main.NavigationPanel"), True), Control)
+            panel.Width = 213
+            form.Controls.Add(panel)
+            form.Show()
+            Dim tree = CType(panel.Controls.Find("_treeview", True)(0), TreeView)
+            Dim strip = CType(panel.Controls.Find("_editRemoveButtonToolStrip", True)(0), ToolStrip)
+            Dim folder As New TreeNode("Kinetics"), item As New TreeNode("Kinetic Screen") With {
+                .Tag = Activator.CreateInstance(asm.GetType("Solrato.S200.Evaluation.Main.EvaluationItemUIProperties"), "Kinetic Screen", "KineticScreen", "Kinetics", True, True, True, True, True)}
+            tree.Nodes.Add(folder)
+            folder.Nodes.Add(item)
+            folder.Expand()
+            For Each node In {folder, item}
+                GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, {New MouseEventArgs(MouseButtons.Left, 1, node.Bounds.X + 2, node.Bounds.Y + 2, 0)})
+            Next
+            Assert.False(strip.Items("_removeToolStripButton").Bounds.IntersectsWith(strip.Items("_editToolStripButton").Bounds))
+        End Using
+    End Sub
+
 End Class

@@ -129,6 +129,8 @@ Public Class ItemPreviousNextSelectBox
         Finally
             _grid.Enabled = prevEnabledState
         End Try
+        ' Mono does not activate a form on Show, and the box closes on deactivation.
+        form.Activate()
 
         ' The form is shown modeless, but this loop pumps messages until it is hidden, so the
         ' call blocks its caller like a dialog. The Sleep keeps the loop from spinning the

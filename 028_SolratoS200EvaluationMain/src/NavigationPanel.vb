@@ -200,6 +200,9 @@ Partial Friend Class NavigationPanel
                 Me._removeToolStripButton.Enabled = False
             End If
         End If
+        ' Showing a button before its twin is hidden can push the last button into the overflow for a moment;
+        ' Mono leaves it at its overflow bounds when it comes back, over the first button, until the next layout.
+        Me._editRemoveButtonToolStrip.PerformLayout()
     End Sub
 
     ''' <summary>
@@ -470,6 +473,8 @@ Partial Friend Class NavigationPanel
             Me._removeDisabledToolStripButton.Visible = True
             Me._removeDisabledToolStripButton.Enabled = uiProperties.IsRemovable
         End If
+        ' See UpdateUserInterface.
+        Me._editRemoveButtonToolStrip.PerformLayout()
     End Sub
 
     Public Sub ActivateItemInEvaluationExplorer(ByVal name As String)
