@@ -8,11 +8,15 @@ Imports System.Drawing
 
 Public Module Util
     Public Function EvalMessageBox(ByVal prompt As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
-        Return MessageBox.Show(prompt, "Solrato S200 Evaluation", buttons, icon)
+        Dim result As DialogResult = MessageBox.Show(prompt, "Solrato S200 Evaluation", buttons, icon)
+        ' Mono answers Escape with Cancel also where the box has no Cancel button: that is No there.
+        Return If(result = DialogResult.Cancel AndAlso buttons = MessageBoxButtons.YesNo, DialogResult.No, result)
     End Function
 
     Public Function EvalMessageBox(ByVal owner As IWin32Window, ByVal prompt As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
-        Return MessageBox.Show(owner, prompt, "Solrato S200 Evaluation", buttons, icon)
+        Dim result As DialogResult = MessageBox.Show(owner, prompt, "Solrato S200 Evaluation", buttons, icon)
+        ' Mono answers Escape with Cancel also where the box has no Cancel button: that is No there.
+        Return If(result = DialogResult.Cancel AndAlso buttons = MessageBoxButtons.YesNo, DialogResult.No, result)
     End Function
 
     ''' <summary>
