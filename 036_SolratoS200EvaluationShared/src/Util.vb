@@ -8,9 +8,7 @@ Imports System.Drawing
 
 Public Module Util
     Public Function EvalMessageBox(ByVal prompt As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
-        Dim result As DialogResult = MessageBox.Show(prompt, "Solrato S200 Evaluation", buttons, icon)
-        ' Mono answers Escape with Cancel also where the box has no Cancel button: that is No there.
-        Return If(result = DialogResult.Cancel AndAlso buttons = MessageBoxButtons.YesNo, DialogResult.No, result)
+        Return EvalMessageBox(Nothing, prompt, buttons, icon)
     End Function
 
     Public Function EvalMessageBox(ByVal owner As IWin32Window, ByVal prompt As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
