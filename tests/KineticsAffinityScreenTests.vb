@@ -21,39 +21,29 @@ Public Class KineticsAffinityScreenTests
     Private Sub WithScreen(className As String, action As Action(Of EvaluationManager, MdiParentBaseForm, ScreeningItemBase), Optional inEditForm As Action(Of Form) = Nothing)
         Dim blr = If(className = "KineticScreen", _kinetics.MakeResultFile(100000.0, 0.001, {25, 100}, 180),
                                                   _kinetics.MakeResultFile(1000000.0, 0.01, {2.5, 5, 10, 20, 40, 80}, 360))
-        Dim bin = Path.GetDirectoryName(GetType(KineticsAffinityScreenTests).Assembly.Location)
-        Using main As New MdiParentBaseForm() With {.IsMdiContainer = True}, timer As New Timer With {.Interval = 100}
-            main.Show()
-            AddHandler timer.Tick, Sub()
-                                       For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
-                                           If TypeOf dialog Is MainScreeningForm AndAlso inEditForm IsNot Nothing Then
-                                               inEditForm(dialog)
-                                               inEditForm = Nothing
-                                           End If
-                                           If TypeOf dialog Is ScreeningMethodForm Then ' Save Method: a click on the first settings row
-                                               Dim grid = AllControls(dialog).OfType(Of Syncfusion.Windows.Forms.Grid.GridControl)().Single(), cell = grid.RangeInfoToRectangle(Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cell(1, 2))
-                                               GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0)})
-                                           End If
-                                           Dim answer = dialog.Controls.Find("_createButton", True).Concat(dialog.Controls.Find("_finishButton", True)).Concat(dialog.Controls.Find("_okButton", True)).OfType(Of Button)().FirstOrDefault()
-                                           If answer IsNot Nothing Then
-                                               answer.PerformClick()
-                                           Else
-                                               _shown.Add(dialog.Text & ": " & String.Join(" ", AllControls(dialog).Select(Function(c) c.Text)))
-                                               dialog.Close()
-                                           End If
-                                       Next
-                                   End Sub
-            timer.Start()
-            Dim manager As New EvaluationManager(main, "S200Eval", "1.0", 1, 0, False, FitStatistics.StandardError, True)
-            GetType(EvaluationManager).GetField("_evaluationItemCreators", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(manager,
-                Activator.CreateInstance(GetType(EvaluationItemCreatorCollection), BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {bin}, Nothing))
-            manager.OpenFile(main, blr)
-            Dim item = DirectCast(manager.CreateEvaluationItem(main, className), ScreeningItemBase)
-            Assert.True(item IsNot Nothing, String.Join(" | ", _shown))
-            FitAll(item.ModelFits)
-            action(manager, main, item)
-            manager.CloseFile()
-        End Using
+        S200ItemTestRunner.Run(blr, Sub(manager, main)
+                                        Dim item = DirectCast(manager.CreateEvaluationItem(main, className), ScreeningItemBase)
+                                        Assert.True(item IsNot Nothing, String.Join(" | ", _shown))
+                                        FitAll(item.ModelFits)
+                                        action(manager, main, item)
+                                    End Sub,
+                               Function(dialog)
+                                   If TypeOf dialog Is MainScreeningForm AndAlso inEditForm IsNot Nothing Then
+                                       inEditForm(dialog)
+                                       inEditForm = Nothing
+                                   End If
+                                   If TypeOf dialog Is ScreeningMethodForm Then ' Save Method: a click on the first settings row
+                                       Dim grid = AllControls(dialog).OfType(Of Syncfusion.Windows.Forms.Grid.GridControl)().Single(), cell = grid.RangeInfoToRectangle(Syncfusion.Windows.Forms.Grid.GridRangeInfo.Cell(1, 2))
+                                       GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, cell.X + 2, cell.Y + 2, 0)})
+                                   End If
+                                   Dim answer = dialog.Controls.Find("_createButton", True).Concat(dialog.Controls.Find("_finishButton", True)).Concat(dialog.Controls.Find("_okButton", True)).OfType(Of Button)().FirstOrDefault()
+                                   If answer IsNot Nothing Then
+                                       answer.PerformClick()
+                                   Else
+                                       _shown.Add(dialog.Text & ": " & String.Join(" ", AllControls(dialog).Select(Function(c) c.Text)))
+                                   End If
+                                   Return answer IsNot Nothing
+                               End Function)
         Assert.DoesNotContain(_shown, Function(text) text.StartsWith("Error"))
     End Sub
 

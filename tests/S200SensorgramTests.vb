@@ -32,14 +32,16 @@ Friend Module S200ItemTestRunner
     End Property
 
     ' Opens blr in a manager whose item creators come from bin/ (the runner's own folder is the startup path here),
-    ' runs action and answers every dialog by closing it; returns the dialogs' titles.
-    Friend Function Run(blr As String, action As Action(Of EvaluationManager, MdiParentBaseForm)) As List(Of String)
+    ' runs action and answers every dialog by closing it, unless answer (when given) answers it and returns True;
+    ' returns the closed dialogs' titles.
+    Friend Function Run(blr As String, action As Action(Of EvaluationManager, MdiParentBaseForm), Optional answer As Func(Of Form, Boolean) = Nothing) As List(Of String)
         Dim shown As New List(Of String)
         Using main As New MdiParentBaseForm(), timer As New Timer With {.Interval = 100}
             main.IsMdiContainer = True
             main.Show()
             AddHandler timer.Tick, Sub()
                                        For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                                           If answer IsNot Nothing AndAlso answer(dialog) Then Continue For
                                            shown.Add(dialog.Text)
                                            dialog.Close()
                                        Next
