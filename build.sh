@@ -10,6 +10,8 @@ command -v mono >/dev/null || need+=(mono-complete)
 command -v xvfb-run >/dev/null || need+=(xvfb)
 command -v xauth >/dev/null || need+=(xauth)
 command -v gcc >/dev/null || need+=(gcc)
+command -v python3 >/dev/null || need+=(python3)
+command -v openssl >/dev/null || need+=(openssl)
 if [ ${#need[@]} -gt 0 ]; then
   export DEBIAN_FRONTEND=noninteractive
   apt-get update -q >/dev/null
@@ -28,6 +30,12 @@ ln -sf libcups.so bin/native/libcups.so.2
 gcc -O2 -Wall -Wno-unused -DBDATA2_MKBLR -o bin/native/mkblr stubs/native/bdata2/*.c -lm
 
 dotnet build Solrato.sln -nologo -v:q -clp:ErrorsOnly
+
+# SQL Server stand-in: a certificate for 127.0.0.1 that Mono trusts (the connection strings say Encrypt=True).
+# cert-sync keeps the user store to the list given; a subject of its own per build keeps an earlier one's file from
+# being taken for this one's.
+[ -f bin/sqlserver.pem ] || { openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=127.0.0.1/O=Solrato SQL Server stand-in $(date +%s%N)" -addext "subjectAltName=IP:127.0.0.1" -keyout bin/sqlserver.key -out bin/sqlserver.crt 2>/dev/null && cat bin/sqlserver.crt bin/sqlserver.key > bin/sqlserver.pem; }
+cert-sync --quiet --user bin/sqlserver.crt
 
 bash run.sh --config >/dev/null
 # the default report store that the programs print with

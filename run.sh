@@ -30,14 +30,27 @@ reg="$MONO_REGISTRY_PATH/LocalMachine/software/solrato/solrato s200 evaluation s
 # System.Drawing's printing loads libcups.so.2 by its own config: the printer stand-in is found first here.
 export LD_LIBRARY_PATH="$bin/native${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
 
+# The X100 programs keep their projects in the SQL Server stand-in (stubs/SqlServer/sqlserver.py): started in the
+# background unless something listens on its port already ($SOLRATO_SQL_PORT, else 14330 as in bin/connections.config).
+# The program copies bin/connections.config into CommonApplicationData (/usr/share under Mono) on first use.
+start_sqlserver() {
+  local port=${SOLRATO_SQL_PORT:-14330}
+  mkdir -p "/usr/share/Solrato/Solrato X100" 2>/dev/null || true
+  (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null && return 0
+  mkdir -p "$bin/AppData"
+  nohup python3 "$root/stubs/SqlServer/sqlserver.py" --port "$port" >>"$bin/AppData/sqlserver.log" 2>&1 &
+  for _ in $(seq 50); do (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null && return 0; sleep 0.1; done
+  echo "the SQL Server stand-in did not start (see $bin/AppData/sqlserver.log)" >&2
+}
+
 case "${1:-}" in
   --config) exit 0 ;;
   --exec) shift; cmd=("$@") ;;
-  x100) exe=Solrato.X100.Evaluation.exe ;;
+  x100) exe=Solrato.X100.Evaluation.exe; start_sqlserver ;;
   s200) exe=Solrato.S200.Evaluation.Main.exe ;;
   kinsummary) exe=Solrato.S200.KinSummary.exe ;;
   helpnavigator) exe=Solrato.X100.HelpNavigator.exe ;;
-  logon) exe=Logon.exe ;;
+  logon) exe=Logon.exe; start_sqlserver ;;
   *) echo "usage: bash run.sh x100|s200|kinsummary|helpnavigator|logon [args]" >&2; exit 2 ;;
 esac
 if [ -z "${cmd+x}" ]; then
