@@ -10,6 +10,7 @@ natives=(
   "kernel32 kernel32" "kernel32.dll kernel32" "user32 user32" "user32.dll user32" "gdi32 gdi32" "gdi32.dll gdi32"
   "winspool.drv winspool" "comdlg32.dll comdlg32" "msvcrt.dll msvcrt" "msvcrt msvcrt"
   "Bvbutl.DLL bvbutl" "SolraTo1.DLL solrato1" "BData2.DLL bdata2" "Bmath2.DLL bmath2" "BChart5.ocx bchart5"
+  "advapi32.dll advapi32"
 )
 mkdir -p "$bin"
 {
@@ -22,6 +23,8 @@ mkdir -p "$bin"
   echo "</configuration>"
 } > "$bin/mono.config"
 export MONO_CONFIG="$bin/mono.config" MONO_IOMAP=all
+# Mono's WebBrowser (Help Navigator) draws pages with the plain page renderer bin/mono-webkit.dll (stubs/MonoWebKit).
+export MONO_BROWSER_ENGINE=webkit
 # The registry of these programs is kept beside them; as an installer would, it names the program folder,
 # where the S200 program finds Kinetics Summary.
 export MONO_REGISTRY_PATH="$bin/registry"

@@ -16,6 +16,14 @@ Public Enum ModelType As Short
 	ODE = 3
 	
 	RIODE = 4
+
+	' X100 names of the same kinds (021 KineticsAffinity: model files store "1" to "4" or a name).
+	OneDimensional = Expression
+	System_Event1 = Expression
+	System_Event2 = DLL
+	System_Event3 = ODE
+	Custom_Event4 = RIODE
+	OdeExplicitDef = RIODE
 	
 End Enum
 
@@ -43,6 +51,9 @@ Public Enum ParameterFit As Short
 	Global_ = FitGlobal
 	Fit_Infinite = FitGlobal
 	Log = FitGlobal
+	' X100 names (021: a report value computed once for all curves, or one per curve).
+	FitTogether = FitGlobal
+	SeparateFits = FitLocal
 
 End Enum
 

@@ -17,4 +17,13 @@ Public Enum SolratoMathExceptionType
     NoFitInProgress
     XArray
     YArray
+    ' X100 names of the same failures (021 KineticsAffinity).
+    NoPointsInCurve = NoPointsLeftInCurve
+    CurveCount = TooManyCurves
+    NoOfCurvesExceeded = TooManyCurves
+    ParameterCount = TooManyParameters
+    NoOfParametersExceeded = TooManyParameters
+    Math = FloatingPointException
+    FatalMathError = FloatingPointException
+    OperationYieldsImaginaryResults = FloatingPointException
 End Enum

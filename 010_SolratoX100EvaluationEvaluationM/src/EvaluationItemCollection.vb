@@ -96,11 +96,11 @@ Public Class EvaluationItemCollection
     ''' <summary>
     ''' The match is case-sensitive. Returns Nothing when no item has that name.
     ''' </summary>
-    Default Public ReadOnly Property EvaluationItem(ByVal evaluationItemName As String) As EvaluationItemBase
+    Default Public ReadOnly Property Item(ByVal evaluationItemName As String) As EvaluationItemBase
         Get
-            For Each item As EvaluationItemBase In _evaluationItems
-                If item.Name = evaluationItemName Then
-                    Return item
+            For Each evalItem As EvaluationItemBase In _evaluationItems
+                If evalItem.Name = evaluationItemName Then
+                    Return evalItem
                 End If
             Next
 

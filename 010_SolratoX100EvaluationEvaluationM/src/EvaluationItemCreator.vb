@@ -109,7 +109,7 @@ Public Class EvaluationItemCreator
         ' ArgumentException.
         Dim settings As New Dictionary(Of String, Object)(StringComparer.InvariantCultureIgnoreCase)
 
-        Dim settingsStream As IO.Stream = _dll.GetManifestResourceStream(_fullClassName & ".xml")
+        Dim settingsStream As System.IO.Stream = _dll.GetManifestResourceStream(_fullClassName & ".xml")
         Dim doc As New XmlDocument()
         ' No resolver, so external DTDs and entities are not fetched.
         doc.XmlResolver = Nothing

@@ -527,7 +527,7 @@ Public Class CustomReportPointsHandler
         Select Case helpTopic
             Case Solrato.Data.EvaluationDataManagement.UI.CustomReportPointsHelpTopic.CustomReportPoints
                 EvaluationItemBase.ShowHelpNavigator(owner, "DataManagement_CustomRptList", "DataManagement_CustomRptList", fromButton)
-            Case Solrato.Data.EvaluationDataManagement.UI.CustomReportPointsHelpTopic.CustomReportPointsSettings
+            Case Solrato.Data.EvaluationDataManagement.UI.CustomReportPointsHelpTopic.Settings
                 EvaluationItemBase.ShowHelpNavigator(owner, "DataManagement_CustomRptSettings", "DataManagement_CustomRptSettings", fromButton)
         End Select
     End Sub

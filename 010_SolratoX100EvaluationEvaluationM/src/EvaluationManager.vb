@@ -14,12 +14,22 @@ Imports Solrato.Data.DataManagementBase
 Imports Solrato.X100.HelpNavigator
 Imports Solrato.X100.SharedModules.ExportToExcel
 Imports Solrato.Windows.Forms.ReportControl
+' Util of the X100 evaluation (the data management base has a module of the same name)
+Imports Util = Solrato.X100.Evaluation.[Shared].Util
 
 Public Class EvaluationManager
     Public Enum SpecialFolder
         AppData
         System
         Current
+        ''' <summary>
+        ''' The folders the main program and the items ask for: Preferences.ini, Eula.ini, the
+        ''' report store (*.brp) and the user models all live in AppData.
+        ''' </summary>
+        ApplicationData = AppData
+        CommonApplicationData = AppData
+        WorkingDirectory = AppData
+        UserDefinedData = AppData
     End Enum
 
     ''' <summary>
@@ -1143,10 +1153,10 @@ Public Class EvaluationManager
         End If
 
         'Update the Updates
-        Dim updates() As String = SoftwareUpdates.Updates
+        Dim updates() As String = [Shared].SoftwareUpdates.Updates
         If Not updates Is Nothing Then
-            _environmentVariables.UpdateValue(EnvironmentVariableKey.UpdatesCnt, updates.Length.ToString)
-            ' Updates are stored 1-based: updates(0) goes to index 1, and UpdatesCnt holds the
+            _environmentVariables.UpdateValue(EnvironmentVariableKey.UpdateCnt, updates.Length.ToString)
+            ' Updates are stored 1-based: updates(0) goes to index 1, and UpdateCnt holds the
             ' total.
             For i As Integer = 1 To updates.Length
                 _environmentVariables.UpdateValue(EnvironmentVariableKey.UpdateInx, i, updates(i - 1))
@@ -1818,10 +1828,9 @@ Public Class EvaluationManager
     Public Sub SetFitStatistics( _
             newFitStatistics As FitStatistics)
 
-        ' The comparison is by reference, so passing the current instance again does not
-        ' trigger an update. The field is Shared, so the new statistics apply to every
-        ' manager.
-        If Not newFitStatistics Is _fitStatistics Then
+        ' Passing the current value again does not trigger an update. The field is Shared, so
+        ' the new statistics apply to every manager.
+        If Not newFitStatistics = _fitStatistics Then
             'Load new settings
             _fitStatistics = newFitStatistics
 

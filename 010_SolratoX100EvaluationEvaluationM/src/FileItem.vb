@@ -126,13 +126,13 @@ Friend Class FileItem
         'In case the file is saved and it is in read mode it is unknown to the client if the same or a 
         'different file name will be used. 
         Try
-            ' CreateNew holds the file for writing while it stays open. Only one of
-            ' _transactionWriter or _transactionReader gets set here, and OpenEvaluationFile
-            ' reads whichever one that is.
-            _transactionWriter = New TransactedFileWriter(fileName, TransactedFileWriterModes.CreateNew)
+            ' OpenExisting holds the file for writing while it stays open and copies it into the
+            ' temporary file. Only one of _transactionWriter or _transactionReader gets set here,
+            ' and OpenEvaluationFile reads whichever one's temporary file that is.
+            _transactionWriter = New TransactedFileWriter(fileName, TransactedFileWriterModes.OpenExisting)
         Catch ex As TransactedFileException
             Try
-                If Util.EvalMessageBox("The file is in use by another instance of the software." & vbLf & "Do you want to open a read-only snapshot of the file?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> Windows.Forms.DialogResult.Yes Then
+                If Util.EvalMessageBox("The file is in use by another instance of the software." & vbLf & "Do you want to open a read-only snapshot of the file?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> System.Windows.Forms.DialogResult.Yes Then
                     ' This abort is raised inside the inner Try, so the handler just below
                     ' catches it and the caller receives FileLocked rather than
                     ' FileOpenAbortedByUser. The IOException path further down rethrows the
@@ -159,7 +159,7 @@ Friend Class FileItem
             Throw New FileIOException(FileIOExceptionType.FileNotFound)
         Catch ex As IOException
             'File can not be opened in write mode. Open in read mode?
-            If Util.EvalMessageBox("The file is in use by another instance of the software." & vbLf & "Do you want to open a read-only snapshot of the file?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> Windows.Forms.DialogResult.Yes Then
+            If Util.EvalMessageBox("The file is in use by another instance of the software." & vbLf & "Do you want to open a read-only snapshot of the file?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> System.Windows.Forms.DialogResult.Yes Then
                 Throw New EvaluationManagementException(EvaluationManagementExceptionType.FileOpenAbortedByUser)
             Else
                 Try

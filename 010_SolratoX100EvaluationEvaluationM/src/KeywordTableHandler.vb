@@ -74,7 +74,7 @@ Public Class KeywordTableHandler
                 EvaluationItemBase.ShowHelpNavigator(owner, "DataManagement_KeywordTable", "DataManagement_KeywordTable", fromButton)
             Case KeywordTableHelpTopic.AddKeyword
                 EvaluationItemBase.ShowHelpNavigator(owner, "DataManagement_AddKeyword", "DataManagement_AddKeyword", fromButton)
-            Case KeywordTableHelpTopic.DeleteKeyword
+            Case KeywordTableHelpTopic.RemoveKeyword
                 EvaluationItemBase.ShowHelpNavigator(owner, "DataManagement_RemoveKeyword", "DataManagement_RemoveKeyword", fromButton)
             Case KeywordTableHelpTopic.RenameKeyword
                 EvaluationItemBase.ShowHelpNavigator(owner, "DataManagement_RenameKeyword", "DataManagement_RenameKeyword", fromButton)

@@ -1,3 +1,27 @@
+''' <summary>The possible statuses of a print report section (numbered as the items cast them:
+''' 1 a visible section left out, 4 a section always printed).</summary>
+Public Enum PrintInclusionStatus
+    Uninitialized
+    ''' <summary>Shown in the printer dialog, not printed</summary>
+    No
+    ''' <summary>Shown in the printer dialog, printed</summary>
+    Yes
+    ''' <summary>Not shown, not printed</summary>
+    InvisibleAndNo
+    ''' <summary>Not shown, always printed</summary>
+    InvisibleAndYes
+    ''' <summary>The names the printer dialog and the evaluation items use</summary>
+    NotSelected = No
+    Selected = Yes
+    Included = Yes
+    defaultOnByUser = Yes
+    OPTIONAL_ENABLED = Yes
+    BarChart = Yes
+    UseOnlyResultsPictures = Yes
+    AlwaysOn = InvisibleAndYes
+    NOPRINT = InvisibleAndNo
+End Enum
+
 ''' <summary>
 ''' This is a plain holder for one report print section. No value is checked on assignment.
 ''' </summary>

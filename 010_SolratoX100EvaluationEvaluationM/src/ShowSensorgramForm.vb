@@ -73,7 +73,7 @@ Public Class ShowSensorgramForm
 
     Public Sub AddSensorgram(ByVal fileNumber As Integer, ByVal cycleNumber As Integer, ByVal curveName As String, ByVal chartTitle As String)
         ' Display curve
-        Dim sensorgramCurve As Curve = _dataReader.GetCurve(fileNumber, cycleNumber, curveName)
+        Dim sensorgramCurve As CurveItem = _dataReader.GetCurve(fileNumber, cycleNumber, curveName)
         ' The returned id is the key that the MouseMove handler gets back from cPt2Crv to look up
         ' the tooltip.
         Dim dwId As Integer = sensorgramCurve.DisplayInChart(_chart.lChart, curveName, 0, 6, _displayRpt, _displayRptId)
@@ -149,7 +149,7 @@ Public Class ShowSensorgramForm
 
             Dim dwId As Integer
             Dim iSegment As Integer
-            dwId = Solrato.X100.SharedModules.BChart5.cPt2Crv(_chart.lChart, e.x, e.y, iSegment)
+            dwId = Solrato.Data.DataManagementBase.BChart5.cPt2Crv(_chart.lChart, e.x, e.y, iSegment)
 
             If dwId <> 0 Then
                 ' The MinValue start values make the first hit always set the tooltip; after that

@@ -19,7 +19,7 @@ Friend Module Common
         Return Solrato.MessageManagement.MessageManager.Instance.ShowDialog(parent, MESSAGE_SECTION_gb, message.ToString())
     End Function
 
-    Friend Function MyShowMessage(ByVal parent As Form, ByVal message As ProjectManagementMessages, ByVal arguments() As String) As DialogResult
+    Friend Function MyShowMessage(ByVal parent As Form, ByVal message As ProjectManagementMessages, ByVal ParamArray arguments() As String) As DialogResult
         Return Solrato.MessageManagement.MessageManager.Instance.ShowDialog(parent, MESSAGE_SECTION_gb, message.ToString(), arguments)
     End Function
 

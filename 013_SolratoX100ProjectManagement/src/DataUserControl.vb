@@ -139,7 +139,7 @@ Public Class DataUserControl
             ' project id.
             Dim selectedProjectList As ArrayList = Nothing
 
-            Dim searchKeys As Collections.Specialized.StringCollection
+            Dim searchKeys As System.Collections.Specialized.StringCollection
 
             ' we should return no data uf filtered by evaluation result or template
             If filter.IsFilteredOnDataType Then
@@ -204,7 +204,7 @@ Public Class DataUserControl
             _dataDeluxListView.Columns.Add("Modified").Tag = DataColumns.ModifiedDate
             ' Newest items come first, and the list is grouped by modified date under the Modified
             ' header.
-            _dataDeluxListView.SortListAccordingTo(DataColumns.ModifiedDate, False, SortOrder.Descending)
+            _dataDeluxListView.SortListAccordingTo(DataColumns.ModifiedDate, False, System.Windows.Forms.SortOrder.Descending)
             _dataDeluxListView.GroupListAccordingTo(DataColumns.ModifiedDate, "Modified")
             _dataDeluxListView.Columns.Add("Created By").Tag = DataColumns.CreatedBy
             _dataDeluxListView.Columns.Add("Type").Tag = DataColumns.Type
@@ -237,7 +237,7 @@ Public Class DataUserControl
             ' -1 means no user restriction, the same as in the unfiltered call above.
             Dim selectedUserId As Long = -1
             Dim datatype As DatabaseInterface.Enumerations.ProjectItemType = Enumerations.ProjectItemType.All
-            Dim searchKeys As Collections.Specialized.StringCollection
+            Dim searchKeys As System.Collections.Specialized.StringCollection
 
             If filter.IsFilteredOnDataType Then
                 Select Case filter.DataType

@@ -11,6 +11,7 @@ Public Enum DataColumns
     Type
     FolderName
     AssayWorkflowName
+    ProjectItemData
 End Enum
 
 ''' <summary>
@@ -128,6 +129,8 @@ End Enum
 Public Enum WorkflowPurpose
     Kinetics
     BindingAnalysis
+    KineticsAffinity = Kinetics
+    TCRpMHC
 End Enum
 
 Public Enum AssayType
@@ -153,6 +156,11 @@ Public Enum ViewDataTypes
     EvaluationResults = Results << 1
     Workflows = Results << 2
     Templates = Results << 3
+    ''' <summary>
+    ''' The names X100 Evaluation uses: runs only (Append Run) and evaluations (Save As).
+    ''' </summary>
+    RunsOnly = Results
+    Evaluations = EvaluationResults
 End Enum
 
 ''' <summary>
@@ -189,5 +197,9 @@ Public Enum WorkflowActionStatus
     LinkedToFile
     EnteredManually
     Skipped
+    ''' <summary>
+    ''' An action not yet run (the status a new action starts with).
+    ''' </summary>
+    ReadyToStart = Empty
 End Enum
 #End Region

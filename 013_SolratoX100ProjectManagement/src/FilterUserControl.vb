@@ -542,7 +542,7 @@ Public Class FilterUserControl
             Return
         End If
         If MessageBox.Show("Are you sure you want to delete the user '" & userToDelete.FullName & "'?", "Solrato", _
-            MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
+            MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
             ' Delete user.
             Try
                 Dim userService As New DatabaseInterface.DataServiceLayer.UserService

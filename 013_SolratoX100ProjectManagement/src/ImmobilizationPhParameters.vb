@@ -56,7 +56,7 @@ Public Class ImmobilizationPhParameters
             Return _wizardResult.GetResult(RESULTS).GetResult(RESULTS_FLOWRATE).IntegerValue
         End Get
     End Property
-    Public ReadOnly Property Comment() As String
+    Public ReadOnly Property Comment() As String Implements IDefaultParameter.Comment
         Get
             Dim str As String = _wizardResult.GetResult(RESULTS).GetResult(RESULTS_COMMENT).Value
             ' Bare line feeds become CR LF only when no carriage return is present, so text that

@@ -38,7 +38,7 @@ Public Class NewWorkflowDialogBox
         Dim questionsDocument As New System.Xml.XmlDocument
         ' The question tree is read from "Project.Questions" in the options directory. A missing
         ' or malformed file makes construction fail.
-        questionsDocument.Load(IO.Path.Combine(ProjectManager.Instance.OptionsDirectory, "Project.Questions"))
+        questionsDocument.Load(System.IO.Path.Combine(ProjectManager.Instance.OptionsDirectory, "Project.Questions"))
         Dim questionsSection As New XmlManagement.XmlSection(questionsDocument.SelectSingleNode("Question"))
 
         'Create root question for the head level-question. 

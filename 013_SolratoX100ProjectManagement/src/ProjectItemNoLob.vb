@@ -155,10 +155,10 @@ Public Class ProjectItemNoLob
             ' Only the two date columns sort as dates. Every other column, including unknown
             ' ones, is treated as a string.
             Case DataColumns.CreatedDate, DataColumns.ModifiedDate
-                Return GroupableListViewItemDataType.DateTime
+                Return GroupableListViewItemDataType.TypeDate
 
             Case Else
-                Return GroupableListViewItemDataType.String
+                Return GroupableListViewItemDataType.TypeString
 
         End Select
     End Function

@@ -37,7 +37,7 @@ Public Class SampleParameters
         _wizardResult = New WizardResult("Wizard", wizardName, ResultType.StringResult)
 
         ' Node name and value are both "Sample"; TryParse depends on this.
-        Dim results As New WizardResult(RESULTS, RESULTS, ResultType.StringResult)
+        Dim results As New WizardResult(SampleParameters.RESULTS, SampleParameters.RESULTS, ResultType.StringResult)
         _wizardResult.AddSubResult(results)
 
         results.AddSubResult(New WizardResult(RESULTS_SOLUTIONNAME, solutionName, True))

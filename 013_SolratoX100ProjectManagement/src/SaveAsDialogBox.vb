@@ -10,6 +10,11 @@ Public Class SaveAsDialogBox
     Private _partOfWorkflow As Workflow = Nothing
     Private _dataType As ViewDataTypes
     Private _listOfKeywords As List(Of Long)
+    ''' <summary>
+    ''' The folder selected when the dialog closed. Read on FormClosed: under Mono the tree loses its
+    ''' selection with its handle once the modal dialog has closed.
+    ''' </summary>
+    Private _selectedProject As Project = Nothing
 
 #End Region
 
@@ -66,7 +71,7 @@ Public Class SaveAsDialogBox
         'get results
         Dim newName As String = dlg._nameTextBox.Text
         ' Is Nothing when no folder node is selected, which is possible after Cancel.
-        Dim selectedProject As Project = dlg.GetSelectedProject()
+        Dim selectedProject As Project = dlg._selectedProject
 
         name = newName
         project = selectedProject
@@ -172,7 +177,7 @@ Public Class SaveAsDialogBox
 
                 ' First page of 100 rows, newest modified first, so older workflows in a large
                 ' folder are not listed.
-                ds = service.GetAllGuidedAssaysPaged(100, 1, SortOrder.ModifiedDateDescending, folderIdList, Nothing, Nothing, filter.ItemName, Nothing, userId, Date.MinValue, #12/31/9999 11:59:59 PM#)
+                ds = service.GetAllGuidedAssaysPaged(100, 1, SortOrder.ModifiedDateDesc, folderIdList, Nothing, Nothing, filter.ItemName, Nothing, userId, Date.MinValue, #12/31/9999 11:59:59 PM#)
 
             End If
 
@@ -482,6 +487,10 @@ Public Class SaveAsDialogBox
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
+    End Sub
+
+    Private Sub SaveAsDialogBox_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        _selectedProject = GetSelectedProject()
     End Sub
 
 #End Region

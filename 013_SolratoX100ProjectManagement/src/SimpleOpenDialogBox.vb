@@ -14,16 +14,26 @@ Imports Solrato.ExceptionManagement
 Imports System.IO.Path
 
 ''' <summary>
-''' Class SimpleOpenDialogBox
+''' Class OpenDialogBox (the database open dialog; its file keeps the name SimpleOpenDialogBox)
 ''' </summary>
-Public Class SimpleOpenDialogBox
+Public Class OpenDialogBox
     Dim _selectedProjectItem As ProjectItemNoLob = Nothing
     Dim _selectedFileName As String = ""
     Dim _helpTopic As String
     Dim _openInEvaluation As Boolean
 
+    ''' <summary>
+    ''' Lists the project items of one data type, of every user and folder (X100 Evaluation's
+    ''' Open Run and Append Run). The ByRef result is assigned only on OK.
+    ''' </summary>
+    Public Shared Function DoModal(ByVal parent As Form, ByVal title As String, ByVal dataType As ViewDataTypes, ByRef projectItem As ProjectItemNoLob, ByVal helpTopic As String) As DialogResult
+        Dim filter As New Filter()
+        filter.SetDataType(dataType)
+        Return DoModal(parent, title, filter, projectItem, helpTopic)
+    End Function
+
     Public Shared Function DoModal(ByVal parent As Form, ByVal title As String, ByVal filter As Filter, ByRef projectItem As ProjectItemNoLob, ByVal helpTopic As String) As DialogResult
-        Dim dialogBox As SimpleOpenDialogBox = New SimpleOpenDialogBox
+        Dim dialogBox As OpenDialogBox = New OpenDialogBox
         dialogBox.InitializeData(filter)
         dialogBox.Text = title
         dialogBox._helpTopic = helpTopic
@@ -61,7 +71,7 @@ Public Class SimpleOpenDialogBox
     ''' <param name="projectItem">out var of select projectItem</param>
     ''' <param name="openInEvaluation">out var of openInEvaluation</param>
     Public Shared Function DoModal(ByVal parent As Form, ByVal title As String, ByVal projectItems As List(Of ProjectItemNoLob), ByVal helpTopic As String, ByRef projectItem As ProjectItemNoLob, ByRef openInEvaluation As Boolean) As DialogResult
-        Dim dialogBox As SimpleOpenDialogBox = New SimpleOpenDialogBox
+        Dim dialogBox As OpenDialogBox = New OpenDialogBox
         dialogBox.InitializeData(projectItems)
         dialogBox.Text = title
         dialogBox._helpTopic = helpTopic
@@ -83,7 +93,7 @@ Public Class SimpleOpenDialogBox
     End Function
 
     Public Shared Function DoModal(ByVal parent As Form, ByVal title As String, ByVal path As String, ByVal helpTopic As String, ByRef selectedFileName As String) As DialogResult
-        Dim dialogBox As SimpleOpenDialogBox = New SimpleOpenDialogBox
+        Dim dialogBox As OpenDialogBox = New OpenDialogBox
         Dim directoryFiles As New List(Of String)
         ' Only top-level files are listed. A missing path throws here, before the dialog is shown.
         For Each fileName As String In Directory.GetFiles(path)
@@ -170,7 +180,7 @@ Public Class SimpleOpenDialogBox
             header.Width = -1
             ' Sorting and grouping are set before any items are added, so rows appear grouped by
             ' Modified, newest first.
-            _dataDeluxListView.SortListAccordingTo(DataColumns.ModifiedDate, False, SortOrder.Descending)
+            _dataDeluxListView.SortListAccordingTo(DataColumns.ModifiedDate, False, System.Windows.Forms.SortOrder.Descending)
             _dataDeluxListView.GroupListAccordingTo(DataColumns.ModifiedDate, "Modified")
 
             header = _dataDeluxListView.Columns.Add("Created By")

@@ -18,7 +18,7 @@ Public Class Workflow
     Private _dataRow As GaDataSet.GARow
     Private _workflowActions As New List(Of WorkflowAction)
     Private _defaultWizardResults As New List(Of WizardResult)
-    Private _validForChipTypes As New Collections.Specialized.StringCollection
+    Private _validForChipTypes As New System.Collections.Specialized.StringCollection
     Private _chipName As String = ""
     Private _kitId As String = ""
     Private _ligandName As String = ""
@@ -434,7 +434,7 @@ Public Class Workflow
     ''' Conditions are upper-cased before the lookup, so definedConditions must hold upper-case
     ''' entries.
     ''' </summary>
-    Friend Sub AdeptToUserSettings(ByVal purpose As WorkflowPurpose, ByVal definedConditions As Collections.Specialized.StringCollection)
+    Friend Sub AdeptToUserSettings(ByVal purpose As WorkflowPurpose, ByVal definedConditions As System.Collections.Specialized.StringCollection)
         Dim removeFromList As New List(Of WorkflowAction)
         For Each workflowAction As WorkflowAction In _workflowActions
             For Each ifConditions As String In workflowAction.IfConditions

@@ -238,7 +238,7 @@ Friend Class WorkflowActionUserControl
             Dim open As Boolean = False
             ' Anything other than OK leaves without opening anything. When open is set, the item
             ' opens in the evaluation software, otherwise in the control software.
-            If SimpleOpenDialogBox.DoModal(FindForm(), _action.DisplayText & " Results", projectItemList, _
+            If OpenDialogBox.DoModal(FindForm(), _action.DisplayText & " Results", projectItemList, _
                 "ProjectManagement_AllResults", projectItemSelected, open) <> DialogResult.OK Then Exit Sub
 
             If open Then

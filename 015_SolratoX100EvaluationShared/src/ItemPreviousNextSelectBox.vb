@@ -287,6 +287,11 @@ Public Class ItemPreviousNextSelectBox
         'to find the item in the current row
         Dim nextSelectedItem As Integer
 
+        If spinSelection = ItemPreviousNextSelectType.All Then
+            _grid.Selections.Clear()
+            _grid.Selections.SelectRange(GridRangeInfo.Rows(1, _grid.RowCount), True)
+            Return
+        End If
         If _grid.Selections.Count > 0 Then
             Select Case spinSelection
                 Case ItemPreviousNextSelectType.SelectNext

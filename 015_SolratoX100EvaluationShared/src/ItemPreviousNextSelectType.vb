@@ -14,4 +14,5 @@ Public Enum ItemPreviousNextSelectType
     SelectNext ' 0
     SelectPrevious ' 1
     SelectFirst ' 2
+    All ' 3: every item
 End Enum

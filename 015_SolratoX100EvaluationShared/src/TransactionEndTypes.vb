@@ -5,4 +5,7 @@ Public Enum TransactionEndTypes
     Commit
     Rollback
     Release
+    ' The names the X100 evaluation file (010 FileItem) ends its save with
+    CommitTransaction = Commit
+    AbortTransaction = Rollback
 End Enum

@@ -7,6 +7,18 @@ Public Module Enumerations
         EvalTemplate = 4
         ToolDriver = 5
         SearchDefault = 99
+        ' An evaluation saved into a project (X100 Evaluation, 010 FileItem)
+        ItemGroup = EvalData
+        ' The names project management (013) uses for these types
+        Result = ControlRunData
+        Results = ControlRunData
+        Template = ControlTemplate
+        EvaluationResult = EvalData
+        EvaluationResults = EvalData
+        EvaluationTemplate = EvalTemplate
+        WorkflowLibrary = ToolDriver
+        AssayWorkflow = ToolDriver
+        All = SearchDefault
     End Enum
 
     Public Enum GroupType As Long

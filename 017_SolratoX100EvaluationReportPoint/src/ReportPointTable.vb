@@ -373,8 +373,8 @@ Public Class ReportPointTable
             ' header. For example, "Sample_1_Conc" and "Sample_1_MW" form one range captioned
             ' "Sample 1 ".
             If InjectName = oldInjectName Then
-                startMergeColumn = Math.Min(startMergeColumn, i)
-                endColumn = Math.Max(endColumn, i)
+                startMergeColumn = System.Math.Min(startMergeColumn, i)
+                endColumn = System.Math.Max(endColumn, i)
             Else
                 If Not i = startOfMergiedRows Then
                     gridWrapper.MergeColumns(COL_FIRST, startMergeColumn + 1, endColumn + 1)

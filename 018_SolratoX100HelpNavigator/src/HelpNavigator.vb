@@ -275,8 +275,9 @@ Public Class HelpNavigator
                 .ErrorDialogParentHandle = _errorDialogParentHandle
                 .UseShellExecute = True
                 ' This is the exe named after this assembly. It is located through
-                ' WorkingDirectory, which is set to the application base directory.
-                .FileName = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name + ".exe"
+                ' WorkingDirectory, which is set to the application base directory; Mono's shell
+                ' start does not look there, so the folder is given with the name.
+                .FileName = System.IO.Path.Combine(.WorkingDirectory, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name + ".exe")
                 ' Arguments are positional and space-separated. Only mainPage is quoted, and its
                 ' own double quotes are stripped so it stays one argument. The channel names and
                 ' numbers must contain no spaces.

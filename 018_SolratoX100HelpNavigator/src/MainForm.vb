@@ -218,8 +218,9 @@ Public Class MainForm
                 ' to attach this application window to the parent.
                 Dim parentWindow As WindowParent = New WindowParent(CType(args(0), Integer))
                 ' Shown with the control software's window as owner, so it stays above that
-                ' window. Run returns when this form closes.
-                helpForm.Show(parentWindow)
+                ' window. Run returns when this form closes. Mono takes only a window of this process
+                ' as owner (Form.Show throws for another process's handle): there it has none.
+                helpForm.Show(If(Control.FromHandle(parentWindow.Handle) Is Nothing, Nothing, parentWindow))
                 Application.Run(helpForm)
 
             Else
@@ -415,6 +416,8 @@ Public Class MainForm
                 _closeHelpNavigator = True
                 _clientConnection.Close()
                 _serverConnection.Close()
+                ' The form is disabled above, and Mono ignores Close on a disabled form.
+                Me.Enabled = True
                 Me.Close()
             ElseIf xmlMessage.Root.Name.Equals("showHelp") Then
                 ' A missing or empty page attribute shows about:blank in the "bsscright" frame.
@@ -460,7 +463,9 @@ Public Class MainForm
             _exception = ex
             ShowExceptionMessage()
         Finally
-            Application.DoEvents()
+            ' Closing the form posted the quit message, which Mono's DoEvents would take from the
+            ' message loop, leaving the navigator running without a window.
+            If Not _closeHelpNavigator Then Application.DoEvents()
             Me.Enabled = True
         End Try
 
@@ -566,7 +571,9 @@ Public Class MainForm
             ' Wait cursor only while the print dialog is open. Finally restores it even if the
             ' dialog throws.
             Me.Cursor = Cursors.WaitCursor
-            _contentWebBrowser.ShowPrintDialog()
+            ' Mono's WebBrowser has no ShowPrintDialog (it throws): the page's own print() opens
+            ' the print dialog, as it does in Internet Explorer.
+            _contentWebBrowser.Document.InvokeScript("print")
 
         Catch ex As Exception
             _exception = ex

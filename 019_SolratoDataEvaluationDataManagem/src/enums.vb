@@ -124,7 +124,8 @@ Public Enum DataManagementExceptionType
     FileIsIncompatibleVersion = ResultFileIsIncompatibleVersion
     InvalidVersion = ResultFileIsIncompatibleVersion
     FileIsIncompatibleFormat = ResultFileIsIncompatibleFormat
-    FileFormatNotRecognised = ResultFileIsIncompatibleFormat
+    ' A storage file that is no result file (BDE -73): the X100 manager then opens it as an evaluation file.
+    FileFormatNotRecognised = ResultFileIsUnknownFileType
     FileNotFound = ResultFileNotFound
     FileCannotBeAccessed = ResultFileCannotBeAccessed
     FileLocked = ResultFileCannotBeAccessed

@@ -181,8 +181,6 @@ namespace Logon
             providerAttribute.Value = setting.ProviderName;
 
             var authenticationTypeAttribute = document.CreateAttribute(AuthenticationTypeXmlAttributeName);
-            // The authentication type is written, but ParseSettingFromXml does not read it back;
-            // every loaded entry gets WindowsAuthentication.
             authenticationTypeAttribute.Value = setting.AuthenticationType.ToString();
 
             addNode.Attributes.Append(aliasAttribute);
@@ -197,11 +195,17 @@ namespace Logon
         {
             //ProviderName may be null when parsing older connections files.
             var providerName = (string)e.Attribute(ProviderXmlAttributeName) ?? "System.Data.SqlClient";
+            //AuthenticationType may be missing in older connections files too.
+            DatabaseAuthenticationType authenticationType;
+            if (!Enum.TryParse((string)e.Attribute(AuthenticationTypeXmlAttributeName), out authenticationType))
+            {
+                authenticationType = DatabaseAuthenticationType.WindowsAuthentication;
+            }
             // The stored connection string is split again here, so server and database come back
             // as separate fields and the rest becomes AdditionalParameters.
             return DatabaseConnectionSettings.FromConnectionString(
                 (string)e.Attribute(NameXmlAttributeName),
-                providerName, DatabaseAuthenticationType.WindowsAuthentication,
+                providerName, authenticationType,
                 (string)e.Attribute(ConnectionStringXmlAttributeName));
         }
     }

@@ -79,8 +79,8 @@ namespace Logon
 			else  //determines which Solrato X100 product(Control or evaluation) is installed and set the view accordingly
 			{
                 var path = Path.GetDirectoryName(GetType().Assembly.Location);
-                controlPath = path + "\\solrato.x100.control.exe";
-                var evaluationPath = path + "\\solrato.x100.evaluation.exe";
+                controlPath = Path.Combine(path, "Solrato.X100.Control.exe");
+                var evaluationPath = Path.Combine(path, "Solrato.X100.Evaluation.exe");
 
                 // When both programs are installed, the control program wins.
                 if (File.Exists(controlPath))
@@ -245,7 +245,7 @@ namespace Logon
 			}
             // Opens "login.htm" or "databaseConnection.htm" from a Help folder under the working
             // directory, depending on the panel shown.
-            Process.Start(Environment.CurrentDirectory + "\\Help\\" + Site + ".htm");
+            Process.Start(Path.Combine(Environment.CurrentDirectory, "Help", Site + ".htm"));
         }
 	
 		private void backButton_Click(object sender, EventArgs e)
@@ -254,7 +254,7 @@ namespace Logon
 			_loginMode = true;
 			panelConnection.Hide();
 			MimeraLogo.Show();
-			if (ConnectionTestResultLabel.Text.Contains("Connection ok"))
+			if (ConnectionTestResultLabel.Text.Contains("Successful"))
             {
 				InitializeFromStoredDetails();
 			}

@@ -39,4 +39,8 @@ Public Enum EvaluationManagementExceptionType
 
 	''' <summary>The Additional Package (such as costomized EMLib, EM, WA) is not exist </summary>
 	MissingAdditionalPackage
+
+	''' <summary>The names the X100 explorer tests after a refused rename (duplicate or empty name)</summary>
+	DuplicateItemName = InvalidEvaluationItemName
+	EmptyItemName = InvalidEvaluationItemName
 End Enum

@@ -26,4 +26,6 @@ Public Enum FileIOExceptionType
 	FailedToAccessDisk
 	' General System failure ( failure of a device or serial/network port etc.), that is not covered by any other IO exception. 
 	FailedToAccessFile
+	' The name the X100 main window gives a file locked by other software
+	SharingViolation = FileLocked
 End Enum

@@ -25,4 +25,10 @@ Public Enum FitStatistics
 	Shukla = TValue
 	noFitStatistics = StandardError
 	ChiSqrFitStat = TValue
+	''' <summary>
+	'''	The names the X100 preferences store and the X100 items test.
+	''' </summary>
+	NoWeighting = StandardError
+	InverseMeasurementVariance = TValue
+	AbsoluteError = TValue
 End Enum

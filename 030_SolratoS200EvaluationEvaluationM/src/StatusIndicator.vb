@@ -10,6 +10,14 @@ Public Enum StatusIndicatorType
 	Info = 1
 	Progress = 2
 	OnOff = 3
+	''' <summary>
+	''' The names the X100 status bar (009) shows them by: text, a progress bar drawn by percent,
+	''' and a message drawn dark gray or black by its Activated state.
+	''' </summary>
+	ClickableWithText = Info
+	ProgressWithPercent = Progress
+	ProgressWithIndeterminateState = OnOff
+	Message = OnOff
 End Enum
 
 #End Region

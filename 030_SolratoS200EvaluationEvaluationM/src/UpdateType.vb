@@ -42,4 +42,15 @@ Public Enum UpdateType
 	''' <summary>The main window title has changed</summary>
 	SystemActivityIndicator = 16384
 
+	''' <summary>The names the X100 evaluation items raise and test for the changes above</summary>
+	Layout = Curves
+	CurvesChanged = Curves
+	ReportPointsChanged = ReportPoints
+	IncludeState = CycleIncludeState
+	CycleRenamed = CycleIncludeState
+	Results = FitStatistics
+	RESULT_CHANGE = ReportPoints
+	ANALYSIS_CHANGE = CycleIncludeState
+	GuiUpdate = Curves Or ReportPoints
+
 End Enum

@@ -18,6 +18,17 @@ Public Module Util
     End Function
 
     ''' <summary>
+    ''' The text of a message by its key: the questions the plot window asks on cancel.
+    ''' </summary>
+    Public Function GetMessage(ByVal key As String) As String
+        Select Case key
+            Case "MSG_NOT_SAVE_CHANGE_PLOT_NONCONTROL" : Return "The changes to the plot will not be saved. Do you want to continue?"
+            Case "MSG_DONT_CREATE_NEW_PLOT_NONCONTROL" : Return "The plot will not be created. Do you want to continue?"
+        End Select
+        Return key
+    End Function
+
+    ''' <summary>
     ''' entryName must be at least one character long, because its first letter is capitalised with
     ''' Substring(0, 1).
     ''' </summary>

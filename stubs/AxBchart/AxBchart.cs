@@ -423,6 +423,7 @@ namespace AxBchartLib
 			BchartLib.IbcPointItem item;
 			for (int i = 0; cPointGet(chart, i, out item) == 0; i++) {
 				// Point items: their marker (when it has one) and their label (when shown), on their own y axis.
+				if (item is BchartLib.bcPointItemClass && ((BchartLib.bcPointItemClass)item).Visible == 0) continue;
 				double x0, x1, y0, y1, tick; int xlg, lg, m;
 				cAxisGetScaleEx(chart, 0, out x0, out x1, out tick, out tick, out xlg, out m);
 				cAxisGetScaleEx(chart, (int)item.YAxisId, out y0, out y1, out tick, out tick, out lg, out m);

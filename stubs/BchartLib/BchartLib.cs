@@ -71,6 +71,8 @@ namespace BchartLib {
         public virtual int AllowExport { get; set; }
         public virtual piAxisId YAxisId { get; set; } = piAxisId.bcaxY;
         public virtual string TooltipText { get; set; }
+        /// <summary>0 hides the item from the drawing; any other value shows it.</summary>
+        public virtual int Visible { get; set; } = -1;
     }
 
     public partial class bcPointDataClass {
@@ -90,8 +92,9 @@ namespace BchartLib {
         public virtual float FontSize { get; set; } = 8;
     }
 
-    /// <summary>Ids of the custom menu entries the solvent correction chart adds (1 to 6, 5 being the separator).</summary>
-    public enum CustomMenuIds { cMenuIncludePoint = 1, cMenuExcludePoint = 2, cMenuIncludeCurve = 3, cMenuExcludeCurve = 4, cMenuSensorgramsVisible = 6, cMenuReadXY = 7 }
+    /// <summary>Ids of the custom menu entries the solvent correction chart adds (1 to 6, 5 being the separator). Each is named
+    /// for the state it is shown in: cMenuIncludePoint is the entry shown on an included point, "Exclude point" (2).</summary>
+    public enum CustomMenuIds { cMenuIncludePoint = 2, cMenuExcludePoint = 1, cMenuIncludeCurve = 4, cMenuExcludeCurve = 3, cMenuSensorgramsVisible = 6, cMenuReadXY = 7 }
 
     /// <summary>Mouse button values of the chart's mouse events.</summary>
     public enum Buttons { LeftButton = 1, RightButton = 2 }

@@ -469,6 +469,29 @@ Namespace Grid
 
 		End Sub
 
+		''' <summary>
+		''' The same entries on a ContextMenuStrip: each runs the entry AddCopyPasteMenu makes.
+		''' </summary>
+		Public Sub AddCopyPasteMenu(ByVal theGridContexMenu As ContextMenuStrip, ByVal copyEnabled As Boolean, ByVal pasteEnabled As Boolean, ByVal cutEnabled As Boolean, ByVal deleteEnabled As Boolean, ByVal copyTableEnabled As Boolean)
+			Dim menu As New ContextMenu()
+			AddCopyPasteMenu(menu, copyEnabled, pasteEnabled, cutEnabled, deleteEnabled, copyTableEnabled)
+			For Each item As MenuItem In menu.MenuItems
+				Dim source As MenuItem = item
+				If item.Text = "-" Then
+					theGridContexMenu.Items.Add(New ToolStripSeparator())
+				Else
+					theGridContexMenu.Items.Add(item.Text, Nothing, Sub(s, a) source.PerformClick())
+				End If
+			Next
+		End Sub
+
+		''' <summary>
+		''' Takes over the context menu of another wrapper of the grid (none when it is Nothing).
+		''' </summary>
+		Public Sub GetContextMenuFrom(ByVal wrapper As GridWrapper)
+			If wrapper IsNot Nothing Then _theGridContextMenu = wrapper._theGridContextMenu
+		End Sub
+
 		Public Sub ShowContextMenu(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 			Dim curCell As Syncfusion.Windows.Forms.Grid.GridCurrentCell
 			Dim row, col As Integer

@@ -1,0 +1,263 @@
+Imports System.Windows.Forms
+Imports Solrato.X100.DatabaseInterface
+Imports Solrato.X100.DatabaseInterface.DataAccessLayer
+Imports Solrato.X100.DatabaseInterface.DataServiceLayer
+Imports Solrato.X100.ProjectManagement
+Imports Solrato.X100.SecurityManagement
+
+''' <summary>
+''' The database dialogs of project management (013) on the SQL Server stand-in: File > Open Run,
+''' Save As into a new folder, search keys of a run.
+''' </summary>
+Public Class ProjectManagementTests
+    Implements IClassFixture(Of DatabaseServerFixture)
+
+    Public Sub New(fixture As DatabaseServerFixture)
+        ConnectionStringHandler.AssignSelectedConnectionName("DatabaseTests")
+        SecurityManager.Instance.CheckUserAndSetCurrentUser(SecurityManager.ApplicationType.Evaluation)
+        ProjectManager.Instance.Initialize("Solrato X100 Evaluation Tests")
+    End Sub
+
+    ' Shows a dialog over an owner form and runs each step on the topmost shown form once its title starts with the step's
+    ' text (and it was there at the tick before, so that it is fully shown), as a user answers nested dialogs; after 30 s
+    ' every open form is closed so that a stuck dialog fails the test.
+    Private Shared Function Drive(show As Func(Of Form, DialogResult), ParamArray steps As Tuple(Of String, Action(Of Form))()) As DialogResult
+        Dim queue As New Queue(Of Tuple(Of String, Action(Of Form)))(steps)
+        Dim deadline = DateTime.Now.AddSeconds(30)
+        Dim busy = False
+        Dim seen As Form = Nothing
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   If DateTime.Now > deadline Then
+                                       For Each f In Application.OpenForms.OfType(Of Form)().ToArray() : f.Close() : Next
+                                   ElseIf queue.Count > 0 AndAlso Not busy Then
+                                       Dim top = Application.OpenForms.OfType(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
+                                       Dim shown = top IsNot Nothing AndAlso top Is seen
+                                       seen = top
+                                       If shown AndAlso top.Text.StartsWith(queue.Peek().Item1) Then
+                                           Dim stepAction = queue.Dequeue().Item2
+                                           busy = True
+                                           top.BeginInvoke(Sub()
+                                                               busy = False
+                                                               stepAction(top)
+                                                           End Sub)
+                                       End If
+                                   End If
+                               End Sub
+        timer.Start()
+        Using timer
+            Using owner As New Form()
+                Dim result = show(owner)
+                Assert.Empty(queue)
+                Return result
+            End Using
+        End Using
+    End Function
+
+    Private Shared Function [Step](title As String, action As Action(Of Form)) As Tuple(Of String, Action(Of Form))
+        Return Tuple.Create(title, action)
+    End Function
+
+    Private Shared Function Find(Of T As Control)(form As Form, name As String) As T
+        Return CType(form.Controls.Find(name, True).Single(), T)
+    End Function
+
+    Private Shared Sub Click(form As Form, name As String)
+        Find(Of Button)(form, name).PerformClick()
+    End Sub
+
+    Private Shared Function ItemNames(form As Form) As String()
+        Return Find(Of ListView)(form, "_dataDeluxListView").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
+    End Function
+
+    Private Shared Sub SelectItem(form As Form, text As String)
+        Find(Of ListView)(form, "_dataDeluxListView").Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = text).Selected = True
+    End Sub
+
+    ' A project item of the given type in the folder, with the given bytes as its data.
+    Private Shared Function NewItem(folder As Project, name As String, type As ProjectItemType, data As Byte()) As ProjectItem
+        Dim file = Path.GetTempFileName()
+        System.IO.File.WriteAllBytes(file, data)
+        Return folder.CreateProjectItem(name, type, file)
+    End Function
+
+    <Fact>
+    Public Sub OpenRunListsTheRunsAndReturnsThePickedOne()
+        Dim folder As New Project("Open " & Guid.NewGuid().ToString("N"), "")
+        NewItem(folder, "Run A", ProjectItemType.Result, New Byte() {1})
+        NewItem(folder, "Run C", ProjectItemType.Result, New Byte() {3, 4, 5})
+        NewItem(folder, "Evaluation B", ProjectItemType.EvaluationResult, New Byte() {2})
+
+        Dim picked As ProjectItemNoLob = Nothing
+        Dim listed As String() = Nothing
+        Dim result = Drive(Function(owner) OpenDialogBox.DoModal(owner, "Open Run", ViewDataTypes.Results, picked, "Open_run"),
+            [Step]("Open Run", Sub(form)
+                                   listed = ItemNames(form)
+                                   SelectItem(form, "Run C")
+                                   Click(form, "_openButton")
+                               End Sub))
+
+        Assert.Equal(DialogResult.OK, result)
+        Assert.Contains("Run A", listed)
+        Assert.DoesNotContain("Evaluation B", listed)
+        Assert.Equal("Run C", picked.Name)
+        Dim run As New ProjectItem(picked)
+        Assert.Equal(folder.ProjectId, run.Project.ProjectId)
+        Assert.Equal(New Byte() {3, 4, 5}, System.IO.File.ReadAllBytes(run.GetData().TempFileName))
+    End Sub
+
+    <Fact>
+    Public Sub SaveAsCreatesTheNewFolderAndListsTheEvaluationsSavedThere()
+        Dim folderName = "Saved " & Guid.NewGuid().ToString("N").Substring(0, 12)
+        Dim name = "Evaluation 1"
+        Dim project As Project = Nothing
+        Dim result = Drive(Function(owner) SaveAsDialogBox.DoModal(owner, ViewDataTypes.Evaluations, name, project, Nothing),
+            [Step]("Save As", Sub(form) Click(form, "_newFolderButton")),
+            [Step]("New Folder", Sub(form)
+                                     Find(Of TextBox)(form, "_projectNameTextBox").Text = "  " & folderName & " "
+                                     Click(form, "_okButton")
+                                 End Sub),
+            [Step]("Save As", Sub(form) Click(form, "_saveButton")))
+
+        Assert.Equal(DialogResult.OK, result)
+        Assert.Equal(folderName, project.Name)
+        Assert.Equal("Evaluation 1", name)
+        Assert.Equal(SecurityManager.Instance.CurrentUser.UserId, project.CreatedByUserId)
+        ' X100 Evaluation stores the evaluation in the chosen folder (010 FileItem.SaveEvaluationFileAs).
+        Dim saved As New ProjectItem(project, Nothing, name, Nothing, ProjectItemType.ItemGroup)
+
+        Dim listed As String() = Nothing
+        Dim again As String = ""
+        Dim sameFolder As Project = project
+        result = Drive(Function(owner) SaveAsDialogBox.DoModal(owner, ViewDataTypes.Evaluations, again, sameFolder, Nothing),
+            [Step]("Save As", Sub(form)
+                                  listed = ItemNames(form)
+                                  SelectItem(form, "Evaluation 1")
+                                  Click(form, "_saveButton")
+                              End Sub))
+        Assert.Equal(DialogResult.OK, result)
+        Assert.Equal({"Evaluation 1"}, listed)
+        Assert.Equal("Evaluation 1", again)
+        Assert.Equal(saved.Project.ProjectId, sameFolder.ProjectId)
+    End Sub
+
+    <Fact>
+    Public Sub NewFolderWithATakenNameSaysSoAndStaysOpen()
+        Dim taken As New Project("Taken " & Guid.NewGuid().ToString("N").Substring(0, 12), "")
+        Dim name = "Evaluation 2"
+        Dim project As Project = Nothing
+        Dim message As String = Nothing
+        Dim result = Drive(Function(owner) SaveAsDialogBox.DoModal(owner, ViewDataTypes.Evaluations, name, project, Nothing),
+            [Step]("Save As", Sub(form) Click(form, "_newFolderButton")),
+            [Step]("New Folder", Sub(form)
+                                     Find(Of TextBox)(form, "_projectNameTextBox").Text = taken.Name
+                                     Click(form, "_okButton")
+                                 End Sub),
+            [Step]("Database", Sub(form)
+                                   message = MessageText(form)
+                                   form.Close()
+                               End Sub),
+            [Step]("New Folder", Sub(form) Click(form, "_cancelButton")),
+            [Step]("Save As", Sub(form) Click(form, "_cancelButton")))
+
+        Assert.Equal(DialogResult.Cancel, result)
+        Assert.Equal("A folder with this name already exists. Choose another name.", message)
+        Assert.Single(New ProjectService().GetAllProjects(taken.Name, -1, Date.MinValue, #12/31/9999 11:59:59 PM#).PROJECT)
+    End Sub
+
+    ' The text a message dialog box (002 MessageDialogBox) paints.
+    Private Shared Function MessageText(form As Form) As String
+        Return CStr(form.GetType().GetField("_messageText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form))
+    End Function
+
+    <Fact>
+    Public Sub SaveAsWithoutAFolderSaysSoAndStaysOpen()
+        Dim name = "No folder"
+        Dim project As Project = Nothing
+        Dim message As String = Nothing
+        Dim result = Drive(Function(owner) SaveAsDialogBox.DoModal(owner, ViewDataTypes.Evaluations, name, project, Nothing),
+            [Step]("Save As", Sub(form)
+                                  Dim tree = Find(Of TreeView)(form, "_quickFilterTreeView")
+                                  tree.SelectedNode = tree.Nodes(0)
+                                  Click(form, "_saveButton")
+                              End Sub),
+            [Step]("Folder", Sub(form)
+                                 message = MessageText(form)
+                                 form.Close()
+                             End Sub),
+            [Step]("Save As", Sub(form) Click(form, "_cancelButton")))
+
+        Assert.Equal(DialogResult.Cancel, result)
+        Assert.Contains("Select a folder.", message)
+        Assert.Null(project)
+    End Sub
+
+    <Fact>
+    Public Sub SearchKeyIsCreatedAddedToARunAndRemovedAgain()
+        Dim folder As New Project("Keys " & Guid.NewGuid().ToString("N"), "")
+        Dim run = New ProjectItemNoLob(NewItem(folder, "Keyed run", ProjectItemType.Result, New Byte() {9}).ProjectItemId)
+        Dim keyName = "Key " & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim itemKeywords As New ProjectItemKeywordsService()
+
+        Dim result = Drive(Function(owner) SearchKeysDialogBox.DoModal(owner, run),
+            [Step]("Set Search Keys For 'Keyed run'", Sub(form) Click(form, "_addButton")),
+            [Step]("New Search Key", Sub(form)
+                                         Find(Of TextBox)(form, "_nameTextBox").Text = keyName
+                                         Find(Of TextBox)(form, "_descriptionTextBox").Text = "made by the test"
+                                         Click(form, "_okButton")
+                                     End Sub),
+            [Step]("Set Search Keys", Sub(form)
+                                          Dim keys = Find(Of CheckedListBox)(form, "_keysCheckedListBox")
+                                          keys.SetItemChecked(keys.Items.Cast(Of SearchKey)().ToList().FindIndex(Function(k) k.Name = keyName), True)
+                                          Click(form, "_okButton")
+                                      End Sub))
+        Assert.Equal(DialogResult.OK, result)
+        Dim key = New KeywordsService().GetAllKeywords(keyName, -1, Date.MinValue, #12/31/9999 11:59:59 PM#).KEYWORDS.Single()
+        Assert.Equal("made by the test", key.DESCRIPTION)
+        Assert.True(itemKeywords.IsKeywordAddedToProjectItem(run.ProjectItemId, key.KEYWORDID))
+        Dim search As New Specialized.StringCollection From {keyName}
+        Assert.Equal({"Keyed run"}, New ProjectItemService().GetAllProjectItems(keywords:=search).PROJECTITEM.Select(Function(r) r.NAME).ToArray())
+
+        Dim wasChecked As Boolean
+        result = Drive(Function(owner) SearchKeysDialogBox.DoModal(owner, run),
+            [Step]("Set Search Keys", Sub(form)
+                                          Dim keys = Find(Of CheckedListBox)(form, "_keysCheckedListBox")
+                                          Dim index = keys.Items.Cast(Of SearchKey)().ToList().FindIndex(Function(k) k.Name = keyName)
+                                          wasChecked = keys.GetItemChecked(index)
+                                          keys.SetItemChecked(index, False)
+                                          Click(form, "_okButton")
+                                      End Sub))
+        Assert.Equal(DialogResult.OK, result)
+        Assert.True(wasChecked)
+        Assert.False(itemKeywords.IsKeywordAddedToProjectItem(run.ProjectItemId, key.KEYWORDID))
+        Assert.Empty(New ProjectItemService().GetAllProjectItems(keywords:=search).PROJECTITEM)
+    End Sub
+
+    <Fact>
+    Public Sub DeletedSearchKeyIsGoneFromTheRunsItWasOn()
+        Dim folder As New Project("Delete keys " & Guid.NewGuid().ToString("N"), "")
+        Dim run = New ProjectItemNoLob(NewItem(folder, "Run with key", ProjectItemType.Result, New Byte() {1}).ProjectItemId)
+        Dim key As New SearchKey("Gone " & Guid.NewGuid().ToString("N").Substring(0, 8), "")
+        Dim itemKeywords As New ProjectItemKeywordsService()
+        itemKeywords.AddProjectItemToKeyword(run.ProjectItemId, key.SearchKeyId)
+
+        Dim listedAfter As String() = Nothing
+        Dim result = Drive(Function(owner) SearchKeysDialogBox.DoModal(owner, run),
+            [Step]("Set Search Keys", Sub(form)
+                                          Dim keys = Find(Of CheckedListBox)(form, "_keysCheckedListBox")
+                                          keys.SelectedIndex = keys.Items.Cast(Of SearchKey)().ToList().FindIndex(Function(k) k.Name = key.Name)
+                                          Click(form, "_deleteButton")
+                                      End Sub),
+            [Step]("Solrato X100", Sub(form) form.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()),
+            [Step]("Set Search Keys", Sub(form)
+                                          listedAfter = Find(Of CheckedListBox)(form, "_keysCheckedListBox").Items.Cast(Of SearchKey)().Select(Function(k) k.Name).ToArray()
+                                          Click(form, "_cancelButton")
+                                      End Sub))
+
+        Assert.Equal(DialogResult.Cancel, result)
+        Assert.DoesNotContain(key.Name, listedAfter)
+        Assert.Empty(New KeywordsService().GetAllKeywords(key.Name).KEYWORDS)
+        Assert.Empty(itemKeywords.GetAllKeywordsProjectItemBelongsTo(run.ProjectItemId).KEYWORDS)
+    End Sub
+
+End Class
