@@ -15,10 +15,10 @@ Friend NotInheritable Class X100ItemTestRunner
         "rpoint 5 2 1 Baseline" & vbLf & "rpoint 25 2 0 Binding" & vbLf &
         "data" & vbLf & "0 100" & vbLf & "5 100" & vbLf & "10 100" & vbLf & "20 160" & vbLf & "25 151" & vbLf & "30 150" & vbLf & "end" & vbLf
 
-    Friend Shared Function MakeResultFile(folder As String) As String
+    Friend Shared Function MakeResultFile(folder As String, Optional description As String = X100ItemTestRunner.Description) As String
         Directory.CreateDirectory(folder)
         Dim text = Path.Combine(folder, "x100.txt"), blr = Path.Combine(folder, "x100.blr")
-        File.WriteAllText(text, Description)
+        File.WriteAllText(text, description)
         Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(BinFolder, "native", "mkblr"), """" & text & """ """ & blr & """") With {.UseShellExecute = False})
         tool.WaitForExit()
         Assert.Equal(0, tool.ExitCode)
@@ -32,13 +32,14 @@ Friend NotInheritable Class X100ItemTestRunner
     End Property
 
     ' Opens blr in an X100 manager whose item creators come from bin/, runs action and closes every dialog
-    ' it shows; returns the closed dialogs' titles.
-    Friend Shared Function Run(blr As String, action As Action(Of EvaluationManager, Form)) As List(Of String)
+    ' it shows (unless answer takes it: returns True); returns the closed dialogs' titles.
+    Friend Shared Function Run(blr As String, action As Action(Of EvaluationManager, Form), Optional answer As Func(Of Form, Boolean) = Nothing) As List(Of String)
         Dim shown As New List(Of String)
         Using main As New Form() With {.IsMdiContainer = True}, timer As New Timer With {.Interval = 100}
             main.Show()
             AddHandler timer.Tick, Sub()
                                        For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+                                           If answer IsNot Nothing AndAlso answer(dialog) Then Continue For
                                            shown.Add(dialog.Text)
                                            dialog.Close()
                                        Next

@@ -23,7 +23,7 @@ Public Enum CurveType
     DifferenceResponse = 8192
     Diffusion = 16384
     DoubleReferenced = 32768
-    KineticsSingle = 65536
+    KineticsSingle = ReferenceSubtracted ' the reference subtracted curves the X100 kinetics/affinity wizard (021) offers
     ManualInjectionSeries = 131072
     ReferenceSubtractedResponse = 262144
     SensorDiagramMarker = 524288

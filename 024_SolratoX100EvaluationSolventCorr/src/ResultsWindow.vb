@@ -158,7 +158,7 @@ Friend Class ResultsWindow
 
         ' The chart is drawn into an enhanced metafile using the report's reference DC and the
         ' size of the "Chart" variable. Note that height comes before width.
-        Dim hMetafile As Integer = Solrato.X100.SharedModules.BChart5.cChartCreateMemEMF(_chart.lChart, refDC.DC, e.GetVariableProperty("Chart", VariableProperties.Height), e.GetVariableProperty("Chart", VariableProperties.Width))
+        Dim hMetafile As Integer = BChart5.cChartCreateMemEMF(_chart.lChart, refDC.DC, e.GetVariableProperty("Chart", VariableProperties.Height), e.GetVariableProperty("Chart", VariableProperties.Width))
         ' The DC is only needed to create the metafile, so it is freed at once.
         refDC.Dispose()
         ' True passes ownership of the metafile handle to the Metafile object, which deletes
@@ -255,7 +255,7 @@ Friend Class ResultsWindow
             If _leftMouseButtonDown Then Exit Sub
             ' A hit on a point is tried first, then a curve, then a cursor. If nothing is hit,
             ' the tooltip is cleared.
-            Solrato.X100.SharedModules.BChart5.cPt2Point(_chart.lChart, e.x, e.y, pointItem)
+            BChart5.cPt2Point(_chart.lChart, e.x, e.y, pointItem)
 
             ' Static locals keep their values between calls for this form. The tooltip is set
             ' again only when the mouse has moved.
@@ -280,7 +280,7 @@ Friend Class ResultsWindow
                     lastY = e.y
                 End If
             Else
-                itemCrv = Solrato.X100.SharedModules.BChart5.cPt2Crv(_chart.lChart, e.x, e.y, itemCurve)
+                itemCrv = BChart5.cPt2Crv(_chart.lChart, e.x, e.y, itemCurve)
                 ' A value of 0 or less means no curve was hit.
                 If itemCrv > 0 Then
                     ' Converts the chart's curve id to the index used by
@@ -293,7 +293,7 @@ Friend Class ResultsWindow
                         lastY = e.y
                     End If
                 Else
-                    itemCursor = Solrato.X100.SharedModules.BChart5.cPt2Cursor(_chart.lChart, e.x, e.y)
+                    itemCursor = BChart5.cPt2Cursor(_chart.lChart, e.x, e.y)
                     If itemCursor > 0 Then
                         If lastX <> e.x OrElse lastY <> e.y Then
                             ' The cursor mapping holds the tooltip text directly.
@@ -335,9 +335,9 @@ Friend Class ResultsWindow
     Private Function GetHelpTopic() As String
         Try
             If _tabControl.SelectedTab Is _curvesTabPage Then
-                Return Global.Solrato.X100.Evaluation.SolventCorrection.HelpTopic.ResultsFromSolventCorrection
+                Return Global.Solrato.X100.Evaluation.SolventCorrection.HelpTopic.ResultsCurves
             ElseIf _tabControl.SelectedTab Is _outsideTabPage Then
-                Return Global.Solrato.X100.Evaluation.SolventCorrection.HelpTopic.SensorgramsOutsideRange
+                Return Global.Solrato.X100.Evaluation.SolventCorrection.HelpTopic.ResultsOutsideRange
             End If
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.FindForm(), ex)

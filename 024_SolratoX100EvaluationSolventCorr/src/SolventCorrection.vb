@@ -14,6 +14,8 @@ Imports Solrato.X100.SharedModules.Grid
 Imports Solrato.Windows.Forms.ReportControl
 Imports Solrato.Data.EvaluationDataManagement
 Imports Solrato.Data.DataManagementBase
+' Util of the X100 evaluation (the data management base has a module of the same name)
+Imports Util = Solrato.X100.Evaluation.[Shared].Util
 
 ''' <summary>
 ''' Evaluation item that builds solvent correction curves for each common reference curve and
@@ -379,7 +381,7 @@ Public Class SolventCorrection
     syncGrid.HorizontalThumbTrack = True
     syncGrid.VerticalThumbTrack = True
     syncGrid.ActivateCurrentCellBehavior = Syncfusion.Windows.Forms.Grid.GridCellActivateAction.None
-    syncGrid.SelectCellsMouseButtonsMask = Windows.Forms.MouseButtons.Left
+    syncGrid.SelectCellsMouseButtonsMask = MouseButtons.Left
     ' Cell selection is turned off. Rows are selected through ListBoxSelectionMode in settings
     ' mode.
     syncGrid.ControllerOptions = syncGrid.ControllerOptions And Not Syncfusion.Windows.Forms.Grid.GridControllerOptions.SelectCells
@@ -396,7 +398,7 @@ Public Class SolventCorrection
     'Settings
     Select Case mode
       Case WindowMode.Settings
-        syncGrid.ListBoxSelectionMode = Windows.Forms.SelectionMode.MultiExtended
+        syncGrid.ListBoxSelectionMode = SelectionMode.MultiExtended
       Case WindowMode.Results
         ' nop
     End Select
@@ -461,7 +463,7 @@ Public Class SolventCorrection
     syncGrid.HorizontalThumbTrack = True
     syncGrid.VerticalThumbTrack = True
     syncGrid.ActivateCurrentCellBehavior = Syncfusion.Windows.Forms.Grid.GridCellActivateAction.None
-    syncGrid.SelectCellsMouseButtonsMask = Windows.Forms.MouseButtons.Left
+    syncGrid.SelectCellsMouseButtonsMask = MouseButtons.Left
     syncGrid.ControllerOptions = syncGrid.ControllerOptions And Not Syncfusion.Windows.Forms.Grid.GridControllerOptions.SelectCells
     syncGrid.WantTabKey = True
     syncGrid.CommandStack.Enabled = False

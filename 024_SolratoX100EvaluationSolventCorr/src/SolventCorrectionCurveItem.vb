@@ -421,7 +421,7 @@ Friend Class SolventCorrectionCurveItem
         Try
             _expression.Fit(includedXValues, includedYValues)
         Catch e As Math.SolratoMathException
-            If e.Type = SolratoMathExceptionType.SingularMatrix Then
+            If e.Type = SolratoMathExceptionType.BadInData Then
                 Return False
             Else
                 'Temporary workaround - We need to communicate "bad" solvent

@@ -117,7 +117,7 @@ Partial Friend Class ImportExportDialog
             If ModelBase.StringToModelType( _
                     section.GetString(If(section.ContainsSetting("ExpressionType"), "ExpressionType", "FormulaType"))) _
                 = MathModelType.CustomExpression Then
-                Util.EvalMessageBox("Model is not supported.", MessageBoxButtons.OK, _
+                [Shared].Util.EvalMessageBox("Model is not supported.", MessageBoxButtons.OK, _
                                     MessageBoxIcon.Information)
                 ' Returning False makes DoModal return Cancel without showing the dialog.
                 Return False
@@ -138,7 +138,7 @@ Partial Friend Class ImportExportDialog
                         " cannot be imported into the " & _mode.ToString() & " model list."
                     End If
 
-                    Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    [Shared].Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     ' Any section of another type rejects the whole file, not just that model.
                     Return False
                 End If
@@ -160,7 +160,7 @@ Partial Friend Class ImportExportDialog
         Next
 
         If _available.Count = 0 Then
-            Util.EvalMessageBox("No user-defined models available.", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            [Shared].Util.EvalMessageBox("No user-defined models available.", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Return False
         End If
 
@@ -327,7 +327,7 @@ Partial Friend Class ImportExportDialog
             ' Name clashes are checked only on import, by name together with the model's own type.
             ' The check runs when a model is added, not when the import runs.
             If (_import AndAlso _userDefinedModels.Item(name, modeAddSection) IsNot Nothing) Then
-                Util.EvalMessageBox("There is already a model with the name '" & name & _
+                [Shared].Util.EvalMessageBox("There is already a model with the name '" & name & _
                     "'." & vbCrLf & "This model must be removed before the new model " & _
                     "can be imported!", MessageBoxButtons.OK, _
                     MessageBoxIcon.Exclamation)
@@ -434,7 +434,7 @@ Partial Friend Class ImportExportDialog
             End If
 
             ' Choosing Cancel here leaves the dialog open with the selection unchanged.
-            If Util.EvalMessageBox(message, MessageBoxButtons.OKCancel, _
+            If [Shared].Util.EvalMessageBox(message, MessageBoxButtons.OKCancel, _
                 MessageBoxIcon.Question) = DialogResult.OK Then
                 Me.DialogResult = DialogResult.OK
             End If

@@ -20,10 +20,10 @@ Partial Class OverViewUserControl
     Private WithEvents _containerPanel As System.Windows.Forms.Panel
     Private WithEvents _rightPanel As System.Windows.Forms.Panel
     Private WithEvents _leftBottomPanel As System.Windows.Forms.Panel
-    Private WithEvents _verticalSplitter As Solrato.S200.SharedModules.Splitter.SolratoSplitter
-    Private WithEvents _leftHorisontalSplitter As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Private WithEvents _verticalSplitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
+    Private WithEvents _leftHorisontalSplitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Private WithEvents _rightBottomPanel As System.Windows.Forms.Panel
-    Private WithEvents _rightHorisontalSplitter As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Private WithEvents _rightHorisontalSplitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Private WithEvents _eyringAssPlotPanel As System.Windows.Forms.Panel
     Private WithEvents _vantHoffPlotPanel As System.Windows.Forms.Panel
     Private WithEvents _eyringDisPlotPanel As System.Windows.Forms.Panel
@@ -39,15 +39,15 @@ Partial Class OverViewUserControl
         Me._gridPanel = New System.Windows.Forms.Panel()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
         Me._parameterGrid = New Syncfusion.Windows.Forms.Grid.GridDataBoundGrid()
-        Me._leftHorisontalSplitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter()
+        Me._leftHorisontalSplitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter()
         Me._leftBottomPanel = New System.Windows.Forms.Panel()
         Me._eyringAssPlotPanel = New System.Windows.Forms.Panel()
         Me._kaChart = New AxBchartLib.AxBchart()
-        Me._verticalSplitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter()
+        Me._verticalSplitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter()
         Me._rightPanel = New System.Windows.Forms.Panel()
         Me._vantHoffPlotPanel = New System.Windows.Forms.Panel()
         Me._kBigDChart = New AxBchartLib.AxBchart()
-        Me._rightHorisontalSplitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter()
+        Me._rightHorisontalSplitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter()
         Me._rightBottomPanel = New System.Windows.Forms.Panel()
         Me._eyringDisPlotPanel = New System.Windows.Forms.Panel()
         Me._kdChart = New AxBchartLib.AxBchart()
@@ -116,7 +116,7 @@ Partial Class OverViewUserControl
         '
         '_leftHorisontalSplitter
         '
-        Me._leftHorisontalSplitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.None
+        Me._leftHorisontalSplitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.None
         Me._leftHorisontalSplitter.Dock = System.Windows.Forms.DockStyle.Bottom
         Me._leftHorisontalSplitter.Location = New System.Drawing.Point(0, 258)
         Me._leftHorisontalSplitter.MinExtra = 200
@@ -156,7 +156,7 @@ Partial Class OverViewUserControl
         '
         '_verticalSplitter
         '
-        Me._verticalSplitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.None
+        Me._verticalSplitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.None
         Me._verticalSplitter.Dock = System.Windows.Forms.DockStyle.Right
         Me._verticalSplitter.Location = New System.Drawing.Point(378, 0)
         Me._verticalSplitter.MinExtra = 200
@@ -198,7 +198,7 @@ Partial Class OverViewUserControl
         '
         '_rightHorisontalSplitter
         '
-        Me._rightHorisontalSplitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.None
+        Me._rightHorisontalSplitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.None
         Me._rightHorisontalSplitter.Dock = System.Windows.Forms.DockStyle.Bottom
         Me._rightHorisontalSplitter.Location = New System.Drawing.Point(0, 258)
         Me._rightHorisontalSplitter.MinExtra = 200

@@ -64,19 +64,19 @@ Friend Class OverViewUserControl
         End Set
     End Property
 
-    Friend ReadOnly Property VerticalSplitter() As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Friend ReadOnly Property VerticalSplitter() As Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Get
             Return _verticalSplitter
         End Get
     End Property
 
-    Friend ReadOnly Property LeftHorisontalSplitter() As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Friend ReadOnly Property LeftHorisontalSplitter() As Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Get
             Return _leftHorisontalSplitter
         End Get
     End Property
 
-    Friend ReadOnly Property RightHorisontalSplitter() As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Friend ReadOnly Property RightHorisontalSplitter() As Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Get
             Return _rightHorisontalSplitter
         End Get

@@ -28,7 +28,7 @@ Friend Class ThermodynamicEquations
         Else
             ' Intercept includes ln(kB/h), about 23.76 with these constants, which is removed
             ' before scaling by R.
-            Return GAS_CONSTANT * (intercept - Math.Log((BOLTZMANN_CONSTANT / PLACK_CONSTANT)))
+            Return GAS_CONSTANT * (intercept - System.Math.Log((BOLTZMANN_CONSTANT / PLACK_CONSTANT)))
         End If
     End Function
 

@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports Syncfusion.Windows.Forms.Grid
 Imports Solrato
 Imports Solrato.SolratoMath
-Imports Solrato.SolratoMath.Expressions
+Imports Solrato.Math.Expression
 Imports Solrato.ConfigurationManagement
 Imports Solrato.S200.Evaluation
 Imports Solrato.S200.Evaluation.EvaluationManagement
@@ -490,8 +490,8 @@ Public Class Thermodynamics
             Else
                 _thermodynamicUserControl.ParameterGrid.Model.Rows.Hidden(THERMO_ROW_CP) = False
             End If
-            .SetRowHeight(FIRST_ROW_SEPARATOR, SEPARATOR_ROW_HEIGTH)
-            .SetRowHeight(SECOND_ROW_SEPARATOR, SEPARATOR_ROW_HEIGTH)
+            .SetRowHeight(SEPARATOR_ROW_HEIGTH, FIRST_ROW_SEPARATOR)
+            .SetRowHeight(SEPARATOR_ROW_HEIGTH, SECOND_ROW_SEPARATOR)
         End With
 
         Return imported
@@ -608,10 +608,10 @@ Public Class Thermodynamics
             ' Point commands and the labels switch are offered only in the dialogs, not on the
             ' Result form.
             If evalMode <> EvaluationMode.Result Then
-                .CustomMenuAdd(MENU_EXCLUDEPOINT_TEXT, MENU_EXCLUDEPOINT_INDEX)
-                .CustomMenuAdd(MENU_INCLUDEPOINT_TEXT, MENU_INCLUDEPOINT_INDEX)
-                .CustomMenuAdd("-", MENU_SEPARATOR1_INDEX)
-                .CustomMenuAdd(MENU_POINT_LABELS_TEXT, MENU_POINT_LABELS_INDEX)
+                .CustomMenuAdd(MENU_EXCLUDEPOINT_TEXT, MENU_EXCLUDEPOINT_INDEX, False)
+                .CustomMenuAdd(MENU_INCLUDEPOINT_TEXT, MENU_INCLUDEPOINT_INDEX, False)
+                .CustomMenuAdd("-", MENU_SEPARATOR1_INDEX, False)
+                .CustomMenuAdd(MENU_POINT_LABELS_TEXT, MENU_POINT_LABELS_INDEX, False)
 
                 'Sets the status of the check box
                 SetChartCustomMenuChecked(MENU_POINT_LABELS_INDEX, _isPointLabelsIncluded, chart)
@@ -1200,7 +1200,7 @@ Public Class Thermodynamics
 
             ' The "at ..°C" note is added only when the evaluation temperature differs from 25
             ' °C by 0.1 or more. Example: at 37 the ΔG° row reads "ΔG° [kJ/mol]  at 37°C".
-            If Math.Abs(_kineticAffinityData.EvaluationTemperature - DEFAULT_EVAL_TEMPERATURE) < 0.1 Then
+            If System.Math.Abs(_kineticAffinityData.EvaluationTemperature - DEFAULT_EVAL_TEMPERATURE) < 0.1 Then
                 unitTemperature = ""
             Else
                 unitTemperature = "  at " & _kineticAffinityData.EvaluationTemperature & "°C"
@@ -1763,11 +1763,11 @@ Public Class Thermodynamics
 
                 'Calculate y values for the given type of curve
                 If currentCurveType = ChartType.VantHoff Then
-                    ln_KD_x = Math.Log(item.KD)
+                    ln_KD_x = System.Math.Log(item.KD)
                 ElseIf currentCurveType = ChartType.EyringAssociation And Not nanIsPresent Then
-                    ln_KD_x = Math.Log(item.Ka / xValue)
+                    ln_KD_x = System.Math.Log(item.Ka / xValue)
                 ElseIf currentCurveType = ChartType.EyringDissociation And Not nanIsPresent Then
-                    ln_KD_x = Math.Log(item.KdLowerCase / xValue)
+                    ln_KD_x = System.Math.Log(item.KdLowerCase / xValue)
                 End If
 
                 ' Math.Log gives negative infinity for 0 and NaN for negative or NaN input, so
@@ -2145,10 +2145,10 @@ Public Class Thermodynamics
             ' Save KineticAffinity
             sectionThermodynamics = New XmlSection("<" & THERMODYNAMICS_XML_SECTION & "></" & THERMODYNAMICS_XML_SECTION & ">")
 
-            sectionThermodynamics.AddChildNode(EVAL_ITEM_NAME_XML_NODE, _name)
-            sectionThermodynamics.AddChildNode(LIGAND_XML_NODE, _kineticAffinityData.Ligand)
-            sectionThermodynamics.AddChildNode(SAMPLE_XML_NODE, _kineticAffinityData.Sample)
-            sectionThermodynamics.AddChildNode(MODEL_XML_NODE, _kineticAffinityData.Model)
+            sectionThermodynamics.AddChildNode(EVAL_ITEM_NAME_XML_NODE, _name, XmlSectionValueNodeType.Text)
+            sectionThermodynamics.AddChildNode(LIGAND_XML_NODE, _kineticAffinityData.Ligand, XmlSectionValueNodeType.Text)
+            sectionThermodynamics.AddChildNode(SAMPLE_XML_NODE, _kineticAffinityData.Sample, XmlSectionValueNodeType.Text)
+            sectionThermodynamics.AddChildNode(MODEL_XML_NODE, _kineticAffinityData.Model, XmlSectionValueNodeType.Text)
             sectionThermodynamics.AddChildNode(EVAL_TEMPERATURE_XML_SECTION, _kineticAffinityData.EvaluationTemperature)
             sectionThermodynamics.AddChildNode(IS_VANT_HOFF_FITTING_LINEAR_XML_SECTION, _isFittingLinear)
 
@@ -2163,7 +2163,7 @@ Public Class Thermodynamics
                 ' LoadExcludedPointsSettings applies each key to every group that contains it.
                 For Each evalItemKey As String In tempKineticAffinityItemCollection.KineticAffinityItemSet.Keys()
                     If Not CType(tempKineticAffinityItemCollection.KineticAffinityItemSet.Item(evalItemKey), KineticAffinityItem).Included Then
-                        sectionExcludedPoints.AddChildNode(KINETIC_AFFINITY_ITEM_KEY_XML_NODE, evalItemKey)
+                        sectionExcludedPoints.AddChildNode(KINETIC_AFFINITY_ITEM_KEY_XML_NODE, evalItemKey, XmlSectionValueNodeType.Text)
                     End If
                 Next
             Next
@@ -2176,12 +2176,12 @@ Public Class Thermodynamics
                 ' in that order and stops at the first missing number.
                 sectionRowN = New XmlSection("<" & ROW_XML_SECTION & rowIndex & "></" & ROW_XML_SECTION & rowIndex & ">")
 
-                sectionRowN.AddChildNode(INCLUDED_POINT_XML_NODE, currentRow.Item(IMPORT_COLUMN_IMPORT).ToString)
-                sectionRowN.AddChildNode(KINETIC_AFFINITY_ITEM_NAME_XML_NODE, currentRow.Item(IMPORT_COLUMN_EVALUATION).ToString)
-                sectionRowN.AddChildNode(TEMPERATURE_XML_NODE, currentRow.Item(TEMPERATURE_XML_NODE).ToString)
-                sectionRowN.AddChildNode(MODEL_NAME_XML_NODE, currentRow.Item(IMPORT_COLUMN_MODEL).ToString)
-                sectionRowN.AddChildNode(MODEL_NUMBER_XML_NODE, currentRow.Item(IMPORT_COLUMN_MODEL_NUMBER).ToString)
-                sectionRowN.AddChildNode(DESCRIPTION_XML_NODE, currentRow.Item(IMPORT_COLUMN_DESCRIPTION).ToString)
+                sectionRowN.AddChildNode(INCLUDED_POINT_XML_NODE, currentRow.Item(IMPORT_COLUMN_IMPORT).ToString, XmlSectionValueNodeType.Text)
+                sectionRowN.AddChildNode(KINETIC_AFFINITY_ITEM_NAME_XML_NODE, currentRow.Item(IMPORT_COLUMN_EVALUATION).ToString, XmlSectionValueNodeType.Text)
+                sectionRowN.AddChildNode(TEMPERATURE_XML_NODE, currentRow.Item(TEMPERATURE_XML_NODE).ToString, XmlSectionValueNodeType.Text)
+                sectionRowN.AddChildNode(MODEL_NAME_XML_NODE, currentRow.Item(IMPORT_COLUMN_MODEL).ToString, XmlSectionValueNodeType.Text)
+                sectionRowN.AddChildNode(MODEL_NUMBER_XML_NODE, currentRow.Item(IMPORT_COLUMN_MODEL_NUMBER).ToString, XmlSectionValueNodeType.Text)
+                sectionRowN.AddChildNode(DESCRIPTION_XML_NODE, currentRow.Item(IMPORT_COLUMN_DESCRIPTION).ToString, XmlSectionValueNodeType.Text)
 
                 ' ka, kd and KD are written only when the cell is not null. KD rows from the
                 ' file may carry no ka and kd.
@@ -2196,7 +2196,7 @@ Public Class Thermodynamics
                 If Not currentRow.IsNull(IMPORT_COLUMN_KD) Then
                     sectionRowN.AddChildNode(KD_XML_NODE, CDbl(currentRow.Item(IMPORT_COLUMN_KD)))
                 End If
-                sectionRowN.AddChildNode(EVAL_ITEM_NUMBER_NODE, currentRow.Item(IMPORT_COLUMN_EVAL_ITEM_NO).ToString)
+                sectionRowN.AddChildNode(EVAL_ITEM_NUMBER_NODE, currentRow.Item(IMPORT_COLUMN_EVAL_ITEM_NO).ToString, XmlSectionValueNodeType.Text)
 
                 sectionImportTable.AddChildSection(sectionRowN)
 
@@ -2458,7 +2458,7 @@ Public Class Thermodynamics
         ' Natural log of a fixed constant that enters the Eyring line as the offset Log_BP.
         ' AddFittingParametersToField and PrintThirdPage add the same value back to the shown
         ' intercept, so all three copies must stay identical.
-        Dim LnLP As Double = Math.Log(2.0814479638009052E+10)
+        Dim LnLP As Double = System.Math.Log(2.0814479638009052E+10)
         ln_Astr = LnLP.ToString(Globalization.NumberFormatInfo.InvariantInfo)
 
         If (curveType = ChartType.VantHoff) Then
@@ -2468,16 +2468,16 @@ Public Class Thermodynamics
             expr = New Expression("H / R * x - S / R", "x")
             ' Start value for H is the slope between the points at the smallest and largest x,
             ' multiplied by R, because the line's slope is H/R. S starts at 0.
-            expr.AddParameter("H", ParameterFitType.Free, False, "((YAtXMax-YAtXMin)/(XMax-XMin))*" & Rval)
-            expr.AddParameter("S", ParameterFitType.Free, False, "0.0")
+            expr.AddParameter("H", ParameterFitType.Fit, False, "((YAtXMax-YAtXMin)/(XMax-XMin))*" & Rval)
+            expr.AddParameter("S", ParameterFitType.Fit, False, "0.0")
             expr.AddParameter("R", ParameterFitType.Constant, False, Rval)
         Else
             ' The Eyring line is ln(k/T) = -(H/R)·(1/T) + S/R + Log_BP. The slope is therefore
             ' -H/R and the intercept is S/R + Log_BP, and the start value for H carries the
             ' minus sign.
             expr = New Expression("-H / R * x + S / R + Log_BP", "x")
-            expr.AddParameter("H", ParameterFitType.Free, False, "(-(YAtXMax-YAtXMin)/(XMax-XMin))*" & Rval)
-            expr.AddParameter("S", ParameterFitType.Free, False, "0.0")
+            expr.AddParameter("H", ParameterFitType.Fit, False, "(-(YAtXMax-YAtXMin)/(XMax-XMin))*" & Rval)
+            expr.AddParameter("S", ParameterFitType.Fit, False, "0.0")
             expr.AddParameter("R", ParameterFitType.Constant, False, Rval)
             expr.AddParameter("Log_BP", ParameterFitType.Constant, False, ln_Astr)
         End If
@@ -2486,8 +2486,8 @@ Public Class Thermodynamics
             ' Only a FittingError turns into False, which lets callers revert the last point
             ' change. Every other math exception propagates.
             expr.Fit(xArray, yArray)
-        Catch ex As SolratoMathException
-            If ex.ExceptionType = SolratoMathExceptionType.FittingError Then
+        Catch ex As Math.SolratoMathException
+            If ex.Type = Math.SolratoMathExceptionType.FittingFailed Then
                 Return False
             Else
                 Throw
@@ -2526,16 +2526,16 @@ Public Class Thermodynamics
         ' All three free parameters start at 0. The fit needs at least
         ' MINIMUM_OF_NON_LINEAR_FITTING included points, which the UI handlers enforce before
         ' switching.
-        expr.AddParameter("H", ParameterFitType.Free, False, "0.0")
-        expr.AddParameter("S", ParameterFitType.Free, False, "0.0")
-        expr.AddParameter("Cp", ParameterFitType.Free, False, "0.0")
+        expr.AddParameter("H", ParameterFitType.Fit, False, "0.0")
+        expr.AddParameter("S", ParameterFitType.Fit, False, "0.0")
+        expr.AddParameter("Cp", ParameterFitType.Fit, False, "0.0")
         expr.AddParameter("T0", ParameterFitType.Constant, False, Tval)
         expr.AddParameter("R", ParameterFitType.Constant, False, Rval)
 
         Try
             expr.Fit(xArray, yArray)
-        Catch ex As SolratoMathException
-            If ex.ExceptionType = SolratoMathExceptionType.FittingError Then
+        Catch ex As Math.SolratoMathException
+            If ex.Type = Math.SolratoMathExceptionType.FittingFailed Then
                 Return False
             Else
                 Throw
@@ -2759,8 +2759,8 @@ Public Class Thermodynamics
                     ' The curve's x range covers only included points, so excluded points can
                     ' lie outside the drawn line.
                     markerStyle = MENU_EXCLUDEPOINT_INDEX
-                    xMin = Math.Min(xMin, 1 / temperature)
-                    xMax = Math.Max(xMax, 1 / temperature)
+                    xMin = System.Math.Min(xMin, 1 / temperature)
+                    xMax = System.Math.Max(xMax, 1 / temperature)
                 Else
                     markerStyle = MARKER_STYLE_EXCLUDED
                 End If
@@ -2772,13 +2772,13 @@ Public Class Thermodynamics
                 If currentChartType = ChartType.VantHoff Then
                     ' Despite the names, xValue holds the plotted y coordinate (the logarithm)
                     ' and yValue holds the raw constant shown in the point label.
-                    xValue = Math.Log(currentKineticAffinityItem.KD)
+                    xValue = System.Math.Log(currentKineticAffinityItem.KD)
                     yValue = currentKineticAffinityItem.KD
                 ElseIf currentChartType = ChartType.EyringAssociation Then
-                    xValue = Math.Log(currentKineticAffinityItem.Ka / temperature)
+                    xValue = System.Math.Log(currentKineticAffinityItem.Ka / temperature)
                     yValue = currentKineticAffinityItem.Ka
                 ElseIf currentChartType = ChartType.EyringDissociation Then
-                    xValue = Math.Log(currentKineticAffinityItem.KdLowerCase / temperature)
+                    xValue = System.Math.Log(currentKineticAffinityItem.KdLowerCase / temperature)
                     yValue = currentKineticAffinityItem.KdLowerCase
                 End If
 
@@ -3221,7 +3221,7 @@ Public Class Thermodynamics
         Dim R2Text As String
         Dim Chi2Text As String
 
-        LnLP = Math.Log(2.0814479638009052E+10)
+        LnLP = System.Math.Log(2.0814479638009052E+10)
         ' ChrW(&HB2) is the superscript two, giving "R²" and "Chi ²".
         R2Text = "R" & ChrW(&HB2).ToString
         Chi2Text = "Chi " & ChrW(&HB2).ToString
@@ -3289,7 +3289,7 @@ Public Class Thermodynamics
         ' Adds a numeric suffix starting at 2 until the name is accepted, for example "Sample
         ' 2", then "Sample 3". The suffixed names use the full sample text, not the trimmed
         ' one.
-        While Not _evaluationManager.VerifyEvaluationItemName(Me, _name)
+        While Not _evaluationManager.VerifyEvaluationItemName(Me, _name, True)
             _name = _importEvaluationUserControl.SampleComboBox.Text & " " & _windowNameSuffix.ToString
             _windowNameSuffix += 1
         End While
@@ -3348,7 +3348,7 @@ Public Class Thermodynamics
                 ' Multiplies by 10 until the magnitude exceeds 1. Example: 0.00123 becomes
                 ' 1.23 with suffix "E-3". A value of exactly 1.0 becomes 10 with "E-1". Zero,
                 ' NaN, infinity and magnitudes above 1 keep factor 1 and get no suffix.
-                If Math.Abs(theValue * factor) > 1 Or factor > Long.MaxValue Then Exit While
+                If System.Math.Abs(theValue * factor) > 1 Or factor > Long.MaxValue Then Exit While
 
                 factor = 10 * factor
                 exponent = exponent + 1
@@ -3944,7 +3944,7 @@ Public Class Thermodynamics
         Dim defaultChartLabelStatus As Boolean = _isPointLabelsIncluded
         ' OK switches to Result mode and builds the result form. Cancel leaves no evaluation
         ' behind.
-        If _thermodynamicForm.DoModal(parent, Me, _name) = DialogResult.OK Then
+        If _thermodynamicForm.DoModal(parent, Me, _name, False) = DialogResult.OK Then
             _evaluationMode = EvaluationMode.Result
             ' False means the import table is rebuilt from the shared data and ticked to match
             ' the current items.
@@ -4139,7 +4139,7 @@ Public Class Thermodynamics
         Return True
     End Function
 
-    Protected Overrides Sub ExportToExcelItem(ByVal workSheet As ExcelWorkSheet)
+    Protected Overrides Sub ExportToExcelItem(ByVal workSheet As X100.SharedModules.ExportToExcel.ExcelWorkSheet)
 
         'Export the Import Table
         workSheet.InsertTextRow("Kinetic & Affinity Data")
@@ -4256,12 +4256,12 @@ Public Class Thermodynamics
         Return True
     End Function
     Protected Overrides Sub ExportToXMLItem(ByRef section As XmlSection)
-        Dim headers As New Collections.Specialized.StringCollection
-        Dim measurementGroups As New Collections.Specialized.StringCollection
+        Dim headers As New System.Collections.Specialized.StringCollection
+        Dim measurementGroups As New System.Collections.Specialized.StringCollection
 
         'Ligand info
-        section.AddChildNode("/" & section.Root.Name.ToString(), "LigandName", _importEvaluationUserControl.SelectedLigand)
-        section.AddChildNode("/" & section.Root.Name.ToString(), "SampleName", _importEvaluationUserControl.SampleComboBox.Text)
+        section.AddChildNode("/" & section.Root.Name.ToString(), "LigandName", _importEvaluationUserControl.SelectedLigand, XmlSectionValueNodeType.Text)
+        section.AddChildNode("/" & section.Root.Name.ToString(), "SampleName", _importEvaluationUserControl.SampleComboBox.Text, XmlSectionValueNodeType.Text)
 
         'Import Table
         Dim grid As GridDataBoundGrid = _importEvaluationUserControl.ImportGrid
@@ -4315,7 +4315,7 @@ Public Class Thermodynamics
     Friend Sub PrintThirdPage(ByVal e As Solrato.Windows.Forms.ReportControl.PrepareReportSectionEventArgs)
         Dim thermoRow As TableRowItem
         Dim thermoGrid As GridDataBoundGrid
-        Dim LnLP As Double = Math.Log(2.0814479638009052E+10)
+        Dim LnLP As Double = System.Math.Log(2.0814479638009052E+10)
 
         e.Variables.SetVariable("ParameterTableHeaderCol1", THERMO_COLUMN_NAME)
         e.Variables.SetVariable("ParameterTableHeaderCol2", THERMO_COLUMN_VALUE)

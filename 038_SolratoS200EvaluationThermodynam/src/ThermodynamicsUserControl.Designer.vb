@@ -15,10 +15,10 @@ Partial Class ThermodynamicsUserControl
     Private WithEvents _containerPanel As Panel
     Private WithEvents _rightPanel As Panel
     Private WithEvents _leftBottomPanel As Panel
-    Private WithEvents _verticalSplitter As SharedModules.Splitter.SolratoSplitter
-    Private WithEvents _leftHorisontalSplitter As SharedModules.Splitter.SolratoSplitter
+    Private WithEvents _verticalSplitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
+    Private WithEvents _leftHorisontalSplitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Private WithEvents _rightBottomPanel As Panel
-    Private WithEvents _rightHorisontalSplitter As SharedModules.Splitter.SolratoSplitter
+    Private WithEvents _rightHorisontalSplitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Private WithEvents _eyringAssPrameterPanel As Panel
     Private WithEvents _eyringAssociationRichTextBox As System.Windows.Forms.RichTextBox
     Private WithEvents _vantHoffParameterPanel As Panel
@@ -66,21 +66,21 @@ Partial Class ThermodynamicsUserControl
         Me._vantHoffLabel = New System.Windows.Forms.Label
         Me._vantHoffFittingFunctionLabel = New System.Windows.Forms.Label
         Me._vantHoffFittingFunctionComboBox = New System.Windows.Forms.ComboBox
-        Me._leftHorisontalSplitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter
+        Me._leftHorisontalSplitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Me._leftBottomPanel = New System.Windows.Forms.Panel
         Me._eyringAssPlotPanel = New System.Windows.Forms.Panel
         Me._eyringAssociationChart = New AxBchartLib.AxBchart
         Me._eyringAssPrameterPanel = New System.Windows.Forms.Panel
         Me._messageEyringAssPlotLabel = New System.Windows.Forms.Label
         Me._eyringAssociationRichTextBox = New System.Windows.Forms.RichTextBox
-        Me._verticalSplitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter
+        Me._verticalSplitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Me._rightPanel = New System.Windows.Forms.Panel
         Me._vantHoffPlotPanel = New System.Windows.Forms.Panel
         Me._vantHoffChart = New AxBchartLib.AxBchart
         Me._vantHoffParameterPanel = New System.Windows.Forms.Panel
         Me._messageVantHoffPloLabel = New System.Windows.Forms.Label
         Me._vantHoffRichTextBox = New System.Windows.Forms.RichTextBox
-        Me._rightHorisontalSplitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter
+        Me._rightHorisontalSplitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Me._rightBottomPanel = New System.Windows.Forms.Panel
         Me._eyringDisPlotPanel = New System.Windows.Forms.Panel
         Me._eyringDisChart = New AxBchartLib.AxBchart
@@ -209,7 +209,7 @@ Partial Class ThermodynamicsUserControl
         '
         '_leftHorisontalSplitter
         '
-        Me._leftHorisontalSplitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.SingleBorder
+        Me._leftHorisontalSplitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.SingleBorder
         Me._leftHorisontalSplitter.Dock = System.Windows.Forms.DockStyle.Bottom
         Me._leftHorisontalSplitter.Location = New System.Drawing.Point(0, 258)
         Me._leftHorisontalSplitter.MinExtra = 200
@@ -281,7 +281,7 @@ Partial Class ThermodynamicsUserControl
         '
         '_verticalSplitter
         '
-        Me._verticalSplitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.SingleBorder
+        Me._verticalSplitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.SingleBorder
         Me._verticalSplitter.Dock = System.Windows.Forms.DockStyle.Right
         Me._verticalSplitter.Location = New System.Drawing.Point(378, 0)
         Me._verticalSplitter.MinExtra = 200
@@ -354,7 +354,7 @@ Partial Class ThermodynamicsUserControl
         '
         '_rightHorisontalSplitter
         '
-        Me._rightHorisontalSplitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.SingleBorder
+        Me._rightHorisontalSplitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.SingleBorder
         Me._rightHorisontalSplitter.Dock = System.Windows.Forms.DockStyle.Bottom
         Me._rightHorisontalSplitter.Location = New System.Drawing.Point(0, 258)
         Me._rightHorisontalSplitter.MinExtra = 200

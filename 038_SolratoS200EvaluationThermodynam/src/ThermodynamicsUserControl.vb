@@ -1,6 +1,6 @@
 Partial Friend Class ThermodynamicsUserControl
 
-    Private _gridWrapper As SharedModules.Grid.GridDataBoundWrapper
+    Private _gridWrapper As Solrato.X100.SharedModules.Grid.GridDataBoundWrapper
     Private _calculationTemperature As Double
 
 
@@ -137,7 +137,7 @@ Partial Friend Class ThermodynamicsUserControl
 #End Region 'Properties
 
 #Region "Init"
-    Friend Sub Init(ByVal gridWrapper As SharedModules.Grid.GridDataBoundWrapper, ByVal evalMode As Integer)
+    Friend Sub Init(ByVal gridWrapper As Solrato.X100.SharedModules.Grid.GridDataBoundWrapper, ByVal evalMode As Integer)
         ' The wrapper must be stored before FormatGrid, which works only through it.
         _gridWrapper = gridWrapper
         FormatGrid()
@@ -145,10 +145,10 @@ Partial Friend Class ThermodynamicsUserControl
         ' Any other evaluation mode skips this call, so both controls keep the visibility set
         ' in the designer.
         Select Case evalMode
-            Case Evaluation.EvaluationMode.SingleCycle, Evaluation.EvaluationMode.MultiCycleOrInject
+            Case Thermodynamics.EvaluationMode.Create, Thermodynamics.EvaluationMode.Edit
                 FormatFittingFunctionControl(False)
 
-            Case Evaluation.EvaluationMode.MultiCycleResult
+            Case Thermodynamics.EvaluationMode.Result
                 FormatFittingFunctionControl(True)
         End Select
     End Sub

@@ -501,7 +501,7 @@ namespace Syncfusion.Windows.Forms.Grid
                 else { selAnchorRow = row; selAnchorCol = col; }
             }
             bool add = (ModifierKeys & Keys.Control) != 0 && (flags & GridSelectionFlags.Multiple) != 0;
-            if (!add) Selections.Clear();
+            if (!add) Selections.Clear(range == null); // a click that selects anew reports only the new range (no Clear, as the grid's Escape does)
             if (range != null) Selections.SelectRange(range, true);
         }
 

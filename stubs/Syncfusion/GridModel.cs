@@ -54,7 +54,14 @@ namespace Syncfusion.Windows.Forms.Grid
         public int RowCount
         {
             get { return bound != null ? bound.RowCount + Rows.HeaderCount : rowCount; }
-            set { rowCount = Math.Max(0, value); Changed(-1, -1); }
+            set
+            {
+                rowCount = Math.Max(0, value);
+                var dropped = new List<long>(); // as the grid's data, the rows past the count are gone with their cells
+                foreach (var k in cells.Keys) if ((int)(k >> 32) > rowCount) dropped.Add(k);
+                foreach (var k in dropped) cells.Remove(k);
+                Changed(-1, -1);
+            }
         }
         public int ColCount
         {
@@ -391,7 +398,7 @@ namespace Syncfusion.Windows.Forms.Grid
                         bool header = row <= m.Rows.HeaderCount || col <= m.Cols.HeaderCount;
                         if (header && (options & GridResizeToFitOptions.IncludeHeaders) == 0) continue;
                         var st = m[row, col];
-                        var sz = TextRenderer.MeasureText(g, st.FormattedText, st.GdipFont);  // as the cells draw it
+                        var sz = TextRenderer.MeasureText(g, rows && st.FormattedText == "" ? " " : st.FormattedText, st.GdipFont);  // as the cells draw it (an empty row keeps one line)
                         best = Math.Max(best, (rows ? sz.Height : sz.Width) + 6);
                     }
                     if (best > 0 && ((options & GridResizeToFitOptions.NoShrinkSize) == 0 || best > this[i])) this[i] = best;
