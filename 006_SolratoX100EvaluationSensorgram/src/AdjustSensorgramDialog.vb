@@ -613,7 +613,7 @@ Friend Class AdjustSensorgramDialog
                  ' later Cancel therefore does not bring them back.
                  Me._blankCurveComboBox.SelectedIndex = -1
                  _blankCurveComboBox.Enabled = False
-                 _sensorgramSettings.BlankSubtractionEnabled = True
+                 _sensorgramSettings.BlankSubtractionEnabled = False
                  _sensorgramSettings.BlankSubCycleName = ""
                  _sensorgramSettings.BlankSubCurveName = ""
              End If

@@ -291,9 +291,10 @@ Public Class Sensorgram
         Dim cycleArray As New ArrayList
 
         ' Returns type names, while GetSelectedCycleTypes returns enum values from the same bit
-        ' test. A member whose value is 0 never passes the test.
+        ' test: a member whose bits all lie in the selection, once (other names of a type share
+        ' its value and name).
         For Each biaCycleType As Data.EvaluationDataManagement.CycleASP In [System].Enum.GetValues(GetType(Data.EvaluationDataManagement.CycleASP))
-            If (_sensorgramSetting.SelectedCycleTypes And biaCycleType) > 0 Then
+            If (_sensorgramSetting.SelectedCycleTypes And biaCycleType) = biaCycleType AndAlso Not cycleArray.Contains(biaCycleType.ToString) Then
                 cycleArray.Add(biaCycleType.ToString)
             End If
         Next
@@ -341,7 +342,7 @@ Public Class Sensorgram
         Dim arrayList As New ArrayList
 
         For Each i As Data.EvaluationDataManagement.CycleASP In [System].Enum.GetValues(GetType(Data.EvaluationDataManagement.CycleASP))
-            If (_sensorgramSetting.SelectedCycleTypes And i) > 0 Then
+            If (_sensorgramSetting.SelectedCycleTypes And i) = i AndAlso Not arrayList.Contains(i) Then
                 arrayList.Add(i)
             End If
         Next

@@ -162,7 +162,7 @@ Friend Class SensorgramCurveItem
          Catch ex As SolratoMathException
             ' Losing every point clears the curve rather than failing. Any other math error
             ' propagates.
-            If ex.Type = SolratoMathExceptionType.NoRemainingPoints Then
+            If ex.Type = SolratoMathExceptionType.NoPointsLeftInCurve Then
                _bDataCurve.Clear()
             Else
                Throw

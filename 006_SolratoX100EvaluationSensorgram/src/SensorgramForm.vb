@@ -1990,13 +1990,13 @@ StartUpdate:
             End If
 
             Select Case clickType
-                Case ItemPreviousNextClickType.Previous
-                    selectBox.SetSelection(ItemPreviousNextSelectType.Previous)
+                Case ItemPreviousNextClickType.PreviousClick
+                    selectBox.SetSelection(ItemPreviousNextSelectType.SelectPrevious)
 
-                Case ItemPreviousNextClickType.Next
-                    selectBox.SetSelection(ItemPreviousNextSelectType.Next)
+                Case ItemPreviousNextClickType.NextClick
+                    selectBox.SetSelection(ItemPreviousNextSelectType.SelectNext)
 
-                Case ItemPreviousNextClickType.ClickedDropdown
+                Case ItemPreviousNextClickType.DropDownClick
                     If caller Is _curveItemPreviousNext Then
                         collection = _sensorgramInstance.SensorgramSetting.SelectedCurveNames()
                     ElseIf caller Is _cycleASPItemPreviousNext Then

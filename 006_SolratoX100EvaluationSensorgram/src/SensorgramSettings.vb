@@ -1153,7 +1153,7 @@ Friend Class SensorgramSettings
   ''' </summary>
   Private Sub DisplayErrorMessage(ByVal message As String, ByVal defaultTemplate As Boolean)
     If Not defaultTemplate Then
-      Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+      EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
     End If
   End Sub
 

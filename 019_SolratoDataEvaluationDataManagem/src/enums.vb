@@ -64,7 +64,7 @@ Public Enum CycleASP
     Cutoff = 1024
     Injection = 2048
     None = 16384
-    SampleAspirate = 32768
+    SampleAspirate = Sample ' the sample cycles a X100 kinetics/affinity method (021) is applied to
     ' Only compared, so consecutive values from 65536:
     ASP200Cycle = 65536
     Affinity

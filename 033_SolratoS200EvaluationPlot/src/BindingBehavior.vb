@@ -226,7 +226,7 @@ Friend Class BindingBehavior
       Return Status.ErrorSampleMolecularWeight
     End If
     Dim isMixedTypeHet As Boolean
-    Dim ligandLevel As Double? = Util.GetLigandLevel(dataReader, curve, isMixedTypeHet)
+    Dim ligandLevel As Double? = [Shared].Util.GetLigandLevel(dataReader, curve, isMixedTypeHet)
     ' A mixed-type heterogeneous ligand has no single usable level, so it is reported as a
     ' ligand level error.
     If Not ligandLevel.HasValue OrElse isMixedTypeHet Then

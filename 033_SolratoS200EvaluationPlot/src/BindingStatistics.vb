@@ -37,7 +37,7 @@ Class BindingStatistics
     ''' </summary>
     Public ReadOnly Property IncludedPercentAbove() As Integer
         Get
-            Return If(IncludedTotal <= 0, 0, CInt(Math.Round(100 * IncludedAbove / IncludedTotal, MidpointRounding.AwayFromZero)))
+            Return If(IncludedTotal <= 0, 0, CInt(System.Math.Round(100 * IncludedAbove / IncludedTotal, MidpointRounding.AwayFromZero)))
         End Get
     End Property
 #End Region

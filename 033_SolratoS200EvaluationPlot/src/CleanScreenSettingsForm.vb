@@ -84,9 +84,9 @@ Partial Public Class CleanScreenSettingsForm
         _curvesListBox.Items.Clear()
 
         _plotInstance.PlotSettings.FilteredCurveTypes.Clear()
-        _plotInstance.PlotSettings.FilteredCurveTypes.Add(CurveType.AbsoluteResponse.ToString, CurveType.AbsoluteResponse.ToString)
-        _plotInstance.PlotSettings.FilteredCurveTypes.Add(CurveType.DifferenceResponse.ToString, CurveType.DifferenceResponse.ToString)
-        _plotInstance.PlotSettings.FilteredCurveTypes.Add(CurveType.ReferenceSubtractedResponse.ToString, CurveType.ReferenceSubtractedResponse.ToString)
+        _plotInstance.PlotSettings.FilteredCurveTypes.Add(CurveType.Active.ToString, CurveType.Active.ToString)
+        _plotInstance.PlotSettings.FilteredCurveTypes.Add(CurveType.ReferenceSubtracted.ToString, CurveType.ReferenceSubtracted.ToString)
+        _plotInstance.PlotSettings.FilteredCurveTypes.Add(CurveType.Corrected.ToString, CurveType.Corrected.ToString)
 
         Dim tmpDataSelection As New DataSelection
         ' Only the baseline report point is requested, because the chart plots baseline
@@ -141,7 +141,7 @@ Partial Public Class CleanScreenSettingsForm
                     Return False
                 End If
 
-                If Not _plotInstance.VerifyEvaluationItemName(.PlotName, False) Then
+                If Not _plotInstance.VerifyItemName(.PlotName, False) Then
                     _nameTextBox.SelectAll()
                     _nameTextBox.Focus()
                     Return False

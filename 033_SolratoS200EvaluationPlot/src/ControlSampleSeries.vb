@@ -1,7 +1,7 @@
 Option Strict On
 
 Imports Solrato.S200.Evaluation.Shared
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.Data.DataManagementBase
 Imports Solrato.Data.EvaluationDataManagement
 Imports System.Globalization

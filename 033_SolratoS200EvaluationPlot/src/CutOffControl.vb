@@ -88,7 +88,7 @@ Friend Class CutOffControl
             End Using
             ' Only an unchanged level skips the event. A NaN difference never compares below
             ' Epsilon, so a NaN level always raises CutOffChanged.
-            If Math.Abs(Me.Level - editedCutOff.Level) < Double.Epsilon Then
+            If System.Math.Abs(Me.Level - editedCutOff.Level) < Double.Epsilon Then
                 Return
             End If
             ' The new value is re-formatted into the label, so the stored level is rounded to the

@@ -3,7 +3,7 @@ Option Infer Off
 
 Imports System.Globalization
 Imports Syncfusion.Windows.Forms.Grid
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.ExceptionManagement
 Imports Solrato.S200.Evaluation
 Imports Solrato.S200.Evaluation.EvaluationManagement

@@ -50,7 +50,7 @@ Public Class CutOffSettingsDialog
     Private Sub Initialize(ByVal cutOffMode As CutOffMode)
         ' A disabled box cannot take focus, so its LostFocus handler never runs and _noStDev
         ' stays Nothing. Reading NrOfStDev may itself reset the CutOff's offset to NaN.
-        If _cutOff.NrOfStDev.Equals(Double.NaN) OrElse cutOffMode = CutOffMode.Specify Then
+        If _cutOff.NrOfStDev.Equals(Double.NaN) OrElse cutOffMode = CutOffMode.Manual Then
             _noStDevTextBox.Enabled = False
             _noStDevTextBox.Text = "NA"
         Else

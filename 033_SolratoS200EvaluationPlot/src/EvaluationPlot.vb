@@ -1,4 +1,4 @@
-Imports Solrato.SolratoMath.Expressions
+Imports Solrato.Math.Expression
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.Evaluation.Shared
 Imports Syncfusion.Windows.Forms.Grid
@@ -180,7 +180,7 @@ Public Class [Export]
             rowIndex += 1
             columnIndex += 1
 
-            If mode = RankingMode.RankingOff Then
+            If mode = RankingMode.None Then
                 .Item(1, 1).Text = "No ranking or cut-off applied"
             ElseIf mode = RankingMode.Ranking Then
                 ' Ranking uses three columns: name, response level and value. RowCount grows
@@ -448,8 +448,8 @@ Friend Class FittedCurveItem
 #Region "Public methods"
 
     Friend Sub AddPoint(ByVal point As PlotPoint)
-        _MinXValue = Math.Min(_MinXValue, point.X)
-        _MaxXValue = Math.Max(_MaxXValue, point.X)
+        _MinXValue = System.Math.Min(_MinXValue, point.X)
+        _MaxXValue = System.Math.Max(_MaxXValue, point.X)
         Dim count As Integer
         If _xValues Is Nothing Then
             count = 0
@@ -493,11 +493,11 @@ Friend Class FittedCurveItem
 
             _expression.Fit(_xValues, _yValues)
 
-        Catch ex As Solrato.SolratoMath.SolratoMathException
+        Catch ex As Solrato.Math.SolratoMathException
 
             ' Only fitting failures mark the curve invalid; any other math exception
             ' propagates. _valid becomes True only after Fit returns.
-            If ex.ExceptionType = SolratoMath.SolratoMathExceptionType.Fitting Then
+            If ex.Type = Solrato.Math.SolratoMathExceptionType.FittingFailed Then
                 _valid = False
                 _errormessage = _BAD_DATA
                 Return
@@ -539,9 +539,9 @@ Friend Class FittedCurveItem
 
             _expression.Fit(_xValues, _yValues)
 
-        Catch ex As Solrato.SolratoMath.SolratoMathException
+        Catch ex As Solrato.Math.SolratoMathException
 
-            If ex.ExceptionType = SolratoMath.SolratoMathExceptionType.Fitting Then
+            If ex.Type = Solrato.Math.SolratoMathExceptionType.FittingFailed Then
                 _valid = False
                 _errormessage = _BAD_DATA
                 Return

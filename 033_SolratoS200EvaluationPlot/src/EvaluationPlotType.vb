@@ -6,4 +6,8 @@ Friend Enum EvaluationPlotType
     ResultPlot
     CleanScreen
     BindingLevelScreen
+    ManualPlot
+    ResultGrid
+    CurveOverlay
+    Sensogram
 End Enum

@@ -4,4 +4,5 @@
 Friend Enum FittingFunction
     Linear
     Parameter
+    Langmuir
 End Enum

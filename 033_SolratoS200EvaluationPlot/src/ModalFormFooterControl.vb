@@ -42,7 +42,7 @@ Public Class ModalFormFooterControl
             RaiseEvent ShowHelp(Me, helpEventArgs)
 
             If helpEventArgs.Cancel = False Then
-                ShowHelpTopic(ParentForm, HelpTopic)
+                Plot.ShowHelpTopic(ParentForm, HelpTopic)
             End If
 
         Catch exception As Exception

@@ -5,8 +5,8 @@ Imports Solrato.Help
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.Evaluation.Shared
 Imports Solrato.S200.SharedModules
-Imports Solrato.S200.SharedModules.ExportToExcel
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.ExportToExcel
+Imports Solrato.X100.SharedModules.Grid
 Imports Solrato.Windows.Forms.ReportControl
 Imports Solrato.XmlManagement
 Imports Syncfusion.Windows.Forms.Grid
@@ -523,7 +523,7 @@ Public Class [Plot]
 
                     ' The tooltip is multi-line. The chart label below is the same text with
                     ' line feeds turned into ", ".
-                    Dim tooltipText As String = Util.GetTooltipText(_dataReader, myPoint.FileNumber, myPoint.CycleNumber, myPoint.CurveName)
+                    Dim tooltipText As String = [Shared].Util.GetTooltipText(_dataReader, myPoint.FileNumber, myPoint.CycleNumber, myPoint.CurveName)
                     If _plotSettings.EvaluationPlotType = EvaluationPlotType.BindingLevelScreen Then
                         Dim markerText As String = _bindingBehavior.GetJoinedMarkerText(myPoint.Tag)
                         If Not String.IsNullOrEmpty(markerText) Then
@@ -626,7 +626,7 @@ Public Class [Plot]
     ''' curve A with 3 points gets 1, 2, 3 and curve B with 2 points gets 1, 2.
     ''' </summary>
     Private Sub SortPlotPoints()
-        If _plotSettings.SortOrder <> Solrato.S200.Evaluation.Shared.SortOrder.None AndAlso _
+        If _plotSettings.SortOrder <> Solrato.S200.Evaluation.Shared.SortOrder.AsDefined AndAlso _
             _plotSettings.PlotType = PlotType.ReportPointVsVariable Then
             Dim number As Integer
             _plotPoints.Sort()
@@ -865,7 +865,7 @@ Public Class [Plot]
         End If
 
         Dim myPoint As New PlotPoint(reportPoint.Curve.Cycle.FileNumber, _
-            reportPoint.Curve.Cycle.CycleNumber, reportPoint.Curve.Name, Solrato.S200.Evaluation.Shared.SortOrder.None)
+            reportPoint.Curve.Cycle.CycleNumber, reportPoint.Curve.Name, Solrato.S200.Evaluation.Shared.SortOrder.AsDefined)
 
         pointValid = True
 
@@ -1018,7 +1018,7 @@ Public Class [Plot]
         myPoint.x = myPoint.DefaultXValue
         myPoint.KeyWordValue = myPoint.DefaultXValue.ToString
         myPoint.IsKeyWordNumerical = True
-        myPoint.NumberFormat = ValueFormat.Integer
+        myPoint.NumberFormat = ValueFormat.None
         'Only plot points if selected variables for x axis contains this point
         If TypeOf _plotSettings.SelectedVariableValues(0) Is Double AndAlso _plotSettings.SelectedVariableValues.Contains(Val(myPoint.x)) OrElse _
             Not (TypeOf _plotSettings.SelectedVariableValues(0) Is Double) AndAlso _plotSettings.SelectedVariableValues.Contains(myPoint.x.ToString) Then
@@ -1089,7 +1089,7 @@ Public Class [Plot]
                 myPoint.KeyWordValue = sKeyWordValue
                 myPoint.DefaultXValue = CSng(keyWordToXAxisNumber(sKeyWordValue))
                 myPoint.x = myPoint.DefaultXValue
-                myPoint.NumberFormat = ValueFormat.Integer
+                myPoint.NumberFormat = ValueFormat.None
             Else 'all other variables concentration, MW, keywords not categorical
                 Try
                     Dim keyword As KeywordItem
@@ -1109,7 +1109,7 @@ Public Class [Plot]
                                 myPoint.DefaultXValue = CSng(Val(keyword.Value))
                                 myPoint.x = myPoint.DefaultXValue
                                 myPoint.IsKeyWordNumerical = True
-                                myPoint.NumberFormat = ValueFormat.Double
+                                myPoint.NumberFormat = ValueFormat.DecimalValue
                             Else
                                 pointValid = False
                             End If
@@ -1304,10 +1304,10 @@ Public Class [Plot]
         Dim yResponse As ExcludeIncludeResponse = Me.PlotSettings.ReportPointYAxisAdjustment.ContinueIncludeExclude(cycleList, True)
         Dim xResponse As ExcludeIncludeResponse = Me.PlotSettings.ReportPointXAxisAdjustment.ContinueIncludeExclude(cycleList, True)
 
-        If Not (yResponse = ExcludeIncludeResponse.Exit Or xResponse = ExcludeIncludeResponse.Exit) Then
+        If Not (yResponse = ExcludeIncludeResponse.Cancel Or xResponse = ExcludeIncludeResponse.Cancel) Then
 
-            If (yResponse = ExcludeIncludeResponse.ContinueAndAdjustmentMayBeChanged _
-            Or xResponse = ExcludeIncludeResponse.ContinueAndAdjustmentMayBeChanged) _
+            If (yResponse = ExcludeIncludeResponse.Invalidated _
+            Or xResponse = ExcludeIncludeResponse.Invalidated) _
             AndAlso Not _plotSettings.IsFragmentScreen Then
                 Me.RankingCutOff.SetRankingModeWithEvent(RankingMode.None)
             End If
@@ -1390,13 +1390,23 @@ Public Class [Plot]
 
 
     ''' <summary>
+    ''' The single-bit cycle purposes of CycleASP, each once: the enum also holds other names of these
+    ''' and values that are masks.
+    ''' </summary>
+    Friend Shared ReadOnly Property CycleASPs() As IEnumerable(Of CycleASP)
+        Get
+            Return [Enum].GetValues(GetType(CycleASP)).Cast(Of CycleASP)().Distinct().Where(Function(v) v <= CycleASP.Undefined AndAlso (CInt(v) And (CInt(v) - 1)) = 0)
+        End Get
+    End Property
+
+    ''' <summary>
     ''' SelectedCycleTypes is a flag mask. Each enum member sharing a bit with it is listed. A
     ''' member with value 0 is never listed.
     ''' </summary>
     Friend Function GetCycleTypesAsArraylist() As ArrayList
         'Function returns only those cycle types that were selected when the _plot was first generated.
         Dim arr As ArrayList = New ArrayList
-        For Each so As CycleASP In [Enum].GetValues(GetType(CycleASP))
+        For Each so As CycleASP In CycleASPs
             If (_plotSettings.SelectedCycleTypes And so) > 0 Then
                 arr.Add(so.ToString)
             End If
@@ -1407,7 +1417,7 @@ Public Class [Plot]
     Friend Function GetSelectedCycleTypes() As ArrayList
         'Function returns only those cycle types that were selected when the _plot was first generated.
         Dim arr As ArrayList = New ArrayList
-        For Each so As CycleASP In [Enum].GetValues(GetType(CycleASP))
+        For Each so As CycleASP In CycleASPs
             If (_plotSettings.SelectedCycleTypes And so) > 0 Then
                 arr.Add(so)
             End If
@@ -1748,7 +1758,7 @@ Public Class [Plot]
                         message.AppendLine("Ranking/cut-off will be turned off.")
                     End If
                     If message.Length > 0 Then
-                        Util.EvalMessageBox(message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        [Shared].Util.EvalMessageBox(message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 End If
             End If
@@ -1784,7 +1794,7 @@ Public Class [Plot]
             If Me.EvaluationPlotType <> EvaluationPlotType.QCPlot Then
                 ' If the plot window is cancelled, the settings from before the edit are
                 ' restored. _editMode is cleared only on OK.
-                AddHandler Me._plotResultWindow.PlotCanceled, AddressOf _
+                AddHandler Me._plotResultWindow.PlotCanceled, _
                     Sub(sender As Object, e As EventArgs)
                         Me.PlotSettings = currentPlotSettings
                     End Sub
@@ -1815,14 +1825,14 @@ Public Class [Plot]
         Dim sb_y As StringBuilder = Nothing
         Dim excludedIncludedCycles As Boolean
         If Not isDirty AndAlso diff.Any() Then
-            Dim rpChange_x As ExcludeIncludeResponse = Me.PlotSettings.ReportPointXAxisAdjustment.ContinueIncludeExclude(diff, False, sb_x, MessageType.Exclude)
-            Dim rpChange_y As ExcludeIncludeResponse = Me.PlotSettings.ReportPointYAxisAdjustment.ContinueIncludeExclude(diff, False, sb_y, MessageType.Exclude)
-            excludedIncludedCycles = rpChange_x = ExcludeIncludeResponse.ContinueAndAdjustmentMayBeChanged OrElse rpChange_y = ExcludeIncludeResponse.ContinueAndAdjustmentMayBeChanged
+            Dim rpChange_x As ExcludeIncludeResponse = Me.PlotSettings.ReportPointXAxisAdjustment.ContinueIncludeExclude(diff, False, sb_x, MessageType.OnEditItem)
+            Dim rpChange_y As ExcludeIncludeResponse = Me.PlotSettings.ReportPointYAxisAdjustment.ContinueIncludeExclude(diff, False, sb_y, MessageType.OnEditItem)
+            excludedIncludedCycles = rpChange_x = ExcludeIncludeResponse.Invalidated OrElse rpChange_y = ExcludeIncludeResponse.Invalidated
             If excludedIncludedCycles Then
                 If sb_y IsNot Nothing Then
-                    Util.EvalMessageBox(Me.Name & Environment.NewLine & sb_y.ToString & Environment.NewLine & Me.RankingCutOff.AcceptQuestion, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    [Shared].Util.EvalMessageBox(Me.Name & Environment.NewLine & sb_y.ToString & Environment.NewLine & Me.RankingCutOff.AcceptQuestion, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ElseIf sb_x IsNot Nothing Then
-                    Util.EvalMessageBox(Me.Name & Environment.NewLine & sb_x.ToString & Environment.NewLine & Me.RankingCutOff.AcceptQuestion, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    [Shared].Util.EvalMessageBox(Me.Name & Environment.NewLine & sb_x.ToString & Environment.NewLine & Me.RankingCutOff.AcceptQuestion, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
                 If Not _plotSettings.IsFragmentScreen Then
                     Me.RankingCutOff.SetRankingModeWithEvent(RankingMode.None)
@@ -1837,7 +1847,7 @@ Public Class [Plot]
 
             ' A changed adjustment replaces PlotSettings with a clone and repopulates the
             ' variables for the selected curves.
-            If rpChange_x = ExcludeIncludeResponse.AdjustmentChanged OrElse rpChange_y = ExcludeIncludeResponse.AdjustmentChanged Then
+            If rpChange_x = ExcludeIncludeResponse.Invalidated OrElse rpChange_y = ExcludeIncludeResponse.Invalidated Then
                 Me.PlotSettings = DirectCast(Me.PlotSettings.Clone(), PlotSettings)
                 Me.PlotSettings.Variables.PopulateVariablesForSelectedCurves(Me.PlotSettings.SelectedCurveNamesAsListOfString, Me.DataReader)
 
@@ -1987,7 +1997,7 @@ Public Class [Plot]
             'message may have been altered by PlotSettings.VerifySettings
             If message <> "" Then
                 'Inform user that RP cannot be adjusted
-                Util.EvalMessageBox(Me.Name & Environment.NewLine & Environment.NewLine & "Failed to perform Report Point adjustment:" & Environment.NewLine & message, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                [Shared].Util.EvalMessageBox(Me.Name & Environment.NewLine & Environment.NewLine & "Failed to perform Report Point adjustment:" & Environment.NewLine & message, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         End If
     End Sub
@@ -2257,7 +2267,7 @@ Public Class [Plot]
 
             'The available items (and the sequence that an adjustment has occurred)
             '1. Blank, 2. Average surface 3. Average CS points, 4. AFC, 5. Median filtering
-            baseAdjustment = adjustment.GetSpecificAdjustment(AdjustmentType.Blank)
+            baseAdjustment = adjustment.GetSpecificAdjustment(AdjustmentType.BlankSubtraction)
             If baseAdjustment.IsActive Then
                 xSectionATC = New XmlSection("<Adjustment></Adjustment>")
                 xSectionATC.AddChildNode("AdjustmentName", baseAdjustment.Name, XmlSectionValueNodeType.Text)
@@ -2266,21 +2276,21 @@ Public Class [Plot]
                 xSectionAdjustment.AddChildSection(xSectionATC)
             End If
 
-            baseAdjustment = adjustment.GetSpecificAdjustment(AdjustmentType.AverageSurfaceLevel)
+            baseAdjustment = adjustment.GetSpecificAdjustment(AdjustmentType.MWAdjustment)
             If baseAdjustment.IsActive Then
                 xSectionATC = New XmlSection("<Adjustment></Adjustment>")
                 xSectionATC.AddChildNode("AdjustmentName", baseAdjustment.Name, XmlSectionValueNodeType.Text)
                 xSectionAdjustment.AddChildSection(xSectionATC)
             End If
 
-            baseAdjustment = adjustment.GetSpecificAdjustment(AdjustmentType.AverageCSPoints)
+            baseAdjustment = adjustment.GetSpecificAdjustment(AdjustmentType.CaptureAdjustment)
             If baseAdjustment.IsActive Then
                 xSectionATC = New XmlSection("<Adjustment></Adjustment>")
                 xSectionATC.AddChildNode("AdjustmentName", baseAdjustment.Name, XmlSectionValueNodeType.Text)
                 xSectionAdjustment.AddChildSection(xSectionATC)
             End If
 
-            baseAdjustment = adjustment.GetSpecificAdjustment(AdjustmentType.AFC)
+            baseAdjustment = adjustment.GetSpecificAdjustment(AdjustmentType.AFCAdjustment)
             If baseAdjustment.IsActive Then
                 xSectionATC = New XmlSection("<Adjustment></Adjustment>")
                 xSectionATC.AddChildNode("AdjustmentName", baseAdjustment.Name, XmlSectionValueNodeType.Text)
@@ -2291,7 +2301,7 @@ Public Class [Plot]
                 xSectionAdjustment.AddChildSection(xSectionATC)
             End If
 
-            baseAdjustment = adjustment.GetSpecificAdjustment(AdjustmentType.MedianFilter)
+            baseAdjustment = adjustment.GetSpecificAdjustment(AdjustmentType.MedianFiltering)
             If baseAdjustment.IsActive Then
                 xSectionATC = New XmlSection("<Adjustment></Adjustment>")
                 xSectionATC.AddChildNode("AdjustmentName", baseAdjustment.Name, XmlSectionValueNodeType.Text)
@@ -2312,7 +2322,7 @@ Public Class [Plot]
     ''' <summary>
     ''' Unlike the XML export, numbers here are formatted with the current culture.
     ''' </summary>
-    Protected Overrides Sub ExportToExcelItem(ByVal workSheet As Solrato.S200.SharedModules.ExportToExcel.ExcelWorkSheet)
+    Protected Overrides Sub ExportToExcelItem(ByVal workSheet As Solrato.X100.SharedModules.ExportToExcel.ExcelWorkSheet)
 
         Select Case Me.PlotSettings.PlotType
 

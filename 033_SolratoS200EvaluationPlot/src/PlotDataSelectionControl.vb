@@ -164,10 +164,10 @@ Public Class PlotDataSelectionControl
             If _plotInstance.PlotSettings.SelectedCurveNames.Count <= 0 Then
                 _curveNameSelectBox.SetSelection(_plotInstance.PlotSettings.SelectedCurveNames)
             Else
-                _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.selectAll)
+                _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
             End If
         Catch ex As Exception
-            _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.selectAll)
+            _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
         End Try
 
         'CYCLE TYPE
@@ -190,12 +190,12 @@ Public Class PlotDataSelectionControl
         If cycleTypes.Count > 0 Then
             _cycleTypeSelectBox.SetSelection(cycleTypes)
         Else
-            _cycleTypeSelectBox.SetSelection(ItemPreviousNextSelectType.selectAll)
+            _cycleTypeSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
         End If
         'END -CYCLE TYPE
         ' VARIABLE VALUES
         'check if need to show sv or not
-        If _plotInstance.PlotSettings.PlotType = PlotType.ProcessResult Then
+        If _plotInstance.PlotSettings.PlotType = PlotType.ReportPointVsVariable Then
             _variableValuesItemPreviousNext.Visible = True
             _variableValuesSelectBox.ClearColumns()
             _variableValuesSelectBox.ClearItems()
@@ -256,10 +256,10 @@ Public Class PlotDataSelectionControl
             If _plotInstance.PlotSettings.SelectedCurveNames.Count > 0 Then
                 _curveNameSelectBox.SetSelection(_plotInstance.PlotSettings.SelectedCurveNames)
             Else
-                _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.selectAll)
+                _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
             End If
         Catch ex As Exception
-            _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.selectAll)
+            _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
         End Try
 
         ' Curve names come from the box, while cycle types are reset to the plot's defaults.
@@ -384,7 +384,7 @@ Public Class PlotDataSelectionControl
     Public Sub HandleItemPreviousNext_Click(ByVal caller As ItemPreviousNext, ByVal clickType As ItemPreviousNextClickType) Handles _cycleTypesItemPreviousNext.Click, _variableValuesItemPreviousNext.Click, _curveNamesItemPreviousNext.Click
         Try
             Select Case clickType
-                Case ItemPreviousNextClickType.buttonClicked
+                Case ItemPreviousNextClickType.DropDownClick
                     If caller Is _curveNamesItemPreviousNext Then
                         _curveNameSelectBox.DoModeless(caller.AlignmentControl, _plotInstance.PlotSettings.SelectedCurveNames, caller.MinWidth)
 

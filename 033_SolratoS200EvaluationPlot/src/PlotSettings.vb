@@ -793,7 +793,7 @@ Friend Class PlotSettings
         _yRightAxisReportPointName = ""
         _yRightAxisResponseType = RELATIVE_RESPONSE
 
-        _sortOrder = [Shared].SortOrder.Default
+        _sortOrder = [Shared].SortOrder.AsDefined
 
         ' Supplies the data selection and joined file count used by LoadSettings and
         ' VerifySettings, and is handed to the adjustments.
@@ -852,20 +852,20 @@ Friend Class PlotSettings
         Dim nodeCounter As Integer
 
         'Common
-        plotSection.AddChildNode(_PLOT_EVAL_ITEM_NAME_XML_NODE, plotName)
-        plotSection.AddChildNode(_PLOT_TYPE_XML_NODE, _plotType.ToString)
-        plotSection.AddChildNode(_X_AXIS_REPORT_POINT_NAME_XML_NODE, _xAxisReportPointName)
-        plotSection.AddChildNode(_X_AXIS_RESPONSE_TYPE_XML_NODE, _xAxisResponseType.ToString)
-        plotSection.AddChildNode(_X_AXIS_VARIABLE_NAME_XML_NODE, _xAxisVariableName)
-        plotSection.AddChildNode(_Y_AXIS_REPORT_POINT_NAME_XML_NODE, _yAxisReportPointName)
-        plotSection.AddChildNode(_Y_AXIS_RESPONSE_TYPE_XML_NODE, _yAxisResponseType.ToString)
-        plotSection.AddChildNode(_X_AXIS_LABEL_FORMAT_XML_NODE, _xAxisLabelFormat.ToString)
-        plotSection.AddChildNode(_SELECTED_CYCLE_TYPES_XML_NODE, _selectedCycleTypes.ToString)
+        plotSection.AddChildNode(_PLOT_EVAL_ITEM_NAME_XML_NODE, plotName, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_PLOT_TYPE_XML_NODE, _plotType.ToString, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_X_AXIS_REPORT_POINT_NAME_XML_NODE, _xAxisReportPointName, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_X_AXIS_RESPONSE_TYPE_XML_NODE, _xAxisResponseType.ToString, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_X_AXIS_VARIABLE_NAME_XML_NODE, _xAxisVariableName, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_Y_AXIS_REPORT_POINT_NAME_XML_NODE, _yAxisReportPointName, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_Y_AXIS_RESPONSE_TYPE_XML_NODE, _yAxisResponseType.ToString, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_X_AXIS_LABEL_FORMAT_XML_NODE, _xAxisLabelFormat.ToString, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_SELECTED_CYCLE_TYPES_XML_NODE, _selectedCycleTypes.ToString, XmlSectionValueNodeType.String)
         ' Cycle types, available curves and cycle purposes, variable values and the full
         ' column list are written only for non-templates. A template keeps just the
         ' selections, with curves also stored by type and index.
         If isTemplate = False Then
-            plotSection.AddChildNode(_CYCLE_TYPE_XML_NODE, _cycleTypes.ToString)
+            plotSection.AddChildNode(_CYCLE_TYPE_XML_NODE, _cycleTypes.ToString, XmlSectionValueNodeType.String)
         End If
 
         If isTemplate = True Then
@@ -879,7 +879,7 @@ Friend Class PlotSettings
                 ' Type and index identify the curve apart from its name in this data.
                 ' VerifySettings turns them back into names with reader.GetCurveName.
                 reader.GetCurveTypeAndIndex(_selectedCurveNames(nodeCounter - 1), selectedCurveType, curveIndex)
-                nodeSection.AddChildNode(_CURVE_TYPE_XML_NODE & nodeCounter, selectedCurveType.ToString)
+                nodeSection.AddChildNode(_CURVE_TYPE_XML_NODE & nodeCounter, selectedCurveType.ToString, XmlSectionValueNodeType.String)
                 nodeSection.AddChildNode(_CURVE_INDEX_XML_NODE & nodeCounter, curveIndex)
                 nodeCounter += 1
             Next
@@ -893,7 +893,7 @@ Friend Class PlotSettings
             nodeCounter = 1
             For Each valueNodeObject In _availableCurveNames
                 valueNodeString = valueNodeObject
-                nodeSection.AddChildNode(_CURVE_NAMES_XML_NODE & nodeCounter, valueNodeString)
+                nodeSection.AddChildNode(_CURVE_NAMES_XML_NODE & nodeCounter, valueNodeString, XmlSectionValueNodeType.String)
                 nodeCounter += 1
             Next
             plotSection.AddChildSection(nodeSection)
@@ -904,7 +904,7 @@ Friend Class PlotSettings
             nodeCounter = 1
             For Each valueNodeObject In _availableCycleASPs
                 valueNodeString = valueNodeObject
-                nodeSection.AddChildNode(_CYCLE_TYPE_XML_NODE & nodeCounter, valueNodeString)
+                nodeSection.AddChildNode(_CYCLE_TYPE_XML_NODE & nodeCounter, valueNodeString, XmlSectionValueNodeType.String)
                 nodeCounter += 1
             Next
             plotSection.AddChildSection(nodeSection)
@@ -914,14 +914,14 @@ Friend Class PlotSettings
         ' The AllowFilter node and both filter lists are written only while filtering is on.
         ' LoadSettings reads the filter sections only when AllowFilter reads back True.
         If _allowFilter = True Then
-            plotSection.AddChildNode(_ALLOW_FILTER, _allowFilter.ToString)
+            plotSection.AddChildNode(_ALLOW_FILTER, _allowFilter.ToString, XmlSectionValueNodeType.String)
 
             'Curve Types
             nodeSection = New XmlSection("<FilteredCurveTypes></FilteredCurveTypes>")
             nodeCounter = 1
             For Each valueNodeObject In _filteredCurveTypes
                 valueNodeString = valueNodeObject
-                nodeSection.AddChildNode(_CURVE_TYPE_XML_NODE & nodeCounter, valueNodeString)
+                nodeSection.AddChildNode(_CURVE_TYPE_XML_NODE & nodeCounter, valueNodeString, XmlSectionValueNodeType.String)
                 nodeCounter += 1
             Next
             plotSection.AddChildSection(nodeSection)
@@ -931,7 +931,7 @@ Friend Class PlotSettings
             nodeCounter = 1
             For Each valueNodeObject In _filteredCycleASPs
                 valueNodeString = valueNodeObject
-                nodeSection.AddChildNode(_CYCLE_TYPE_XML_NODE & nodeCounter, valueNodeString)
+                nodeSection.AddChildNode(_CYCLE_TYPE_XML_NODE & nodeCounter, valueNodeString, XmlSectionValueNodeType.String)
                 nodeCounter += 1
             Next
             plotSection.AddChildSection(nodeSection)
@@ -943,7 +943,7 @@ Friend Class PlotSettings
         nodeCounter = 1
         For Each valueNodeObject In _selectedCurveNames
             valueNodeString = valueNodeObject
-            nodeSection.AddChildNode(_CURVE_NAMES_XML_NODE & nodeCounter, valueNodeString)
+            nodeSection.AddChildNode(_CURVE_NAMES_XML_NODE & nodeCounter, valueNodeString, XmlSectionValueNodeType.String)
             nodeCounter += 1
         Next
         plotSection.AddChildSection(nodeSection)
@@ -958,7 +958,7 @@ Friend Class PlotSettings
                 If TypeOf valueNodeObject Is Double Then
                     nodeSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & nodeCounter, CDbl(valueNodeObject))
                 Else
-                    nodeSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & nodeCounter, valueNodeObject.ToString)
+                    nodeSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & nodeCounter, valueNodeObject.ToString, XmlSectionValueNodeType.String)
                 End If
                 nodeCounter += 1
             Next
@@ -971,7 +971,7 @@ Friend Class PlotSettings
                 If TypeOf valueNodeObject Is Double Then
                     nodeSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & nodeCounter, CDbl(valueNodeObject))
                 Else
-                    nodeSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & nodeCounter, valueNodeObject.ToString)
+                    nodeSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & nodeCounter, valueNodeObject.ToString, XmlSectionValueNodeType.String)
                 End If
                 nodeCounter += 1
             Next
@@ -979,18 +979,18 @@ Friend Class PlotSettings
         End If
 
         'Labels props
-        plotSection.AddChildNode(_LABELS_VISIBLE_XML_NODE, _labelsVisible.ToString)
+        plotSection.AddChildNode(_LABELS_VISIBLE_XML_NODE, _labelsVisible.ToString, XmlSectionValueNodeType.String)
 
         'Fit
-        plotSection.AddChildNode(_COLOR_BY_XML_NODE, PlotConfigSettings.GetRealKeywordName(_colorBy))
-        plotSection.AddChildNode(_PLOT_FITTED_CURVES_NODE, _plotFittedCurves.ToString)
-        plotSection.AddChildNode(_SHOW_PARAMETER_TABLE_NODE, _showParameterGrid.ToString)
-        plotSection.AddChildNode(_FITTING_FUNCTION_NODE, FittingFunction.ToString)
-        plotSection.AddChildNode(_FIT_BY_COLOR_NODE, _fitByColors.ToString)
+        plotSection.AddChildNode(_COLOR_BY_XML_NODE, PlotConfigSettings.GetRealKeywordName(_colorBy), XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_PLOT_FITTED_CURVES_NODE, _plotFittedCurves.ToString, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_SHOW_PARAMETER_TABLE_NODE, _showParameterGrid.ToString, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_FITTING_FUNCTION_NODE, FittingFunction.ToString, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_FIT_BY_COLOR_NODE, _fitByColors.ToString, XmlSectionValueNodeType.String)
         plotSection.AddChildNode(_SHOW_CAPTION, _showCaption)
         plotSection.AddChildNode(_SHOW_CUSTOM_CAPTION, _showCustomCaption)
-        plotSection.AddChildNode(_CUSTOM_CAPTION, _customCaption)
-        plotSection.AddChildNode(_PLOT_SORT_ORDER, _sortOrder.ToString)
+        plotSection.AddChildNode(_CUSTOM_CAPTION, _customCaption, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_PLOT_SORT_ORDER, _sortOrder.ToString, XmlSectionValueNodeType.String)
 
 
         If isTemplate = False Then
@@ -1000,7 +1000,7 @@ Friend Class PlotSettings
             ' child order, so only uniqueness matters here.
             nodeCounter = 0
             For Each valueNodeString In _valueGridColumnListFull
-                nodeSection.AddChildNode(_VALUE_GRID_COLUMN_NAME_XML_NODE & nodeCounter, valueNodeString)
+                nodeSection.AddChildNode(_VALUE_GRID_COLUMN_NAME_XML_NODE & nodeCounter, valueNodeString, XmlSectionValueNodeType.String)
                 nodeCounter += 1
             Next
             plotSection.AddChildSection(nodeSection)
@@ -1010,7 +1010,7 @@ Friend Class PlotSettings
         nodeSection = New XmlSection("<ValueGridColumnListChecked></ValueGridColumnListChecked>")
         nodeCounter = 0
         For Each valueNodeString In _valueGridColumnListChecked
-            nodeSection.AddChildNode(_VALUE_GRID_COLUMN_NAME_XML_NODE & nodeCounter, valueNodeString)
+            nodeSection.AddChildNode(_VALUE_GRID_COLUMN_NAME_XML_NODE & nodeCounter, valueNodeString, XmlSectionValueNodeType.String)
             nodeCounter += 1
         Next
         plotSection.AddChildSection(nodeSection)
@@ -1263,7 +1263,7 @@ Friend Class PlotSettings
             Dim adjustmentList As List(Of AdjustmentBase) = (From a In (reportPointAdjustments.AxisAdjustments).Values
                          Where a.IsActive
                          Order By a.AdjustmentType
-                         Select a).ToList(Of AdjustmentBase)()
+                         Select a).ToList()
 
             For Each adjustment As AdjustmentBase In adjustmentList
                 If adjustment.AdjustmentType <> AdjustmentType.MedianFiltering Then
@@ -2135,7 +2135,7 @@ Friend Class PlotSettings
         _availableCycleASPs.Clear()
 
         _availableCycleASPs.StartUpdate()
-        For Each enumValue In System.Enum.GetValues(GetType(CycleASP))
+        For Each enumValue In Plot.CycleASPs
             If CInt(_cycleTypes And enumValue) > 0 Then
                 If _filteredCycleASPs.Count > 0 Then
                     If _filteredCycleASPs.Contains(enumValue.ToString) Then

@@ -218,7 +218,7 @@ Partial Friend Class PlotSettingsForm
 
                 ' Only solvent corrected curves are offered in a fragment screen; the enum
                 ' name is used as both key and value.
-                _plotInstance.PlotSettings.FilteredCurveTypes.Add(CType(CurveType.SolventCorrected, CurveType).ToString, CType(CurveType.SolventCorrected, CurveType).ToString)
+                _plotInstance.PlotSettings.FilteredCurveTypes.Add(CType(CurveType.Corrected, CurveType).ToString, CType(CurveType.Corrected, CurveType).ToString)
                 Dim selections = New DataSelection()
                 _plotInstance.PlotSettings.PopulateAvaliableCurvesAndReportPointsAndVariables(_plotInstance, selections, False)
                 Dim avaliableCurveNames As List(Of String) = _plotInstance.PlotSettings.AvailableCurveNames.OfType(Of String).ToList
@@ -410,7 +410,7 @@ Partial Friend Class PlotSettingsForm
 
                     ' Exit Function returns the default False, which keeps the dialog open.
                     Exit Function
-                ElseIf Not _plotInstance.VerifyEvaluationItemName(.PlotName, False) Then
+                ElseIf Not _plotInstance.VerifyItemName(.PlotName, False) Then
                     _plotNameTextBox.SelectAll()
                     _plotNameTextBox.Focus()
 

@@ -1,5 +1,5 @@
 #Region "Imports"
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.Data.DataManagementBase
 Imports Solrato.Data.DataManagementBase.DataSetDataStructure
 Imports Solrato.ExceptionManagement
@@ -9,7 +9,7 @@ Imports Solrato.S200.Evaluation.Shared
 Imports Solrato.S200.Evaluation.Shared.PreferenceHandler
 Imports Solrato.S200.SharedModules
 Imports Solrato.S200.SharedModules.BChart5
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Solrato.Windows.Forms
 Imports BchartLib
 Imports Syncfusion.Windows.Forms.Grid

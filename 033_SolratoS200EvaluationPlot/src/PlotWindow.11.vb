@@ -1,7 +1,7 @@
 Option Strict On
 
 Imports Solrato.ExceptionManagement
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.Data.DataManagementBase
 Imports Solrato.Data.EvaluationDataManagement
 Imports Solrato.S200.Evaluation.EvaluationManagement
@@ -153,15 +153,15 @@ Partial Friend Class PlotWindow
                 ' this dialog in edit mode means default plot settings
                 Dim msgStr As String
                 If _plotInstance.EditMode Then
-                    msgStr = Util.GetMessage("MSG_NOT_SAVE_CHANGE_PLOT_NONCONTROL")
+                    msgStr = [Shared].Util.GetMessage("MSG_NOT_SAVE_CHANGE_PLOT_NONCONTROL")
                 Else
-                    msgStr = Util.GetMessage("MSG_DONT_CREATE_NEW_PLOT_NONCONTROL")
+                    msgStr = [Shared].Util.GetMessage("MSG_DONT_CREATE_NEW_PLOT_NONCONTROL")
                 End If
-                If Util.EvalMessageBox(msgStr, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                    Me.DialogResult = DialogResult.Cancel
+                If [Shared].Util.EvalMessageBox(msgStr, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     ' Setting this lets frm_closing pass the close through without asking
-                    ' again.
+                    ' again; it is set first, since Mono closes the form as DialogResult is set.
                     isClosing = True
+                    Me.DialogResult = DialogResult.Cancel
                 Else
                     isClosing = False
                     ' On No, PlotCanceled is not raised and the handlers stay attached, so the
@@ -169,8 +169,8 @@ Partial Friend Class PlotWindow
                     Exit Sub
                 End If
             Else
-                Me.DialogResult = DialogResult.OK
                 isClosing = True
+                Me.DialogResult = DialogResult.OK
             End If
             ' PlotCanceled is raised only after a confirmed cancel, never on OK.
             If Me.DialogResult <> DialogResult.OK Then
@@ -199,7 +199,7 @@ Partial Friend Class PlotWindow
     Private Sub frm_closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Sensogram plots, result views and closes already confirmed through the footer close
         ' without a prompt.
-        If _plotInstance.EvaluationPlotType = PlotType.Sensogram OrElse isClosing OrElse IsResultView Then Return
+        If _plotInstance.EvaluationPlotType = EvaluationPlotType.Sensogram OrElse isClosing OrElse IsResultView Then Return
 
         ' Avoid MDI tab being closed when the dialog is closed by the OS
         Dim args As New CloseFormEventArgs(DialogResult.Cancel)

@@ -1,4 +1,4 @@
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.Data.EvaluationDataManagement
 Imports Solrato.Framework
 Imports Solrato.S200.Evaluation.EvaluationManagement
@@ -10,8 +10,6 @@ Partial Friend Class PlotWindow
 
 
 #Region " Private/Protected Fields "
-
-    Private Property _valueGridControl As Syncfusion.Windows.Forms.Grid.GridControl
 #End Region ' Private/Protected Fields
 
 #Region " Properties "
@@ -158,7 +156,7 @@ Partial Friend Class PlotWindow
     Private WithEvents _fourParameterCb As System.Windows.Forms.CheckBox
     Private WithEvents _linearCurveFitCb As System.Windows.Forms.CheckBox
     Private WithEvents _turnOffCurveFitCb As System.Windows.Forms.CheckBox
-    Private WithEvents _verticalSplitter As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Private WithEvents _verticalSplitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Private WithEvents _cutOffListControl As CutOffListControl
 
 #End Region ' Properties

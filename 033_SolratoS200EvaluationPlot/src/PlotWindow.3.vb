@@ -11,7 +11,7 @@ Partial Friend Class PlotWindow
     ''' The Hashtable is untyped, so keys and values come back as Object and need a cast when
     ''' read.
     ''' </summary>
-    Dim _chartCurvesToSensorgramCurves As New Collections.Hashtable()
+    Dim _chartCurvesToSensorgramCurves As New System.Collections.Hashtable()
 
     'menu items
     Private _toolsMenu As New ContextMenu()
@@ -130,14 +130,7 @@ Partial Friend Class PlotWindow
     Private WithEvents _variableValuesItemPreviousNext As Solrato.S200.Evaluation.Shared.ItemPreviousNext
 
     'menu control
-    Private Property _settingsTabControl As System.Windows.Forms.TabControl
-    ''' <summary>
-    ''' These tab members are auto-properties rather than WithEvents fields, so no Handles
-    ''' clause can bind to their events.
-    ''' </summary>
-    Private Property _rankingCutOffTabPage As System.Windows.Forms.TabPage
-    Private Property _fitTabPage As System.Windows.Forms.TabPage
-    Private WithEvents _toolMenuButton As Solrato.S200.SharedModules.MenuButton
+    Private WithEvents _toolMenuButton As Solrato.X100.SharedModules.MenuButton
     Private WithEvents _itemPreviousNextPanel As System.Windows.Forms.Panel
     Private WithEvents _mainPanel As System.Windows.Forms.Panel
     Private WithEvents _valueGridControl As Syncfusion.Windows.Forms.Grid.GridControl

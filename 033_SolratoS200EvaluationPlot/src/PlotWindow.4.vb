@@ -5,11 +5,11 @@ Imports Solrato.Data.EvaluationDataManagement
 Imports Solrato.S200.Evaluation.Shared
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.ExceptionManagement
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports System.Math
 Imports System.ComponentModel
 Imports BchartLib
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports System.Collections.Generic
 Imports Syncfusion.Windows.Forms.Grid
 Imports Syncfusion.Windows.Forms
@@ -21,30 +21,7 @@ Imports Syncfusion.Windows.Forms
 Partial Friend Class PlotWindow
     Inherits MDIChildBaseForm
 
-    Private _curveNameSelectBox As ItemPreviousNextSelectBox = New ItemPreviousNextSelectBox(1, 0)
-    Private _cycleTypeSelectBox As ItemPreviousNextSelectBox = New ItemPreviousNextSelectBox(1, 0)
-    Private _variableValuesSelectBox As ItemPreviousNextSelectBox = New ItemPreviousNextSelectBox(1, 0)
-    Private WithEvents _tooltip As ToolTip = New ToolTip
-    Private _chartCurvesToSensorgramCurves As Hashtable = New Hashtable
-
-    Private _toolsMenu As ContextMenu = New ContextMenu
-    Private _colorByMenuItem As MenuItem = New MenuItem
-    Private _tableColumnsToolsMenuItem As MenuItem = New MenuItem
-    Private _sortMenuItem As MenuItem = New MenuItem
-    Private _mwAdjustmentToolsMenuItem As MenuItem = New MenuItem
-    Private _xAxisMWAdjustmentToolsMenuItem As MenuItem = New MenuItem
-    Private _yAxisMWAdjustmentToolsMenuItem As MenuItem = New MenuItem
-    Private _captureAdjustmentToolsMenuItem As MenuItem = New MenuItem
-    Private _xAxisCaptureAdjustmentToolsMenuItem As MenuItem = New MenuItem
-    Private _yAxisCaptureAdjustmentToolsMenuItem As MenuItem = New MenuItem
-    Private _editAnnotationsMenuItem As MenuItem = New MenuItem
-    Private _sensitivityMenuItem As MenuItem = New MenuItem   ' button in results toms menu
-    Private _selectedRowsTag As ArrayList = New ArrayList  'Remember the Bchart the curves which selected on the grids for redo later
-    Private _selectedVariablesValues As ArrayList = New ArrayList
-    Private _selectedCurves As ArrayList = New ArrayList
-    Private _selectedCycles As ArrayList = New ArrayList
-
-    Private _rankingLinesCursorTable As Dictionary(Of Integer, bcPointItem) = New Dictionary(Of Integer, bcPointItem)
+    ' The window's fields are declared once, in PlotWindow.3.vb.
 
     ''' -- <b>Description</b>
     ''' 		Constructor
@@ -65,6 +42,10 @@ Partial Friend Class PlotWindow
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()
+        ' Mono lays the anchored main panel out wider than the window, past the value grid: it fills the
+        ' window between the selection bar and the footer instead.
+        _mainPanel.Dock = DockStyle.Fill
+        _mainPanel.BringToFront()
 
         Try
             ' Setup event handlers
@@ -278,10 +259,10 @@ Partial Friend Class PlotWindow
             If _plotInstance.PlotSettings.SelectedCurveNames.Count > 0 Then
                 _curveNameSelectBox.SetSelection(_plotInstance.PlotSettings.SelectedCurveNames)
             Else
-                _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.RangeOfItemsSpecified)
+                _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
             End If
         Catch ex As Exception
-            _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.RangeOfItemsSpecified)
+            _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
         End Try
 
         'Cycle Type
@@ -306,11 +287,11 @@ Partial Friend Class PlotWindow
         If selectionList.Count > 0 Then
             _cycleTypeSelectBox.SetSelection(selectionList)
         Else
-            _cycleTypeSelectBox.SetSelection(ItemPreviousNextSelectType.RangeOfItemsSpecified)
+            _cycleTypeSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
         End If
 
         'Variable Values
-        If _plotInstance.PlotSettings.PlotType = PlotType.VariableValuesBound Then
+        If _plotInstance.PlotSettings.PlotType = PlotType.ReportPointVsVariable Then
             _variableValuesItemPreviousNext.Visible = True
             _variableValuesSelectBox.ClearColumns()
             _variableValuesSelectBox.ClearItems()

@@ -248,7 +248,7 @@ Partial Friend Class PlotWindow
 
                 ' A constant cut-off has no std-dev multiplier, so "NA" is shown for it as
                 ' well as for NaN.
-                If CurrentCutOff.CutOffMode = CutOffMode.Constant OrElse CurrentCutOff.NrOfStDev.Equals(Double.NaN) Then
+                If CurrentCutOff.CutOffMode = CutOffMode.Manual OrElse CurrentCutOff.NrOfStDev.Equals(Double.NaN) Then
                     _noStDevLabel.Text = "NA"
                 Else
                     _noStDevLabel.Text = CurrentCutOff.NrOfStDev.ToString(Me._numericalFormat)
@@ -673,17 +673,9 @@ Partial Friend Class PlotWindow
         _captureAdjustmentButton.Enabled = AllowCaptureAdj(_plotInstance.PlotSettings.YAxisReportPointName)
         _adjustmentForControlsButton.Enabled = AllowAFC()
 
-        _rankingCutOff = _plotInstance.PlotSettings.RankingCutOff
-        AddHandler _rankingCutOff.UpdatedRankingMode, AddressOf OnRankingCutOff_UpdatedRankingMode
-
         ' These handlers are attached before ConfigureAccordingToPlotType runs. The Checked
         ' assignments made there therefore raise CheckedChanged.
-        AddHandler _noneRadioButton.CheckedChanged, AddressOf OnNoneRadioButton_CheckedChanged
-        AddHandler _rankingRadioButton.CheckedChanged, AddressOf OnRankingRadioButton_CheckedChanged
-        AddHandler _cutOffRadioButton.CheckedChanged, AddressOf OnCutOffRadioButton_CheckedChanged
-        AddHandler _autoCutOffRadioButton.CheckedChanged, AddressOf OnAutoCutOffRadioButton_CheckedChanged
-        AddHandler _manualCutOffRadioButton.CheckedChanged, AddressOf OnManualCutOffRadioButton_CheckedChanged
-        AddHandler _cutOffControlSamplesComboBox.SelectedIndexChanged, AddressOf OnCutOffControlSamplesComboBox_SelectedIndexChanged
+        AddRankingCutOffHandlers()
 
 
         ' Outside fragment screens, defaults come from the control-sample series only when no
@@ -704,9 +696,30 @@ Partial Friend Class PlotWindow
         ConfigureAccordingToPlotType()
         SyncAdjustmentMenuItemCheckedStateWithDataModel()
 
+        ' The window is sized to the screen above; scaling it to the font (Mono's base font is wider
+        ' than the designer's) would widen it past the screen.
+        Me.AutoScale = False
         ' ShowDialog blocks until the window closes and returns its DialogResult.
         Return MyBase.ShowDialog(parentForm)
     End Function
+
+    ''' <summary>
+    ''' The ranking and cut-off controls' handlers: attached by DoModal, and by the first show of a QC plot's window,
+    ''' which is shown without DoModal.
+    ''' </summary>
+    Private Sub AddRankingCutOffHandlers()
+        _rankingCutOff = _plotInstance.PlotSettings.RankingCutOff
+        AddHandler _rankingCutOff.UpdatedRankingMode, AddressOf OnRankingCutOff_UpdatedRankingMode
+
+        ' These handlers are attached before ConfigureAccordingToPlotType runs. The Checked
+        ' assignments made there therefore raise CheckedChanged.
+        AddHandler _noneRadioButton.CheckedChanged, AddressOf OnNoneRadioButton_CheckedChanged
+        AddHandler _rankingRadioButton.CheckedChanged, AddressOf OnRankingRadioButton_CheckedChanged
+        AddHandler _cutOffRadioButton.CheckedChanged, AddressOf OnCutOffRadioButton_CheckedChanged
+        AddHandler _autoCutOffRadioButton.CheckedChanged, AddressOf OnAutoCutOffRadioButton_CheckedChanged
+        AddHandler _manualCutOffRadioButton.CheckedChanged, AddressOf OnManualCutOffRadioButton_CheckedChanged
+        AddHandler _cutOffControlSamplesComboBox.SelectedIndexChanged, AddressOf OnCutOffControlSamplesComboBox_SelectedIndexChanged
+    End Sub
 
     ''' <summary>
     ''' This rebuilds the curve name box from the curves available for the current X and Y

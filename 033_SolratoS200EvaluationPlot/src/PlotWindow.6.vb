@@ -11,9 +11,6 @@ Imports System.Drawing.Drawing2D
 Partial Friend Class PlotWindow
 	Inherits MDIChildBaseForm
 
-	Private _curveNameSelectBox As [Shared].ItemPreviousNextSelectBox
-	Private _cycleTypeSelectBox As [Shared].ItemPreviousNextSelectBox
-
 	Private Const _SLOPE_TEXT As String = "Slope"
 	Private Const _NUMERICAL_FORMAT_G4 As String = "G4"
 
@@ -24,10 +21,10 @@ Partial Friend Class PlotWindow
 			If _plotInstance.PlotSettings.SelectedCurveNames.Count > 0 Then
 				_curveNameSelectBox.SetSelection(_plotInstance.PlotSettings.SelectedCurveNames)
 			Else
-				_curveNameSelectBox.SetSelection([Shared].ItemPreviousNextSelectType.Previous)
+				_curveNameSelectBox.SetSelection([Shared].ItemPreviousNextSelectType.SelectPrevious)
 			End If
 		Catch ex As Exception
-			_curveNameSelectBox.SetSelection([Shared].ItemPreviousNextSelectType.Previous)
+			_curveNameSelectBox.SetSelection([Shared].ItemPreviousNextSelectType.SelectPrevious)
 		End Try
 
 		' Outside result mode the selection is read back from the select boxes into the
@@ -166,7 +163,7 @@ Partial Friend Class PlotWindow
 
 				' Sorting comes after every column has been filled, and the resize after the
 				' sort.
-				_valueGridWrapper.MultiColumnSort(True, _plotInstance.PlotSettings.SortedColumn, SharedModules.Grid.GridSortDirection.None)
+				_valueGridWrapper.MultiColumnSort(True, _plotInstance.PlotSettings.SortedColumn, System.ComponentModel.ListSortDirection.Ascending)
 
 				_valueGridWrapper.ResizeColumnsToFitContents(0, 0, .RowCount, .ColCount, True, False)
 
@@ -224,13 +221,13 @@ Partial Friend Class PlotWindow
 				Dim pointTag As String = pPoint.Tag
 				' get the corresponding curve
 				Dim curve As ResultPlotCurve = (From e In _plotInstance.PlotSettings.ResultPlotCurves
-											   Where e.Tag = pointTag).FirstOrDefault
+											   Where e.CurveId = pointTag).FirstOrDefault
 				' Cells stay empty for points that have no matching curve or no annotation
 				' with this display name.
 				If curve IsNot Nothing Then
 					' get the column annotation
 					Dim columnAnnotation As Annotation = (From e In curve.AnnotationMappings.Keys
-														  Where e.DisplayName = displayName).FirstOrDefault
+														  Where e.Value = displayName).FirstOrDefault
 					If columnAnnotation IsNot Nothing Then
 						' get and set the value
 						.Item(rowCount, columnIndex).CellValue = curve.AnnotationMappings(columnAnnotation).Value

@@ -2,7 +2,7 @@ Imports Solrato.Data
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.Data.EvaluationDataManagement
 Imports Solrato.S200.Evaluation.Shared
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports BchartLib
 Imports System.Globalization
 Imports System.Collections
@@ -70,8 +70,9 @@ Partial Friend Class PlotWindow
 
         End Select
         If pointCreated Then
-          ' Matches by reference (Is), so only point objects already in PlotPoints get a grid row.
-          Dim query = From p As PlotPoint In tempPlotPoints Where p Is point
+          ' The point made here is a new object: it is matched to the plot's point by its tag
+          ' (file, cycle and curve), so only points in PlotPoints get a grid row.
+          Dim query = From p As PlotPoint In tempPlotPoints Where p.Tag = point.Tag
           Dim firstOrDefault = query.Select(Function(p) p).FirstOrDefault()
           If Not firstOrDefault Is Nothing Then
             ' Row 0 is the header, so the point at list index 2 goes to row 3. If IndexOf returns
@@ -211,7 +212,7 @@ Partial Friend Class PlotWindow
       ' the label and have no unit.
       Dim xAxisCaption = New AxisCaption()
       If _plotInstance.PlotSettings.PlotType = PlotType.ReportPointVsVariable Then
-        If _plotInstance.PlotSettings.SortOrder = SortOrder.AsResultFile Then
+        If _plotInstance.PlotSettings.SortOrder = SortOrder.AsDefined Then
           Select Case _plotInstance.PlotSettings.XAxisVariableName.ToUpper()
             Case "CONC"
               xAxisCaption.Unit = defaultConUnit
@@ -283,7 +284,7 @@ Partial Friend Class PlotWindow
         BChart5.cTickSetLabelFormat(_bchart.lChart, 0, 1)
       End If
 
-      If _plotInstance.PlotSettings.XAxisLabelFormat = XAxisScaleEnum.Number Then
+      If _plotInstance.PlotSettings.XAxisLabelFormat = XAxisScaleEnum.DoubleLabel Then
         ' Set the default tick label type to number
         BChart5.cTickSetLabelFormat(_bchart.lChart, 0, 0)
       End If

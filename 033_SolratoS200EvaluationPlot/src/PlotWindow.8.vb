@@ -6,14 +6,14 @@ Imports System.Collections.Generic
 Imports Syncfusion.Windows.Forms.Grid
 
 Imports Solrato
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.ExceptionManagement
 Imports Solrato.Data.DataManagementBase
 Imports Solrato.Data.EvaluationDataManagement
 Imports Solrato.ReportControl
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.Evaluation.Shared
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Solrato.S200.SharedModules.ViewData
 Imports Solrato.S200.SharedModules.Utilities
 Imports Solrato.S200.SharedModules.FormatData
@@ -212,7 +212,7 @@ Partial Friend Class PlotWindow
       ' The query joins each cycle with its injections, so cycles without injections contribute
       ' nothing, even if they hold the report point.
       Dim resultRP = From c In _plotInstance.DataReader.Cycles, i In c.Injections, rp In c.Curves.AnyCurve.ReportPoints
-                     Where TypeOf rp Is ResultReportPointItem AndAlso DirectCast(rp, ResultReportPointItem).Name = reportPointName
+                     Where TypeOf rp Is ReportPointItem AndAlso DirectCast(rp, ReportPointItem).Name = reportPointName
                      Select rp
       If resultRP.FirstOrDefault() Is Nothing Then
         Return False
@@ -265,9 +265,9 @@ Partial Friend Class PlotWindow
                 Dim eStart As Single = Single.MaxValue
                 For Each injData As InjectionItem In rp.Curve.Cycle.Injections
                   If injData.Type = InjectionType.CaptureEnded Then
-                    eStart = Math.Min(eStart, injData.StartTime)
+                    eStart = System.Math.Min(eStart, injData.StartTime)
                   ElseIf injData.Type = InjectionType.CaptureStarted Then
-                    favStart = Math.Min(favStart, injData.StartTime)
+                    favStart = System.Math.Min(favStart, injData.StartTime)
                   End If
                 Next
                 If rp.Time >= favStart And rp.Time <= eStart And capture Then
@@ -355,6 +355,7 @@ Partial Friend Class PlotWindow
       ' The window is maximized only when it is first shown. A visible window keeps its current
       ' state.
       If Visible = False Then
+        If Not IsResultView Then AddRankingCutOffHandlers()
         parentForm.SetChildWindowState(Me, FormWindowState.Maximized)
       End If
 

@@ -8,7 +8,7 @@ Imports Solrato.Framework
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.Evaluation.Shared
 Imports Solrato.S200.SharedModules
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 
 Imports Syncfusion.Windows.Forms.Grid
 
@@ -181,7 +181,7 @@ Partial Friend Class PlotWindow
         Next
 
         '  Disable the Fit Tabs correctly
-        _fitTabPage.Enabled = _plotInstance.PlotSettings.SortOrder = SortOrder.None
+        _fitTabPage.Enabled = _plotInstance.PlotSettings.SortOrder = SortOrder.AsDefined
 
         ' Find out which menu item is marked as selected, and if any, mark that item as selected
         selectedText = PlotConfigSettings.GetDisplayName(_plotInstance.PlotSettings.ColorBy)
@@ -271,17 +271,17 @@ Partial Friend Class PlotWindow
 
             'save the sort order
             If selectedItem.Text = _TOOLS_MENU_SORT_AS_DEFINED Then
-                _plotInstance.PlotSettings.SortOrder = SortOrder.None
+                _plotInstance.PlotSettings.SortOrder = SortOrder.AsDefined
             ElseIf selectedItem.Text = _TOOLS_MENU_SORT_ASCENDING Then
                 _plotInstance.PlotSettings.SortOrder = SortOrder.Ascending
-                _valueGridWrapper.MultiColumnSort(False, GetColumnIndex("Y-Value"), GridSortDirection.Ascend)
+                _valueGridWrapper.MultiColumnSort(False, GetColumnIndex("Y-Value"), System.ComponentModel.ListSortDirection.Ascending)
                 ' The check box is set before the setting is updated, so that the box and the
                 ' stored fitting mode agree.
                 _turnOffCurveFitCb.Checked = True
                 UpdateCurveFittingSettingFromCheckBoxes(_CURVE_FITTING_OFF)
             ElseIf selectedItem.Text = _TOOLS_MENU_SORT_DESCENDING Then
                 _plotInstance.PlotSettings.SortOrder = SortOrder.Descending
-                _valueGridWrapper.MultiColumnSort(False, GetColumnIndex("Y-Value"), GridSortDirection.Descend)
+                _valueGridWrapper.MultiColumnSort(False, GetColumnIndex("Y-Value"), System.ComponentModel.ListSortDirection.Descending)
                 _turnOffCurveFitCb.Checked = True
                 UpdateCurveFittingSettingFromCheckBoxes(_CURVE_FITTING_OFF)
             End If
@@ -290,7 +290,7 @@ Partial Friend Class PlotWindow
             UpdateChart()
 
             ' Disable the Fit Tabs correctly
-            _fitTabPage.Enabled = _plotInstance.PlotSettings.SortOrder = SortOrder.None
+            _fitTabPage.Enabled = _plotInstance.PlotSettings.SortOrder = SortOrder.AsDefined
 
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
@@ -383,7 +383,7 @@ Partial Friend Class PlotWindow
                     ' Sorting moves rows, so the selection is saved by name rather than by row
                     ' index and restored after the sort and resize.
                     Dim selectedNames As StringCollection = StoreSelections()
-                    _valueGridWrapper.MultiColumnSort(False, myCol, GridSortDirection.NoSort)
+                    _valueGridWrapper.MultiColumnSort(False, myCol, System.ComponentModel.ListSortDirection.Ascending)
                     ' This stores the grid column index, which includes the row-header column.
                     ' TableColumnsToolsMenuItem_Click reads it back as a 1-based index into
                     ' ValueGridColumnListChecked.

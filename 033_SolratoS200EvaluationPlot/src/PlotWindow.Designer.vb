@@ -6,7 +6,7 @@ Imports AxBchartLib
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.Evaluation.Shared
 Imports Solrato.S200.SharedModules
-Imports Solrato.S200.SharedModules.Splitter
+Imports Solrato.X100.SharedModules.Splitter
 Imports Syncfusion.Drawing
 Imports Syncfusion.Windows.Forms.Grid
 
@@ -19,7 +19,7 @@ Partial Class PlotWindow
 	''' </summary>
 	<DebuggerStepThrough()> _
 	Private Sub InitializeComponent()
-		Dim resources As New ComponentModel.ComponentResourceManager(GetType(PlotWindow))
+		Dim resources As New System.ComponentModel.ComponentResourceManager(GetType(PlotWindow))
 		Dim GridBaseStyle1 As New GridBaseStyle()
 		Dim GridBaseStyle2 As New GridBaseStyle()
 		Dim GridBaseStyle3 As New GridBaseStyle()

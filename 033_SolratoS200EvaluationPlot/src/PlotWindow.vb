@@ -1,6 +1,6 @@
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.S200.Evaluation.Shared
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Solrato.S200.SharedModules
 Imports Syncfusion.Windows.Forms.Grid
 Imports System.ComponentModel
@@ -140,7 +140,7 @@ Partial Friend Class PlotWindow
     ''' </summary>
     Private WithEvents _bchart As AxBchartLib.AxBchart
     Private WithEvents _zoomLockCheckBox As System.Windows.Forms.CheckBox
-    Private WithEvents _horizontalSplitter As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Private WithEvents _horizontalSplitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Private WithEvents _bottomPanel As System.Windows.Forms.Panel
     Private WithEvents _settingsTabControl As System.Windows.Forms.TabControl
     Private WithEvents _reportPointAdjTabPage As System.Windows.Forms.TabPage

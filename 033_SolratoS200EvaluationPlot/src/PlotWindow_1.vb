@@ -1,6 +1,6 @@
 Imports Solrato.Windows.Forms.ReportControl
 Imports Solrato.S200.SharedModules
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports Solrato.S200.Evaluation.Shared
 Imports Syncfusion.Windows.Forms.Grid
 Imports Solrato.Data.EvaluationDataManagement
@@ -86,10 +86,10 @@ Partial Friend Class PlotWindow
         ' Both calls differ only in the last argument: False when raised from the Tools menu
         ' item, True from the toolbar button.
         If sender Is _xAxisMWAdjustmentToolsMenuItem Then
-            DoAdjustment(AdjustmentType.MW, Function(p As ReportPointAdjustment, q As String) p.TurnOffMWAdjustment(q), _
+            DoAdjustment(AdjustmentType.MWAdjustment, Function(p As ReportPointAdjustment, q As String) p.TurnOffMWAdjustment(q), _
                                          Function(p As ReportPointAdjustment, q As String) p.PerformMWAdjustment(q), False)
         Else
-            DoAdjustment(AdjustmentType.MW, Function(p As ReportPointAdjustment, q As String) p.TurnOffMWAdjustment(q), _
+            DoAdjustment(AdjustmentType.MWAdjustment, Function(p As ReportPointAdjustment, q As String) p.TurnOffMWAdjustment(q), _
                                          Function(p As ReportPointAdjustment, q As String) p.PerformMWAdjustment(q), True)
         End If
         ' The adjustment may have been turned on or off, so the menu check marks are read back
@@ -101,13 +101,45 @@ Partial Friend Class PlotWindow
     Private Sub OnCaptureAdjustmentButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _captureAdjustmentButton.Click
 
         If sender Is _xAxisCaptureAdjustmentToolsMenuItem Then
-            DoAdjustment(AdjustmentType.Capture, Function(p As ReportPointAdjustment, q As String) p.TurnOffCaptureAdjustment(q), _
+            DoAdjustment(AdjustmentType.CaptureAdjustment, Function(p As ReportPointAdjustment, q As String) p.TurnOffCaptureAdjustment(q), _
                                          Function(p As ReportPointAdjustment, q As String) p.PerformCaptureAdjustment(q), False)
         Else
-            DoAdjustment(AdjustmentType.Capture, Function(p As ReportPointAdjustment, q As String) p.TurnOffCaptureAdjustment(q), _
+            DoAdjustment(AdjustmentType.CaptureAdjustment, Function(p As ReportPointAdjustment, q As String) p.TurnOffCaptureAdjustment(q), _
                                          Function(p As ReportPointAdjustment, q As String) p.PerformCaptureAdjustment(q), True)
         End If
         SyncAdjustmentMenuItemCheckedStateWithDataModel()
+    End Sub
+
+    ''' <summary>
+    ''' Turns the adjustment of one axis off when it is active, else performs it. A change that
+    ''' went through resets ranking and cut off and redraws in the new numerical format.
+    ''' </summary>
+    Private Sub DoAdjustment(ByVal adjustmentType As AdjustmentType, _
+                             ByVal turnOff As Func(Of ReportPointAdjustment, String, Boolean), _
+                             ByVal perform As Func(Of ReportPointAdjustment, String, Boolean), ByVal yAxis As Boolean)
+        Dim adjustment As ReportPointAdjustment = If(yAxis, YAxisReportPointAdjustment, XAxisReportPointAdjustment)
+        Dim changed As Boolean
+        If adjustment.GetSpecificAdjustment(adjustmentType).IsActive Then
+            changed = turnOff(adjustment, RankingCutOff.AcceptQuestion)
+        Else
+            changed = perform(adjustment, RankingCutOff.AcceptQuestion)
+        End If
+        If changed Then UpdateAdjustmentInfo(GetNumericalFormat())
+    End Sub
+
+    ''' <summary>
+    ''' Checks the MW and capture adjustment menu items whose adjustment is active. An item with
+    ''' X/Y sub-items cannot be checked itself; its sub-items are.
+    ''' </summary>
+    Private Sub SyncAdjustmentMenuItemCheckedStateWithDataModel()
+        Dim yMW As Boolean = YAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.MWAdjustment).IsActive
+        Dim yCapture As Boolean = YAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.CaptureAdjustment).IsActive
+        _yAxisMWAdjustmentToolsMenuItem.Checked = yMW
+        _xAxisMWAdjustmentToolsMenuItem.Checked = XAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.MWAdjustment).IsActive
+        _yAxisCaptureAdjustmentToolsMenuItem.Checked = yCapture
+        _xAxisCaptureAdjustmentToolsMenuItem.Checked = XAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.CaptureAdjustment).IsActive
+        If _mwAdjustmentToolsMenuItem.MenuItems.Count = 0 Then _mwAdjustmentToolsMenuItem.Checked = yMW
+        If _captureAdjustmentToolsMenuItem.MenuItems.Count = 0 Then _captureAdjustmentToolsMenuItem.Checked = yCapture
     End Sub
 
     Private Sub UpdateAdjustmentInfo(ByVal numFormat As String)
@@ -125,18 +157,18 @@ Partial Friend Class PlotWindow
         _blankSubtractionPictureBox.Visible = _
             YAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.BlankSubtraction).IsActive
         _mwAdjustmentPictureBox.Visible = _
-            YAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.MW).IsActive
+            YAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.MWAdjustment).IsActive
         _captureAdjustmentPictureBox.Visible = _
-            YAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.Capture).IsActive
+            YAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.CaptureAdjustment).IsActive
         _afcAdjustmentPictureBox.Visible = _
-            YAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.AFC).IsActive
+            YAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.AFCAdjustment).IsActive
         _mfAdjustmentPictureBox.Visible = _
             YAxisReportPointAdjustment.GetSpecificAdjustment(AdjustmentType.MedianFiltering).IsActive
 
         ' The tab scrolls once the adjustment text grows past 155 pixels in height. The width
         ' is held at a minimum of 700.
         _reportPointAdjTabPage.AutoScrollMinSize = _
-            New Size(700, Math.Max(_adjustmentInfoLabel.Bottom, 155))
+            New Size(700, System.Math.Max(_adjustmentInfoLabel.Bottom, 155))
     End Sub
 
     Private Function GetNumericalFormat() As String
@@ -191,13 +223,13 @@ Partial Friend Class PlotWindow
                 ' Previous/Next always changes the selection, so the grids and chart are
                 ' always redrawn. ShowSelection redraws only when the selection differs from
                 ' the stored snapshot.
-                Case ItemPreviousNextClickType.Previous, ItemPreviousNextClickType.Next
+                Case ItemPreviousNextClickType.PreviousClick, ItemPreviousNextClickType.NextClick
 
                     Dim selectType As ItemPreviousNextSelectType
-                    If clickType = ItemPreviousNextClickType.Previous Then
-                        selectType = ItemPreviousNextSelectType.Previous
+                    If clickType = ItemPreviousNextClickType.PreviousClick Then
+                        selectType = ItemPreviousNextSelectType.SelectPrevious
                     Else
-                        selectType = ItemPreviousNextSelectType.Next
+                        selectType = ItemPreviousNextSelectType.SelectNext
                     End If
                     If caller Is _curveNamesItemPreviousNext Then
                         _curveNameSelectBox.SetSelection( _
@@ -218,7 +250,7 @@ Partial Friend Class PlotWindow
                     End If
                     UpdateGridsAndChart()
 
-                Case ItemPreviousNextClickType.ShowSelection
+                Case ItemPreviousNextClickType.DropDownClick
 
                     If caller Is _curveNamesItemPreviousNext Then
 
@@ -361,7 +393,7 @@ Partial Friend Class PlotWindow
             Dim rowHeight As Integer = e.GetColumnVariableProperty(variableName, VariableProperties.Height)
             ' The grid is cut into metafiles that fit the report column's width and height.
             ' Each metafile becomes its own table row.
-            Dim metafiles As ArrayList = GridWrapper.CreateMetafiles(gridControl, columnWidth, rowHeight)
+            Dim metafiles As ArrayList = New GridWrapper(gridControl).CreateMetafiles(columnWidth, rowHeight)
             For Each metafile As System.Drawing.Imaging.Metafile In metafiles
                 e.TableRows.AddTableRow.SetColumnVariable(variableName, metafile)
             Next
@@ -434,7 +466,7 @@ Partial Friend Class PlotWindow
                 If .EvaluationPlotType = EvaluationPlotType.BindingLevelScreen Then
                     lBStat = .PlotSettings.RankingCutOff.CurveNameAndCutOffs.ToDictionary(Function(p) p.Key, _
                     New Func(Of KeyValuePair(Of String, CutOff), BindingStatistics)(Function(q) _
-                        .CreateBindingStatistic(q.Value)))
+                        .CalculateBindingStatistics(q.Key)))
                 End If
                 Dim controlGrid As GridControl = Export.PresentCutOffAndRankingInGrid( _
                                                     .PlotSettings.RankingCutOff.RankingMode, .PlotSettings.RankingCutOff, _

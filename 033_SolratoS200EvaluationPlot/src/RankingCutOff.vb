@@ -228,7 +228,7 @@ Public Class RankingCutOff
         For Each item As ReportPointItem In _dataReader.GetReportPoints(sel)
             Dim reportpointKeyword As KeywordItem = Nothing
             Dim controlSampleID As String = ""
-            reportpointKeyword = item.Curve.GetKeyword(KeywordType.UserControlSampleIDString)
+            reportpointKeyword = item.Curve.GetKeyword(KeywordType.SampleName)
             If Not reportpointKeyword Is Nothing Then
                 controlSampleID = reportpointKeyword.Value
                 ' Curves without a control sample ID keyword, or with an empty ID, are left

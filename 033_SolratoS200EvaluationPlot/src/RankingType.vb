@@ -5,4 +5,5 @@ Friend Enum RankingType
     One = 0
     Two = 1
     None = 2
+    CutOff = 3
 End Enum

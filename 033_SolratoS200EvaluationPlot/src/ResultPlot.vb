@@ -7,7 +7,7 @@ Imports Solrato.Data.EvaluationDataManagement
 Imports Solrato.S200.Evaluation.Shared
 Imports Solrato.S200.Evaluation.EvaluationManagement
 Imports Solrato.ConfigurationManagement
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports BchartLib
 
 

@@ -110,18 +110,18 @@ Friend Class SensitivityDialog
         While enumerator.MoveNext
             ' A difference under 1e-6 counts as equal, so small floating-point round-off in
             ' stored values still matches exactly.
-            If (Math.Abs(CType(enumerator.Current, Double) - currentTriggerLevel) < 0.000001) Then
+            If (System.Math.Abs(CType(enumerator.Current, Double) - currentTriggerLevel) < 0.000001) Then
                 'This is an exact match
                 currentTrackBar.Value = index
                 foundExactMatch = True
                 Exit While
             Else
                 'Not an exact match, keep track of the smallest difference
-                If Math.Abs(CType(enumerator.Current, Single) - currentTriggerLevel) < smallestDiffSoFar Then
+                If System.Math.Abs(CType(enumerator.Current, Single) - currentTriggerLevel) < smallestDiffSoFar Then
                     ' With allowed values 0.5, 1.0, 2.0 and a stored 1.3, the differences are
                     ' 0.8, 0.3 and 0.7, so index 1 is chosen. On a tie the strict less-than
                     ' keeps the earlier index.
-                    smallestDiffSoFar = Math.Abs(CType(enumerator.Current, Double) - currentTriggerLevel)
+                    smallestDiffSoFar = System.Math.Abs(CType(enumerator.Current, Double) - currentTriggerLevel)
                     smallestDiffIndex = index
                 End If
             End If
@@ -176,9 +176,9 @@ Friend Class SensitivityDialog
             ' The slope bar is disabled only in read-only mode, so this picks the read-only
             ' help topic.
             If _slopeTrackBar.Enabled Then
-                ShowHelpTopic(ParentForm, HelpTopic.BindingLevelScreenSensitivity)
+                Plot.ShowHelpTopic(ParentForm, HelpTopic.BindingLevelScreenSensitivity)
             Else
-                ShowHelpTopic(ParentForm, HelpTopic.BindingLevelScreenSensitivityReadOnly)
+                Plot.ShowHelpTopic(ParentForm, HelpTopic.BindingLevelScreenSensitivityReadOnly)
             End If
         Catch ex As Exception
             ' Display exception message

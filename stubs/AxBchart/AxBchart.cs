@@ -87,6 +87,7 @@ namespace AxBchartLib
 		short mousePointer, axisId;
 		int dragCursor;
 		Point? zoomFrom;
+		Point rightDown;
 		Point zoomTo;
 		static readonly System.Collections.Concurrent.ConcurrentQueue<int> finalized = new System.Collections.Concurrent.ConcurrentQueue<int>();
 
@@ -333,6 +334,7 @@ namespace AxBchartLib
 			base.OnMouseDown(e);
 			Focus();
 			events.MouseDown(Button(e.Button), Shift, e.X, e.Y);
+			if (e.Button == MouseButtons.Right) rightDown = e.Location;
 			if (e.Button != MouseButtons.Left) return;
 			dragCursor = cPt2Cursor(chart, e.X, e.Y);
 			if (dragCursor <= 0 && AutoZoom) zoomTo = (zoomFrom = e.Location).Value;
@@ -366,7 +368,10 @@ namespace AxBchartLib
 				Invalidate();
 				if (AutoZoom && r.Width >= 5 && r.Height >= 5) ZoomTo(r);
 			}
-			if (e.Button == MouseButtons.Right && popup) ShowMenu(e.Location);
+			// A right click (no drag) also opens it when the handlers allow it again, as charts that turn it off on
+			// every right press do once the press made no selection.
+			bool click = Math.Abs(e.X - rightDown.X) < 5 && Math.Abs(e.Y - rightDown.Y) < 5;
+			if (e.Button == MouseButtons.Right && (popup || (click && AllowPopupMenu))) ShowMenu(e.Location);
 		}
 
 		protected override void OnMouseDoubleClick(MouseEventArgs e) { base.OnMouseDoubleClick(e); events.MouseDblClk(Button(e.Button), Shift, e.X, e.Y); }

@@ -103,6 +103,9 @@ namespace BchartLib {
 
     public enum bcLabelVisible { bcHide = 0 }
 
+    /// <summary>False and true of the items' Integer flags (Visible).</summary>
+    public enum BC_CONST { BC_CONST_FALSE = 0, BC_CONST_TRUE = -1 }
+
     /// <summary>Line style and width values passed to cCrvExprCreate.</summary>
     public enum RefType { RTYPE_INDEX = 0 }
     public enum XUnitType { XUT_SEK = 1 }

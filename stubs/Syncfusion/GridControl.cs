@@ -559,6 +559,8 @@ namespace Syncfusion.Windows.Forms.Grid
                 else if (style.CellType == "ComboBox" && e.X > RangeInfoToRectangle(GridRangeInfo.Cell(row, col)).Right - 16)
                     CurrentCell.BeginEdit();
             }
+            else if (row <= Rows.HeaderCount && col > Cols.HeaderCount && style.CellType == "ComboBox" && style.Enabled && e.X > RangeInfoToRectangle(GridRangeInfo.Cell(row, col)).Right - 16 && CurrentCell.MoveTo(row, col))
+                CurrentCell.BeginEdit();  // a combo box in a column header (a unit choice) opens the same way
             if (e.Button == MouseButtons.Left && SortBehavior == GridSortBehavior.SingleClick && row <= Rows.HeaderCount && col > Cols.HeaderCount) SortColumn(col);
         }
 
