@@ -94,6 +94,15 @@ Public Class MDIChildBaseForm
 		MyBase.Show()
 	End Sub
 
+	''' <summary>
+	''' Item windows are closed while the main UI has them disabled (files appended, method applied);
+	''' Mono ignores Close on a disabled form, so the window is enabled first.
+	''' </summary>
+	Public Shadows Sub Close()
+		Enabled = True
+		MyBase.Close()
+	End Sub
+
 	'derived class is expected to override this method for returning the Evaluation Item Name
 	Overridable ReadOnly Property EvaluationItemName() As String
 		Get

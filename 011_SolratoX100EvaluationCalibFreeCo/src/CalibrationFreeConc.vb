@@ -116,14 +116,14 @@ Public Class CalibrationFreeConc
         ' An Init failure cancels the create. Its message is shown only when Init supplied one.
         If Not (_resultCurveSet.Init(includeBlankSubtractedData, _dataReader, message)) Then
             If Not (message = "") Then
-                Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                [Shared].Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             End If
             cancel = True
             Return
         End If
 
         If Not (message = "") Then
-            Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+            [Shared].Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         End If
 
         _wizard = New WizardForm
@@ -174,7 +174,7 @@ Public Class CalibrationFreeConc
         Dim blankIncluded As Boolean = referenceSubtractedData
         If Not _curveSet.Init(blankIncluded, _dataReader, message) Then
             If Not (message = "") Then
-                Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+                [Shared].Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             End If
             ' Returns True only when the wizard ends with OK. Every failure and every cancel
             ' returns False.
@@ -183,7 +183,7 @@ Public Class CalibrationFreeConc
         End If
 
         If Not (message = "") Then
-            Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+            [Shared].Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         End If
 
         _wizard = New WizardForm
@@ -653,13 +653,13 @@ Public Class CalibrationFreeConc
 
         'Initialize the curveSet with the new data and settings
         If Not CurveSet.Init(useReferenceSubtractedData, _dataReader, message) Then
-            Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+            [Shared].Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             Return False
         End If
 
         ' Init can succeed and still return a message, which is shown as information.
         If Not (message = "") Then
-            Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+            [Shared].Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
         End If
 
         Return True
@@ -746,7 +746,7 @@ Public Class CalibrationFreeConc
             _currentModelName = modelName
             _currentModel = CreateModelFromDisplayName(_currentModelName)
             If Not _currentModel.AddCurveSet(CurveSet, errorText) Then
-                Util.EvalMessageBox(errorText, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                [Shared].Util.EvalMessageBox(errorText, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         End If
     End Sub
@@ -779,7 +779,7 @@ Public Class CalibrationFreeConc
         Color.Tomato, Color.BlueViolet, Color.Firebrick, Color.Violet, Color.Chocolate, Color.MediumOrchid, Color.Maroon, Color.CornflowerBlue, Color.MediumVioletRed,
         Color.YellowGreen}
         Dim intIndex As Integer
-        Math.DivRem(index, colors.Length, intIndex)
+        System.Math.DivRem(index, colors.Length, intIndex)
         Return colors(intIndex)
     End Function
 

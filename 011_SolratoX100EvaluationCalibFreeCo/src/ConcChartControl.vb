@@ -1,6 +1,6 @@
 Imports Solrato.ExceptionManagement
 Imports Solrato.Data.DataManagementBase
-Imports Solrato.X100.SharedModules.BChart5
+Imports Solrato.Data.DataManagementBase.BChart5
 Imports Solrato.X100.Evaluation.Shared.BChart5Util
 Imports BchartLib
 Imports AxBchartLib

@@ -301,7 +301,7 @@ Public Class ConcCurveItem
         If hostText = "" Then Return
         si = curve.Cycle.Injections.Item(hostText)
         ds = New SampleInjectionItem(si, curve)
-        If ds.Status = EnumsAndHelp.CurveStatus.Valid Then
+        If ds.Status = EnumsAndHelp.CurveStatus.Ok Then
             _sampleInjections.Add(ds)
         Else
             _status = ds.Status
@@ -428,7 +428,7 @@ Public Class ConcCurveItem
         Try
             linear.Fit(xValues, yValues)
         Catch ex As SolratoMathException
-            If ex.Type = SolratoMathExceptionType.NoSignificantData Then
+            If ex.Type = SolratoMathExceptionType.BadInData Then
                 Return False
             Else
                 Throw
@@ -691,7 +691,7 @@ Public Class ConcCurveItem
             CurveMathUtil.ZapXRange(xArray, yArray, removeAll, fromX, toX)
             _bDataCurve.SetArrays(xArray, yArray)
         Catch ex As SolratoMathException
-            If ex.Type = SolratoMathExceptionType.NoDataInTableAfterCut Then
+            If ex.Type = SolratoMathExceptionType.NoPointsLeftInCurve Then
                 _bDataCurve.Clear()
             Else
                 Throw
@@ -777,7 +777,7 @@ Public Class ConcCurveItem
     ''' y values come from the model fit for CurveIndex. If there is no fit, or CurveIndex is
     ''' -1, the rate is NaN.
     ''' </summary>
-    Friend Sub CalculateFinalInitalRate(ByVal fit As ModelBase)
+    Friend Sub CalculateFinalInitalRate(ByVal fit As Math.ModelFit.ModelBase)
         Dim xArray() As Double = Nothing
         Dim yArray() As Double = Nothing
 

@@ -100,7 +100,7 @@ Public Class CurveSetItem
     Friend Shared Function ReferenceSubtractedDataExist(ByVal dataReader As DataReader) As Boolean
 
         Dim dataSelection As New DataSelection()
-        dataSelection.AddCycleASP(CycleASP.Injection)
+        dataSelection.AddCycleASP(CycleASP.Sample)
         dataSelection.AddCurveType(CurveType.Reference_Subtracted)
         Return dataReader.GetCurves(dataSelection).Count > 0
     End Function
@@ -639,11 +639,11 @@ Public Class CurveSetItem
 
         'get all curves
         Dim dataSelection As New DataSelection
-        dataSelection.AddCycleASP(CycleASP.Injection)
+        dataSelection.AddCycleASP(CycleASP.Sample)
         If referenceSubtracted Then
             dataSelection.AddCurveType(CurveType.Reference_Subtracted)
         Else
-            dataSelection.AddCurveType(CurveType.Absolute)
+            dataSelection.AddCurveType(CurveType.Active)
         End If
 
         ' If the requested curve type has no data, the other type is used, and the ByRef flag
@@ -655,7 +655,7 @@ Public Class CurveSetItem
             If referenceSubtracted Then
                 dataSelection.AddCurveType(CurveType.Reference_Subtracted)
             Else
-                dataSelection.AddCurveType(CurveType.Absolute)
+                dataSelection.AddCurveType(CurveType.Active)
             End If
 
         End If
@@ -1079,7 +1079,7 @@ Public Class CurveSetItem
             ' Returns -1 when there are no series.
             Dim max As Integer = -1
             For Each series As SampleSeriesItem In _sampleSeries
-                max = Math.Max(max, series.MaxNoInjections)
+                max = System.Math.Max(max, series.MaxNoInjections)
             Next
             Return max
         End Get

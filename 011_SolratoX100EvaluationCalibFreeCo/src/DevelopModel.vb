@@ -549,17 +549,17 @@ Public Class TemplateParameterItem
     ''' the same values.
     ''' </summary>
     Friend Sub Save(ByRef section As XmlSection)
-        section.AddChildNode(_NODE_NAME, _name)
-        section.AddChildNode(_NODE_FIT, _fit.ToString())
+        section.AddChildNode(_NODE_NAME, _name, XmlSectionValueNodeType.Text)
+        section.AddChildNode(_NODE_FIT, _fit.ToString(), XmlSectionValueNodeType.Text)
         section.AddChildNode(_NODE_POSITIVE, _positive)
-        section.AddChildNode(_NODE_START_VALUE, _startValueExpression)
-        section.AddChildNode(_NODE_ATTACH_TO, _mapTo.ToString())
-        section.AddChildNode(_NODE_FORMAT, _format.ToString())
-        section.AddChildNode(_NODE_UNIT, _unit)
-        section.AddChildNode(_NODE_DESCRIPTION, _description)
+        section.AddChildNode(_NODE_START_VALUE, _startValueExpression, XmlSectionValueNodeType.Text)
+        section.AddChildNode(_NODE_ATTACH_TO, _mapTo.ToString(), XmlSectionValueNodeType.Text)
+        section.AddChildNode(_NODE_FORMAT, _format.ToString(), XmlSectionValueNodeType.Text)
+        section.AddChildNode(_NODE_UNIT, _unit, XmlSectionValueNodeType.Text)
+        section.AddChildNode(_NODE_DESCRIPTION, _description, XmlSectionValueNodeType.Text)
         ' Injection is always written explicitly, so reloading a saved item never falls into
         ' the name-based default.
-        section.AddChildNode(_NODE_INJECTION, _injection.ToString())
+        section.AddChildNode(_NODE_INJECTION, _injection.ToString(), XmlSectionValueNodeType.Text)
 
         ' FitOptions is written even when empty, and the reader then finds no options.
         Dim fitOptionsRoot As New XmlSection("<FitOptions></FitOptions>")
@@ -568,8 +568,8 @@ Public Class TemplateParameterItem
             Dim fitOption As XmlSection
             For i As Integer = 0 To FitOptions.Count - 1
                 fitOption = New XmlSection("<FitOption></FitOption>")
-                fitOption.AddChildNode(_NODE_FIT, FitOptions.GetFitOption(i).ToString())
-                fitOption.AddChildNode(_NODE_START_VALUE, FitOptions.GetStartValue(i))
+                fitOption.AddChildNode(_NODE_FIT, FitOptions.GetFitOption(i).ToString(), XmlSectionValueNodeType.Text)
+                fitOption.AddChildNode(_NODE_START_VALUE, FitOptions.GetStartValue(i), XmlSectionValueNodeType.Text)
                 fitOptionsRoot.AddChildSection(fitOption)
             Next
         End If

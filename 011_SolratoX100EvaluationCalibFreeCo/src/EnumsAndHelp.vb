@@ -3,6 +3,8 @@ Public Module EnumsAndHelp
         SelectCurves
         ExpandedCurves
         ConcentrationResult
+        ' The grid's name for the select-curves step (include/exclude menu, preliminary rates).
+        BaselineDrift = SelectCurves
     End Enum
 
     Friend Enum CutSelectionType
@@ -82,6 +84,7 @@ Public Module EnumsAndHelp
         Always      'present in injection and dissociation phase
         OnlyAss     'present only during injection
         OnlyDiss    'present out injection
+        Never       'cartridge parameters (KS, MOLWT, ...) read without an Injection value
     End Enum
 
     ''' Fit result status.

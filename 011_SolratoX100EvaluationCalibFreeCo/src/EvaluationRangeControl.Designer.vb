@@ -16,7 +16,7 @@ Partial Class EvaluationRangeControl
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
     Friend WithEvents _lowerPanel As System.Windows.Forms.Panel
-    Friend WithEvents _chart As SolratoX100Common.ConcChartControl
+    Friend WithEvents _chart As ConcChartControl
     Friend WithEvents _viewSampleSeriesGroupBox As System.Windows.Forms.GroupBox
     Friend WithEvents _allSamplesRadioButton As System.Windows.Forms.RadioButton
     Friend WithEvents _singleSampleSeriesRadioButton As System.Windows.Forms.RadioButton
@@ -24,13 +24,13 @@ Partial Class EvaluationRangeControl
     Friend WithEvents _undoBtn As System.Windows.Forms.Button
     Friend WithEvents _removeSelectionBtn As System.Windows.Forms.Button
     Friend WithEvents _upperPanel As System.Windows.Forms.Panel
-    Friend WithEvents _seriesSelectBox As SolratoX100Common.SeriesSelectBox
+    Friend WithEvents _seriesSelectBox As SeriesSelectBox
     Friend WithEvents _cutRangesGroupBox As System.Windows.Forms.GroupBox
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me._lowerPanel = New System.Windows.Forms.Panel
-        Me._chart = New SolratoX100Common.ConcChartControl
+        Me._chart = New ConcChartControl
         Me._viewSampleSeriesGroupBox = New System.Windows.Forms.GroupBox
-        Me._seriesSelectBox = New SolratoX100Common.SeriesSelectBox
+        Me._seriesSelectBox = New SeriesSelectBox
         Me._allSamplesRadioButton = New System.Windows.Forms.RadioButton
         Me._singleSampleSeriesRadioButton = New System.Windows.Forms.RadioButton
         Me._buttonPanel = New System.Windows.Forms.Panel

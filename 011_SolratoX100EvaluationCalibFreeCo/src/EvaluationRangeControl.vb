@@ -221,12 +221,12 @@ Public Class EvaluationRangeControl
                         ' The 0.2 tolerance treats starts within 0.2 of the first included series
                         ' as equal. For example, 10.0 and 10.15 match, but 10.0 and 10.3 clear
                         ' equalRange, end the scan, and no shared fit lines are drawn.
-                        If Math.Abs(fitStartAdjusted - series.FitStartAdjusted) > 0.2 Then equalRange = False : Exit For
+                        If System.Math.Abs(fitStartAdjusted - series.FitStartAdjusted) > 0.2 Then equalRange = False : Exit For
                     End If
                     If Double.IsNaN(fitStopAdjusted) Then
                         fitStopAdjusted = series.FitStopAdjusted
                     Else
-                        If Math.Abs(fitStopAdjusted - series.FitStopAdjusted) > 0.2 Then equalRange = False : Exit For
+                        If System.Math.Abs(fitStopAdjusted - series.FitStopAdjusted) > 0.2 Then equalRange = False : Exit For
                     End If
                 End If
             Next

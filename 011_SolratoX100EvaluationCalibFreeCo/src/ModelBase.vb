@@ -429,13 +429,13 @@ Public MustInherit Class ModelBase
   Private Shared Function StringToModelType(ByVal str As String) As ModelType
     Select Case str
       Case "1"
-        Return ModelType.Linear
+        Return ModelType.Expression
       Case "2"
-        Return ModelType.Exp
+        Return ModelType.DLL
       Case "3"
-        Return ModelType.Log
+        Return ModelType.ODE
       Case "4"
-        Return ModelType.UserDefined
+        Return ModelType.RIODE
       Case Else
         Return CType([Enum].Parse(GetType(ModelType), str), ModelType)
     End Select
@@ -469,12 +469,12 @@ Public Class ModelCreatorCollection
 
   Private Sub ReadPreDefinedModels()
     Dim location As String = Me.GetType.Assembly.Location
-    location = location.Substring(0, location.LastIndexOf("\"))
-    Dim directoryInfo As New IO.DirectoryInfo(location)
+    location = System.IO.Path.GetDirectoryName(location)
+    Dim directoryInfo As New System.IO.DirectoryInfo(location)
     If directoryInfo.Exists Then
       ' Only libraries next to this assembly whose names start with this prefix and end in
       ' ".dll" are scanned.
-      For Each fileInfo As IO.FileInfo In directoryInfo.GetFiles("Solrato.X100.Evaluation.CalibFreeConcAnalysis.Models*")
+      For Each fileInfo As System.IO.FileInfo In directoryInfo.GetFiles("Solrato.X100.Evaluation.CalibFreeConcAnalysis.Models*")
         If fileInfo.Name.EndsWith(".dll") Then
           ' Any exception stops the scan of this file without a message. Models already added
           ' from it remain in the list.

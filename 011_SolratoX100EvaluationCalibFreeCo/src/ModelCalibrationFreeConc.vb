@@ -35,7 +35,7 @@ Public MustInherit Class ModelCalibrationFreeConc
 
 #Region "Constructors"
 	Protected Sub New()
-		Me._modelType = Math.ModelType.RIODEModel
+		Me._modelType = Math.ModelType.RIODE
 		Me._baseExpression = ""
 		Me._expParametersTemplate = New TemplateParameterListItem
 	End Sub
@@ -114,11 +114,11 @@ Public MustInherit Class ModelCalibrationFreeConc
 			sampleSeries = Me._curveSet.GetSeries(seriesIndex)
 
 			Select Case Me._modelType
-				Case Math.ModelType.ExpressionModel
+				Case Math.ModelType.Expression
 					fitModel = New Math.ModelFit.Expression(Me.Model, Me._variable)
-				Case Math.ModelType.ODEModel
+				Case Math.ModelType.ODE
 					fitModel = New Math.ModelFit.ODE(Me.Model, Me._variable)
-				Case Math.ModelType.RIODEModel
+				Case Math.ModelType.RIODE
 					fitModel = New Math.ModelFit.RIODE(Me.Model)
 				Case Else
 					fitModel = Nothing
@@ -182,10 +182,10 @@ Public MustInherit Class ModelCalibrationFreeConc
 						fitModel.BeginFit()
 					Catch ex As Math.SolratoMathException
 						Select Case ex.Type
-							Case Math.SolratoMathExceptionType.TOO_MANY_PARAMETERS
+							Case Math.SolratoMathExceptionType.TooManyParameters
 								message = My.Resources.MESSAGE_TOO_MANY_PARAMETERS & " " & (64).ToString() & "."
 								Return False
-							Case Math.SolratoMathExceptionType.LEVM_TOO_MANY_PARAMETERS
+							Case Math.SolratoMathExceptionType.TooManyCurves
 								message = My.Resources.MESSAGE_TOO_MANY_PARAMETERS
 								Return False
 							Case Else
@@ -281,7 +281,7 @@ Public MustInherit Class ModelCalibrationFreeConc
 							Threading.Thread.Sleep(100)
 						Loop
 					Catch ex As Math.SolratoMathException
-						If ex.Type = Math.SolratoMathExceptionType.LEVM_FLOATING_POINT_ERROR Then
+						If ex.Type = Math.SolratoMathExceptionType.FloatingPointException Then
 							message = My.Resources.MESSAGE_FLOATING_POINT_ERROR
 							Me._fitStatus = EnumsAndHelp.FitResultStatus.Aborted
 						End If
@@ -470,11 +470,11 @@ Public MustInherit Class ModelCalibrationFreeConc
 		Dim i As Integer
 		For i = 0 To fit.NoCurves - 1
 			Select Case Me._modelType
-				Case Math.ModelType.ExpressionModel
+				Case Math.ModelType.Expression
 					chart.CreateExpressionCurve("", fit.BChart5Expression(i), fit.GetCurveStartTime(i), fit.GetCurveEndTime(i), Color.Black)
-				Case Math.ModelType.ODEModel
+				Case Math.ModelType.ODE
 					chart.CreateODECurve(fit.BChart5Expression(i), CType(fit, Math.ModelFit.ODE).BChart5ParameterList(i), fit.GetCurveStartTime(i), fit.GetCurveEndTime(i), Color.Black)
-				Case Math.ModelType.RIODEModel
+				Case Math.ModelType.RIODE
 					chart.CreateRIODECurve("", fit.BChart5Expression(i), fit.GetCurveStartTime(i), fit.GetCurveEndTime(i), Color.Black, False)
 			End Select
 		Next
@@ -533,7 +533,7 @@ Public MustInherit Class ModelCalibrationFreeConc
 						tooltiptext = curveItem.ToolTip
 
 						Select Case Me._modelType
-							Case Math.ModelType.ExpressionModel
+							Case Math.ModelType.Expression
 								chartexpression = New StringBuilder(Me._model)
 								chartexpression.Append("|")
 								chartexpression.Append(Me._variable)
@@ -555,11 +555,11 @@ Public MustInherit Class ModelCalibrationFreeConc
 								fitControl.Chart.CreateExpressionCurve(My.Resources.TOOLTIP_FITTED & " " & tooltiptext, chartexpression.ToString(), startX, stopX, Color.Black)
 								fittedY = Math.CurveMathUtil.CurveCalculateExpression(Me._model, chartExpressionJustVariables.ToString(), x)
 
-							Case Math.ModelType.RIODEModel
+							Case Math.ModelType.RIODE
 								tempRIODEexpression = Me.GetRIODEExpression(seriesIndex, curveItem.CycleNumber.ToString())
 								fitControl.Chart.CreateRIODECurve(My.Resources.TOOLTIP_FITTED & " " & tooltiptext, tempRIODEexpression, startX, stopX, Color.Black)
 								fittedY = Math.CurveMathUtil.CurveCalculateRIODE(tempRIODEexpression, x)
-							Case Math.ModelType.ODEModel
+							Case Math.ModelType.ODE
 								chartexpression = New StringBuilder(Me._model)
 								chartexpression.Append("|")
 								chartexpression.Append(Me._variable)
@@ -618,7 +618,7 @@ Public MustInherit Class ModelCalibrationFreeConc
 		Dim curveItem As ConcCurveItem
 		Dim sampleSeries As SampleSeriesItem
 		Dim injectionNumber As Integer
-		If _modelType = Math.ModelType.RIODEModel Then
+		If _modelType = Math.ModelType.RIODE Then
 			Me.GenerateRIODEExpression()
 		End If
 

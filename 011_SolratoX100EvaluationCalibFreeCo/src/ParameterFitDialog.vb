@@ -38,7 +38,7 @@ Friend Class ParameterFitDialog
         _parametersTemplateDefault = parametersTemplateDefault
 
         Me.Text = "Parameter Settings"
-        Me.StartPosition = Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterParent
 
         InitGrid()
         UpdateGrid()
@@ -131,7 +131,7 @@ Friend Class ParameterFitDialog
                         .Item(rowIndex, _COL_FIT).Text = parameter.FitAsString
                         .Item(rowIndex, _COL_FIT).ReadOnly = True
                     Else
-                        Dim cboList As New Collections.Specialized.StringCollection
+                        Dim cboList As New System.Collections.Specialized.StringCollection
                         For Each fit As ParameterFit In parameter.FitOptions.GetFitOptions()
                             cboList.Add(ParameterFitTranslation.FitToString(fit))
                         Next

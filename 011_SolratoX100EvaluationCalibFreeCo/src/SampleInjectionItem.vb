@@ -36,8 +36,8 @@ Friend Class SampleInjectionItem
             ' Each time is shifted by the curve's correction at that instant and rounded to
             ' one decimal, e.g. 12.34 + 0.5 = 12.84 gives 12.8. The dissociation end below is
             ' not rounded.
-            _startTime = Math.Round(CType(injection.StartTime + CSng(curve.TimeCorrectionDeltaTime(injection.StartTime)), Double), 1)
-            _stopTime = Math.Round(CType(injection.StopTime + CSng(curve.TimeCorrectionDeltaTime(injection.StopTime)), Double), 1)
+            _startTime = System.Math.Round(CType(injection.StartTime + CSng(curve.TimeCorrectionDeltaTime(injection.StartTime)), Double), 1)
+            _stopTime = System.Math.Round(CType(injection.StopTime + CSng(curve.TimeCorrectionDeltaTime(injection.StopTime)), Double), 1)
             _dissociationValid = injection.IsDissociationEndTimeValid
             If _dissociationValid Then
                 _dissociationEndTime = injection.DissociationEndTime + CSng(curve.TimeCorrectionDeltaTime(injection.DissociationEndTime))
@@ -45,7 +45,7 @@ Friend Class SampleInjectionItem
                 ' NaN marks a missing end. A shift in xTransform leaves it NaN.
                 _dissociationEndTime = Double.NaN
             End If
-            Dim blankkw As KeywordItem = curve.GetKeyword(Global.Solrato.Data.EvaluationDataManagement.KeywordType.HideCurveComment, injection.Name)
+            Dim blankkw As KeywordItem = curve.GetKeyword(Global.Solrato.Data.EvaluationDataManagement.KeywordType.SampleConc, injection.Name)
             Me._blank = False
             Dim blankmarked As Boolean = False
             ' A key containing _BLANK, in any case, whose value starts with Y marks the

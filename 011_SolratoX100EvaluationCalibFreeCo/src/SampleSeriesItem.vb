@@ -17,7 +17,7 @@ Public Class SampleSeriesItem
     Private _blankSubtractedSampleCurvesBeforeCut As SortedList(Of String, ConcCurveItem)
     Private _blankSubSet As BlankSubSetItem
     Private _blankSubtracted As Boolean
-    Private _fit As ModelBase
+    Private _fit As Math.ModelFit.ModelBase
     Private _included As Boolean
 
     Private _sampleSeriesInformation As SampleSeriesInformation
@@ -322,7 +322,7 @@ Public Class SampleSeriesItem
 
     End Sub
 
-    Friend Sub CalculatefinalInitalRate(ByVal fit As ModelBase)
+    Friend Sub CalculatefinalInitalRate(ByVal fit As Math.ModelFit.ModelBase)
         For Each curve As ConcCurveItem In _blankSubtractedSampleCurves.Values
             curve.CalculateFinalInitalRate(fit)
         Next
@@ -718,12 +718,12 @@ Public Class SampleSeriesItem
         Return count
     End Function
 
-    Friend ReadOnly Property Fit() As ModelBase
+    Friend ReadOnly Property Fit() As Math.ModelFit.ModelBase
         Get
             Return _fit
         End Get
     End Property
-    Friend Sub AddFit(ByVal myFit As ModelBase)
+    Friend Sub AddFit(ByVal myFit As Math.ModelFit.ModelBase)
         _fit = myFit
     End Sub
 

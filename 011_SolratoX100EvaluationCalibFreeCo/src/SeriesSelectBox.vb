@@ -153,7 +153,7 @@ Public Class SeriesSelectBox
 
             ' - if nothing selected, select the first one
         Else
-            _sampleSeriesSelectBox.SetSelection(ItemPreviousNextSelectType.First)
+            _sampleSeriesSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
             Dim mySelectedItems As ArrayList = _sampleSeriesSelectBox.GetSelection()
 
             ' An empty first value means the box returned no usable key.
@@ -229,11 +229,11 @@ Public Class SeriesSelectBox
         Try
 
             Select Case clickType
-                Case ItemPreviousNextClickType.Previous, ItemPreviousNextClickType.Next
-                    If clickType = ItemPreviousNextClickType.Previous Then
-                        selectSelectBoxType = ItemPreviousNextSelectType.Previous
+                Case ItemPreviousNextClickType.PreviousClick, ItemPreviousNextClickType.NextClick
+                    If clickType = ItemPreviousNextClickType.PreviousClick Then
+                        selectSelectBoxType = ItemPreviousNextSelectType.SelectPrevious
                     Else
-                        selectSelectBoxType = ItemPreviousNextSelectType.[Next]
+                        selectSelectBoxType = ItemPreviousNextSelectType.SelectNext
                     End If
 
                     _sampleSeriesSelectBox.SetSelection(selectSelectBoxType, selectedItems)
@@ -249,7 +249,7 @@ Public Class SeriesSelectBox
                     End If
                     _selectedSampleSeriesIndex = selectedSSInfo.Index
                     _selectedSampleSeriesKey = selectedSSInfo.Key
-                Case ItemPreviousNextClickType.SelectBox
+                Case ItemPreviousNextClickType.DropDownClick
                     'Create and show select box for sample series
                     _sampleSeriesSelectBox.DoModeless([caller].AlignmentControl, selectedItems, [caller].MinWidth)
 

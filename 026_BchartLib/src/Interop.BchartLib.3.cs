@@ -511,6 +511,7 @@ namespace BchartLib {
         psStyleDiamond = 5, dtDiamond = 5, psMarkerStyleDiamond = 5, psStyleDiamondFilled = 6, psMarkerStyleDiamondFilled = 6,
         psMarkerTriangle = 7, psMarkerStyleTriangle = 7, psStyleTriangleFilled = 8, psMarkerStyleTriangleFilled = 8,
         psStyleTriangleInverted = 9, psStyleTriangleInvertedFilled = 10,
+        psMarkerStyleSquare = 3, psMarkerStyleX = 2, psMarkerStyleCross = 1, psMarkerStylePlus = 1, psMarkerStyleCircle = 11, psMarkerStyleUpTriangle = 7, psMarkerStyleDownTriangle = 9,
         psStyleCircle = 11, bcMSCircle = 11, psRING2 = 12, psVLine = 13, psInfo = 14, psQuestion = 15,
         
         bcmsMax = 15,
