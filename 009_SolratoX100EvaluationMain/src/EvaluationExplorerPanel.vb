@@ -624,9 +624,9 @@ Partial Friend Class EvaluationExplorerPanel
 
         Try
 
-            ' F2 reaches here after KeyDown has set _mySelectedNode, and the Rename entry
-            ' after MouseDown has set it.
-            If _mySelectedNode.Tag Is Nothing OrElse Not CType(_mySelectedNode.Tag, EvaluationItemUIProperties).IsRenameAble Then
+            ' The check uses e.Node: Mono's TreeView begins the edit of a click on the selected
+            ' node in its own MouseDown handler, before _treeview_MouseDown sets _mySelectedNode.
+            If e.Node.Tag Is Nothing OrElse Not CType(e.Node.Tag, EvaluationItemUIProperties).IsRenameAble Then
                 e.CancelEdit = True
                 Return
             End If

@@ -333,7 +333,7 @@ Public Class MainForm
             openFileDialog.Filter = "Solrato Files (*.blr, *.x100Eval)|*.blr;*.x100Eval|Solrato Result Files (*.blr)|*.blr|Solrato X100 Evaluation Files (*.x100Eval)|*.x100Eval"
             openFileDialog.FileName = fileName
 
-            If openFileDialog.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then
+            If openFileDialog.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then
                 Return False
             End If
             fileName = openFileDialog.FileName
@@ -365,7 +365,7 @@ Public Class MainForm
         Dim projectItem As ProjectItem
 
         If project Is Nothing Then
-            If OpenDialogBox.DoModal(Me, "Open Run", ViewDataTypes.Results, resultProjectItem, Util.HelpTopic.Open_run.ToString) <> Windows.Forms.DialogResult.OK Then
+            If OpenDialogBox.DoModal(Me, "Open Run", ViewDataTypes.Results, resultProjectItem, Util.HelpTopic.Open_run.ToString) <> System.Windows.Forms.DialogResult.OK Then
                 Return
             End If
             projectItem = New ProjectItem(resultProjectItem)
@@ -410,7 +410,7 @@ Public Class MainForm
         openFileDialog.Filter = "Solrato Result Files (*.blr)|*.blr"
         openFileDialog.FileName = ""
 
-        If openFileDialog.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then
+        If openFileDialog.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then
             Return False
         End If
 
@@ -421,7 +421,7 @@ Public Class MainForm
     Private Sub FileAppendFromDB()
         Dim resultProjectItem As ProjectItemNoLob = Nothing
 
-        If OpenDialogBox.DoModal(Me, "Append Run", ViewDataTypes.RunsOnly, resultProjectItem, Util.HelpTopic.Append_run.ToString) <> Windows.Forms.DialogResult.OK Then
+        If OpenDialogBox.DoModal(Me, "Append Run", ViewDataTypes.RunsOnly, resultProjectItem, Util.HelpTopic.Append_run.ToString) <> System.Windows.Forms.DialogResult.OK Then
             Return
         End If
         Dim projectItem As New ProjectItem(resultProjectItem)
@@ -455,14 +455,14 @@ Public Class MainForm
                     End If
                     Dim result As DialogResult = SaveAsDialogBox.DoModal(Me, ViewDataTypes.Evaluations, defaultFilename, project, Nothing)
 
-                    If result = Windows.Forms.DialogResult.OK Then
+                    If result = System.Windows.Forms.DialogResult.OK Then
                         DisableUI()
                         If Not SaveFileAs(project, defaultFilename) Then
                             ' A failed save reopens the same dialog by recursion. This ends only
                             ' when a save succeeds or the user cancels.
                             validFilenameSelected = Not FileSave(saveAs)
                         End If
-                    ElseIf result = Windows.Forms.DialogResult.Cancel Then
+                    ElseIf result = System.Windows.Forms.DialogResult.Cancel Then
                         validFilenameSelected = True
                     End If
                 Else
@@ -491,7 +491,7 @@ Public Class MainForm
                         saveFileDialog.Filter = "Solrato X100 Evaluation Files (*.x100Eval)|*.x100Eval"
                         saveFileDialog.FileName = Path.GetFileName(defaultFilename)
 
-                        If saveFileDialog.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then
+                        If saveFileDialog.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then
                             ' Returning here still runs the Finally block, so the UI is re-enabled
                             ' after an earlier DisableUI.
                             Return False
@@ -1088,6 +1088,8 @@ Public Class MainForm
             _recentFileList.AddMenuItem(_recentFileList3MenuItem)
             _recentFileList.AddMenuItem(_recentFileList4MenuItem)
 
+            ' Mono centers a CenterScreen form after the Load handlers, which would move it over the navigator.
+            StartPosition = FormStartPosition.Manual
             Location = SystemInformation.WorkingArea.Location
             Size = SystemInformation.WorkingArea.Size
 
@@ -1467,7 +1469,7 @@ Public Class MainForm
                     saveFileDialog.Filter = "Solrato Report Point File (*.rpt)|*.rpt"
             End Select
 
-            If saveFileDialog.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then
+            If saveFileDialog.ShowDialog(Me) <> System.Windows.Forms.DialogResult.OK Then
                 Exit Sub
             End If
             Cursor = Cursors.WaitCursor
@@ -1631,7 +1633,7 @@ Public Class MainForm
 
     Private Sub _preferencesMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _preferencesMenuItem.Click
         Try
-            If PreferencesDialog.DoModal(Me) = Windows.Forms.DialogResult.OK Then
+            If PreferencesDialog.DoModal(Me) = System.Windows.Forms.DialogResult.OK Then
                 _evaluationManager.SetFitStatistics(X100EvalSettings.FitStatistics)
             End If
             MainForm_MdiChildActivate(Me, New EventArgs)

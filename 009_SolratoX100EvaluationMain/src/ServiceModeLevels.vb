@@ -10,4 +10,5 @@ Public Enum ServiceModeLevels
     Advanced = 2
     Service = 3
     Internal = 4
+    Level2Privileges = 2
 End Enum

@@ -31,7 +31,7 @@ Friend Module X100EvalGlobal
 
         _mainForm = mainForm
 
-        applicationVersion_gb = SoftwareUpdates.MergeVersionNumberAndEdition(ApplicationVersion)
+        applicationVersion_gb = [Shared].SoftwareUpdates.MergeVersionNumberAndEdition(ApplicationVersion)
 
         softwareRegistration = New SoftwareRegistration
         _productIcon = New Icon( _

@@ -204,6 +204,7 @@ End Enum
     Ligand = SampleLigand
     FIA_NAME = SampleName
     SAM_Injection = SampleName
+    CYCLE_NAME = SampleName
     ASSAY_STEP = AssayStep
     ' The type of the "Curve" and "File" variables:
     Variable = 32768
@@ -211,7 +212,6 @@ End Enum
     [String] = Variable
     CurveName = 65536
     Cycle = 131072
-    CYCLE_NAME = Cycle
     Baseline = 262144
     BiaInjectionKeywords = 524288
     CAL1Concentration = 1048576

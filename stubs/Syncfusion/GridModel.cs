@@ -60,6 +60,7 @@ namespace Syncfusion.Windows.Forms.Grid
                 var dropped = new List<long>(); // as the grid's data, the rows past the count are gone with their cells
                 foreach (var k in cells.Keys) if ((int)(k >> 32) > rowCount) dropped.Add(k);
                 foreach (var k in dropped) cells.Remove(k);
+                RowStyles.DropPast(rowCount);
                 Changed(-1, -1);
             }
         }
@@ -319,6 +320,8 @@ namespace Syncfusion.Windows.Forms.Grid
             set { styles[index] = value; }
         }
         internal GridStyleInfo Find(int index) { GridStyleInfo s; return styles.TryGetValue(index, out s) ? s : null; }
+        /// <summary>Rows past the row count are gone with their styles.</summary>
+        internal void DropPast(int index) { foreach (var k in new List<int>(styles.Keys)) if (k > index) styles.Remove(k); }
     }
 
     public class GridModelRowColOperations
