@@ -294,8 +294,8 @@ Public Class Sensorgram
         ' test: a member whose bits all lie in the selection, once (other names of a type share
         ' its value and name).
         For Each biaCycleType As Data.EvaluationDataManagement.CycleASP In [System].Enum.GetValues(GetType(Data.EvaluationDataManagement.CycleASP))
-            If (_sensorgramSetting.SelectedCycleTypes And biaCycleType) = biaCycleType AndAlso Not cycleArray.Contains(biaCycleType.ToString) Then
-                cycleArray.Add(biaCycleType.ToString)
+            If (_sensorgramSetting.SelectedCycleTypes And biaCycleType) = biaCycleType AndAlso Not cycleArray.Contains(FirstDeclaredName(biaCycleType)) Then
+                cycleArray.Add(FirstDeclaredName(biaCycleType))
             End If
         Next
         Return cycleArray

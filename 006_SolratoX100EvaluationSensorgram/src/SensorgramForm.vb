@@ -425,7 +425,7 @@ Friend Class SensorgramForm
             For Each curveName As String In _sensorgramInstance.TheDataReader().CurveNames()
                 rowValuesList = New ArrayList
                 rowValuesList.Add(curveName)
-                rowValuesList.Add(_sensorgramInstance.TheDataReader().GetCurveTypeFromCurveName(curveName).ToString)
+                rowValuesList.Add(FirstDeclaredName(_sensorgramInstance.TheDataReader().GetCurveTypeFromCurveName(curveName)))
                 tempList.Add(rowValuesList)
             Next
             .AddItems(tempList)
@@ -445,16 +445,16 @@ Friend Class SensorgramForm
                 ' When FilteredCycleASPs is non-empty, only the cycle types it names are
                 ' listed.
                 If _sensorgramInstance.SensorgramSetting.FilteredCycleASPs.Count > 0 Then
-                    If _sensorgramInstance.SensorgramSetting.FilteredCycleASPs.Contains(cycleType.ToString) Then
+                    If _sensorgramInstance.SensorgramSetting.FilteredCycleASPs.Contains(FirstDeclaredName(cycleType)) Then
                         _sensorgramInstance.SensorgramSetting.CycleTypes = _sensorgramInstance.SensorgramSetting.CycleTypes Or cycleType
                         rowDictionary = New Dictionary(Of String, Object)
-                        rowDictionary.Add(cycleType.ToString, sampleName)
+                        rowDictionary.Add(FirstDeclaredName(cycleType), sampleName)
                         _cycleTypeSelectBox.AddItem(rowDictionary)
                     End If
                 Else
                     _sensorgramInstance.SensorgramSetting.CycleTypes = _sensorgramInstance.SensorgramSetting.CycleTypes Or cycleType
                     rowDictionary = New Dictionary(Of String, Object)
-                    rowDictionary.Add(sampleName, cycleType.ToString)
+                    rowDictionary.Add(sampleName, FirstDeclaredName(cycleType))
                     _cycleTypeSelectBox.AddItem(rowDictionary)
                 End If
 
@@ -683,7 +683,7 @@ Friend Class SensorgramForm
             For Each curveName As String In _sensorgramInstance.TheDataReader().CurveNames()
                 rowValuesList = New ArrayList
                 rowValuesList.Add(curveName)
-                rowValuesList.Add(_sensorgramInstance.TheDataReader().GetCurveTypeFromCurveName(curveName).ToString)
+                rowValuesList.Add(FirstDeclaredName(_sensorgramInstance.TheDataReader().GetCurveTypeFromCurveName(curveName)))
                 tempList.Add(rowValuesList)
             Next
             .AddItems(tempList)
@@ -2074,9 +2074,9 @@ StartUpdate:
         Dim selectedCycleType As CycleASP
         For Each selectedCycleType In Me._sensorgramInstance.GetSelectedCycleTypes()
             If (selectedCycleTypes = "") Then
-                selectedCycleTypes = selectedCycleType.ToString
+                selectedCycleTypes = FirstDeclaredName(selectedCycleType)
             Else
-                selectedCycleTypes = selectedCycleTypes & ", " & selectedCycleType.ToString
+                selectedCycleTypes = selectedCycleTypes & ", " & FirstDeclaredName(selectedCycleType)
             End If
         Next
         e.Variables.SetVariable("DataSelection.CycleASP", selectedCycleTypes)

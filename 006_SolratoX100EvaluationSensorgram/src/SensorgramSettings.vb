@@ -559,9 +559,9 @@ Friend Class SensorgramSettings
 
     ' For a combination of flags, ToString gives a name list or a number, and Enum.Parse in
     ' LoadSettings accepts either.
-    sensorgramSetting.AddChildNode(SELECTED_CYCLE_TYPES_XML_NODE, _selectedCycleTypes.ToString, XmlSectionValueNodeType.List)
+    sensorgramSetting.AddChildNode(SELECTED_CYCLE_TYPES_XML_NODE, FirstDeclaredName(_selectedCycleTypes), XmlSectionValueNodeType.List)
     If Not isTemplate Then
-      sensorgramSetting.AddChildNode(CYCLE_TYPES_XML_NODE, _cycleTypes.ToString, XmlSectionValueNodeType.List)
+      sensorgramSetting.AddChildNode(CYCLE_TYPES_XML_NODE, FirstDeclaredName(_cycleTypes), XmlSectionValueNodeType.List)
     End If
     sensorgramSetting.AddChildNode(COLOR_BY_XML_NODE, _colorBy, XmlSectionValueNodeType.List)
     sensorgramSetting.AddChildNode(SHOW_REPORTPOINT_MARKERS_XML_NODE, _showReportPointMarkers)
@@ -1093,8 +1093,8 @@ Friend Class SensorgramSettings
       ' present in the data is in the filtered list. An empty filtered list always fails.
       For Each sa As CycleASP In Me.GetCycleTypes()
         If Me._filteredCycleASPs.Count > 0 Then
-          If Me._filteredCycleASPs.Contains(sa.ToString) Then
-            checkedSampleType.Add(sa.ToString)
+          If Me._filteredCycleASPs.Contains(FirstDeclaredName(sa)) Then
+            checkedSampleType.Add(FirstDeclaredName(sa))
           End If
         End If
       Next

@@ -160,7 +160,7 @@ Public Class CurveItem
       stream.Append("0")
     End If
     stream.Append(Microsoft.VisualBasic.ControlChars.Lf)
-    stream.Append("Type=" & _type.ToString)
+    stream.Append("Type=" & FirstDeclaredName(_type))
     stream.Append(Microsoft.VisualBasic.ControlChars.Lf)
     stream.Append("Name=" & _name.Trim)
 

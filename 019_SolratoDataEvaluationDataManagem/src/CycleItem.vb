@@ -129,7 +129,7 @@ Public Class CycleItem
 
         ' The enum name is written as text, and ParseSaveStream turns it back with Enum.Parse.
         ' Renaming an enum member makes older files fail to load.
-        Stream.Append(_CYCLE_ASP & "=" & _cycleASP.ToString)
+        Stream.Append(_CYCLE_ASP & "=" & FirstDeclaredName(_cycleASP))
 
         'Return the save stream
         Return Stream.ToString

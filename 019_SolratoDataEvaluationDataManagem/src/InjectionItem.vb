@@ -155,7 +155,7 @@ Public Class InjectionItem
         stream.Append("=")
         ' Written as the enum member name and read back with Enum.Parse, so renaming an
         ' InjectionType member breaks loading saved files.
-        stream.Append(_injectionType.ToString)
+        stream.Append(FirstDeclaredName(_injectionType))
 
         Return stream.ToString
     End Function

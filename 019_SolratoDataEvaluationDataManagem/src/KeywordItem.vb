@@ -73,7 +73,7 @@ Public Class KeywordItem
         stream.Append(ControlChars.Tab)
         stream.Append("Value=" & _value)
         stream.Append(ControlChars.Tab)
-        stream.Append("Type=" & _type.ToString)
+        stream.Append("Type=" & FirstDeclaredName(_type))
 
         Return stream.ToString
     End Function

@@ -1408,7 +1408,7 @@ Public Class [Plot]
         Dim arr As ArrayList = New ArrayList
         For Each so As CycleASP In CycleASPs
             If (_plotSettings.SelectedCycleTypes And so) > 0 Then
-                arr.Add(so.ToString)
+                arr.Add(FirstDeclaredName(so))
             End If
         Next
         Return arr

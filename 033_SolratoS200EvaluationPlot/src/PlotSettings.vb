@@ -860,12 +860,12 @@ Friend Class PlotSettings
         plotSection.AddChildNode(_Y_AXIS_REPORT_POINT_NAME_XML_NODE, _yAxisReportPointName, XmlSectionValueNodeType.String)
         plotSection.AddChildNode(_Y_AXIS_RESPONSE_TYPE_XML_NODE, _yAxisResponseType.ToString, XmlSectionValueNodeType.String)
         plotSection.AddChildNode(_X_AXIS_LABEL_FORMAT_XML_NODE, _xAxisLabelFormat.ToString, XmlSectionValueNodeType.String)
-        plotSection.AddChildNode(_SELECTED_CYCLE_TYPES_XML_NODE, _selectedCycleTypes.ToString, XmlSectionValueNodeType.String)
+        plotSection.AddChildNode(_SELECTED_CYCLE_TYPES_XML_NODE, FirstDeclaredName(_selectedCycleTypes), XmlSectionValueNodeType.String)
         ' Cycle types, available curves and cycle purposes, variable values and the full
         ' column list are written only for non-templates. A template keeps just the
         ' selections, with curves also stored by type and index.
         If isTemplate = False Then
-            plotSection.AddChildNode(_CYCLE_TYPE_XML_NODE, _cycleTypes.ToString, XmlSectionValueNodeType.String)
+            plotSection.AddChildNode(_CYCLE_TYPE_XML_NODE, FirstDeclaredName(_cycleTypes), XmlSectionValueNodeType.String)
         End If
 
         If isTemplate = True Then
@@ -1411,7 +1411,7 @@ Friend Class PlotSettings
             AvailableCycleASPs.StartUpdate()
 
             For Each fileCycleType As CycleASP In GetCycleTypes
-                AvailableCycleASPs.Add(fileCycleType.ToString, fileCycleType.ToString)
+                AvailableCycleASPs.Add(FirstDeclaredName(fileCycleType), FirstDeclaredName(fileCycleType))
             Next
 
             AvailableCycleASPs.EndUpdate()
@@ -2138,11 +2138,11 @@ Friend Class PlotSettings
         For Each enumValue In Plot.CycleASPs
             If CInt(_cycleTypes And enumValue) > 0 Then
                 If _filteredCycleASPs.Count > 0 Then
-                    If _filteredCycleASPs.Contains(enumValue.ToString) Then
-                        _availableCycleASPs.Add(enumValue.ToString, enumValue.ToString)
+                    If _filteredCycleASPs.Contains(FirstDeclaredName(enumValue)) Then
+                        _availableCycleASPs.Add(FirstDeclaredName(enumValue), FirstDeclaredName(enumValue))
                     End If
                 Else
-                    _availableCycleASPs.Add(enumValue.ToString, enumValue.ToString)
+                    _availableCycleASPs.Add(FirstDeclaredName(enumValue), FirstDeclaredName(enumValue))
                 End If
 
             End If

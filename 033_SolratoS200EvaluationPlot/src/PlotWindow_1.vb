@@ -450,9 +450,9 @@ Partial Friend Class PlotWindow
             Dim cycleValueString As String = ""
             For Each valueString1 As CycleASP In .GetSelectedCycleTypes
                 If cycleValueString = Nothing Then
-                    cycleValueString = valueString1.ToString
+                    cycleValueString = FirstDeclaredName(valueString1)
                 Else
-                    cycleValueString = cycleValueString & " , " & valueString1.ToString
+                    cycleValueString = cycleValueString & " , " & FirstDeclaredName(valueString1)
                 End If
             Next
             e.Variables.SetVariable("DataSelection.CycleASP", cycleValueString)

@@ -237,7 +237,7 @@ Public Class Sensorgram
             ' those with values 1 and 4. Names are returned here; GetSelectedCycleTypes returns
             ' the enum values.
             If _sensorgramSetting.SelectedCycleTypes And cycleType Then
-                Dim tmp As String = cycleType.ToString()
+                Dim tmp As String = FirstDeclaredName(cycleType)
                 result.Add(tmp)
             End If
         End While

@@ -241,7 +241,7 @@ Friend Class SensorgramForm
                    dataItem = New ArrayList
                    dataItem.Add(curveName)
                    Dim aCurveType As CurveType = _sensorgramInstance.TheDataReader.GetCurveTypeFromCurveName(curveName)
-                   dataItem.Add(aCurveType.ToString)
+                   dataItem.Add(FirstDeclaredName(aCurveType))
                    dataItems.Add(dataItem)
                Next
 
@@ -263,11 +263,11 @@ Friend Class SensorgramForm
                For Each cyclType As CycleASP In _sensorgramInstance.SensorgramSetting.GetCycleTypes
                    'The cycleTypes are filtered by the metod if a default method is chosen.
                    If _sensorgramInstance.SensorgramSetting.FilteredCycleASPs.Count > 0 Then
-                       If _sensorgramInstance.SensorgramSetting.FilteredCycleASPs.Contains(cyclType.ToString) Then
+                       If _sensorgramInstance.SensorgramSetting.FilteredCycleASPs.Contains(FirstDeclaredName(cyclType)) Then
                            _sensorgramInstance.SensorgramSetting.CycleTypes = (_sensorgramInstance.SensorgramSetting.CycleTypes Or cyclType)
 
                            tmpDic = New System.Collections.Generic.Dictionary(Of String, Object)
-                           tmpDic.Add(CYCLE_ASP, cyclType.ToString)
+                           tmpDic.Add(CYCLE_ASP, FirstDeclaredName(cyclType))
 
                            _cycleTypeSelectBox.AddItem(tmpDic)
                        End If
@@ -275,7 +275,7 @@ Friend Class SensorgramForm
                        _sensorgramInstance.SensorgramSetting.CycleTypes = (_sensorgramInstance.SensorgramSetting.CycleTypes Or cyclType)
 
                        tmpDic = New System.Collections.Generic.Dictionary(Of String, Object)
-                       tmpDic.Add(CYCLE_ASP, cyclType.ToString)
+                       tmpDic.Add(CYCLE_ASP, FirstDeclaredName(cyclType))
 
                        _cycleTypeSelectBox.AddItem(tmpDic)
                    End If
@@ -704,7 +704,7 @@ Friend Class SensorgramForm
 			For Each curveName As String In _sensorgramInstance.TheDataReader.CurveNames
 				dataItem = New ArrayList
 				dataItem.Add(curveName)
-				dataItem.Add(_sensorgramInstance.TheDataReader.GetCurveTypeFromCurveName(curveName).ToString)
+				dataItem.Add(FirstDeclaredName(_sensorgramInstance.TheDataReader.GetCurveTypeFromCurveName(curveName)))
 
 				dataItems.Add(dataItem)
 			Next
@@ -1033,7 +1033,7 @@ RetryUpdate:
 		Dim cycleType As CycleASP
 		For Each s As String In cycleTyps
 
-               ' Box entries come from CycleASP.ToString, so they parse back. Any text that names
+               ' Box entries are CycleASP names, so they parse back. Any text that names
                ' no member makes [Enum].Parse throw.
                cycleType = CType([Enum].Parse(GetType(CycleASP), s.Trim), CycleASP)
                _sensorgramInstance.SensorgramSetting.SelectedCycleTypes = (_sensorgramInstance.SensorgramSetting.SelectedCycleTypes Or cycleType)
@@ -2189,9 +2189,9 @@ RetryUpdate:
                Dim selectedCycleTypes As String = ""
                For Each cyclType As CycleASP In _sensorgramInstance.GetSelectedCycleTypes
                    If selectedCycleTypes = "" Then
-                       selectedCycleTypes = cyclType.ToString
+                       selectedCycleTypes = FirstDeclaredName(cyclType)
                    Else
-                       selectedCycleTypes = selectedCycleTypes & ", " & cyclType.ToString
+                       selectedCycleTypes = selectedCycleTypes & ", " & FirstDeclaredName(cyclType)
                    End If
                Next
                .Variables.SetVariable("DataSelection.CycleASP", selectedCycleTypes)

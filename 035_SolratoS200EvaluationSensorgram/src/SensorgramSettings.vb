@@ -99,11 +99,11 @@ Friend Class SensorgramSettings
 
         ' Enum.Parse in LoadSettings reads back whatever ToString writes here for a combined
         ' purpose value.
-        sensorgramSection.AddChildNode(SELECTED_CYCLE_TYPES_XML_NODE, _selectedCycleTypes.ToString(), XmlSectionValueNodeType.String)
+        sensorgramSection.AddChildNode(SELECTED_CYCLE_TYPES_XML_NODE, FirstDeclaredName(_selectedCycleTypes), XmlSectionValueNodeType.String)
         If Not isTemplate Then
             ' Written from the field, not from CycleTypes, whose getter would rescan the
             ' opened file first.
-            sensorgramSection.AddChildNode(CYCLE_TYPES_XML_NODE, _cycleTypes.ToString(), XmlSectionValueNodeType.String)
+            sensorgramSection.AddChildNode(CYCLE_TYPES_XML_NODE, FirstDeclaredName(_cycleTypes), XmlSectionValueNodeType.String)
         End If
 
         ' add color by
@@ -767,8 +767,8 @@ Friend Class SensorgramSettings
             defaultcAsp.Clear()
             For Each type As CycleASP In GetCycleTypes
                 If _filteredCycleASPs.Count > 0 Then
-                    If _filteredCycleASPs.Contains(type.ToString()) Then
-                        defaultcAsp.Add(type.ToString())
+                    If _filteredCycleASPs.Contains(FirstDeclaredName(type)) Then
+                        defaultcAsp.Add(FirstDeclaredName(type))
                     End If
                 End If
             Next
