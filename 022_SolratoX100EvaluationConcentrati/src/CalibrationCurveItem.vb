@@ -215,7 +215,7 @@ Public Class CalibrationCurveItem
         Catch err As SolratoMathException
             ' Only the no-solution case becomes a False result; every other math exception,
             ' and any exception of another type, leaves this method.
-            If err.Type = SolratoMathExceptionType.NoFittingSolution Then
+            If err.Type = SolratoMathExceptionType.FittingFailed Then
                 _fittingSuccessful = False
             Else
                 Throw err

@@ -367,7 +367,7 @@ Public Class CalibrationData
     Dim curveName As String = ""
     ds.AddCurve(_flowCell)
     Dim flowcells As ArrayList
-    flowcells = concentrationAnalysisInstance.DataReader.CurveNames(ds)
+    flowcells = New ArrayList(concentrationAnalysisInstance.DataReader.CurveNames(ds))
     ' An empty result means the stored flow cell name does not exist in the loaded data. The
     ' flow cell is then found again from the selected curve type and curve index.
     If flowcells.Count < 1 Then
@@ -429,11 +429,11 @@ Public Class CalibrationData
           "<" & CONCENTRATION_ANALYSIS_XML_SECTION & ">" & _
           "</" & CONCENTRATION_ANALYSIS_XML_SECTION & ">")
 
-      caSection.AddChildNode(EVAL_ITEM_NAME_XML_NODE, name)
-      caSection.AddChildNode(FLOW_CELL_XML_NODE, _flowCell)
-      caSection.AddChildNode(REPORT_POINT_XML_NODE, _reportPoint)
-      caSection.AddChildNode(RESPONSE_TYPE_XML_NODE, CType(CalibResponseType, String))
-      caSection.AddChildNode(FITTING_FUNCTION_XML_NODE, _fittingFunction)
+      caSection.AddChildNode(EVAL_ITEM_NAME_XML_NODE, name, XmlSectionValueNodeType.String)
+      caSection.AddChildNode(FLOW_CELL_XML_NODE, _flowCell, XmlSectionValueNodeType.String)
+      caSection.AddChildNode(REPORT_POINT_XML_NODE, _reportPoint, XmlSectionValueNodeType.String)
+      caSection.AddChildNode(RESPONSE_TYPE_XML_NODE, CType(CalibResponseType, String), XmlSectionValueNodeType.String)
+      caSection.AddChildNode(FITTING_FUNCTION_XML_NODE, _fittingFunction, XmlSectionValueNodeType.String)
 
       Dim flowCellCurveType As CurveType
       Dim curveIndex As Integer
@@ -442,7 +442,7 @@ Public Class CalibrationData
       ' Enum.Parse, so renaming a CurveType member makes existing templates fail to load.
       If isTemplate Then
         reader.GetCurveTypeAndIndex(_flowCell, flowCellCurveType, curveIndex)
-        caSection.AddChildNode(CURVE_TYPE_XML_NODE, flowCellCurveType.ToString())
+        caSection.AddChildNode(CURVE_TYPE_XML_NODE, flowCellCurveType.ToString(), XmlSectionValueNodeType.String)
         caSection.AddChildNode(CURVE_INDEX_XML_NODE, curveIndex)
       End If
 
@@ -470,7 +470,7 @@ Public Class CalibrationData
                 TryCast(calibrationCurveItm.CalibrationItemSet.Item( _
                     fileNumberPlusCycleNumber), CalibrationItem)
             pointsSection.AddChildNode( _
-                  FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber)
+                  FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber, XmlSectionValueNodeType.String)
           Next
 
         Next
@@ -484,7 +484,7 @@ Public Class CalibrationData
             Dim calibItem As CalibrationItem
             calibItem = TryCast(calibrationCurveItm.CalibrationItemSet.Item(fileNumberPlusCycleNumber), CalibrationItem)
 
-            pointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber)
+            pointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber, XmlSectionValueNodeType.String)
 
           Next
         Next
@@ -499,7 +499,7 @@ Public Class CalibrationData
             Dim calibItem As CalibrationItem
             calibItem = TryCast(calibrationCurveItm.CalibrationItemSet.Item(fileNumberPlusCycleNumber), CalibrationItem)
 
-            pointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber)
+            pointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber, XmlSectionValueNodeType.String)
 
           Next
         Next
@@ -510,7 +510,7 @@ Public Class CalibrationData
         For Each calibrationGroupNumber As Integer In calibGroupCollection.Keys
           calibrationCurveItm = TryCast(calibGroupCollection.Item(calibrationGroupNumber), CalibrationCurveItem)
           If calibrationCurveItm.Included = False Then
-            ExcludedCurvesSection.AddChildNode(CURVE_NUMBER_XML_NODE, calibrationGroupNumber.ToString())
+            ExcludedCurvesSection.AddChildNode(CURVE_NUMBER_XML_NODE, calibrationGroupNumber.ToString(), XmlSectionValueNodeType.String)
           End If
         Next
 
@@ -527,7 +527,7 @@ Public Class CalibrationData
             calibItem = TryCast(calibrationCurveItm.CalibrationItemSet.Item(fileNumberPlusCycleNumber), CalibrationItem)
 
             If calibItem.Included = False Then
-              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber.ToString())
+              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber.ToString(), XmlSectionValueNodeType.String)
             End If
           Next
         Next
@@ -541,7 +541,7 @@ Public Class CalibrationData
             calibItem = TryCast(calibrationCurveItm.CalibrationItemSet.Item(fileNumberPlusCycleNumber), CalibrationItem)
 
             If calibItem.Included = False Then
-              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber.ToString())
+              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber.ToString(), XmlSectionValueNodeType.String)
             End If
           Next
         Next
@@ -555,7 +555,7 @@ Public Class CalibrationData
             calibItem = TryCast(calibrationCurveItm.CalibrationItemSet.Item(fileNumberPlusCycleNumber), CalibrationItem)
 
             If calibItem.Included = False Then
-              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber.ToString())
+              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber.ToString(), XmlSectionValueNodeType.String)
             End If
           Next
         Next

@@ -9,8 +9,6 @@ Partial Public Class ConcentrationAnalysis
     Inherits EvaluationManagement.EvaluationItemBase
 
 
-    Private _calibCurveSelectBox As [Shared].ItemPreviousNextSelectBox
-    Private _sampleSelectBox As [Shared].ItemPreviousNextSelectBox
 
     ' 100-20171210   : Adding Member to store the Report Points of the data opened
 
@@ -569,14 +567,14 @@ Partial Public Class ConcentrationAnalysis
 
 
                             ' Sample cycles need no concentration keyword and get 0. Other
-                            ' cycles need CAL1Concentration to parse with the invariant
+                            ' cycles need the sample concentration to parse with the invariant
                             ' culture, so "1.5" is read with a decimal point on every locale.
                             If theCycleItem.CycleASP = CycleASP.Sample Then
                                 theConcentration = 0
                                 isValid = True
 
                             Else
-                                theKeywordItem = DirectCast(reportPoint.Curve.GetKeyword(KeywordType.CAL1Concentration), KeywordItem)
+                                theKeywordItem = DirectCast(reportPoint.Curve.GetKeyword(KeywordType.SampleConc), KeywordItem)
 
                                 If Not theKeywordItem Is Nothing AndAlso _
                                     Double.TryParse(theKeywordItem.Value, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, theConcentration) Then
@@ -602,7 +600,7 @@ Partial Public Class ConcentrationAnalysis
                                 End If
 
                                 'To get The Cycle number if unique or same as a Calibration cycle number , for consecutive cycles.
-                                theKeywordItem = reportPoint.Curve.GetKeyword(KeywordType.Cycle)
+                                theKeywordItem = reportPoint.Curve.GetKeyword(KeywordType.AssayStep)
 
                                 If Not theKeywordItem Is Nothing Then
                                     theAssayStep = theKeywordItem.Value

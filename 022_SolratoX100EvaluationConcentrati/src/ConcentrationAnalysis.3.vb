@@ -15,7 +15,6 @@ Partial Public Class ConcentrationAnalysis
 
 #Region " Class member variables "
 
-    Private Property _concAnalysisUserContol As ConcentrationAnalysisUserControl
 
     'Introduced for Doing active analysis (Project explorer)
 #End Region
@@ -37,11 +36,11 @@ Partial Public Class ConcentrationAnalysis
                 theCalibrationItemCollection = New CalibrationCurveItem(theCycleType, True)
                 theCalibrationItemCollection.AddCalibrationItem(key, theCalibrationItem)
                 Select Case theCycleType
-                    Case CycleASP.Standard
+                    Case CycleASP.Sample
                         theCalibrationData.AddSampleCollection(groupId, theCalibrationItemCollection)
-                    Case CycleASP.ControlSpecial
+                    Case CycleASP.ControlSample
                         theCalibrationData.AddControlSampleCollection(groupId, theCalibrationItemCollection)
-                    Case CycleASP.BulkBuffer
+                    Case CycleASP.Calibration
                         theCalibrationData.AddCalibrationCurve(groupId, theCalibrationItemCollection)
                 End Select
             End If
@@ -65,7 +64,7 @@ Partial Public Class ConcentrationAnalysis
         Dim CurveItemsAdded As CalibrationCurveItem = theCollection.Item(tempGroupId)
         ' Test here if the replicates are not injected.
         ' Only check this for the bulk buffer.
-        If theCycleType = CycleASP.BulkBuffer Then
+        If theCycleType = CycleASP.Calibration Then
             If theCollection.Count > 0 AndAlso CurveItemsAdded.CalibrationItemSet.Count = 2 Then
                 For Each calibItem As CalibrationItem In CurveItemsAdded.CalibrationItemSet.Items
                     If list.Contains(calibItem.SampleConcentration) Then
@@ -177,11 +176,11 @@ Partial Public Class ConcentrationAnalysis
         Try
             ' Select collection depending on cycle type.
             Select Case theCycleType
-                Case CycleASP.Standard
+                Case CycleASP.Sample
                     theCollection = theCalibrationData.SampleGroupCollection
-                Case CycleASP.BulkBuffer
+                Case CycleASP.Calibration
                     theCollection = theCalibrationData.CalibrationGroupCollection
-                Case CycleASP.ControlSpecial
+                Case CycleASP.ControlSample
                     theCollection = theCalibrationData.ControlSampleGroupCollection
             End Select
 
@@ -197,7 +196,7 @@ Partial Public Class ConcentrationAnalysis
 
                     ' If curve type is 'Bulk', select the current selected curve from 'drop down', 
                     ' else use the number of the corresponding calibration curve selected from treeview.
-                    If curveItem.Type = CycleASP.BulkBuffer Then
+                    If curveItem.Type = CycleASP.Calibration Then
                         ' A bulk buffer point is evaluated on its own curve, and groupId
                         ' becomes that curve's key.
                         calibrationCurve = curveItem
@@ -221,7 +220,7 @@ Partial Public Class ConcentrationAnalysis
                     ElseIf calibrationCurve.Expression.EstimateX(theConcentration, minValue, maxValue, Conc) = False Then
                         theCalibrationItem.CalculatedConcentration = "N/A"
                     Else
-                        If theCycleType = CycleASP.Standard Then
+                        If theCycleType = CycleASP.Sample Then
                             ' So if the conc value is Nan or beyond the not available limit
                             If Conc > calibrationCurve.MinValue And Conc < calibrationCurve.MaxValue Then
                                 ' Invariant culture is needed because PlotControlSamples
@@ -339,10 +338,10 @@ Partial Public Class ConcentrationAnalysis
         End If
         FillCalibrationGrid(_concAnalysisUserContol.CalibrationGrid, _currentCalibrationData)
         If _X100ConfigSettings.UseControlSamples Then
-            FillSampleGrid(_concAnalysisUserContol.ControlSampleGridWrapper, CycleASP.ControlSpecial, _currentCalibrationData)
+            FillSampleGrid(_concAnalysisUserContol.ControlSampleGridWrapper, CycleASP.ControlSample, _currentCalibrationData)
             _concAnalysisUserContol.ControlSampleGridWrapper.SelectRow(1)
         End If
-        FillSampleGrid(_concAnalysisUserContol.SampleGridWrapper, CycleASP.Standard, _currentCalibrationData)
+        FillSampleGrid(_concAnalysisUserContol.SampleGridWrapper, CycleASP.Sample, _currentCalibrationData)
         _concAnalysisUserContol.SampleGridWrapper.SelectRow(1)
         PlotCurvesInCalibrationChart(_currentCalibrationData)
         PlotCurvesInSampleChart(_currentCalibrationData)
@@ -596,7 +595,7 @@ Partial Public Class ConcentrationAnalysis
         Else
             ' An empty group collection gives an empty label when control samples exist in the
             ' file, and the "No control samples" message otherwise.
-            If AnySamplesInFile(CycleASP.ControlSpecial) Then
+            If AnySamplesInFile(CycleASP.ControlSample) Then
                 NoSampleMess = ""
             Else
                 NoSampleMess = "No control samples are available."

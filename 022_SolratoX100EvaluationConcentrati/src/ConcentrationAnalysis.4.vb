@@ -300,8 +300,8 @@ Partial Public Class ConcentrationAnalysis
                         If item.Included Then
                             currentPsMarkerStyle = psMarkerStyle.psMarkerTriangle
                             curLineStylevalue = 6
-                            minimum = Math.Min(minimum, CDbl(item.SampleConcentration))
-                            maximum = Math.Max(maximum, CDbl(item.SampleConcentration))
+                            minimum = System.Math.Min(minimum, CDbl(item.SampleConcentration))
+                            maximum = System.Math.Max(maximum, CDbl(item.SampleConcentration))
                             XArray(j) = CDbl(item.SampleConcentration)
                             YArray(j) = response
                         Else

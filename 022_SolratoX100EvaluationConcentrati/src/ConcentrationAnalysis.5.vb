@@ -8,7 +8,7 @@ Imports Solrato.Math
 Imports Solrato.X100.Evaluation.EvaluationManagement
 Imports Solrato.X100.SharedModules
 Imports Solrato.X100.SharedModules.Grid
-Imports Interop.BchartLib
+Imports BchartLib
 
 Imports Syncfusion.Windows.Forms.Grid
 Imports Syncfusion.Windows.Forms
@@ -248,7 +248,7 @@ Partial Public Class ConcentrationAnalysis
 
                 'The tag on the cells are used to event throw up correct information to the script when an event is thrown. These tags are carried with the event.
                 grid.Item(FillIncrementer, CYCLENUMBER_COL_INDEX).Tag = tempCalibItem.CycleNumber
-                grid.Item(FillIncrementer, CYCLETYPE_COL_INDEX).Tag = CycleASP.Unknown
+                grid.Item(FillIncrementer, CYCLETYPE_COL_INDEX).Tag = CycleASP.CalibrationCycle
                 grid.Item(FillIncrementer, CALIBCURVE_COL_INDEX).Tag = tempCalibItem.CalibrationCurve
                 grid.Item(FillIncrementer, FILENUMBER_COL_INDEX).Tag = tempCalibItem.FileNumber
 

@@ -28,8 +28,8 @@ Partial Public Class ConcentrationAnalysis
 
 #Region "Code Region: Create, Open, Save, Close"
 
-    Private Event OnShow As OnShowEventHandler
-    Private Event OnCloseWindow As OnCloseWindowEventHandler
+    Friend Event OnShow As OnShowEventHandler
+    Friend Event OnCloseWindow As OnCloseWindowEventHandler
 
 
     '
@@ -108,7 +108,7 @@ Partial Public Class ConcentrationAnalysis
     Private Sub ShowSensorgram(ByVal cycleNumber As Integer, ByVal fileNumber As Integer, ByVal theCalibrationData As CalibrationData)
         Dim cycleItem = _dataReader.GetCycle(fileNumber, cycleNumber)
         ' The curve is picked by the flow cell of the given calibration data.
-        Dim curveItem = cycleItem.Curves(theCalibrationData.FlowCell)
+        Dim curveItem = cycleItem.Curves.Item(theCalibrationData.FlowCell)
 
         Dim sensorgramWindow As New ShowSensorgramForm(_dataReader)
         ' Bug fix#758.
@@ -198,7 +198,7 @@ Partial Public Class ConcentrationAnalysis
 
         ' Method Series Editing
         Dim ConcentrationAnalysisFormi As New ConcentrationAnalysisForm()
-        ConcentrationAnalysisFormi.init(_evaluationManager.PublishedMode)
+        ConcentrationAnalysisFormi.init(_evaluationManager.PublishedMode, _X100ConfigSettings.UseControlSamples)
         _concentrationAnalysisWindow = ConcentrationAnalysisFormi
 
         ' Get a reference to the user control.
@@ -230,7 +230,7 @@ Partial Public Class ConcentrationAnalysis
             _concAnalysisUserContol.FlowCellComboBox.SelectedItem = _concAnalysisUserContol.FlowCellComboBox.Items(0)
         Else
             ' All data is not available to build a calibration curve.
-            Util.EvalMessageBox("The file does not contain required number of calibration" + ControlChars.CrLf + " samples to make a Concentration Analysis", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            [Shared].Util.EvalMessageBox("The file does not contain required number of calibration" + ControlChars.CrLf + " samples to make a Concentration Analysis", MessageBoxButtons.OK, MessageBoxIcon.Information)
             cancel = True
             ' Events were switched off above, so every exit after that point must switch them
             ' back on, as this early exit does.
@@ -252,7 +252,7 @@ Partial Public Class ConcentrationAnalysis
         ' when creation is cancelled next.
         If message <> "" Then
             ' If warning message is created
-            Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            [Shared].Util.EvalMessageBox(message, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
         If Not updated Then
             cancel = True
@@ -576,14 +576,14 @@ Partial Public Class ConcentrationAnalysis
 #Region "Code Region: Chart event handlers"
 
     Private Sub _concAnalysisUserContol_sampleSpinSelectorNextClick() Handles _concAnalysisUserContol.SampleSpinSelectorNextClick
-        _sampleSelectBox.SetSelection(ItemPreviousNextSelectType.Next)
+        _sampleSelectBox.SetSelection(ItemPreviousNextSelectType.SelectNext)
         ' The chart is replotted after every selection change so it shows the newly selected
         ' curves.
         PlotCurvesInSampleChart(_currentCalibrationData)
     End Sub
 
     Private Sub _concAnalysisUserContol_SampleSpinSelectorPreviousClick() Handles _concAnalysisUserContol.SampleSpinSelectorPreviousClick
-        _sampleSelectBox.SetSelection(ItemPreviousNextSelectType.Previous)
+        _sampleSelectBox.SetSelection(ItemPreviousNextSelectType.SelectPrevious)
         PlotCurvesInSampleChart(_currentCalibrationData)
     End Sub
 
@@ -601,7 +601,7 @@ Partial Public Class ConcentrationAnalysis
     ' When spinner next is clicked.
     '
     Private Sub _concAnalysisUserContol_CalibSpinSelectorNextClick() Handles _concAnalysisUserContol.CalibSpinSelectorNextClick
-        _calibCurveSelectBox.SetSelection(ItemPreviousNextSelectType.Next)
+        _calibCurveSelectBox.SetSelection(ItemPreviousNextSelectType.SelectNext)
         PlotCurvesInCalibrationChart(_currentCalibrationData)
         ' Grid selections are recorded before the chart cursors are removed and restored
         ' afterwards, so the highlighted rows stay as they were. The chart is replotted first
@@ -616,7 +616,7 @@ Partial Public Class ConcentrationAnalysis
     ' When spinner previous is clicked.
     '
     Private Sub _concAnalysisUserContol_CalibSpinSelectorPreviousClick() Handles _concAnalysisUserContol.CalibSpinSelectorPreviousClick
-        _calibCurveSelectBox.SetSelection(ItemPreviousNextSelectType.Previous)
+        _calibCurveSelectBox.SetSelection(ItemPreviousNextSelectType.SelectPrevious)
         PlotCurvesInCalibrationChart(_currentCalibrationData)
         ' Same record, delete and restore order as for the next click.
         TrackSelectedRowAllGrids(True)
@@ -836,7 +836,7 @@ Partial Public Class ConcentrationAnalysis
         Catch exception As Exception
             ' Any failure in the handler is shown as a warning, and the click otherwise has no
             ' effect.
-            Util.EvalMessageBox("ConcentrationAnalysis:_concAnalysisUserContol_CalibChartUpDown " & exception.Message, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            [Shared].Util.EvalMessageBox("ConcentrationAnalysis:_concAnalysisUserContol_CalibChartUpDown " & exception.Message, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 #End Region

@@ -75,7 +75,7 @@ Partial Public Class ConcentrationAnalysis
                 Dim item As CalibrationItem
                 Dim caliCurve As CalibrationCurveItem
                 Select Case theCycleType
-                    Case CycleASP.RSCycle
+                    Case CycleASP.ControlSampleCycle
                         If _
                             _currentCalibrationData.ControlSampleGroupCollection.Contains(cycleIndex) Then
                             caliCurve = _
@@ -124,7 +124,7 @@ Partial Public Class ConcentrationAnalysis
                 previousY = e.y
             End If
         Catch ex As Exception
-            Util.EvalMessageBox("ConcentrationAnalysis:_concAnalysisUserContol_MouseMoveEvent " & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            [Shared].Util.EvalMessageBox("ConcentrationAnalysis:_concAnalysisUserContol_MouseMoveEvent " & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
     Private Sub _concAnalysisUserContol_ChartCustomMenu(ByVal sender As Object, ByVal e As AxBchartLib._DBchartEvents_CustomMenuEvent, ByVal theCycleType As CycleASP) Handles _concAnalysisUserContol.ChartCustomMenu
@@ -152,7 +152,7 @@ Partial Public Class ConcentrationAnalysis
             flowCellName = CType(fields(2), String)
 
             Select Case theCycleType
-                Case CycleASP.RSCycle
+                Case CycleASP.ControlSampleCycle
                     If _currentCalibrationData.ControlSampleGroupCollection.Contains(cycleIndex) Then
                         item = CType(_currentCalibrationData.ControlSampleGroupCollection.Item(cycleIndex), CalibrationCurveItem)
                         calItem = CType(item.CalibrationItemSet.Item(flowCellName & ":" & curveName), CalibrationItem)
@@ -188,7 +188,7 @@ Partial Public Class ConcentrationAnalysis
                         UpdateCalculation(_currentCalibrationData)
                         PopulateGridsandCharts(_currentCalibrationData)
                     Else
-                        Util.EvalMessageBox(text, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        [Shared].Util.EvalMessageBox(text, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 Case 11
                     item.Included = True
@@ -210,7 +210,7 @@ Partial Public Class ConcentrationAnalysis
                         PopulateGridsandCharts(_currentCalibrationData)
                         TrackSelectedRowAllGrids(False)
                     Else
-                        Util.EvalMessageBox(text, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        [Shared].Util.EvalMessageBox(text, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
 
                 Case 14
@@ -225,7 +225,7 @@ Partial Public Class ConcentrationAnalysis
 
                 Case MENU_POINT_LABELS_INDEX
                     Select Case theCycleType
-                        Case CycleASP.RSCycle
+                        Case CycleASP.ControlSampleCycle
                             If _isPointLabelsIncludedControlSampleChart Then
                                 _isPointLabelsIncludedControlSampleChart = False
                                 SetChartCustomMenuChecked(MENU_POINT_LABELS_INDEX, False, _concAnalysisUserContol.ControlSampleChart)
@@ -260,7 +260,7 @@ Partial Public Class ConcentrationAnalysis
 
             End Select
         Catch ex As Exception
-            Util.EvalMessageBox("ConcentrationAnalysis:_concAnalysisUserContol_CalibChartCustomMenu " & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            [Shared].Util.EvalMessageBox("ConcentrationAnalysis:_concAnalysisUserContol_CalibChartCustomMenu " & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
     End Sub
 
@@ -303,7 +303,7 @@ Partial Public Class ConcentrationAnalysis
                 _currentFileNumber = CInt(wrapper.Grid.Item(row, 4).Tag)
 
                 Select Case _currentCycleType
-                    Case CycleASP.RSCycle
+                    Case CycleASP.ControlSampleCycle
                         items = _currentCalibrationData.ControlSampleGroupCollection
                     Case CycleASP.CalibrationCycle
                         items = _currentCalibrationData.CalibrationGroupCollection
@@ -373,7 +373,7 @@ Partial Public Class ConcentrationAnalysis
             ' Control-sample and sample points just refill their own grid and replot the
             ' sample chart.
             Select Case _currentCycleType
-                Case CycleASP.RSCycle
+                Case CycleASP.ControlSampleCycle
                     TrackSelectedRowAllGrids(True)
                     point = _
                         CType(CType(_currentCalibrationData.ControlSampleGroupCollection.Item(_currentGroupNumber), CalibrationCurveItem).CalibrationItemSet.Item(_currentFileNumber & ":" & _currentCycleNumber), CalibrationItem)
@@ -381,7 +381,7 @@ Partial Public Class ConcentrationAnalysis
                     ' a point that is redrawn.
                     BChart5.cCursorDeleteAll(_concAnalysisUserContol.ControlSampleChart.lChart)
                     point.Included = False
-                    FillSampleGrid(_concAnalysisUserContol.ControlSampleGridWrapper, CycleASP.RSCycle, _currentCalibrationData)
+                    FillSampleGrid(_concAnalysisUserContol.ControlSampleGridWrapper, CycleASP.ControlSampleCycle, _currentCalibrationData)
                     PlotCurvesInSampleChart(_currentCalibrationData)
                     TrackSelectedRowAllGrids(False)
                 Case CycleASP.CalibrationCycle
@@ -398,7 +398,7 @@ Partial Public Class ConcentrationAnalysis
                         PopulateGridsandCharts(_currentCalibrationData)
                         TrackSelectedRowAllGrids(False)
                     Else
-                        Util.EvalMessageBox(theMessage, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        [Shared].Util.EvalMessageBox(theMessage, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 Case CycleASP.SampleCycle
                     TrackSelectedRowAllGrids(True)
@@ -418,10 +418,10 @@ Partial Public Class ConcentrationAnalysis
     Private Sub IncludeCycle_Click(ByVal sender As Object, ByVal e As EventArgs)
         Try
             Select Case _currentCycleType
-                Case CycleASP.RSCycle
+                Case CycleASP.ControlSampleCycle
                     TrackSelectedRowAllGrids(True)
                     CType(CType(_currentCalibrationData.ControlSampleGroupCollection.Item(_currentGroupNumber), CalibrationCurveItem).CalibrationItemSet.Item(_currentFileNumber & ":" & _currentCycleNumber), CalibrationItem).Included = True
-                    FillSampleGrid(_concAnalysisUserContol.ControlSampleGridWrapper, CycleASP.RSCycle, _currentCalibrationData)
+                    FillSampleGrid(_concAnalysisUserContol.ControlSampleGridWrapper, CycleASP.ControlSampleCycle, _currentCalibrationData)
                     PlotCurvesInSampleChart(_currentCalibrationData)
                     TrackSelectedRowAllGrids(False)
                 Case CycleASP.CalibrationCycle
@@ -445,7 +445,7 @@ Partial Public Class ConcentrationAnalysis
         Try
             ' Only calibration curves can be included here; the other cycle types do nothing.
             Select Case _currentCycleType
-                Case CycleASP.RSCycle
+                Case CycleASP.ControlSampleCycle
 
                 Case CycleASP.CalibrationCycle
                     CType(_currentCalibrationData.CalibrationGroupCollection.Item(_currentGroupNumber), CalibrationCurveItem).Included = True
@@ -584,7 +584,7 @@ Partial Public Class ConcentrationAnalysis
         Catch ex As Exception
             ' On failure a message is shown and the partial sum is returned; the list is not
             ' cleared in that case.
-            Util.EvalMessageBox("ConcentrationAnalysis:CalculateAverage " & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            [Shared].Util.EvalMessageBox("ConcentrationAnalysis:CalculateAverage " & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
         Return avg
     End Function

@@ -39,10 +39,6 @@ Partial Public Class ConcentrationAnalysis
     ' String constants, used as an options to choose in the curve fitting function.
 
     'Constants for chart right button menu
-    ''' <summary>
-    ''' This evaluates to 16 and moves with MENU_EXCLUDECURVE_INDEX.
-    ''' </summary>
-    Private Const MENU_SHOWSENSORGRAM_INDEX As Integer = MENU_EXCLUDECURVE_INDEX + 6
 
 
 #End Region ' Class Member Declarations
@@ -127,8 +123,7 @@ Partial Public Class ConcentrationAnalysis
     ''' <remarks></remarks>
     Private Function AnySamplesInFile(ByVal theCycleASP As CycleASP) As Boolean
         For Each cycleItem As CycleItem In _dataReader.Cycles
-            ' This compares by reference, so only the same CycleASP instance counts.
-            If cycleItem.CycleASP Is theCycleASP Then
+            If cycleItem.CycleASP = theCycleASP Then
                 Return True
             End If
         Next cycleItem
@@ -273,8 +268,8 @@ Partial Public Class ConcentrationAnalysis
                     markerColor = 6
 
                     'Find min and max x value 
-                    minXValue = Math.Min(minXValue, calibration.SampleConcentration)
-                    maxXValue = Math.Max(maxXValue, calibration.SampleConcentration)
+                    minXValue = System.Math.Min(minXValue, calibration.SampleConcentration)
+                    maxXValue = System.Math.Max(maxXValue, calibration.SampleConcentration)
                     xList(posX) = calibration.SampleConcentration
                     yList(posX) = response
                 Else 'If the calibration sample is NOT included

@@ -389,7 +389,7 @@ Partial Public Class ConcentrationAnalysis
 
         Catch ex As Exception
             ' Failures are shown to the user, not rethrown.
-            Util.EvalMessageBox("ConcentrationAnalysis:FillSampleGridForExport " & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            [Shared].Util.EvalMessageBox("ConcentrationAnalysis:FillSampleGridForExport " & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
     End Sub

@@ -211,7 +211,7 @@ Partial Public Class ConcentrationAnalysis
             Item.Add("Calibration Curve", i)
             SelectBox.AddItem(Item)
         Next
-        SelectBox.SetSelection(ItemPreviousNextSelectType.Column)
+        SelectBox.SetSelection(ItemPreviousNextSelectType.All)
         SelectBox.SortCol(1, False)
     End Sub
 

@@ -69,8 +69,9 @@ Partial Public Class ConcentrationAnalysisForm
     ''' <remarks>
     ''' Only used when running test as program, not under test control
     ''' </remarks>
-    Public Sub init(ByVal publishedMode As Boolean)
+    Public Sub init(ByVal publishedMode As Boolean, ByVal useControlSamples As Boolean)
         Size = New System.Drawing.Size(824, 600)
+        _useControlSamples = useControlSamples
 
         ' init call to user control
         ConcAnalUserControl.init(False, publishedMode, _useControlSamples)

@@ -290,7 +290,7 @@ Public Class ConcentrationAnalysisUserControl
             chart.DlgScale = 3
             chart.AutoRedraw = True
         Catch e As Exception
-            Util.EvalMessageBox(e.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            [Shared].Util.EvalMessageBox(e.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
         ' Runs even when a property assignment above failed and was reported.
         BChart5Util.BChartRescaleInitialize(chart)
@@ -520,6 +520,24 @@ Public Class ConcentrationAnalysisUserControl
         End Set
     End Property
 
+    ''' <summary>
+    ''' Handles the same four SelectedIndexChanged events as the two raising handlers but only
+    ''' seeds _comboBoxTable. It never overwrites an existing entry and does not check
+    ''' _ignoreEvents. Declared before them so that it runs first on each change (handlers run in
+    ''' declaration order), which lets the first change after seeding pass.
+    ''' </summary>
+    Private Sub ComboBoxTextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _fittingFunctionComboBox.SelectedIndexChanged, _reportPointComboBox.SelectedIndexChanged, _responseTypeComboBox.SelectedIndexChanged, _flowCellComboBox.SelectedIndexChanged
+        Try
+            Dim comboBox As ComboBox = CType(sender, ComboBox)
+            If _comboBoxTable.Contains(comboBox.Name) Then
+            Else
+                _comboBoxTable.Add(comboBox.Name, comboBox.Name)
+            End If
+        Catch ex As Exception
+            ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm, ex)
+        End Try
+    End Sub
+
     Private Sub SelectedValueChangedNewEvaluation(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _reportPointComboBox.SelectedIndexChanged, _responseTypeComboBox.SelectedIndexChanged, _flowCellComboBox.SelectedIndexChanged
         Try
             Dim comboBox As ComboBox = CType(sender, ComboBox)
@@ -582,34 +600,18 @@ Public Class ConcentrationAnalysisUserControl
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Handles the same four SelectedIndexChanged events as the two raising handlers but only
-    ''' seeds _comboBoxTable. It never overwrites an existing entry and does not check
-    ''' _ignoreEvents.
-    ''' </summary>
-    Private Sub ComboBoxTextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _fittingFunctionComboBox.SelectedIndexChanged, _reportPointComboBox.SelectedIndexChanged, _responseTypeComboBox.SelectedIndexChanged, _flowCellComboBox.SelectedIndexChanged
-        Try
-            Dim comboBox As ComboBox = CType(sender, ComboBox)
-            If _comboBoxTable.Contains(comboBox.Name) Then
-            Else
-                _comboBoxTable.Add(comboBox.Name, comboBox.Name)
-            End If
-        Catch ex As Exception
-            ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm, ex)
-        End Try
-    End Sub
 
     Private Sub _calibrationSpinSelector_Click(ByVal caller As ItemPreviousNext, ByVal clickType As ItemPreviousNextClickType) Handles _calibrationSpinSelector.Click
         Try
 
             Select Case clickType
-                Case ItemPreviousNextClickType.Next
+                Case ItemPreviousNextClickType.NextClick
                     RaiseEvent CalibSpinSelectorNextClick()
 
-                Case ItemPreviousNextClickType.Previous
+                Case ItemPreviousNextClickType.PreviousClick
                     RaiseEvent CalibSpinSelectorPreviousClick()
 
-                Case ItemPreviousNextClickType.ShowList
+                Case ItemPreviousNextClickType.DropDownClick
                     RaiseEvent CalibSpinSelectorDropDown(caller.AlignmentControl, caller.MinWidth)
 
                 Case Else
@@ -626,9 +628,9 @@ Public Class ConcentrationAnalysisUserControl
     Private Sub _calibrationChart_CustomMenu(ByVal sender As Object, ByVal e As AxBchartLib._DBchartEvents_CustomMenuEvent) Handles _calibrationChart.CustomMenu
         Try
             ' Each chart sends its own CycleASP value with its menu, mouse-down and mouse-move
-            ' events: NotChart for calibration, ControlSampleStart and SampleStart. Apart from
+            ' events: CalibrationCycle for calibration, ControlSampleCycle and SampleCycle. Apart from
             ' sender it is the only argument naming the chart, so keep the three distinct.
-            RaiseEvent ChartCustomMenu(sender, e, CycleASP.NotChart)
+            RaiseEvent ChartCustomMenu(sender, e, CycleASP.CalibrationCycle)
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm, ex)
         End Try
@@ -636,7 +638,7 @@ Public Class ConcentrationAnalysisUserControl
 
     Private Sub _calibrationChart_MouseDownEvent(ByVal sender As Object, ByVal e As AxBchartLib._DBchartEvents_MouseDownEvent) Handles _calibrationChart.MouseDownEvent
         Try
-            RaiseEvent ChartMouseDown(sender, e, CycleASP.NotChart)
+            RaiseEvent ChartMouseDown(sender, e, CycleASP.CalibrationCycle)
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm, ex)
         End Try
@@ -650,21 +652,21 @@ Public Class ConcentrationAnalysisUserControl
     End Sub
     Private Sub _controlSampleChart_CustomMenu(ByVal sender As Object, ByVal e As AxBchartLib._DBchartEvents_CustomMenuEvent) Handles _controlSampleChart.CustomMenu
         Try
-            RaiseEvent ChartCustomMenu(sender, e, CycleASP.ControlSampleStart)
+            RaiseEvent ChartCustomMenu(sender, e, CycleASP.ControlSampleCycle)
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm, ex)
         End Try
     End Sub
     Private Sub _sampleChart_CustomMenu(ByVal sender As Object, ByVal e As AxBchartLib._DBchartEvents_CustomMenuEvent) Handles _sampleChart.CustomMenu
         Try
-            RaiseEvent ChartCustomMenu(sender, e, CycleASP.SampleStart)
+            RaiseEvent ChartCustomMenu(sender, e, CycleASP.SampleCycle)
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm, ex)
         End Try
     End Sub
     Private Sub _sampleChart_MouseDownEvent(ByVal sender As Object, ByVal e As AxBchartLib._DBchartEvents_MouseDownEvent) Handles _sampleChart.MouseDownEvent
         Try
-            RaiseEvent ChartMouseDown(sender, e, CycleASP.SampleStart)
+            RaiseEvent ChartMouseDown(sender, e, CycleASP.SampleCycle)
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm, ex)
         End Try
@@ -672,7 +674,7 @@ Public Class ConcentrationAnalysisUserControl
 
     Private Sub _controlSampleChart_MouseDownEvent(ByVal sender As Object, ByVal e As AxBchartLib._DBchartEvents_MouseDownEvent) Handles _controlSampleChart.MouseDownEvent
         Try
-            RaiseEvent ChartMouseDown(sender, e, CycleASP.ControlSampleStart)
+            RaiseEvent ChartMouseDown(sender, e, CycleASP.ControlSampleCycle)
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm, ex)
         End Try
@@ -685,7 +687,7 @@ Public Class ConcentrationAnalysisUserControl
             ' combining 1 with another button, leaves it False. The other two chart move
             ' handlers behave the same way.
             If e.button = 1 Then leftMouseButtonDown = True
-            RaiseEvent ChartMouseMoveEvent(sender, e, CycleASP.SampleStart, leftMouseButtonDown)
+            RaiseEvent ChartMouseMoveEvent(sender, e, CycleASP.SampleCycle, leftMouseButtonDown)
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm, ex)
         End Try
@@ -694,7 +696,7 @@ Public Class ConcentrationAnalysisUserControl
         Try
             Dim leftMouseButtonDown As Boolean
             If e.button = 1 Then leftMouseButtonDown = True
-            RaiseEvent ChartMouseMoveEvent(sender, e, CycleASP.ControlSampleStart, leftMouseButtonDown)
+            RaiseEvent ChartMouseMoveEvent(sender, e, CycleASP.ControlSampleCycle, leftMouseButtonDown)
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm, ex)
         End Try
@@ -762,7 +764,7 @@ Public Class ConcentrationAnalysisUserControl
         Try
             Dim leftMouseButtonDown As Boolean
             If e.button = 1 Then leftMouseButtonDown = True
-            RaiseEvent ChartMouseMoveEvent(sender, e, CycleASP.NotChart, leftMouseButtonDown)
+            RaiseEvent ChartMouseMoveEvent(sender, e, CycleASP.CalibrationCycle, leftMouseButtonDown)
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(FindForm, ex)
         End Try

@@ -43,3 +43,10 @@ Friend Enum HelpTopic
     Sample = 4
     ShowSensorgram = 5
 End Enum
+
+''' <summary>
+''' BChart5 flag arguments (bShow of cCrvShowInLegend, ...): 1 is true.
+''' </summary>
+Friend Enum BChartBoolean
+    bcTrue = 1
+End Enum
