@@ -254,6 +254,12 @@ Partial Friend Class BarChartForm
 
     Private Sub AddGridCustomMenu(ByRef theContexMenu As ContextMenu)
 
+        Dim showSensorgramGridMenuItem As New MenuItem
+        showSensorgramGridMenuItem.Text = "Show Sensorgram(s)"
+        AddHandler showSensorgramGridMenuItem.Click, AddressOf ShowSensorgramGridMenuItem_Click
+        theContexMenu.MenuItems.Add(showSensorgramGridMenuItem)
+        theContexMenu.MenuItems.Add("-")
+
         ' Charts created by a published method get no include or exclude items.
         If Not Me._barChartInstance.CreatedByPublishedMethod Then
 
@@ -458,7 +464,7 @@ Partial Friend Class BarChartForm
             'get cycle purpose
             Dim cyclePurpose As CycleASP
             cyclePurpose = cycleItem.CycleASP
-            assayStepPurpose = cyclePurpose.ToString()
+            assayStepPurpose = FirstDeclaredName(cyclePurpose)
 
             If Not String.IsNullOrEmpty(assayStepPurpose) Then
 

@@ -167,7 +167,7 @@ Partial Friend Class BarChartForm
             For concColIndex As Integer = firstConcColIndex To (firstConcColIndex + _cycleTableConcColumns.Count - 1)
                 ' Each concentration column is at least 80 wide. A wider existing width is kept
                 ' and added to the total as it is.
-                _cycleGrid.ColWidths(concColIndex) = Math.Max(80, _cycleGrid.ColWidths(concColIndex))
+                _cycleGrid.ColWidths(concColIndex) = System.Math.Max(80, _cycleGrid.ColWidths(concColIndex))
                 concCellTotWidth += _cycleGrid.ColWidths(concColIndex)
             Next
         End If

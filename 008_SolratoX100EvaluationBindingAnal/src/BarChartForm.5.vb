@@ -519,7 +519,7 @@ Partial Class BarChartForm
                 Dim p2 As New System.Drawing.Point(labelSize.Height, labelSize.Width)
                 Dim p1Value As ChartPoint = _barChart.ChartArea.GetValueByPoint(p1)
                 Dim p2Value As ChartPoint = _barChart.ChartArea.GetValueByPoint(p2)
-                Dim deltaYinPoints As Double = 1.4 * Math.Abs(p1Value.YValues(0) - p2Value.YValues(0))
+                Dim deltaYinPoints As Double = 1.4 * System.Math.Abs(p1Value.YValues(0) - p2Value.YValues(0))
 
                 'Resizes the length of y axis, but only if this value has increases
                 If newYMax + deltaYinPoints > resultYMax Then
@@ -591,16 +591,16 @@ Partial Class BarChartForm
         ' Example: range 37 has order 1 and mantissa 3.7, so the step is 5; range 8 gives step
         ' 1; range 100 gives step 10. The range must be positive, since zero or a negative
         ' range makes the logarithm infinite or NaN.
-        order = Math.Floor(Math.Log10(currentRange))
-        menti = currentRange / Math.Pow(10, order)
+        order = System.Math.Floor(System.Math.Log10(currentRange))
+        menti = currentRange / System.Math.Pow(10, order)
         If menti <= 1 Then
-            majorUnit = Math.Pow(10, order - 1)
+            majorUnit = System.Math.Pow(10, order - 1)
         ElseIf menti <= 2 Then
-            majorUnit = 2 * Math.Pow(10, order - 1)
+            majorUnit = 2 * System.Math.Pow(10, order - 1)
         ElseIf menti <= 5 Then
-            majorUnit = 5 * Math.Pow(10, order - 1)
+            majorUnit = 5 * System.Math.Pow(10, order - 1)
         Else
-            majorUnit = Math.Pow(10, order)
+            majorUnit = System.Math.Pow(10, order)
         End If
 
         Return majorUnit
@@ -618,7 +618,7 @@ Partial Class BarChartForm
         ' IEEERemainder returns a value between -stepValue/2 and stepValue/2, so both signs
         ' must be handled. Example with step 5: 37 has remainder 2 and becomes 40; 38 has
         ' remainder -2 and becomes 40; 40 stays 40.
-        remainder = Math.IEEERemainder(max, stepValue)
+        remainder = System.Math.IEEERemainder(max, stepValue)
         If remainder <= 0.0 Then
             newMaxValue = max - remainder
 
@@ -634,7 +634,7 @@ Partial Class BarChartForm
 
         ' Rounds down to a multiple of stepValue. Example with step 5: -7 has remainder -2 and
         ' becomes -10; 3 has remainder -2 and becomes 0; 0 stays 0.
-        remainder = Math.IEEERemainder(min, stepValue)
+        remainder = System.Math.IEEERemainder(min, stepValue)
         If remainder < 0.0 Then
             newMinValue = min - (stepValue + remainder)
         Else

@@ -323,8 +323,8 @@ Partial Class BarChartForm
         ' The report size is read in hundredths of a centimetre and converted to device pixels.
         ' For example, at 96 DPI a width of 1500 gives 96 / 2.54 * 15 = 566.9, which is floored to
         ' 566 pixels.
-        Dim pWidth As Integer = Math.Floor(chartGraphics.DpiX / (2.54) * (chart_Position_X_Steps / 100))
-        Dim pHeight As Integer = Math.Floor(chartGraphics.DpiY / (2.54) * (chart_Position_Y_Steps / 100))
+        Dim pWidth As Integer = System.Math.Floor(chartGraphics.DpiX / (2.54) * (chart_Position_X_Steps / 100))
+        Dim pHeight As Integer = System.Math.Floor(chartGraphics.DpiY / (2.54) * (chart_Position_Y_Steps / 100))
         metaFileSize = New Size(pWidth, pHeight)
         ' The metafile needs a reference device context. The HDC is released and the screen
         ' Graphics disposed before anything is drawn into the metafile.

@@ -91,7 +91,7 @@ Partial Friend Class BarChartForm
     ''' </summary>
     Private Sub _resultGrid_CellClick(ByVal sender As Object, ByVal e As Syncfusion.Windows.Forms.Grid.GridCellClickEventArgs) Handles _resultGrid.CellClick
         Dim grid As Syncfusion.Windows.Forms.Grid.GridControl
-        Dim selectedItems As Collections.Specialized.StringCollection
+        Dim selectedItems As System.Collections.Specialized.StringCollection
         Dim rowIndex As Integer
         Dim colIndex As Integer
 
@@ -124,7 +124,7 @@ Partial Friend Class BarChartForm
     ''' Rows are matched by their column 1 text. If several rows share an id, all of them are
     ''' selected. An id not found selects nothing.
     ''' </summary>
-    Private Sub SetSelection(ByVal selectedItems As Collections.Specialized.StringCollection)
+    Private Sub SetSelection(ByVal selectedItems As System.Collections.Specialized.StringCollection)
         'deselect the previously selected rows; 
         _resultGrid.Selections.Clear()
         Dim id As String
@@ -144,8 +144,8 @@ Partial Friend Class BarChartForm
     ''' Returns the column 1 text of each selected row. A selected row whose column 1 cell has no
     ''' value throws here, and the calling handler shows that error.
     ''' </summary>
-    Private Function StoreSelections() As Collections.Specialized.StringCollection
-        Dim itemTable As New Collections.Specialized.StringCollection
+    Private Function StoreSelections() As System.Collections.Specialized.StringCollection
+        Dim itemTable As New System.Collections.Specialized.StringCollection
         Dim list As GridRangeInfoList
 
         ' Body rows

@@ -80,6 +80,14 @@ Partial Friend Class BarChartForm
 
     Const _TOOLS_MENU_SHOW_COLUMN_LABELS As String = "Show Column Labels"
 
+    ''' <summary>
+    ''' Color keys of cycles without a purpose, sample name or concentration: the "NA" that
+    ''' BindingAnalysis.CreateBarItems gives such bars.
+    ''' </summary>
+    Const _UNKOWN_CYCLE_PURPOSE As String = "NA"
+    Const _UNKOWN_SAMPLE_NAME As String = "NA"
+    Const _UNKOWN_CONC As String = "NA"
+
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         ' Only the designer's component container is disposed here. The check covers a form with

@@ -4,6 +4,8 @@ Imports System.Windows.Forms
 Imports System.Drawing
 Imports Solrato.X100.Evaluation.Shared
 Imports Solrato.Data.DataManagementBase
+' Util of the X100 evaluation (the data management base has a module of the same name)
+Imports Util = Solrato.X100.Evaluation.[Shared].Util
 Imports Solrato.X100.Evaluation.EvaluationManagement
 Imports Solrato.Data
 Imports Solrato.Data.EvaluationDataManagement
@@ -287,7 +289,7 @@ Public Class BindingAnalysis : Inherits EvaluationItemBase
 
             ' An empty purpose becomes "NA", the same fallback used for sample name and
             ' concentration.
-            barItem.Purpose = reportpoint.Curve.Cycle.CycleASP.ToString
+            barItem.Purpose = FirstDeclaredName(reportpoint.Curve.Cycle.CycleASP)
             If String.IsNullOrEmpty(barItem.Purpose) Then barItem.Purpose = "NA"
 
             'color

@@ -492,17 +492,17 @@ Public Class BindingAnalysisSettings
     ' having no gaps.
     Dim _settingsSection As XmlSection = New XmlSection("<BindingAnalysisDefinition></BindingAnalysisDefinition>")
     _settingsSection.AddChildNode(_BARCHART_EVAL_ITEM_NAME_XML_NODE, barChartName, XmlSectionValueNodeType.Attribute)
-    _settingsSection.AddChildNode(_RESPONSE_TYPE_XML_NODE, _responseType)
-    _settingsSection.AddChildNode(_GROUP_BY_XML_NODE, _groupBy.ToString)
-    _settingsSection.AddChildNode(_COLOR_BY_XML_NODE, _colorBy.ToString)
+    _settingsSection.AddChildNode(_RESPONSE_TYPE_XML_NODE, _responseType, XmlSectionValueNodeType.String)
+    _settingsSection.AddChildNode(_GROUP_BY_XML_NODE, _groupBy.ToString, XmlSectionValueNodeType.String)
+    _settingsSection.AddChildNode(_COLOR_BY_XML_NODE, _colorBy.ToString, XmlSectionValueNodeType.String)
     ' ShowColumnLables is spelled this way in the file format. Changing the spelling changes the
     ' node name.
-    _settingsSection.AddChildNode(_SHOW_COLUMN_LABLES_XML_NODE, _showColumnLabels.ToString)
+    _settingsSection.AddChildNode(_SHOW_COLUMN_LABLES_XML_NODE, _showColumnLabels.ToString, XmlSectionValueNodeType.String)
 
     Dim currentSection As XmlSection = New XmlSection("<SelectedCurvesSection></SelectedCurvesSection>")
     Dim i As Integer = 1
     For Each curveName As String In _selectedCurves
-      currentSection.AddChildNode(_SELECTED_CURVES_XML_NODE & i, curveName)
+      currentSection.AddChildNode(_SELECTED_CURVES_XML_NODE & i, curveName, XmlSectionValueNodeType.String)
       i += 1
     Next
     _settingsSection.AddChildSection(currentSection)
@@ -516,7 +516,7 @@ Public Class BindingAnalysisSettings
     For Each curveName As String In _selectedCurves
       ' _selectedCurves(i - 1) is the same entry as curveName, because i starts at 1.
       reader.GetCurveTypeAndIndex(_selectedCurves(i - 1), savedCurveType, index)
-      currentSection.AddChildNode(_CURVE_TYPE_XML_NODE & i, savedCurveType.ToString)
+      currentSection.AddChildNode(_CURVE_TYPE_XML_NODE & i, FirstDeclaredName(savedCurveType), XmlSectionValueNodeType.String)
       currentSection.AddChildNode(_CURVE_INDEX_XML_NODE & i, index)
       i += 1
     Next
@@ -526,7 +526,7 @@ Public Class BindingAnalysisSettings
     i = 1
     Dim reportPoint As String
     For Each reportPoint In _selectedReportPoints
-      currentSection.AddChildNode(_SELECTED_REPORT_POINTS_XML_NODE & i, reportPoint)
+      currentSection.AddChildNode(_SELECTED_REPORT_POINTS_XML_NODE & i, reportPoint, XmlSectionValueNodeType.String)
       i += 1
     Next
     _settingsSection.AddChildSection(currentSection)
@@ -534,7 +534,7 @@ Public Class BindingAnalysisSettings
     currentSection = New XmlSection("<SelectedCyclesSection></SelectedCyclesSection>")
     i = 1
     For Each cycleName As String In _selectedCycles
-      currentSection.AddChildNode(_SELECTED_CYCLES_XML_NODE & i, cycleName)
+      currentSection.AddChildNode(_SELECTED_CYCLES_XML_NODE & i, cycleName, XmlSectionValueNodeType.String)
       i += 1
     Next
     _settingsSection.AddChildSection(currentSection)
