@@ -228,7 +228,9 @@ Partial Friend Class EvaluationExplorerPanel
         ''45 characters for border etc..
         Me.Width = minDelta + lengthOfLongestEvalItemName
 
-        ' maxWidth works as the lower bound here.
+        ' maxWidth works as the lower bound here. It leaves room for Remove and Edit side by side, which
+        ' Mono's wider default font makes wider than 130 (else Edit drops into the strip's overflow).
+        maxWidth = System.Math.Max(maxWidth, Width - _editRemoveButtonToolStrip.DisplayRectangle.Width + _removeToolStripButton.GetPreferredSize(Size.Empty).Width + _editToolStripButton.GetPreferredSize(Size.Empty).Width + 2)
         If Me.Width < maxWidth Then
             Me.Width = maxWidth
         End If

@@ -1379,10 +1379,17 @@ Public Class MainForm
                 Dim mdiChildBase As MDIChildBaseForm = CType(Me.ActiveMdiChild, MDIChildBaseForm)
                 _evaluationExplorer.ActivateItemInEvaluationExplorer(mdiChildBase.EvaluationItemName)
                 X100EvalGlobal.MainForm.ShowHelpNavigator(mdiChildBase, mdiChildBase.HelpTopic, mdiChildBase.TutorialHelpTopic, False)
+                ' Mono raises no MdiChildActivate when an item window is hidden (its X only hides it): the window tells.
+                RemoveHandler mdiChildBase.VisibleChanged, AddressOf MdiChild_VisibleChanged
+                AddHandler mdiChildBase.VisibleChanged, AddressOf MdiChild_VisibleChanged
             End If
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
+    End Sub
+
+    Private Sub MdiChild_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Not CType(sender, Form).Visible AndAlso IsHandleCreated Then BeginInvoke(New EventHandler(AddressOf MainForm_MdiChildActivate), Me, EventArgs.Empty)
     End Sub
 
     Private Sub _openMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _openMenuItem.Click

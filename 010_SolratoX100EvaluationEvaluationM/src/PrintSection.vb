@@ -19,7 +19,8 @@ Public Enum PrintInclusionStatus
     BarChart = Yes
     UseOnlyResultsPictures = Yes
     AlwaysOn = InvisibleAndYes
-    NOPRINT = InvisibleAndNo
+    ''' <summary>No choice in the printer dialog: the Report Point Table prints its table whenever its item is printed</summary>
+    NOPRINT = InvisibleAndYes
 End Enum
 
 ''' <summary>

@@ -527,6 +527,11 @@ Friend Class KeywordTableForm
         End Try
     End Sub
 
+    ' Windows keeps a dialog centred on a narrower owner on the screen; Mono puts its left part off the screen.
+    Private Sub KeywordTableForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        Location = New Point(System.Math.Max(Left, Screen.FromControl(Me).WorkingArea.Left), System.Math.Max(Top, Screen.FromControl(Me).WorkingArea.Top))
+    End Sub
+
     Private Sub KeywordTableForm_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Try
             '##  => help 

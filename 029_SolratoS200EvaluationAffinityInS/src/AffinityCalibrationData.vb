@@ -424,7 +424,7 @@ End Property
     ''' Rebuilds the sample curve from scratch using the selected curve's MinValue and MaxValue,
     ''' so the selected curve number must be valid before this call.
     ''' </summary>
-    Friend Sub UpdateSampleCurve(ByVal sampleName As String, ByVal sampleConcBFix As Double, ByVal expression As Solrato.SolratoMath.Expressions.ExpressionBase)
+    Friend Sub UpdateSampleCurve(ByVal sampleName As String, ByVal sampleConcBFix As Double, ByVal expression As Solrato.Math.Expression.ExpressionBase)
         _sampleName = sampleName
         _sampleConcBFix = sampleConcBFix
         _sampleCurve = New SampleCurveItem(_dataReader, _sensorgram, _reportPoint, _responseType, _sampleName, _sampleConcBFix, _concUnit, expression, SelectedCalibrationCurve.MinValue, SelectedCalibrationCurve.MaxValue)
@@ -436,7 +436,7 @@ End Property
     ''' and ConcB arguments. The arguments are still stored as the fallback values returned when
     ''' no sample curve exists.
     ''' </summary>
-    Friend Sub UpdateSampleCurve(ByVal sampleName As String, ByVal sampleConcBFix As Double, ByVal expression As Solrato.SolratoMath.Expressions.ExpressionBase, ByVal section As Solrato.XmlManagement.XmlSection)
+    Friend Sub UpdateSampleCurve(ByVal sampleName As String, ByVal sampleConcBFix As Double, ByVal expression As Solrato.Math.Expression.ExpressionBase, ByVal section As Solrato.XmlManagement.XmlSection)
         _sampleName = sampleName
         _sampleConcBFix = sampleConcBFix
         _sampleCurve = New SampleCurveItem(_dataReader, _sensorgram, _reportPoint, _responseType, section, _concUnit, expression, SelectedCalibrationCurve.MinValue, SelectedCalibrationCurve.MaxValue)

@@ -5,11 +5,11 @@ Imports Syncfusion.Windows.Forms.Grid
 Imports System.Collections.Specialized
 Imports System.Globalization
 Imports Solrato.Data.DataManagementBase
-Imports Solrato.SolratoMath
-Imports Solrato.SolratoMath.Expressions
-Imports Solrato.SolratoMath.Statistics
-Imports Solrato.S200.SharedModules.ExportToExcel
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.Math
+Imports Solrato.Math.Expression
+Imports Solrato.Math.Statistics
+Imports Solrato.X100.SharedModules.ExportToExcel
+Imports Solrato.X100.SharedModules.Grid
 Imports Solrato.XmlManagement
 Imports Solrato.Data
 Imports Solrato.S200.SharedModules
@@ -768,7 +768,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
         ' Collect report point item names from the data management.
         Dim theSelection As New DataSelection()
-        theSelection.AddCycleASP(CycleASP.ReferenceInjection)
+        theSelection.AddCycleASP(CycleASP.Calibration)
         Dim theCycles As List(Of CycleItem) = _dataReader.GetCycles(theSelection)
         For Each theCycle As CycleItem In theCycles
             Dim theCurve As CurveItem = theCycle.Curves.AnyCurve
@@ -794,7 +794,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
         ' Collect sensorgram item names from the data management.
         Dim theSelection As New DataSelection()
-        theSelection.AddCycleASP(CycleASP.ReferenceInjection)
+        theSelection.AddCycleASP(CycleASP.Calibration)
         Dim theCycles As List(Of CycleItem) = _dataReader.GetCycles(theSelection)
         For Each theCycle As CycleItem In theCycles
             For Each theCurve As CurveItem In theCycle.Curves
@@ -866,7 +866,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         For i = 0 To _dataReader.Cycles.Count() - 1 Step 1
             theCycleItem = CType(_dataReader.Cycles.Item(i), CycleItem)
 
-            If theCycleItem.CycleASP = CycleASP.ReferenceInjection Then
+            If theCycleItem.CycleASP = CycleASP.Calibration Then
                 ' freqTag holds the last file number seen. A change forces a new group and
                 ' reloads that file's concentration unit, which every point of the file
                 ' carries.
@@ -1077,11 +1077,11 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         chart.AutoRedraw = False
 
         ' Delete markers and curves
-        result = S200.SharedModules.BChart5.cPointRemoveAll(chart.lChart)
+        result = BChart5.cPointRemoveAll(chart.lChart)
         If result <> 0 Then
             Throw New BChartException("cPointRemoveAll", result)
         End If
-        result = S200.SharedModules.BChart5.cCrvDeleteAll(chart.lChart)
+        result = BChart5.cCrvDeleteAll(chart.lChart)
         If result <> 0 Then
             Throw New BChartException("cCrvDeleteAll", result)
         End If
@@ -1157,8 +1157,8 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 End Select
 
                 If theCalibrationItem.Included Then
-                    minYValue = Math.Min(minYValue, theCalibrationItem.ConcB)
-                    maxYValue = Math.Max(maxYValue, theCalibrationItem.ConcB)
+                    minYValue = System.Math.Min(minYValue, theCalibrationItem.ConcB)
+                    maxYValue = System.Math.Max(maxYValue, theCalibrationItem.ConcB)
                     ReDim Preserve XValues(j)
                     ReDim Preserve YValues(j)
                     XValues(j) = theCalibrationItem.ConcB
@@ -1376,8 +1376,8 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
                 If theCalibrationItem.Included Then
                     marker = MARKER_STYLE_INCLUDED
-                    minYValue = Math.Min(minYValue, theCalibrationItem.ConcB)
-                    maxYValue = Math.Max(maxYValue, theCalibrationItem.ConcB)
+                    minYValue = System.Math.Min(minYValue, theCalibrationItem.ConcB)
+                    maxYValue = System.Math.Max(maxYValue, theCalibrationItem.ConcB)
                 Else
                     marker = MARKER_STYLE_EXCLUDED
                 End If
@@ -1400,7 +1400,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
             Next theCalibrationItem
 
             If _calibrationCurveCalculated Then
-                DrawCurve(CycleASP.ReferenceInjection, "Calibration curve " & groupId, groupId, chart, _expression.BChart5Expression, maxYValue, minYValue, Color.Black)
+                DrawCurve(CycleASP.Calibration, "Calibration curve " & groupId, groupId, chart, _expression.BChart5Expression, maxYValue, minYValue, Color.Black)
             End If
         End If
         ' Runs whether or not curves exist, so the parameter box always follows
@@ -1479,7 +1479,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 CType(thePoint, BchartLib.IbcPointItem).Style.MarkerStyle = markerStyle
                 CType(thePoint, BchartLib.IbcPointItem).Style.Color = Convert.ToUInt32(RGB(color.R, color.G, color.B))
                 CType(thePoint, BchartLib.IbcPointItem).Style.Size = MARKER_SIZE
-                .Tag = calibrationCurve.ToString & ":" & cycleNumber & ":" & CycleASP.ReferenceInjection & ":" & fileNumber.ToString
+                .Tag = calibrationCurve.ToString & ":" & cycleNumber & ":" & CycleASP.Calibration & ":" & fileNumber.ToString
                 Dim theData As BchartLib.IbcPointData = CType(thePoint.Data, BchartLib.IbcPointData)
                 theData.Label = labelText
                 .LabelOrientation = CType(270, BchartLib.piLabelOrientation)
@@ -1492,7 +1492,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 End If
 
                 ' Insert the point in the plot.
-                result = S200.SharedModules.BChart5.cPointAdd(chart.lChart, thePoint)
+                result = BChart5.cPointAdd(chart.lChart, thePoint)
             End With
 
             Return result
@@ -1540,7 +1540,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
             theFourParameterExpression.Fit(xValues, yValues)
         Catch ex As SolratoMathException
             'Handle cannot fit errors
-            If ex.ExceptionType = SolratoMathExceptionType.CannotFit Then
+            If ex.Type = SolratoMathExceptionType.FittingFailed Then
                 Return False
             Else
                 Throw
@@ -1564,7 +1564,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
             theLinearExpression.Fit(xValues, yValues)
         Catch ex As SolratoMathException
             'Handle cannot fit errors
-            If ex.ExceptionType = SolratoMathExceptionType.CannotFit Then
+            If ex.Type = SolratoMathExceptionType.FittingFailed Then
                 Return False
             Else
                 Throw
@@ -1589,7 +1589,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         Dim nPixels = 0
 
         ' Draw the fitted curve.
-        chartCurveNumber = S200.SharedModules.BChart5.cCrvExprCreate(chart.lChart, curveName, expression, minValue, maxValue, nPixels, nDecimals, RGB(color.R, color.G, color.B))
+        chartCurveNumber = BChart5.cCrvExprCreate(chart.lChart, curveName, expression, minValue, maxValue, nPixels, nDecimals, RGB(color.R, color.G, color.B))
 
         If chartCurveNumber < 0 Then
             Throw New BChartException("cCrvExprCreate", chartCurveNumber)
@@ -1725,7 +1725,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
                         Dim CVValueArray As Double() = ArrayListToDouble(calibValueAL)
                         Try
-                            cvValue = CVValueArray.CV()
+                            cvValue = CV(CVValueArray)
                             grid(rowCounter, 6).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
 
                         Catch ex As SolratoMathException
@@ -1788,7 +1788,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 ' empty rows get no tags, which is how ShowContextMenu and the selection
                 ' handler skip them.
                 grid(rowCounter, 1).Tag = theCalibrationItem.CycleNumber
-                grid(rowCounter, 2).Tag = CycleASP.ReferenceInjection
+                grid(rowCounter, 2).Tag = CycleASP.Calibration
                 grid(rowCounter, 3).Tag = theCalibrationItem.CalibrationCurveNumber
                 grid(rowCounter, 4).Tag = theCalibrationItem.FileNumber
                 If theCalibrationItem.Included Then
@@ -1847,7 +1847,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 Dim CVValueArray As Double() = ArrayListToDouble(calibValueAL)
 
                 Try
-                    cvValue = CVValueArray.CV()
+                    cvValue = CV(CVValueArray)
                     grid(rowCounter, 6).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
                 Catch ex As SolratoMathException
                     grid(rowCounter, 6).Text = "N/A"
@@ -2313,8 +2313,8 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
         chart.AutoRedraw = False
 
-        S200.SharedModules.BChart5.cPointRemoveAll(chart.lChart)
-        S200.SharedModules.BChart5.cCrvDeleteAll(chart.lChart)
+        BChart5.cPointRemoveAll(chart.lChart)
+        BChart5.cCrvDeleteAll(chart.lChart)
         RedrawChart(chart)
 
         grid.BeginUpdate()
@@ -2441,7 +2441,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         ' start message; only the mixed-unit message replaces it. On success errorMessage ends
         ' empty.
         Dim selection As New DataSelection()
-        selection.AddCycleASP(CycleASP.ReferenceInjection)
+        selection.AddCycleASP(CycleASP.Calibration)
         Dim cycles As List(Of CycleItem) = _dataReader.GetCycles(selection)
         If cycles.Count = 0 Then
             errorMessage &= "There are no calibration cycles present in the file(s)."
@@ -2692,15 +2692,15 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
     ''' Sets ReportPointComboBox to the first report point called Stability, Stability_1 or Stability_early
     ''' with a relative response.
     ''' </summary>
-    ''' <returns>Returns the index (integer) of the default report point if default 
-    ''' report point exists. If not, the first report point will be used.</returns>
+    ''' <returns>Returns the default report point item if it exists. If not, the first
+    ''' report point will be used.</returns>
     Private Function SetDefaultReportPoint() As Object
         Dim theCurveItem As CurveItem
         Dim theReportPointItem As ReportPointItem
 
         For i As Integer = 0 To _dataReader.Cycles.Count - 1
             Dim theCycleItem As CycleItem = _dataReader.Cycles(i)
-            If theCycleItem.CycleASP = CycleASP.ReferenceInjection And theCycleItem.IsIncluded Then
+            If theCycleItem.CycleASP = CycleASP.Calibration And theCycleItem.IsIncluded Then
                 theCurveItem = theCycleItem.Curves.Item(_concStepUserControl.SensorgramComboBox.Items(0))
                 If theCurveItem IsNot Nothing Then
                     For rpc As Integer = 0 To _concStepUserControl.ReportPointComboBox.Items.Count - 1
@@ -2713,7 +2713,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                             If theReportPointItem.Name.ToUpper = "STABILITY" OrElse _
                                theReportPointItem.Name.ToUpper = "STABILITY_1" OrElse theReportPointItem.Name.ToUpper = "STABILITY_EARLY" Then
                                 If theReportPointItem.IsRelativeResponseValid Then
-                                    Return rpc
+                                    Return _concStepUserControl.ReportPointComboBox.Items(rpc)
                                 End If
                             End If
                         End If
@@ -3139,10 +3139,10 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
             End If
 
             ' Get the click position for  point
-            result = S200.SharedModules.BChart5.cPt2Point(chart.lChart, e.x, e.y, pItem)
+            result = BChart5.cPt2Point(chart.lChart, e.x, e.y, pItem)
 
             ' Get the click position for the curve
-            resultingCurve = S200.SharedModules.BChart5.cPt2Crv(chart.lChart, e.x, e.y, pCrv)
+            resultingCurve = BChart5.cPt2Crv(chart.lChart, e.x, e.y, pCrv)
             ' A curve hit is translated through _chartCalibCurveMap; no hit sets
             ' _selectedCurve to 0.
             If resultingCurve > 0 Then
@@ -3168,7 +3168,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 If pointCycleASP = CycleASP.Sample Then
                     sampleSelect = True
                     ' If point is clicked in Calibration Chart
-                ElseIf pointCycleASP = CycleASP.ReferenceInjection Then
+                ElseIf pointCycleASP = CycleASP.Calibration Then
                     ' The first tag field is used as the curve index, and the key is built
                     ' from the fourth and second fields, giving "file:cycle".
                     If CType(_currentCalibrationData.CalibrationCurves.Item(CInt(fileNr)).CalibrationItemSet.Item(cycleNumber & ":" & calibrationNr), CalibrationItem).Included Then
@@ -3229,7 +3229,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
             Try
                 chart.AutoRedraw = False
 
-                result = S200.SharedModules.BChart5.cCursorDeleteAll(chart.lChart)
+                result = BChart5.cCursorDeleteAll(chart.lChart)
                 If result <> 0 Then
                     Throw New BChartException("cCursorDeleteAll", result)
                 End If
@@ -3249,16 +3249,16 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 Else
                     cursorColor = 255
                 End If
-                cursorId = S200.SharedModules.BChart5.cCursorCreate(chart.lChart, 1216, cursorColor)
+                cursorId = BChart5.cCursorCreate(chart.lChart, 1216, cursorColor)
                 If cursorId < 0 Then
                     Throw New BChartException("cCursorCreate", cursorId)
                 End If
 
                 Select Case _currentCalibrationData.CalibResponseType
                     Case ResponseTypes.RelativeResponse
-                        result = S200.SharedModules.BChart5.cCursorMove(chart.lChart, cursorId, thePoint.ConcB, thePoint.RelativeResponse)
+                        result = BChart5.cCursorMove(chart.lChart, cursorId, thePoint.ConcB, thePoint.RelativeResponse)
                     Case ResponseTypes.Slope
-                        result = S200.SharedModules.BChart5.cCursorMove(chart.lChart, cursorId, thePoint.ConcB, thePoint.Slope)
+                        result = BChart5.cCursorMove(chart.lChart, cursorId, thePoint.ConcB, thePoint.Slope)
                 End Select
 
                 If result <> 0 Then
@@ -3304,7 +3304,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
             End If
 
             ' Get the click position
-            result = S200.SharedModules.BChart5.cPt2Point(chart.lChart, e.x, e.y, pointal)
+            result = BChart5.cPt2Point(chart.lChart, e.x, e.y, pointal)
             If result <= 0 Then
                 ' No point information retrieved
                 Exit Sub
@@ -3318,7 +3318,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
             theCycleASP = pointInformation(2)
             cycleNumber = pointInformation(3)
 
-            If theCycleASP <> CycleASP.ReferenceInjection Then
+            If theCycleASP <> CycleASP.Calibration Then
                 ' Only support reference injections for the time being.
                 Exit Sub
             End If
@@ -3371,7 +3371,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
             ' Only reference-injection points are looked up. fileNumber holds the tag's cycle
             ' field and cycleNumber its file field, so the key is "file:cycle".
-            If theCycleASP = CycleASP.ReferenceInjection Then
+            If theCycleASP = CycleASP.Calibration Then
                 theCalibrationItem = CType(_currentCalibrationData.CalibrationCurves.Item(CInt(groupId)).CalibrationItemSet.Item(cycleNumber & ":" & fileNumber), CalibrationItem)
             End If
         End If
@@ -3382,7 +3382,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 Case MENU_EXCLUDECYCLE_INDEX
                     ' ------------------- 'Exclude Cycle' menu action ----------------------
                     'toggle the cycle to unselected
-                    If theCycleASP = CycleASP.ReferenceInjection Then
+                    If theCycleASP = CycleASP.Calibration Then
                         conc = theCalibrationItem.ConcB
                     ElseIf Not Double.IsNaN(theCalibrationItem.CalcConcB) Then
                         conc = theCalibrationItem.CalcConcB
@@ -3396,7 +3396,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                         theCalibrationItem.Included = False
                         ' Excluding a calibration point changes the fit, so it is recalculated
                         ' before redrawing.
-                        If theCycleASP = CycleASP.ReferenceInjection Then
+                        If theCycleASP = CycleASP.Calibration Then
                             UpdateCalculation()
                             FillGridsAndCharts(_currentCalibrationData)
                         Else
@@ -3410,7 +3410,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                     'toggle the cycle to selected
                     theCalibrationItem.Included = True
 
-                    If theCycleASP = CycleASP.ReferenceInjection Then
+                    If theCycleASP = CycleASP.Calibration Then
                         UpdateCalculation()
                         FillGridsAndCharts(_currentCalibrationData)
                     Else
@@ -3455,11 +3455,11 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
             theFileNumber = 1
         End If
 
-        groupId = _currentCalibrationData.SelectedCalibrationCurveNo + 1
+        groupId = _currentCalibrationData.SelectedCalibrationCurveNo
         Dim theCalibrationItem As CalibrationItem = CType(_currentCalibrationData.CalibrationCurves.Item(groupId).CalibrationItemSet.Item(theFileNumber & ":" & theCycleNumber), CalibrationItem)
 
         Select Case currentKeyCodeCombination
-            Case FunctionKeysCustomStates.Exclude
+            Case ShortCutCombination.Exclude
                 Dim conc As Double = theCalibrationItem.ConcB
 
                 If Not Double.IsNaN(theCalibrationItem.CalcConcB) Then
@@ -3473,12 +3473,12 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                     S200.Evaluation.Shared.Util.EvalMessageBox(concMessage, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
 
-            Case FunctionKeysCustomStates.Include
+            Case ShortCutCombination.Include
                 theCalibrationItem.Included = True
 
                 UpdateCalculation()
                 FillGridsAndCharts(_currentCalibrationData)
-            Case FunctionKeysCustomStates.ShowSensorgram
+            Case ShortCutCombination.Sensorgram
                 ShowSensorgram(theFileNumber, theCycleNumber)
             Case Else
         End Select
@@ -3710,10 +3710,10 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
             Try
                 ' Get the click position for  point
-                Dim result As Integer = S200.SharedModules.BChart5.cPt2Point(chart.lChart, e.x, e.y, pItem)
+                Dim result As Integer = BChart5.cPt2Point(chart.lChart, e.x, e.y, pItem)
 
                 ' Get the click position for the curve
-                resultingCurve = S200.SharedModules.BChart5.cPt2Crv(chart.lChart, e.x, e.y, pCrv)
+                resultingCurve = BChart5.cPt2Crv(chart.lChart, e.x, e.y, pCrv)
                 If resultingCurve > 0 Then
                     _selectedCurve = _chartCalibCurveMap.Item(resultingCurve)
                     _currentCalibrationData.CalibrationCurves.Item(_selectedCurve)
@@ -3975,7 +3975,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         Dim theReferenceDC As Solrato.Windows.Forms.ReportControl.ReferenceDC = e.GetReferenceDC()
         ' The chart is rendered into an in-memory EMF at the report's size. The Metafile is
         ' built with deleteEmf True, so it owns the handle and frees it when disposed.
-        Dim hMF As Integer = S200.SharedModules.BChart5.cChartCreateMemEMF( _
+        Dim hMF As Integer = BChart5.cChartCreateMemEMF( _
                 _concStepUserControl.Chart.lChart, theReferenceDC.DC, e.GetVariableProperty("Chart", Solrato.Windows.Forms.ReportControl.VariableProperties.width), e.GetVariableProperty("Chart", Solrato.Windows.Forms.ReportControl.VariableProperties.height))
         theReferenceDC.Dispose()
         e.Variables.SetVariable("Chart", New System.Drawing.Imaging.Metafile(New IntPtr(hMF), True))
@@ -4090,14 +4090,14 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         Dim fCalibrationGrid As New GridControl
         ' A separate grid is filled so the export carries unrounded numbers and an Included
         ' column without touching the displayed grid.
-        FillCalibrationGridForExport(fCalibrationGrid, ExportFormat.Display)
+        FillCalibrationGridForExport(fCalibrationGrid, ExportFormat.Excel)
         workSheet.InsertGrid(fCalibrationGrid, False, False)
         workSheet.InsertEmptyRows(1)
 
         workSheet.InsertTextRow("Sample table")
 
         fCalibrationGrid = New GridControl
-        _currentCalibrationData.SampleCurve.UpdateGridForExport(fCalibrationGrid, ExportFormat.Display)
+        _currentCalibrationData.SampleCurve.UpdateGridForExport(fCalibrationGrid, ExportFormat.Excel)
         workSheet.InsertGrid(fCalibrationGrid, False, False)
     End Sub
 
@@ -4217,7 +4217,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
         Dim numberFormat As NumberFormatInfo = Nothing
         Select Case format
-            Case ExportFormat.Display
+            Case ExportFormat.Excel
                 numberFormat = NumberFormatInfo.CurrentInfo
             Case ExportFormat.XML
                 numberFormat = NumberFormatInfo.InvariantInfo
@@ -4290,7 +4290,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
                         Dim CVValueArray As Double() = ArrayListToDouble(calibValueAL)
                         Try
-                            cvValue = CVValueArray.CV()
+                            cvValue = CV(CVValueArray)
                             grid(rowCounter, 6).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
 
                         Catch ex As SolratoMathException
@@ -4372,7 +4372,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 CVValuesAL = calibValueAL
                 Dim CVValueArray As Double() = ArrayListToDouble(CVValuesAL)
                 Try
-                    cvValue = CVValueArray.CV()
+                    cvValue = CV(CVValueArray)
                     grid(rowCounter, 6).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
 
                 Catch ex As SolratoMathException
@@ -4477,7 +4477,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         ' has changed. The walk stops at the first cycle that could not belong to the curve.
         Do While i <> 0
             Dim sampleCycle As CycleItem = _dataReader.GetCycle(fileNumber, i)
-            If Not sampleCycle.CycleASP = CycleASP.ReferenceInjection OrElse sampleCycle.Curves.AnyCurve.GetKeyword(KeywordType.AssayStep).Value <> calibrationCurve.AssayStep Then
+            If Not sampleCycle.CycleASP = CycleASP.Calibration OrElse sampleCycle.Curves.AnyCurve.GetKeyword(KeywordType.AssayStep).Value <> calibrationCurve.AssayStep Then
                 Exit Do
             ElseIf sampleCycle.IsIncluded Then
                 Return True
@@ -4503,7 +4503,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         ' Same check going forward, up to the last cycle of the file.
         Do While i <= _dataReader.NumberOfCyclesInResultFile(fileNumber)
             Dim sampleCycle As CycleItem = _dataReader.GetCycle(fileNumber, i)
-            If Not sampleCycle.CycleASP = CycleASP.ReferenceInjection OrElse sampleCycle.Curves.AnyCurve.GetKeyword(KeywordType.AssayStep).Value <> calibrationCurve.AssayStep Then
+            If Not sampleCycle.CycleASP = CycleASP.Calibration OrElse sampleCycle.Curves.AnyCurve.GetKeyword(KeywordType.AssayStep).Value <> calibrationCurve.AssayStep Then
                 Exit Do
             ElseIf sampleCycle.IsIncluded Then
                 Return True

@@ -28,7 +28,7 @@ Partial Friend Class AffinityStepUserControl
         Me._chartGroupBox = New System.Windows.Forms.GroupBox
         Me._chartPanel = New System.Windows.Forms.Panel
         Me._chart = New AxBchartLib.AxBchart
-        Me._affinitySplitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter
+        Me._affinitySplitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Me._sampleInfoGroupBox = New System.Windows.Forms.GroupBox
         Me._grid = New Syncfusion.Windows.Forms.Grid.GridControl
         Me._padPanel = New System.Windows.Forms.Panel
@@ -149,7 +149,7 @@ Partial Friend Class AffinityStepUserControl
         '
         '_affinitySplitter
         '
-        Me._affinitySplitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.None
+        Me._affinitySplitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.None
         Me._affinitySplitter.Location = New System.Drawing.Point(285, 0)
         Me._affinitySplitter.Name = "_affinitySplitter"
         Me._affinitySplitter.Size = New System.Drawing.Size(6, 432)
@@ -226,7 +226,7 @@ Partial Friend Class AffinityStepUserControl
     Friend WithEvents _sampleInfoGroupBox As System.Windows.Forms.GroupBox
     Friend WithEvents _parameterRichTextBox As System.Windows.Forms.RichTextBox
     Friend WithEvents _grid As Syncfusion.Windows.Forms.Grid.GridControl
-    Friend WithEvents _affinitySplitter As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Friend WithEvents _affinitySplitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Friend WithEvents _padPanel As System.Windows.Forms.Panel
     Friend WithEvents _sampleLabel As System.Windows.Forms.Label
     Friend WithEvents _padPanel2 As System.Windows.Forms.Panel

@@ -1,9 +1,9 @@
 Imports Syncfusion.Windows.Forms.Grid
 Imports Solrato.ExceptionManagement
 Imports Solrato.S200.SharedModules
-Imports Solrato.S200.SharedModules.BChart5
+Imports Solrato.Data.DataManagementBase.BChart5
 Imports Solrato.S200.Evaluation.Shared
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports BchartLib
 
 
@@ -31,12 +31,12 @@ Friend Class AffinityStepUserControl
 #Region " Admin "
     ''' <summary>
     ''' Must run before chart or grid events arrive: it creates the grid wrapper, formats grid
-    ''' and chart, and builds the context menu for the given mode. Analysis and Review get
+    ''' and chart, and builds the context menu for the given mode. Create and Edit get
     ''' include, exclude and sensorgram items; Result gets copy and paste only.
     ''' </summary>
     Friend Overloads Sub Init(ByVal currentEvaluationMode As EvaluationMode)
         _evaluationMode = currentEvaluationMode
-        _affinitySplitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.None
+        _affinitySplitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.None
         _gridWrapper = New GridWrapper(_grid, Nothing)
 
         InitiateSampleGrid()
@@ -44,7 +44,7 @@ Friend Class AffinityStepUserControl
 
         _gridContextMenu = New ContextMenu
         Select Case _evaluationMode
-            Case EvaluationMode.Analysis, EvaluationMode.Review
+            Case EvaluationMode.Create, EvaluationMode.Edit
                 ' Items are inserted at the _GRID_MENU_*_INDEX positions that the click
                 ' handler later compares against MenuItem.Index.
                 _gridContextMenu.MenuItems.Add(_GRID_MENU_INCLUDE_INDEX, New MenuItem(_GRID_MENU_INCLUDE_TEXT, AddressOf _gridContextMenu_Click, Shortcut.CtrlI))
@@ -160,7 +160,7 @@ Friend Class AffinityStepUserControl
         End Get
     End Property
 
-    Friend ReadOnly Property Splitter() As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Friend ReadOnly Property Splitter() As Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Get
             Return _affinitySplitter
         End Get
@@ -393,20 +393,20 @@ Friend Class AffinityStepUserControl
 
             pointType = cPt2Point(_chart.lChart, e.x, e.y, cPointItem)
             Select Case pointType
-                Case cPointTypeDefault
+                Case BCO_NONE
                     _toolTip.RemoveAll()
-                Case cPointTypeData
+                Case BCO_PI_MARKER
                     If oldX <> e.x OrElse oldY <> e.y Then
                         _toolTip.SetToolTip(Chart, CType(cPointItem.Data, BchartLib.IbcPointData).Label)
                         oldX = e.x
                         oldY = e.y
                     End If
-                Case cPointTypeToolTip
+                Case BCO_PI_LABEL
                     _toolTip.RemoveAll()
                 Case Else
                     ' Point types not listed above are ignored; only negative codes, which are
                     ' errors, are thrown.
-                    If pointType < cOK Then
+                    If pointType < BCE_OK Then
                         Throw (New BChartException("cPt2Point", pointType))
                     End If
             End Select
@@ -419,7 +419,7 @@ Friend Class AffinityStepUserControl
         Try
             If e.Button = MouseButtons.Right Then
                 Select Case _evaluationMode
-                    Case EvaluationMode.Analysis, EvaluationMode.Review
+                    Case EvaluationMode.Create, EvaluationMode.Edit
                         ' Row 0 is the header row, so a right-click there shows no menu. The
                         ' point is taken from the current cell, not from e.X and e.Y.
                         If _grid.CurrentCell.RowIndex = 0 Then

@@ -12,7 +12,7 @@ Friend Module CommonUserControlFunctions
     ''' Shared by all callers. Each FormatGrid call replaces it, so CurrentGridWrapper returns
     ''' the wrapper of the grid formatted last.
     ''' </summary>
-    Private _gridWrapper As Solrato.S200.SharedModules.Grid.GridWrapper
+    Private _gridWrapper As Solrato.X100.SharedModules.Grid.GridWrapper
     Private Const _DEFAULT_COLUMN_WIDTH As Integer = 50
     Private Const _DEFAULT_ROW_HEIGHT As Integer = 20
 Private Const _ROW_HEIGHT As Integer = 40
@@ -51,7 +51,7 @@ Private Const _ROW_HEIGHT As Integer = 40
                 .Visible = True
 
                 If initAffinityChart Then
-                    SharedModules.BChart5.cChartMaskErrMsgStatus(chart.lChart, 1, 0)
+                    BChart5.cChartMaskErrMsgStatus(chart.lChart, 1, 0)
                     ' AxisMin and AxisLogScale act on the axis chosen by AxisId. A log axis
                     ' needs a positive minimum, which is why the minimum is 1.
                     .AxisId = CType(0, Short)
@@ -81,7 +81,7 @@ Private Const _ROW_HEIGHT As Integer = 40
         '-------------------------------------------------------------------------------------------
         ' Purpose :  Formats the look of the grid
         '
-        ' Throws :  Solrato.S200.SharedModules.Grid.GridWrapperException or others
+        ' Throws :  Solrato.X100.SharedModules.Grid.GridWrapperException or others
         ' Outputs  :
         ' Method   :
         ' Changes  : First revision
@@ -93,7 +93,7 @@ Private Const _ROW_HEIGHT As Integer = 40
         ' The lines below may need to change
         Dim infoHeader As Syncfusion.Drawing.BrushInfo = New Syncfusion.Drawing.BrushInfo(Syncfusion.Drawing.GradientStyle.BackwardDiagonal, Color.FromArgb(CType(203, Byte), CType(199, Byte), CType(184, Byte)), Color.FromArgb(CType(236, Byte), CType(234, Byte), CType(230, Byte)))
         Dim newContextMenu As New ContextMenu()
-        _gridWrapper = New Solrato.S200.SharedModules.Grid.GridWrapper(grid, Nothing)
+        _gridWrapper = New Solrato.X100.SharedModules.Grid.GridWrapper(grid, Nothing)
 
         With grid
             .ReadOnly = False
@@ -241,7 +241,7 @@ Private Const _ROW_HEIGHT As Integer = 40
         rtfBox.SelectionFont = New Font (rtfBox.Font.FontFamily, size)
     End Sub
 
-    Public ReadOnly Property CurrentGridWrapper () As Solrato.S200.SharedModules.Grid.GridWrapper
+    Public ReadOnly Property CurrentGridWrapper () As Solrato.X100.SharedModules.Grid.GridWrapper
     '-------------------------------------------------------------------------------------------
     ' Purpose :  ReadOnly property Current grid wrapper element
     ' Throws :  -

@@ -37,7 +37,7 @@ Partial Class ConcentrationStepUserControl
     Private WithEvents _curveSeriesSelectionPanel As System.Windows.Forms.Panel
     Private WithEvents _sampleSeriesComboBox As System.Windows.Forms.ComboBox
     Private WithEvents _sampleSeriesLabel As System.Windows.Forms.Label
-    Private WithEvents _concentrationSplitter As Solrato.S200.SharedModules.Splitter.SolratoSplitter
+    Private WithEvents _concentrationSplitter As Solrato.X100.SharedModules.Splitter.SolratoSplitter
     Private WithEvents _calibrationInfoGroupBox As System.Windows.Forms.GroupBox
     Private WithEvents _parameterRichTextBox As System.Windows.Forms.RichTextBox
     Private WithEvents _curveTableInformationPanel As System.Windows.Forms.Panel
@@ -88,7 +88,7 @@ Partial Class ConcentrationStepUserControl
         Me._calibrationGrid = New Syncfusion.Windows.Forms.Grid.GridControl
         Me._fittingParameterPanel = New System.Windows.Forms.Panel
         Me._parameterRichTextBox = New System.Windows.Forms.RichTextBox
-        Me._concentrationSplitter = New Solrato.S200.SharedModules.Splitter.SolratoSplitter
+        Me._concentrationSplitter = New Solrato.X100.SharedModules.Splitter.SolratoSplitter
         Me._graphPanel = New System.Windows.Forms.Panel
         Me._graphGroupBox = New System.Windows.Forms.GroupBox
         Me._calibrationChart = New AxBchartLib.AxBchart
@@ -180,7 +180,7 @@ Partial Class ConcentrationStepUserControl
         Me._fittingFunctionResultLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me._fittingFunctionResultLabel.Location = New System.Drawing.Point(698, 25)
         Me._fittingFunctionResultLabel.Name = "_fittingFunctionResultLabel"
-        Me._fittingFunctionResultLabel.Size = New System.Drawing.Size(72, 13)
+        Me._fittingFunctionResultLabel.Size = New System.Drawing.Size(72, 17)
         Me._fittingFunctionResultLabel.TabIndex = 11
         Me._fittingFunctionResultLabel.Text = "4 parameter"
         Me._fittingFunctionResultLabel.Visible = False
@@ -190,7 +190,7 @@ Partial Class ConcentrationStepUserControl
         Me._responseTypeResultLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me._responseTypeResultLabel.Location = New System.Drawing.Point(502, 25)
         Me._responseTypeResultLabel.Name = "_responseTypeResultLabel"
-        Me._responseTypeResultLabel.Size = New System.Drawing.Size(104, 13)
+        Me._responseTypeResultLabel.Size = New System.Drawing.Size(104, 17)
         Me._responseTypeResultLabel.TabIndex = 8
         Me._responseTypeResultLabel.Text = "Relative response"
         Me._responseTypeResultLabel.Visible = False
@@ -200,7 +200,7 @@ Partial Class ConcentrationStepUserControl
         Me._reportPointResultLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me._reportPointResultLabel.Location = New System.Drawing.Point(273, 25)
         Me._reportPointResultLabel.Name = "_reportPointResultLabel"
-        Me._reportPointResultLabel.Size = New System.Drawing.Size(132, 13)
+        Me._reportPointResultLabel.Size = New System.Drawing.Size(132, 17)
         Me._reportPointResultLabel.TabIndex = 5
         Me._reportPointResultLabel.Text = "Baseline"
         Me._reportPointResultLabel.Visible = False
@@ -210,7 +210,7 @@ Partial Class ConcentrationStepUserControl
         Me._sensorgramResultLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me._sensorgramResultLabel.Location = New System.Drawing.Point(86, 25)
         Me._sensorgramResultLabel.Name = "_sensorgramResultLabel"
-        Me._sensorgramResultLabel.Size = New System.Drawing.Size(104, 13)
+        Me._sensorgramResultLabel.Size = New System.Drawing.Size(104, 17)
         Me._sensorgramResultLabel.TabIndex = 2
         Me._sensorgramResultLabel.Text = "FC=1 Spot=2-1 corr"
         Me._sensorgramResultLabel.Visible = False
@@ -314,7 +314,7 @@ Partial Class ConcentrationStepUserControl
         Me._sampleSeriesSettingsLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me._sampleSeriesSettingsLabel.Location = New System.Drawing.Point(60, 25)
         Me._sampleSeriesSettingsLabel.Name = "_sampleSeriesSettingsLabel"
-        Me._sampleSeriesSettingsLabel.Size = New System.Drawing.Size(268, 13)
+        Me._sampleSeriesSettingsLabel.Size = New System.Drawing.Size(268, 17)
         Me._sampleSeriesSettingsLabel.TabIndex = 2
         Me._sampleSeriesSettingsLabel.Visible = False
         '
@@ -323,7 +323,7 @@ Partial Class ConcentrationStepUserControl
         Me._calibrationCurveSettingsLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me._calibrationCurveSettingsLabel.Location = New System.Drawing.Point(452, 25)
         Me._calibrationCurveSettingsLabel.Name = "_calibrationCurveSettingsLabel"
-        Me._calibrationCurveSettingsLabel.Size = New System.Drawing.Size(192, 13)
+        Me._calibrationCurveSettingsLabel.Size = New System.Drawing.Size(192, 17)
         Me._calibrationCurveSettingsLabel.TabIndex = 5
         Me._calibrationCurveSettingsLabel.Visible = False
         '
@@ -418,7 +418,7 @@ Partial Class ConcentrationStepUserControl
         '
         '_concentrationSplitter
         '
-        Me._concentrationSplitter.BorderStyle = Solrato.S200.SharedModules.Splitter.SolratoSplitter.Border.NoBorder
+        Me._concentrationSplitter.BorderStyle = Solrato.X100.SharedModules.Splitter.SolratoSplitter.Border.NoBorder
         Me._concentrationSplitter.Location = New System.Drawing.Point(330, 128)
         Me._concentrationSplitter.Name = "_concentrationSplitter"
         Me._concentrationSplitter.Size = New System.Drawing.Size(6, 392)

@@ -1,7 +1,7 @@
 Imports Solrato.ExceptionManagement
 Imports System.Windows.Forms
 Imports Syncfusion.Windows.Forms.Grid
-Imports Solrato.S200.SharedModules.Grid
+Imports Solrato.X100.SharedModules.Grid
 Imports AxBchartLib
 Imports System.Globalization
 Imports Solrato.S200.Evaluation.Shared

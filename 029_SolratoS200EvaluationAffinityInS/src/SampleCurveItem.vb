@@ -12,10 +12,10 @@ Imports Solrato.XmlManagement
 Imports Solrato.Data.EvaluationDataManagement
 Imports System.Windows.Forms
 Imports Solrato.S200.Evaluation.EvaluationManagement
-Imports Solrato.SolratoMath.Expressions
+Imports Solrato.Math.Expression
 Imports Syncfusion.Windows.Forms.Grid
 Imports System.Drawing.Imaging
-Imports Solrato.SolratoMath
+Imports Solrato.Math
 Imports Solrato.Windows.Forms.ReportControl
 Imports Solrato.Data.DataManagementBase
 
@@ -163,13 +163,13 @@ Friend Class SampleCurveItem
     Private Sub GetPoints(ByVal dataReader As DataReader, ByVal alsoExcludedCycles As Boolean)
         _points = New ArrayList
         Dim selection As New DataSelection
-        selection.AddCycleASP(CycleASP.ByCycle)
+        selection.AddCycleASP(CycleASP.Sample)
         selection.AddCurve(_curveName)
         For Each curve As CurveItem In dataReader.GetCurves(selection)
             ' Cycles excluded in the data are skipped unless alsoExcludedCycles is set. That
             ' setting lets saved settings restore points from excluded cycles.
             If curve.Cycle.IsIncluded Or alsoExcludedCycles Then
-                Dim sampleKeyword As KeywordItem = curve.GetKeyword(KeywordType.cItem)
+                Dim sampleKeyword As KeywordItem = curve.GetKeyword(KeywordType.Sample)
                 If Not (sampleKeyword Is Nothing) Then
                     If sampleKeyword.Value = SampleName Then
                         Dim point As New SamplePointItem(curve, _responseType, _reportPointName, dataReader.NumberOfResultFiles > 1, _concUnit)
@@ -258,23 +258,23 @@ Friend Class SampleCurveItem
                 concA(pointCount) = point.ConcAVariable
                 concB(pointCount) = point.ConcBCalculated
                 pointCount += 1
-                _minConcA = Math.Min(_minConcA, point.ConcAVariable)
-                _maxConcA = Math.Max(_maxConcA, point.ConcAVariable)
+                _minConcA = System.Math.Min(_minConcA, point.ConcAVariable)
+                _maxConcA = System.Math.Max(_maxConcA, point.ConcAVariable)
             End If
         Next
         ' A new expression is built on every call, so no parameter values or statistics from
         ' an earlier fit carry over.
         _expression = New Expression(_MODEL, _PARAMETER_CONCA)
-        _expression.AddParameter(_PARAMETER_KD, ParameterFitType.FitValue, True, _PARAMETER_KD_START)
+        _expression.AddParameter(_PARAMETER_KD, ParameterFitType.Fit, True, _PARAMETER_KD_START)
         ' The start value for concB is the fixed B concentration, written with the invariant
         ' culture so the expression reads a "." decimal separator whatever the user's locale
         ' is.
-        _expression.AddParameter(_PARAMETER_CONCB, ParameterFitType.FitValue, True, _concBFix.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
+        _expression.AddParameter(_PARAMETER_CONCB, ParameterFitType.Fit, True, _concBFix.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
         Try
             _expression.Fit(concA, concB)
             _validState = SampleCurveValidState.Valid
         Catch ex As SolratoMathException
-            If (ex.ExceptionType = SolratoMathExceptionType.FittingFailed) Then
+            If (ex.Type = SolratoMathExceptionType.FittingFailed) Then
                 _validState = SampleCurveValidState.FittingFailed
             Else
                 _validState = SampleCurveValidState.Valid
@@ -418,20 +418,20 @@ Friend Class SampleCurveItem
         Dim resCode As Integer
         With chart
             resCode = BChart5.cPointRemoveAll(.lChart)
-            If resCode <> BChart.cFctOK Then
+            If resCode <> BCE_OK Then
                 Throw New BChartException("cPointRemoveAll", resCode)
             End If
             resCode = BChart5.cCrvDeleteAll(.lChart)
-            If resCode <> BChart.cFctOK Then
+            If resCode <> BCE_OK Then
                 Throw New BChartException("cCrvDeleteAll", resCode)
             End If
-            .LabelId = CType(BChart.cChartLabelXTitle, Short)
+            .LabelId = CType(BCLP_CB, Short)
             .LabelText = _X_AXIS_LABEL
-            .LabelId = CType(BChart.cChartLabelXUnit, Short)
+            .LabelId = CType(BCLP_RB, Short)
             .LabelText = "(" & _concUnit & ")"
-            .LabelId = CType(BChart.cChartLabelYTitle, Short)
+            .LabelId = CType(BCLP_LC, Short)
             .LabelText = _Y_AXIS_LABEL
-            .LabelId = CType(BChart.cChartLabelYUnit, Short)
+            .LabelId = CType(BCLP_LT, Short)
             .LabelText = "(" & _concUnit & ")"
         End With
         ' Sample points
@@ -648,7 +648,7 @@ Friend Class SampleCurveItem
         Dim cyclesOfInterest As New ArrayList
         For Each cycle As CycleItem In dataReader.Cycles
             ' Only the first curve of each cycle is checked for the sample keyword.
-            Dim keyword As KeywordItem = cycle.Curves.AnyCurve.GetKeyword(KeywordType.cItem)
+            Dim keyword As KeywordItem = cycle.Curves.AnyCurve.GetKeyword(KeywordType.Sample)
             If Not (keyword Is Nothing) Then
                 If keyword.Value = _sampleName Then
                     cyclesOfInterest.Add(cycle)

@@ -148,7 +148,7 @@ Friend Class SamplePointItem
     ''' Never sets the state back to Valid. A success keeps the earlier state, and a failure
     ''' overwrites any earlier failure state.
     ''' </summary>
-    Friend Sub UpdateEstimation(ByVal expression As solratoMath.Expressions.ExpressionBase,
+    Friend Sub UpdateEstimation(ByVal expression As Math.Expression.ExpressionBase,
                                 ByVal minValue As Double,
                                 ByVal maxValue As Double)
 

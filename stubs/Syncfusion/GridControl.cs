@@ -454,6 +454,16 @@ namespace Syncfusion.Windows.Forms.Grid
 
         // ---- mouse and keys ----
         int resizeCol = -1, resizeRow = -1, resizeStart, selAnchorRow = -1, selAnchorCol = -1;
+        GridRangeInfoType selKind = GridRangeInfoType.Empty; // what a drag with the left button selects from the anchor (none when Empty)
+        GridRangeInfo dragRange; // the range the mouse down or the last drag step put in
+
+        /// <summary>The rows, columns or cells from the anchor to (row, col).</summary>
+        GridRangeInfo AnchorRange(GridRangeInfoType kind, int row, int col)
+        {
+            if (kind == GridRangeInfoType.Rows) return GridRangeInfo.Rows(selAnchorRow, row);
+            if (kind == GridRangeInfoType.Cols) return GridRangeInfo.Cols(selAnchorCol, col);
+            return kind == GridRangeInfoType.Table ? GridRangeInfo.Table() : GridRangeInfo.Cells(selAnchorRow, selAnchorCol, row, col);
+        }
 
         int BorderAt(Point p, bool rows)
         {
@@ -488,21 +498,27 @@ namespace Syncfusion.Windows.Forms.Grid
             if (CellMouseDown != null) CellMouseDown(this, new GridCellMouseEventArgs(row, col, e));
             if ((e.Button & model.Options.SelectCellsMouseButtonsMask) == 0) return;
             var flags = AllowSelection;
-            GridRangeInfo range = null;
-            if (row <= Rows.HeaderCount && col <= Cols.HeaderCount) { if ((flags & GridSelectionFlags.Table) != 0) range = GridRangeInfo.Table(); }
-            else if (row <= Rows.HeaderCount) { if ((flags & GridSelectionFlags.Column) != 0) range = GridRangeInfo.Col(col); }
-            else if (col <= Cols.HeaderCount) { if ((flags & GridSelectionFlags.Row) != 0) range = GridRangeInfo.Row(row); }
-            else if (model.Options.ListBoxSelectionMode != SelectionMode.None) { CurrentCell.MoveTo(row, col); range = GridRangeInfo.Row(row); }
+            var mode = model.Options.ListBoxSelectionMode;
+            var kind = GridRangeInfoType.Empty;
+            if (row <= Rows.HeaderCount && col <= Cols.HeaderCount) { if ((flags & GridSelectionFlags.Table) != 0) kind = GridRangeInfoType.Table; }
+            else if (row <= Rows.HeaderCount) { if ((flags & GridSelectionFlags.Column) != 0) kind = GridRangeInfoType.Cols; }
+            else if (col <= Cols.HeaderCount) { if ((flags & GridSelectionFlags.Row) != 0) kind = GridRangeInfoType.Rows; }
             else
             {
                 CurrentCell.MoveTo(row, col);
-                if ((ModifierKeys & Keys.Shift) != 0 && selAnchorRow > 0 && (flags & GridSelectionFlags.Shift) != 0)
-                    range = GridRangeInfo.Cells(selAnchorRow, selAnchorCol, row, col);
-                else { selAnchorRow = row; selAnchorCol = col; }
+                if (flags != GridSelectionFlags.None) kind = mode != SelectionMode.None ? GridRangeInfoType.Rows : (flags & GridSelectionFlags.Cell) != 0 ? GridRangeInfoType.Cells : GridRangeInfoType.Empty; // a list box selects whole rows
             }
-            bool add = (ModifierKeys & Keys.Control) != 0 && (flags & GridSelectionFlags.Multiple) != 0;
-            if (!add) Selections.Clear(range == null); // a click that selects anew reports only the new range (no Clear, as the grid's Escape does)
-            if (range != null) Selections.SelectRange(range, true);
+            // Shift extends from the anchor, Ctrl adds: as the flags allow, or a list box that takes several rows; a list box of one row takes neither.
+            bool multiList = mode == SelectionMode.MultiSimple || mode == SelectionMode.MultiExtended, oneList = mode == SelectionMode.One;
+            bool shift = (ModifierKeys & Keys.Shift) != 0 && !oneList && (multiList || (flags & GridSelectionFlags.Shift) != 0) && selAnchorRow >= 0 && kind != GridRangeInfoType.Empty;
+            bool add = (ModifierKeys & Keys.Control) != 0 && !oneList && (multiList || (flags & GridSelectionFlags.Multiple) != 0);
+            if (!shift) { selAnchorRow = row; selAnchorCol = col; }
+            selKind = kind; dragRange = null;
+            // a plain click into a cell only moves the current cell; a drag from there selects
+            var range = kind == GridRangeInfoType.Empty || (kind == GridRangeInfoType.Cells && !shift && !add) ? null : AnchorRange(kind, row, col);
+            if (range == null) { if (!add) Selections.Clear(); return; }
+            if (add && !shift && Selections.Ranges.Contains(range)) { Selections.Select(range, false, null, false, GridSelectionReason.MouseDown); selKind = GridRangeInfoType.Empty; return; } // Ctrl on a selected range takes it out
+            if (Selections.Select(range, true, null, !add, GridSelectionReason.MouseDown) || Selections.Ranges.Contains(range)) dragRange = range; // a click that selects anew reports only the new range (no Clear, as the grid's Escape does)
         }
 
         protected override void OnMouseMove(MouseEventArgs e)
@@ -511,17 +527,21 @@ namespace Syncfusion.Windows.Forms.Grid
             if (resizeCol >= 0) { Cursor = Cursors.VSplit; return; }
             if (resizeRow >= 0) { Cursor = Cursors.HSplit; return; }
             int row, col;
-            PointToRowCol(e.Location, out row, out col);
+            bool inside = PointToRowCol(e.Location, out row, out col);
             Cursor = row <= Rows.HeaderCount && BorderAt(e.Location, false) >= 0 ? Cursors.VSplit : col <= Cols.HeaderCount && BorderAt(e.Location, true) >= 0 ? Cursors.HSplit : Cursors.Default;
-            if (e.Button == MouseButtons.Left && selAnchorRow > 0 && row > Rows.HeaderCount && col > Cols.HeaderCount && (AllowSelection & GridSelectionFlags.Cell) != 0)
+            if (e.Button == MouseButtons.Left && selKind != GridRangeInfoType.Empty && selKind != GridRangeInfoType.Table && inside)
             {
-                var range = GridRangeInfo.Cells(selAnchorRow, selAnchorCol, row, col);
-                if (!Selections.Ranges.ActiveRange.Equals(range)) { Selections.Ranges.Clear(); Selections.SelectRange(range, true); }
+                // dragging puts the range from the anchor to the mouse in place of the one the mouse down (or last step) put in
+                row = Math.Max(row, Rows.HeaderCount + 1); col = Math.Max(col, Cols.HeaderCount + 1);
+                var range = model.Options.ListBoxSelectionMode == SelectionMode.One ? GridRangeInfo.Row(row) : AnchorRange(selKind, row, col);
+                if (dragRange == null && selKind == GridRangeInfoType.Cells && range.Height == 1 && range.Width == 1) return; // still in the clicked cell
+                if (!range.Equals(dragRange) && Selections.Select(range, true, dragRange, false, GridSelectionReason.MouseMove)) dragRange = range;
             }
         }
 
         protected override void OnMouseUp(MouseEventArgs e)
         {
+            selKind = GridRangeInfoType.Empty; dragRange = null;
             if (resizeCol >= 0)
             {
                 var re = new GridResizingColumnsEventArgs(GridRangeInfo.Col(resizeCol), Math.Max(0, e.X - resizeStart), GridResizeCellsReason.MouseUp);

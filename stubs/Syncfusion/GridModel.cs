@@ -60,7 +60,7 @@ namespace Syncfusion.Windows.Forms.Grid
                 var dropped = new List<long>(); // as the grid's data, the rows past the count are gone with their cells
                 foreach (var k in cells.Keys) if ((int)(k >> 32) > rowCount) dropped.Add(k);
                 foreach (var k in dropped) cells.Remove(k);
-                RowStyles.DropPast(rowCount);
+                RowStyles.DropPast(rowCount); RowHeights.DropPast(rowCount);
                 Changed(-1, -1);
             }
         }
@@ -378,6 +378,7 @@ namespace Syncfusion.Windows.Forms.Grid
             set { sizes[index] = Math.Max(0, value); m.Changed(-1, -1); }
         }
         internal int Visible(int i) { return (rows ? m.Rows : m.Cols).IsHidden(i) ? 0 : this[i]; }
+        internal void DropPast(int index) { foreach (var k in new List<int>(sizes.Keys)) if (k > index) sizes.Remove(k); }
         /// <summary>Sum of the visible sizes from..to.</summary>
         public int GetTotal(int from, int to) { int t = 0; for (int i = from; i <= to; i++) t += Visible(i); return t; }
         public void SetSize(int index, int size) { this[index] = size; }
@@ -420,13 +421,16 @@ namespace Syncfusion.Windows.Forms.Grid
 
         public void Add(GridRangeInfo range) { SelectRange(range, true); }
         public void Remove(GridRangeInfo range) { SelectRange(range, false); }
-        public void SelectRange(GridRangeInfo range, bool select)
+        public void SelectRange(GridRangeInfo range, bool select) { Select(range, select, null, false, GridSelectionReason.SelectRange); }
+        /// <summary>Asks SelectionChanging for range with the reason; then takes out old (or every range when clear) and puts range in (or takes it out).</summary>
+        internal bool Select(GridRangeInfo range, bool select, GridRangeInfo old, bool clear, GridSelectionReason reason)
         {
-            var reason = GridSelectionReason.SelectRange;
-            if (!m.RaiseSelectionChanging(new GridSelectionChangingEventArgs(range, reason))) return;
+            if (!m.RaiseSelectionChanging(new GridSelectionChangingEventArgs(range, reason))) return false;
+            if (clear) Ranges.Clear(); else if (old != null) Ranges.Remove(old);
             if (select) { if (!Ranges.Contains(range)) Ranges.Add(range); }
             else Ranges.Remove(range);
             m.RaiseSelectionChanged(new GridSelectionChangedEventArgs(range, reason));
+            return true;
         }
         public void ChangeSelection(GridRangeInfo oldRange, GridRangeInfo newRange) { ChangeSelection(oldRange, newRange, false); }
         public void ChangeSelection(GridRangeInfo oldRange, GridRangeInfo newRange, bool clear)

@@ -130,7 +130,7 @@ namespace Syncfusion.Windows.Forms.Grid
 
         public GridFontInfo Font
         {
-            get { var f = Get("Font") as GridFontInfo; if (f == null) { f = new GridFontInfo(); f.owner = this; } return f; }
+            get { var f = Get("Font") as GridFontInfo; if (f == null || !HasValue("Font")) { var nf = new GridFontInfo(); if (f != null) nf.CopyFrom(f); nf.owner = this; f = nf; } return f; } // an inherited font is changed as this style's own copy
             set { Set("Font", value); }
         }
         public Font GdipFont { get { return Font.GdipFont; } }
@@ -168,6 +168,7 @@ namespace Syncfusion.Windows.Forms.Grid
         public GridFontInfo() { }
         public GridFontInfo(Font f) { facename = f.Name; size = f.Size; bold = f.Bold; italic = f.Italic; underline = f.Underline; }
         void Changed() { if (owner != null) { var o = owner; owner = null; o.Font = this; } }
+        internal void CopyFrom(GridFontInfo f) { facename = f.facename; size = f.size; bold = f.bold; italic = f.italic; underline = f.underline; Strikeout = f.Strikeout; }
         public string Facename { get { return facename; } set { facename = value; Changed(); } }
         public float Size { get { return size; } set { size = value; Changed(); } }
         public bool Bold { get { return bold; } set { bold = value; Changed(); } }
