@@ -3,9 +3,10 @@ using System.Collections;
 using System.Drawing;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using Solrato.SolratoMath;
-using Solrato.SolratoMath.Expressions;
+using Solrato.Math;
+using Solrato.Math.Expression;
 using Solrato.Data.EvaluationDataManagement;
+using Solrato.Data.DataManagementBase;
 using Solrato.S200.SharedModules;
 using Solrato.XmlManagement;
 using BchartLib;
@@ -413,7 +414,7 @@ namespace Solrato.S200.Evaluation.SolventCorrection
 			{
 				// This is not really a bad error (if an unfitted curve is not used),
 				// and can happen if points are excluded
-				if(solratoMathException.ExceptionType == SolratoMathExceptionType.TooFewPoints)
+				if(solratoMathException.Type == SolratoMathExceptionType.BadInData)
 				{
 					// On too few points this returns false, with _expression left as a new
 					// unfitted polynomial and _minRange/_maxRange still holding the previous fit's
@@ -467,7 +468,7 @@ namespace Solrato.S200.Evaluation.SolventCorrection
 			}
 
 			// Calculate correction factors
-			double[] cc = CurveMath.CurveCalculateExpression(_expression.Expression, _expression.ParameterDescription(), solventRelativeResponses);
+			double[] cc = CurveMathUtil.CurveCalculateExpression(_expression.Expression, _expression.ParameterDescription(), solventRelativeResponses);
 
 			// Convert to float array
 			correctionFactors = new float[cc.Length];
