@@ -456,10 +456,10 @@ Partial Friend Class BarChartForm
             Me._cycleGrid(selectionNumber, 2).CellValue() = cycleItem.FileNumber
             Me._cycleGrid(selectionNumber, 3).CellValue() = cycleItem.CycleNumber
 
-            ' Selection keys have the form "FileNumber-Name", e.g. "2-Cycle 3". On update,
+            ' Selection keys have the form "FileNumber-CycleNumber", e.g. "2-3", as GetSelectedCycles builds them. On update,
             ' saved cycles matching none of these keys are dropped. With no saved selection,
             ' every cycle is selected.
-            defaultSelectedCurvesFromEvalChart.Add(cycleItem.FileNumber.ToString() & "-" & cycleItem.Name)
+            defaultSelectedCurvesFromEvalChart.Add(cycleItem.FileNumber.ToString() & "-" & cycleItem.CycleNumber.ToString())
            
             'get cycle purpose
             Dim cyclePurpose As CycleASP

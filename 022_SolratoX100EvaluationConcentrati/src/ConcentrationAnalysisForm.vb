@@ -178,6 +178,11 @@ Partial Public Class ConcentrationAnalysisForm
 #Region " Event handlers "
 
 
+    ' Windows keeps a dialog centred on a narrower owner on the screen; Mono puts its left part off the screen.
+    Private Sub ConcentrationAnalysisForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        Location = New Point(System.Math.Max(Left, Screen.FromControl(Me).WorkingArea.Left), System.Math.Max(Top, Screen.FromControl(Me).WorkingArea.Top))
+    End Sub
+
     Private Sub ConcentrationAnalysisForm_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
         Try
             ' The setup dialog always shows the Calibration help topic, refreshed on each

@@ -2041,7 +2041,7 @@ Friend Class PlotSettings
                         End If
 
                         variableValue = currentRp.Curve.Cycle.CycleNumber.ToString
-                        If variableValue.Trim <> "" AndAlso _availableVariableValues.Contains(variableValue) = False Then
+                        If variableValue.Trim <> "" AndAlso _availableVariableValues.ContainsKey(variableValue) = False Then
                             ' Val reads the leading number with a period as decimal point,
                             ' whatever the culture, so "12" is stored with the value 12.
                             _availableVariableValues.Add(variableValue, CDbl(Val(variableValue)))
@@ -2059,7 +2059,7 @@ Friend Class PlotSettings
                         End If
 
                         variableValue = currentRp.Curve.Cycle.FileNumber.ToString
-                        If variableValue.Trim <> "" AndAlso _availableVariableValues.Contains(variableValue) = False Then
+                        If variableValue.Trim <> "" AndAlso _availableVariableValues.ContainsKey(variableValue) = False Then
                             _availableVariableValues.Add(variableValue, CDbl(Val(variableValue)))
                             _selectedVariableValues.Add(CDbl(Val(variableValue)))
                         End If
@@ -2098,7 +2098,7 @@ Friend Class PlotSettings
                             If plotInstance.DataReader.NumericalKeywordNames().IndexOf(plotInstance.PlotSettings.Variables.GetRealName(_xAxisVariableName)) >= 0 Then
                                 If keyword IsNot Nothing Then
                                     variableValue = keyword.Value
-                                    If variableValue.Trim <> "" AndAlso _availableVariableValues.Contains(variableValue) = False Then
+                                    If variableValue.Trim <> "" AndAlso _availableVariableValues.ContainsKey(variableValue) = False Then
                                         _availableVariableValues.Add(variableValue, CDbl(Val(variableValue)))
                                         _selectedVariableValues.Add(CDbl(Val(variableValue)))
                                     End If

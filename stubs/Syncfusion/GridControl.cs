@@ -517,7 +517,9 @@ namespace Syncfusion.Windows.Forms.Grid
             // a plain click into a cell only moves the current cell; a drag from there selects
             var range = kind == GridRangeInfoType.Empty || (kind == GridRangeInfoType.Cells && !shift && !add) ? null : AnchorRange(kind, row, col);
             if (range == null) { if (!add) Selections.Clear(); return; }
-            if (add && !shift && Selections.Ranges.Contains(range)) { Selections.Select(range, false, null, false, GridSelectionReason.MouseDown); selKind = GridRangeInfoType.Empty; return; } // Ctrl on a selected range takes it out
+            if (add && !shift) // Ctrl on a selected range (or rows of a selected block) takes it out
+                foreach (GridRangeInfo r in Selections.Ranges)
+                    if (r.Equals(range) || (r.IsRows && range.IsRows && r.Contains(range))) { Selections.Select(range, false, r, false, GridSelectionReason.MouseDown); selKind = GridRangeInfoType.Empty; return; }
             if (Selections.Select(range, true, null, !add, GridSelectionReason.MouseDown) || Selections.Ranges.Contains(range)) dragRange = range; // a click that selects anew reports only the new range (no Clear, as the grid's Escape does)
         }
 

@@ -428,6 +428,11 @@ namespace Syncfusion.Windows.Forms.Grid
             if (!m.RaiseSelectionChanging(new GridSelectionChangingEventArgs(range, reason))) return false;
             if (clear) Ranges.Clear(); else if (old != null) Ranges.Remove(old);
             if (select) { if (!Ranges.Contains(range)) Ranges.Add(range); }
+            else if (old != null && old.IsRows && range.IsRows) // rows taken out of a block of rows leave the rest of it
+            {
+                if (old.Top < range.Top) Ranges.Add(GridRangeInfo.Rows(old.Top, range.Top - 1));
+                if (old.Bottom > range.Bottom) Ranges.Add(GridRangeInfo.Rows(range.Bottom + 1, old.Bottom));
+            }
             else Ranges.Remove(range);
             m.RaiseSelectionChanged(new GridSelectionChangedEventArgs(range, reason));
             return true;
