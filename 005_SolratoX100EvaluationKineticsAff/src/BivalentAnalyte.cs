@@ -1,12 +1,8 @@
 using Solrato.Math;
 using EnumsAndHelp = Solrato.X100.Evaluation.KineticsAffinity.EnumsAndHelp;
 using System.Windows.Forms;
-using Solrato.X100.Evaluation.KineticsAffinity.DatabaseInfo;
 using Solrato.X100.SharedModules;
-using X100Model = Solrato.X100.Evaluation.KineticsAffinity.Model.X100Model;
 using Solrato.XmlManagement;
-using Solrato.Framework;
-using Solrato.Math.Forms;
 
 namespace Solrato.X100.Evaluation.KineticsAffinity.Models
 {

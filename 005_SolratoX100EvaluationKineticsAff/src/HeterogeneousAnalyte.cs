@@ -3,12 +3,8 @@ using EnumsAndHelp = Solrato.X100.Evaluation.KineticsAffinity.EnumsAndHelp;
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using Solrato.X100.Evaluation.KineticsAffinity.DatabaseInfo;
 using Solrato.X100.SharedModules;
-using X100Model = Solrato.X100.Evaluation.KineticsAffinity.Model.X100Model;
 using Solrato.XmlManagement;
-using Solrato.Framework;
-using Solrato.Math.Forms;
 
 namespace Solrato.X100.Evaluation.KineticsAffinity.Models
 {	
@@ -77,7 +73,7 @@ namespace Solrato.X100.Evaluation.KineticsAffinity.Models
             {
                 // Indicators are constant, default to 0 and are never fitted; one per subset is
                 // appended after all other parameters.
-                newTemplatePrm = new TemplateParameterItem("i" + i.ToString(), ParameterFit.Constant, false, "0", EnumsAndHelp.PrmFormat.FourDecimals, "", EnumsAndHelp.PrmInjection.NotFitted, true);
+                newTemplatePrm = new TemplateParameterItem("i" + i.ToString(), ParameterFit.Constant, false, "0", EnumsAndHelp.PrmFormat.Fitted, "", EnumsAndHelp.PrmInjection.Always, true);
                 base._parametersTemplate.Add(newTemplatePrm);
             }			
         }
@@ -100,8 +96,8 @@ namespace Solrato.X100.Evaluation.KineticsAffinity.Models
             {
                 // Rmax1 is not fitted here; it is derived per subset from Rmax2 scaled by the
                 // molecular-weight ratio Mw1/Mw2 and rcf.
-                Rmax1.Add(new ReportParameterItem("Rmax1_" + i.ToString() + " (RU)", "Rmax2_" + i.ToString() + "*Mw1*rcf/Mw2", EnumsAndHelp.PrmFormat.OneDecimal));
-                Rmax2.Add(new ReportParameterItem("Rmax2_" + i.ToString() + " (RU)", "Rmax2_" + i.ToString(), EnumsAndHelp.PrmFormat.OneDecimal));
+                Rmax1.Add(new ReportParameterItem("Rmax1_" + i.ToString() + " (RU)", "Rmax2_" + i.ToString() + "*Mw1*rcf/Mw2", EnumsAndHelp.PrmFormat.Response));
+                Rmax2.Add(new ReportParameterItem("Rmax2_" + i.ToString() + " (RU)", "Rmax2_" + i.ToString(), EnumsAndHelp.PrmFormat.Response));
             }
 
             foreach (ReportParameterItem reportPrm in base._reportParameters)

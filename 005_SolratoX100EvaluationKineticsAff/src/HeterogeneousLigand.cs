@@ -3,12 +3,8 @@ using EnumsAndHelp = Solrato.X100.Evaluation.KineticsAffinity.EnumsAndHelp;
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using Solrato.X100.Evaluation.KineticsAffinity.DatabaseInfo;
 using Solrato.X100.SharedModules;
-using X100Model = Solrato.X100.Evaluation.KineticsAffinity.Model.X100Model;
 using Solrato.XmlManagement;
-using Solrato.Framework;
-using Solrato.Math.Forms;
 
 namespace Solrato.X100.Evaluation.KineticsAffinity.Models
 {
@@ -102,7 +98,7 @@ namespace Solrato.X100.Evaluation.KineticsAffinity.Models
             {
                 // Same constant 0/1 indicators as the analyte model, appended once after both Rmax
                 // expansions.
-                newTemplatePrm = new TemplateParameterItem("i" + i, ParameterFit.Constant, false, "0", EnumsAndHelp.PrmFormat.FourDecimals, "", EnumsAndHelp.PrmInjection.NotFitted, true);
+                newTemplatePrm = new TemplateParameterItem("i" + i, ParameterFit.Constant, false, "0", EnumsAndHelp.PrmFormat.Fitted, "", EnumsAndHelp.PrmInjection.Always, true);
                 base._parametersTemplate.Add(newTemplatePrm);
             }			
         }
@@ -122,8 +118,8 @@ namespace Solrato.X100.Evaluation.KineticsAffinity.Models
             int upper = base._curveSet.NoSubsets;
             for (int i = 1; i <= upper; i++)
             {
-                Rmax1.Add(new ReportParameterItem("Rmax1_" + i + " (RU)", "Rmax1_" + i, EnumsAndHelp.PrmFormat.OneDecimal));
-                Rmax2.Add(new ReportParameterItem("Rmax2_" + i + " (RU)", "Rmax2_" + i, EnumsAndHelp.PrmFormat.OneDecimal));
+                Rmax1.Add(new ReportParameterItem("Rmax1_" + i + " (RU)", "Rmax1_" + i, EnumsAndHelp.PrmFormat.Response));
+                Rmax2.Add(new ReportParameterItem("Rmax2_" + i + " (RU)", "Rmax2_" + i, EnumsAndHelp.PrmFormat.Response));
             }
             // Both original report entries are located in one pass before anything is changed; an
             // entry that is absent stays null and makes InsertRange throw.

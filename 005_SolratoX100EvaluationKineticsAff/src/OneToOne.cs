@@ -2,12 +2,8 @@ using Solrato.Math;
 using EnumsAndHelp = Solrato.X100.Evaluation.KineticsAffinity.EnumsAndHelp;
 using System.Drawing;
 using System.Windows.Forms;
-using Solrato.X100.Evaluation.KineticsAffinity.DatabaseInfo;
 using Solrato.X100.SharedModules;
-using X100Model = Solrato.X100.Evaluation.KineticsAffinity.Model.X100Model;
 using Solrato.XmlManagement;
-using Solrato.Framework;
-using Solrato.Math.Forms;
 
 namespace Solrato.X100.Evaluation.KineticsAffinity.Models
 {
@@ -60,11 +56,11 @@ namespace Solrato.X100.Evaluation.KineticsAffinity.Models
 			
 			// The QC result controls are filled by fixed slot, 0 to 4; the order must match the
 			// layout of the QC tab.
-			fitControl.get_QCResultControl(0).QCResult(_qc.InstumentLimitsColor, _qc.InstumentLimitsText);
-			fitControl.get_QCResultControl(1).QCResult(_qc.UValueColor, _qc.UValueText);
-			fitControl.get_QCResultControl(2).QCResult(_qc.RIColor, _qc.RIText);
-			fitControl.get_QCResultControl(3).QCResult(_qc.CurvatureColor, _qc.CurvatureText);
-			fitControl.get_QCResultControl(4).QCResult(_qc.ResidualsColor, _qc.ResidualsText);
+			fitControl[0].QCResult(_qc.InstumentLimitsColor, _qc.InstumentLimitsText);
+			fitControl[1].QCResult(_qc.UValueColor, _qc.UValueText);
+			fitControl[2].QCResult(_qc.RIColor, _qc.RIText);
+			fitControl[3].QCResult(_qc.CurvatureColor, _qc.CurvatureText);
+			fitControl[4].QCResult(_qc.ResidualsColor, _qc.ResidualsText);
 			
 			fitControl.ShowQCTabPage = true;
 			// Showing the QC tab adds a tab when there were three before, so the index moves up

@@ -180,6 +180,16 @@ Public Class CurveSetItem
         End Get
     End Property
 
+    ReadOnly Property NoIncludedCurves() As Integer
+        Get
+            Dim curveCount As Integer
+            For Each subset As SubSetItem In _subSets
+                curveCount += subset.NumberOfIncludedCurves
+            Next
+            Return curveCount
+        End Get
+    End Property
+
     ReadOnly Property NoCurves() As Integer
         Get
             Dim curveCount As Integer
@@ -326,7 +336,7 @@ Public Class CurveSetItem
             ' Returns -1 when there are no subsets.
             Dim maxNoInj As Integer = -1
             For Each subSet As SampleSubSetItem In _subSets
-                maxNoInj = Math.Max(maxNoInj, subSet.MaxNoInjections())
+                maxNoInj = System.Math.Max(maxNoInj, subSet.MaxNoInjections())
             Next
             Return maxNoInj
         End Get

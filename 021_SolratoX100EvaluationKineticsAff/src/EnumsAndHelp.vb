@@ -97,6 +97,9 @@ Public Module EnumsAndHelp
         Undefined
         Kinetics
         Affinity
+        ' The S200 screens' modes, named by the dialogs both items share (031); X100 has no screens.
+        KineticScreen
+        AffinityScreen
     End Enum
 
     Friend Enum KineticsMode
@@ -159,7 +162,7 @@ End Module
 
 'Wizard  
 Public MustInherit Class SubSetItem
-    Implements IEnumerable, IDisposable
+    Implements IEnumerable, IDisposable, IEnumerable(Of KinCurveItem)
 
 #Region "Disposing"
 
@@ -302,6 +305,10 @@ Public MustInherit Class SubSetItem
     ''' </summary>
     Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
         Return DirectCast(_curves.GetEnumerator, System.Collections.IEnumerator)
+    End Function
+
+    Public Function GetCurveEnumerator() As IEnumerator(Of KinCurveItem) Implements IEnumerable(Of KinCurveItem).GetEnumerator
+        Return _curves.GetEnumerator
     End Function
 
 #End Region

@@ -9,7 +9,7 @@ Imports Solrato.X100.SharedModules
 ''' </summary>
 Public Class FitModelControl
 	Inherits UserControl
-	Implements Solrato.X100.SharedModules.IWizStep
+	Implements IWizStep
 
     Friend Event DisableWizardForm()
     Friend Event EnableWizardForm()

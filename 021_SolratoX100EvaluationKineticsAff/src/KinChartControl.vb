@@ -512,7 +512,7 @@ Partial Public Class KinChartControl
             'See if we are hitting a cursor.
             Dim bcursorType, bselType, i, trackCursorId As Integer
             ' First, try to pick up cursors.
-            trackCursorId = Solrato.X100.SharedModules.cPt2Cursor(Me._chart.lChart, e.x, e.y)
+            trackCursorId = cPt2Cursor(Me._chart.lChart, e.x, e.y)
             ' Cursors are tested before selections, and a hit on a tracked cursor returns at
             ' once, so a cursor drag never also starts or moves a selection.
             If trackCursorId > 0 Then
@@ -535,7 +535,7 @@ Partial Public Class KinChartControl
             ' Otherwise, if we are not about to start tracking a selection...
             If e.button = 1 And Me._trackSelectionId = 0 Then ' LMB
                 'See if we can pick up the current selection anyway (to move it).
-                trackCursorId = Solrato.X100.SharedModules.cPt2Sel(Me._chart.lChart, e.x, e.y, bselType)
+                trackCursorId = cPt2Sel(Me._chart.lChart, e.x, e.y, bselType)
                 If trackCursorId > 0 Then
                     'See if the selection is actually selected.
                     If trackCursorId = Me._selectionId Then
@@ -864,7 +864,7 @@ Partial Public Class KinChartControl
         Get
             Dim err As Integer, x As Double, y As Double
             ' Reads the position of the draggable vertical cursor only; y is discarded.
-            err = Solrato.X100.SharedModules.cCursorGetPos(Me._chart.lChart, _
+            err = cCursorGetPos(Me._chart.lChart, _
                                                            Me._verticalCursorId, x, y)
             If err <> 0 Then
                 Throw New BChartException("cCursorGetPos", err)

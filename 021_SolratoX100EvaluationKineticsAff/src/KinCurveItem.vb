@@ -325,12 +325,12 @@ Public Class KinCurveItem
             ' Me(0) is the default property InjectionStartTime, so this is the contact time of the
             ' first injection. For example, start 0 and stop 120 give "120.0". The grid needs at
             ' least one injection, otherwise index 0 throws.
-            stimeStr = NumberFormatter.FormatDecimals(Me.InjectionStopTime(0) - Me(0), 1, System.Globalization.NumberFormatInfo.CurrentInfo)
+            stimeStr = SharedModules.NumberFormatter.FormatDecimals(Me.InjectionStopTime(0) - Me(0), 1, System.Globalization.NumberFormatInfo.CurrentInfo)
 
             .Item(row, 10).Text = stimeStr
             ' Dissociation time is taken from the last injection: its dissociation end minus its
             ' stop time.
-            dissEndStr = NumberFormatter.FormatDecimals(Me.InjectionDissociationEndTime(NoInjections - 1) - Me.InjectionStopTime(NoInjections - 1), 1, System.Globalization.NumberFormatInfo.CurrentInfo)
+            dissEndStr = SharedModules.NumberFormatter.FormatDecimals(Me.InjectionDissociationEndTime(NoInjections - 1) - Me.InjectionStopTime(NoInjections - 1), 1, System.Globalization.NumberFormatInfo.CurrentInfo)
             .Item(row, 11).Text = dissEndStr
             .Item(row, 9).Text = _flow.ToString
             .Item(row, 8).Text = _assayStep
@@ -692,7 +692,7 @@ Public Class KinCurveItem
                 Dim p As New BchartLib.bcPointItem
                 p.x = CSng(sampleInjection.MolarConc)
                 p.y = CSng(sampleInjection.RptResponse)
-                p.Data.Style.Color = Util.ColorToUint32(colorToUse)
+                p.Data.Style.Color = [Shared].Util.ColorToUint32(colorToUse)
                 ' -1 is the COM-style True value.
                 p.AllowExport = -1 ' True
                 toolTip = ""

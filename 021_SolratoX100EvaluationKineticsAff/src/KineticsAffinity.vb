@@ -346,7 +346,7 @@ Public Class KineticsAffinity
 		' The method stores only the curve of subset 0 and only _fits(0). Anything more would
 		' be lost, so it is refused.
 		If _curveSet.NoSubsets > 1 Or _fits.Count > 1 Then
-			Util.EvalMessageBox("KineticsAffinity '" & _name & "' cannot be included in the evaluation method." & vbCrLf & _
+			[Shared].Util.EvalMessageBox("KineticsAffinity '" & _name & "' cannot be included in the evaluation method." & vbCrLf & _
 				"Only evaluations containing one subset and one fit can be included.", MessageBoxButtons.OK, MessageBoxIcon.Error)
 			cancel = True
 		Else

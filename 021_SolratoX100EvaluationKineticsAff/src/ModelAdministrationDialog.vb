@@ -329,7 +329,7 @@ Friend Class ModelAdministrationDialog
             UpdateGrid()
             ' Keeps the cursor at the same position, or on the new last row when the last one was
             ' removed. For example, removing row 5 of 5 moves to row 4.
-            _grid.CurrentCell.MoveTo(Math.Min(row, _grid.RowCount), 0)
+            _grid.CurrentCell.MoveTo(System.Math.Min(row, _grid.RowCount), 0)
 
         Catch ex As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
@@ -447,8 +447,8 @@ Friend Class ModelAdministrationDialog
     ''' Contains every predefined name regardless of mode, plus the user names of this mode only.
     ''' All names are upper-cased, and duplicates are kept.
     ''' </summary>
-    Private Function GetAllModelNames() As Collections.Specialized.StringCollection
-        Dim toReturn As New Collections.Specialized.StringCollection()
+    Private Function GetAllModelNames() As Specialized.StringCollection
+        Dim toReturn As New Specialized.StringCollection()
 
         Dim preDef As ModelCreatorItem
         For Each preDef In _preDefinedModels

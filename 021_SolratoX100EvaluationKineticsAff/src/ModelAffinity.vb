@@ -430,7 +430,7 @@ Public MustInherit Class ModelAffinity
             .ColCount = _reportParameters.Count + 1 ' Last column will be Chi2
             .RowCount = 1 'First row contains calculation colum headers
 
-            Dim expEval As New ExpressionEvaluator.ExpressionEvaluator
+            Dim expEval As New ExpressionEvaluator
             Dim bMultiRow As Boolean = False
             'Find out if we have to display a separate row for each response
             Dim counter1 As Integer = 1
@@ -520,7 +520,7 @@ Public MustInherit Class ModelAffinity
                 counter1 += 1
             Next
 
-            .Item(1, .ColCount).Text = NumberFormatter.FormatToSignificantDigits(_chi2, 3, Nothing)
+            .Item(1, .ColCount).Text = SharedModules.NumberFormatter.FormatToSignificantDigits(_chi2, 3, Nothing)
             .Item(1, .ColCount).Tag = _chi2
             ' After the loop counter1 equals ColCount, so this line colours the Chi2 cell.
             .Item(1, counter1).BackColor = Color.White

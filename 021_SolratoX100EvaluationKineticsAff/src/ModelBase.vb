@@ -473,13 +473,13 @@ Public MustInherit Class ModelBase
 
     Friend Sub OpenFromMethod(ByVal modelSection As XmlSection)
         ' Predefined models keep their built-in expression, type and report parameters. Only
-        ' user-defined models take these from the method. The template is restored in both
-        ' cases.
+        ' user-defined models take these from the method. The template is replaced by the
+        ' method's in both cases.
         If IsUserDefined() Then
             _model = modelSection.GetString("Expression")
             _modelType = StringToModelType(modelSection.GetString("ExpressionType"))
         End If
-        _parametersTemplate.Open(modelSection)
+        _parametersTemplate = New TemplateParameterListItem(modelSection)
         If IsUserDefined() Then _reportParameters.Open(modelSection)
 
     End Sub
@@ -629,7 +629,7 @@ Public MustInherit Class ModelBase
 
     End Sub
 
-    Private Function StringToModelType(ByVal str As String) As Solrato.Math.ModelType
+    Friend Shared Function StringToModelType(ByVal str As String) As Solrato.Math.ModelType
         ' Digit codes map to fixed types. Any other text is parsed as an enum name and throws
         ' if it is unknown.
         Select Case (str)

@@ -40,9 +40,8 @@ Public Class ModelCreatorCollection : Implements IEnumerable
     Private Sub ReadPreDefinedModels()
 
         Dim path As String = Me.GetType().Assembly.Location
-        ' Add-in libraries are looked for in the folder of this assembly, which is the text
-        ' before the last backslash.
-        path = path.Substring(0, path.LastIndexOf("\"))
+        ' Add-in libraries are looked for in the folder of this assembly.
+        path = System.IO.Path.GetDirectoryName(path)
 
         Dim dirInfo As DirectoryInfo = New DirectoryInfo(path)
 
@@ -257,7 +256,7 @@ Public Class ModelCreatorItem : Implements IComparable
         If Not IsPreDefined() Then Return Nothing
         Dim resource As String = ClassName & ".xml"
         Dim str As Stream = _classType.Assembly.GetManifestResourceStream(_classType, resource)
-        Dim reader As New IO.StreamReader(str)
+        Dim reader As New System.IO.StreamReader(str)
         Return New XmlSection(reader.ReadToEnd())
     End Function
 

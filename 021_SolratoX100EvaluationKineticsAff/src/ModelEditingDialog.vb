@@ -191,7 +191,7 @@ Friend Class ModelEditingDialog
 
             .Item(0, _COL_NEGATIVE).Text = "Allow" & vbCrLf & "negative" & vbCrLf & "value"
             .ColWidths(_COL_NEGATIVE) = 55
-            _parameterGridWrapper.SetColumnCellType(_COL_NEGATIVE, GridCellType.CheckBox)
+            _parameterGridWrapper.SetColumnCellType(_COL_NEGATIVE, GridCellType.checkBoxCell)
             .ColStyles(_COL_NEGATIVE).HorizontalAlignment = GridHorizontalAlignment.Center
 
             .Item(0, _COL_DESCRIPTION).Text = "Description"
@@ -254,7 +254,7 @@ Friend Class ModelEditingDialog
             For Each parameter As TemplateParameterItem In _parameters
                 .Item(row, _COL_NAME).Text = parameter.Name
                 .Item(row, _COL_FIT).Text = parameter.FitAsString
-                If parameter.MapTo = EnumsAndHelp.PrmMapTo.None Then
+                If parameter.MapTo = EnumsAndHelp.PrmMapTo.Nada Then
                     .Item(row, _COL_INIT_VAL_ATTACH_TO).Text = parameter.StartValueExpression
                 Else
                     .Item(row, _COL_INIT_VAL_ATTACH_TO).Text = parameter.MapToAsString

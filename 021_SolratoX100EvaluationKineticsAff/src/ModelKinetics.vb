@@ -215,7 +215,7 @@ Public MustInherit Class ModelKinetics
                     ' fails to parse under invariant culture becomes NaN instead of raising.
                     Select Case p.MapTo
                         Case EnumsAndHelp.PrmMapTo.InjectionStartTime
-                            rParameter.Value = curveItem.RestartTime(injNumber)
+                            rParameter.Value = curveItem.InjectionStartTime(injNumber)
                         Case EnumsAndHelp.PrmMapTo.InjectionStopTime
                             rParameter.Value = curveItem.InjectionStopTime(injNumber)
                         Case EnumsAndHelp.PrmMapTo.Flow
@@ -332,7 +332,7 @@ Public MustInherit Class ModelKinetics
                     ' Each injection adds two restart points, start then stop, in injection order.
                     ' These mark the segment boundaries of the RIODE expression.
                     For injIndex = 0 To curveItem.NoInjections - 1
-                        currentCurve.AddRestartPoint(curveItem.RestartTime(injIndex))
+                        currentCurve.AddRestartPoint(curveItem.InjectionStartTime(injIndex))
                         currentCurve.AddRestartPoint(curveItem.InjectionStopTime(injIndex))
                     Next injIndex
 
@@ -775,7 +775,7 @@ Public MustInherit Class ModelKinetics
                                 rParameter = GetParameter(0, firstCurveName, p.Name & "#1")
                             End If
                             .Item(1, colIdx).Text = _
-                                rParameter.Item(.Item(0, colIdx).Tag)
+                                rParameter(.Item(0, colIdx).Tag)
                             Select Case EvaluationItemBase.FitStatistics
                                 Case FitStatistics.StandardError
                                     .Item(1, colIdx + 1).Text = rParameter.FormattedStandardError
@@ -831,7 +831,7 @@ Public MustInherit Class ModelKinetics
                                 ' Text is appended, relying on ClearCells above having emptied
                                 ' every cell.
                                 .Item(rowIdx + inj, colIdx).Text &= _
-                                    rParameter.Item(.Item(0, colIdx).Tag)
+                                    rParameter(.Item(0, colIdx).Tag)
                                 If p.IsLocal OrElse p.IsGlobal Then
                                     Select Case EvaluationItemBase.FitStatistics
                                         Case FitStatistics.StandardError
@@ -964,7 +964,7 @@ Public MustInherit Class ModelKinetics
                     If supported Then
                         Dim value As Double = _
                             evaluator.EvaluateNumber(reportParameter.Definition)
-                        .Item(1, colIdx).Text = reportParameter.Item(value)
+                        .Item(1, colIdx).Text = reportParameter(value)
                         .Item(1, colIdx).Tag = value
                     End If
                     colIdx += 1
@@ -1077,13 +1077,13 @@ Public MustInherit Class ModelKinetics
                                     Next paramName
                                     Dim value As Double = _
                                         evaluator.EvaluateNumber(item.Definition)
-                                    .Item(rowOffset + i - 1, colIdx).Text = item.Item(value)
+                                    .Item(rowOffset + i - 1, colIdx).Text = item(value)
                                     .Item(rowOffset + i - 1, colIdx).Tag = value
                                 Next i
                                 maxInjections = System.Math.Max(maxInjections, curveItem.NoInjections)
                             ElseIf currentCurveParameters.Count >= 1 Then
                                 Dim value As Double = evaluator.EvaluateNumber(item.Definition)
-                                .Item(rowOffset, colIdx).Text = item.Item(value)
+                                .Item(rowOffset, colIdx).Text = item(value)
                                 .Item(rowOffset, colIdx).Tag = value
                                 maxInjections = System.Math.Max(maxInjections, 1)
                             End If

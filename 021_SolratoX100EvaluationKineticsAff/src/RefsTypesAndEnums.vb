@@ -25,6 +25,33 @@ Public Enum UValueDirection
 	kdRmax
 End Enum
 
+''' <summary>
+''' BChart5 mouse pointers set while the mouse is over a cursor or selection (bcMousePointer
+''' numbers: 20 sizes left-right, 18 up-down).
+''' </summary>
+Public Enum MouseButtonConstants
+	DefaultCursor = 0
+	Crosshair = 2
+	HorizSizeCursor = 18
+	VertSizeCursor = 20
+End Enum
+
+''' <summary>
+''' BChart5 line styles of a created curve: a solid line, or none (points only, as the residuals).
+''' </summary>
+Public Enum eCrvType
+	eCrvTypeXY = 0
+	eCrvTypeXYFail = 5
+End Enum
+
+''' <summary>
+''' BChart5 legend position.
+''' </summary>
+Public Enum eLegendPosType
+	eLegendPosRight = 2
+End Enum
+
+
 #End Region
 
 ''' <summary>

@@ -79,7 +79,7 @@ Friend Class SampleInjectionItem
         Dim rc As EnumsAndHelp.CurveStatus = GetMolarConc(concKeyw, mwKeyw, concentrationUnit, _conc, _molarConc)
 
         ' if CONC keyword is valid return stuff
-        If rc <> SharedModules.EnumsAndHelp.CurveStatus.Ok Then
+        If rc <> EnumsAndHelp.CurveStatus.Ok Then
             ' if CONC is not valid, then try CONC1 / MW1  and CONC2 / MW2 keywords
             ' first try CONC1 / MW1
             concKeyw = curve.GetKeyword(name, "CONC1", parallelNo)

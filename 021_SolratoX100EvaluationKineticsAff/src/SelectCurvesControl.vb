@@ -77,7 +77,7 @@ Friend Class SelectCurvesControl
     datasel.AddCycleASP(CycleASP.Sample)
     Dim cycles As List(Of CycleItem) = _dataReader.GetCycles(datasel)
     If cycles.Count = 0 Then
-      Call Util.EvalMessageBox("No sample cycles found.", MessageBoxButtons.OK, MessageBoxIcon.Information)
+      Call [Shared].Util.EvalMessageBox("No sample cycles found.", MessageBoxButtons.OK, MessageBoxIcon.Information)
       Return False
     End If
 
@@ -113,7 +113,7 @@ Friend Class SelectCurvesControl
     Next
 
     If _cyclesHash.Count = 0 Then
-      Call Util.EvalMessageBox("No sample names found.", MessageBoxButtons.OK, MessageBoxIcon.Information)
+      Call [Shared].Util.EvalMessageBox("No sample names found.", MessageBoxButtons.OK, MessageBoxIcon.Information)
       Return False
     End If
 
@@ -501,7 +501,7 @@ Friend Class SelectCurvesControl
   Private Sub _msgBoxTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles _msgBoxTimer.Tick
     ' Disabled first so the message shows only once while the modal box is open.
     _msgBoxTimer.Enabled = False
-    Util.EvalMessageBox(_message, MessageBoxButtons.OK, MessageBoxIcon.Information)
+    [Shared].Util.EvalMessageBox(_message, MessageBoxButtons.OK, MessageBoxIcon.Information)
   End Sub
 
 #End Region
@@ -514,9 +514,9 @@ Friend Class SelectCurvesControl
       ' Next is refused if any subset has no included curves.
       If subset.NumberOfIncludedCurves = 0 Then
         If _curveSetBeforeBlank.NoSubsets = 1 Then
-          Util.EvalMessageBox("The data set does not contain any curves with non-zero sample concentration.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+          [Shared].Util.EvalMessageBox("The data set does not contain any curves with non-zero sample concentration.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Else
-          Util.EvalMessageBox("One or more data sets do not contain any curves with non-zero sample concentration.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+          [Shared].Util.EvalMessageBox("One or more data sets do not contain any curves with non-zero sample concentration.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
         Return False
       End If
@@ -540,7 +540,7 @@ Friend Class SelectCurvesControl
 
     If message <> "" Then
       'ask the user if he wants to continue anyway
-      If Util.EvalMessageBox(("Blank subtraction was not performed for the follwing curves:" & vbCrLf & vbCrLf & "<VAR>No matching blanks were found." & vbCrLf & vbCrLf & "Proceed anyway?").Replace("<VAR>", message), MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = System.Windows.Forms.DialogResult.Cancel Then Return False
+      If [Shared].Util.EvalMessageBox(("Blank subtraction was not performed for the follwing curves:" & vbCrLf & vbCrLf & "<VAR>No matching blanks were found." & vbCrLf & vbCrLf & "Proceed anyway?").Replace("<VAR>", message), MessageBoxButtons.OKCancel, MessageBoxIcon.Information) = System.Windows.Forms.DialogResult.Cancel Then Return False
     End If
 
     Return True

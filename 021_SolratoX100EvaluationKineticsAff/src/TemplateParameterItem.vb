@@ -772,20 +772,20 @@ Public Class FittedParameterItem
     ''' </summary>
     Default Friend ReadOnly Property FormattedValue(ByVal format As EnumsAndHelp.PrmFormat) As String
         Get
-            Return FormatParameterValue.j(_value, format)
+            Return FormatParameterValue.FormatValue(_value, format)
         End Get
     End Property
 
     Friend ReadOnly Property FormattedStandardError() As String
         Get
-            Return FormatParameterValue.j(_stdErr, EnumsAndHelp.PrmFormat.StdErr)
+            Return FormatParameterValue.FormatValue(_stdErr, EnumsAndHelp.PrmFormat.StdErr)
         End Get
     End Property
 
     Friend ReadOnly Property FormattedTValue() As String
         Get
             ' The t value uses the StdErr format, like the standard error.
-            Return FormatParameterValue.j(TValue, EnumsAndHelp.PrmFormat.StdErr)
+            Return FormatParameterValue.FormatValue(TValue, EnumsAndHelp.PrmFormat.StdErr)
         End Get
     End Property
 

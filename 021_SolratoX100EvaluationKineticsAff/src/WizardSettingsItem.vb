@@ -84,7 +84,7 @@ Friend Class WizardSettingsItem
 		'
 		' Empty existing settings.
 		'
-		wizardSettings.RemoveAll()
+		wizardSettings.RemoveAll("")
 		'
 		' Insert default settings.
 		'
@@ -239,7 +239,7 @@ Friend Class WizardSettingsItem
 		Dim rpt = _wizardSettings.GetSection(_SECTION_AFFINITY_RPT)
 		' Clearing first makes repeated calls replace the three nodes instead of appending
 		' more.
-		rpt.RemoveAll()
+		rpt.RemoveAll("")
 		rpt.AddChildNode(_SECTION_WINDOW, window)
 		rpt.AddChildNode(_SECTION_POSITION, position)
 		rpt.AddChildNode(_SECTION_RELATIVE, relative.ToString, XmlSectionValueNodeType.Text)
@@ -313,7 +313,7 @@ Friend Class WizardSettingsItem
 		Dim i As Integer
 
 		cutsSection = _wizardSettings.GetSection("Subsets/Subset" & subsetIndex.ToString & "/Cuts")
-		cutsSection.RemoveAll()
+		cutsSection.RemoveAll("")
 		' Names run Cut0..CutN-1 without gaps, matching the way GetCuts stops reading. An
 		' empty array leaves no cuts, and GetCuts then returns Nothing.
 		For i = 0 To cuts.Length - 1
@@ -323,7 +323,7 @@ Friend Class WizardSettingsItem
 	End Sub
 
 	Friend Sub ClearCuts(ByVal subsetIndex As Integer)
-		_wizardSettings.GetSection("Subsets/Subset" & subsetIndex.ToString & "/Cuts").RemoveAll()
+		_wizardSettings.GetSection("Subsets/Subset" & subsetIndex.ToString & "/Cuts").RemoveAll("")
 	End Sub
 
 #End Region

@@ -25,6 +25,7 @@ Namespace Grid
 		Private _cellHeaderInteriorvERTICALGradient As BrushInfo = New BrushInfo(CType(4, Syncfusion.Drawing.GradientStyle), System.Drawing.Color.FromArgb(203, 199, 184), System.Drawing.Color.FromArgb(236, 234, 230))
 
 		Private _theGridContextMenu As ContextMenu = New ContextMenu()
+		Private _theGridContextMenuStrip As ContextMenuStrip
 
 		Private _multiColSortEnabled As Boolean
 		Private _multiSortedCol As Integer
@@ -483,13 +484,14 @@ Namespace Grid
 					theGridContexMenu.Items.Add(item.Text, Nothing, Sub(s, a) source.PerformClick())
 				End If
 			Next
+			_theGridContextMenuStrip = theGridContexMenu
 		End Sub
 
 		''' <summary>
 		''' Takes over the context menu of another wrapper of the grid (none when it is Nothing).
 		''' </summary>
 		Public Sub GetContextMenuFrom(ByVal wrapper As GridWrapper)
-			If wrapper IsNot Nothing Then _theGridContextMenu = wrapper._theGridContextMenu
+			If wrapper IsNot Nothing Then _theGridContextMenu = wrapper._theGridContextMenu : _theGridContextMenuStrip = wrapper._theGridContextMenuStrip
 		End Sub
 
 		Public Sub ShowContextMenu(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -513,7 +515,7 @@ Namespace Grid
 				End If
 				' This shows the menu passed to AddCopyPasteMenu, or the empty menu created with
 				' the wrapper if that was never called.
-				_theGridContextMenu.Show(theGridControl, clientPoint)
+				If _theGridContextMenuStrip IsNot Nothing Then _theGridContextMenuStrip.Show(theGridControl, clientPoint) Else _theGridContextMenu.Show(theGridControl, clientPoint)
 			End If
 		End Sub
 

@@ -1,0 +1,132 @@
+Imports System.Windows.Forms
+Imports Solrato.X100.Evaluation.EvaluationManagement
+Imports Syncfusion.Windows.Forms.Grid
+
+' The X100 Kinetics/Affinity item (021, models 005) found among bin/'s X100 items: its wizard is driven as a user
+' would (select curves, select data, fit with a model, Finish) and the results window is read.
+Public Class X100KineticsAffinityTests
+    Implements IDisposable
+
+    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
+    End Sub
+
+    ' One X100 sample cycle per concentration (nM) of analyte "A" on Fc=2-1, injected from 60 s for contact seconds:
+    ' 1:1 binding with ka, kd and Rmax 100 RU plus a drift (RU/s) in every cycle, a point every 0.5 s.
+    Private Function MakeResultFile(ka As Double, kd As Double, concentrations As Double(), contact As Integer, Optional drift As Double = 0) As String
+        Dim text As New Text.StringBuilder("desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoX100" & vbLf & "env ProcessingUnit=SolratoX100" & vbLf & "env ResulfFileTime=46005.25" & vbLf & "filetag ConcUnit=nM" & vbLf)
+        Dim stopTime As Integer = 60 + contact
+        For c As Integer = 0 To concentrations.Length - 1
+            Dim conc As Double = concentrations(c) * 0.000000001, kobs As Double = ka * conc + kd, req As Double = ka * conc * 100 / kobs
+            text.Append(String.Format("cycle {0}" & vbLf & "event 60 33 iSample 1;F30" & vbLf & "event {1} 34 F30" & vbLf & "event {2} 37 F30" & vbLf &
+                                      "run 1 Cycle: {0}" & vbLf & "curve Fc=2-1" & vbLf & "sampled" & vbLf & "keyword Fc = 2-1" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf &
+                                      "keyword Sample_1_Sample = A" & vbLf & "keyword Sample_1_Conc# = {3}" & vbLf & "data" & vbLf,
+                                      c + 1, stopTime, stopTime + 200, concentrations(c).ToString(Globalization.CultureInfo.InvariantCulture)))
+            For t As Double = 0 To stopTime + 200 Step 0.5
+                Dim y As Double = If(t <= 60, 0, req * (1 - System.Math.Exp(-kobs * (System.Math.Min(t, stopTime) - 60))) * System.Math.Exp(-kd * System.Math.Max(0, t - stopTime))) + drift * t
+                text.Append(t.ToString(Globalization.CultureInfo.InvariantCulture) & " " & y.ToString("R", Globalization.CultureInfo.InvariantCulture) & vbLf)
+            Next
+            text.Append("end" & vbLf)
+        Next
+        Return X100ItemTestRunner.MakeResultFile(_folder, text.ToString())
+    End Function
+
+    ' Answers the item's wizard: Next on the curve and affinity data steps, Kinetics or Affinity on the data step,
+    ' then one fit with the named model and Finish.
+    Private Shared Function Wizard(model As String, affinity As Boolean) As Func(Of Form, Boolean)
+        Dim busy As Boolean = False, fitted As Boolean = False
+        Return Function(dialog)
+                   If Not dialog.Text.StartsWith("Kinetics / Affinity") Then Return False
+                   If busy Then Return True
+                   busy = True
+                   Try
+                       Dim find = Function(name As String) dialog.Controls.Find(name, True).Single()
+                       If dialog.Text.Contains("- Select Curves") OrElse dialog.Text.Contains("- Select Affinity Data") Then
+                           DirectCast(find("_nextButton"), Button).PerformClick()
+                       ElseIf dialog.Text.Contains("- Select Data") Then
+                           DirectCast(find(If(affinity, "_affinityButton", "_kineticsButton")), Button).PerformClick()
+                       ElseIf Not fitted Then
+                           fitted = True
+                           Dim models = DirectCast(find("_newFitCb"), ComboBox)
+                           models.SelectedIndex = models.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = model)
+                           DirectCast(find("_fitButton"), Button).PerformClick()
+                       Else
+                           DirectCast(find(If(DirectCast(find("_currentFitsListBox"), ListBox).Items.Count > 0, "_finishButton", "_cancelButton")), Button).PerformClick()
+                       End If
+                   Finally
+                       busy = False
+                   End Try
+                   Return True
+               End Function
+    End Function
+
+    ' The value of the results window's grid in the row of the global values under the column header.
+    Private Shared Function Result(window As Form, grid As String, header As String) As Double
+        Dim table = DirectCast(window.Controls.Find(grid, True).Single(), GridControl)
+        Dim column = Enumerable.Range(0, table.ColCount + 1).Single(Function(c) table(0, c).Text = header)
+        Return If(TypeOf table(1, column).Tag Is Double, CDbl(table(1, column).Tag), Double.Parse(table(1, column).Text, Globalization.CultureInfo.InvariantCulture))
+    End Function
+
+    ' A 1:1 Binding fit of the kinetic cycles recovers the rate constants, KD and Rmax the data were made with.
+    <Fact>
+    Public Sub OneToOneFitRecoversKaKdKDAndRmax()
+        Dim dialogs = X100ItemTestRunner.Run(MakeResultFile(100000.0, 0.001, {6.25, 12.5, 25, 50, 100}, 90),
+            Sub(manager, main)
+                Dim item = manager.CreateEvaluationItem(main, "KineticsAffinity")
+                Assert.NotNull(item)
+                Dim window As Form = Assert.Single(main.MdiChildren)
+                Assert.Equal(100000.0, Result(window, "_parametersGrid", "ka (1/Ms)"), 100000.0 * 0.005)
+                Assert.Equal(0.001, Result(window, "_parametersGrid", "kd (1/s)"), 0.001 * 0.005)
+                Assert.Equal(100.0, Result(window, "_parametersGrid", "Rmax (RU)"), 0.5)
+                Assert.Equal(0.00000001, Result(window, "_reportGrid", "KD (M)"), 0.00000001 * 0.005)
+                Assert.Equal(100.0, Result(window, "_reportGrid", "Rmax (RU)"), 0.5)
+            End Sub, Wizard("1:1 Binding", False))
+        Assert.Empty(dialogs)
+    End Sub
+
+    ' A Steady State Affinity fit of the responses at the end of long injections gives the KD of the binding.
+    <Fact>
+    Public Sub SteadyStateAffinityGivesKD()
+        Dim dialogs = X100ItemTestRunner.Run(MakeResultFile(100000.0, 0.01, {25, 50, 100, 200, 400, 800}, 600),
+            Sub(manager, main)
+                manager.CreateEvaluationItem(main, "KineticsAffinity")
+                Dim window As Form = Assert.Single(main.MdiChildren)
+                Assert.Equal(0.0000001, Result(window, "_reportGrid", "KD (M)"), 0.0000001 * 0.01)
+            End Sub, Wizard("Steady State Affinity", True))
+        Assert.Empty(dialogs)
+    End Sub
+
+    ' The blank cycles (zero concentration) are averaged and subtracted from the sample curves before the fit, so a drift
+    ' they share leaves the rate constants as they were made.
+    <Fact>
+    Public Sub BlankCyclesAreSubtractedBeforeTheFit()
+        Dim dialogs = X100ItemTestRunner.Run(MakeResultFile(100000.0, 0.001, {0, 6.25, 12.5, 25, 50, 100, 0}, 90, 0.05),
+            Sub(manager, main)
+                manager.CreateEvaluationItem(main, "KineticsAffinity")
+                Dim window As Form = Assert.Single(main.MdiChildren)
+                Assert.Equal(100000.0, Result(window, "_parametersGrid", "ka (1/Ms)"), 100000.0 * 0.005)
+                Assert.Equal(0.001, Result(window, "_parametersGrid", "kd (1/s)"), 0.001 * 0.005)
+            End Sub, Wizard("1:1 Binding", False))
+        Assert.Empty(dialogs)
+    End Sub
+
+    ' A method saved with the fitted item and applied to the result file again creates the item and fits it anew.
+    <Fact>
+    Public Sub MethodFitsTheResultFileAgain()
+        Dim blr = MakeResultFile(100000.0, 0.001, {6.25, 12.5, 25, 50, 100}, 90), method = Path.Combine(_folder, "kinetics.evalmethod")
+        Dim dialogs = X100ItemTestRunner.Run(blr,
+            Sub(manager, main)
+                manager.CreateEvaluationItem(main, "KineticsAffinity")
+                manager.SaveMethod(method)
+                manager.CloseFile()
+                manager.OpenFile(main, blr)
+                manager.OpenMethod(main, method, True)
+                manager.ShowEvaluationItem(main, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single(Function(i) i.ClassName = "KineticsAffinity").Name)
+                Assert.Equal(0.00000001, Result(main.ActiveMdiChild, "_reportGrid", "KD (M)"), 0.00000001 * 0.005)
+            End Sub, Wizard("1:1 Binding", False))
+        Assert.Empty(dialogs)
+    End Sub
+
+End Class
