@@ -1099,6 +1099,16 @@ Public Class Plot
         _evaluationManager.Update(CType(4, UpdateType))
     End Sub
 
+    ''' <summary>
+    ''' The single-bit cycle purposes of CycleASP, each once: the enum also holds other names of these
+    ''' and values that are masks.
+    ''' </summary>
+    Friend Shared ReadOnly Property CycleASPs() As IEnumerable(Of CycleASP)
+        Get
+            Return [Enum].GetValues(GetType(CycleASP)).Cast(Of CycleASP)().Distinct().Where(Function(v) v <= CycleASP.Undefined AndAlso (CInt(v) And (CInt(v) - 1)) = 0)
+        End Get
+    End Property
+
     ''' <summary>Creates an Arraylist containing the cycletypes supported.</summary>
     ''' <returns>A System.Collections.ArrayList containing the supported cycletypes.</returns>
     ''' <remarks>As this is based on System.Enum.GetValues, the cycle types will be returned in alphabetical order.</remarks>
@@ -1109,9 +1119,9 @@ Public Class Plot
         ' Enum.GetValues returns values in the order of their underlying value. A member is
         ' kept when it shares any bit with SelectedCycleTypes, so a zero-valued member is
         ' never kept.
-        For Each value In [Enum].GetValues(GetType(CycleASP))
+        For Each value In CycleASPs
             If (_plotSettings.SelectedCycleTypes And value) > 0 Then
-                result.Add(value.ToString)
+                result.Add(FirstDeclaredName(value))
             End If
         Next
 
@@ -1124,7 +1134,7 @@ Public Class Plot
 
         ' This uses the same flag test as GetCycleTypesAsArraylist, but returns the enum
         ' values rather than their names.
-        For Each value In [Enum].GetValues(GetType(CycleASP))
+        For Each value In CycleASPs
             If (_plotSettings.SelectedCycleTypes And value) > 0 Then
                 result.Add(value)
             End If
@@ -1156,19 +1166,19 @@ Public Class Plot
             ' Descending.
             If grid.Item(0, sortColumn).HasTag Then
                 If CInt(grid.Item(0, sortColumn).Tag) = 0 Then
-                    grid.Item(0, sortColumn).Tag = ComponentModel.ListSortDirection.Descending
-                    _plotSettings.GridSortOrder = ComponentModel.ListSortDirection.Descending
+                    grid.Item(0, sortColumn).Tag = System.ComponentModel.ListSortDirection.Descending
+                    _plotSettings.GridSortOrder = System.ComponentModel.ListSortDirection.Descending
                 Else
-                    grid.Item(0, sortColumn).Tag = ComponentModel.ListSortDirection.Ascending
-                    _plotSettings.GridSortOrder = ComponentModel.ListSortDirection.Ascending
+                    grid.Item(0, sortColumn).Tag = System.ComponentModel.ListSortDirection.Ascending
+                    _plotSettings.GridSortOrder = System.ComponentModel.ListSortDirection.Ascending
                 End If
             Else
-                grid.Item(0, sortColumn).Tag = ComponentModel.ListSortDirection.Descending
-                _plotSettings.GridSortOrder = ComponentModel.ListSortDirection.Descending
+                grid.Item(0, sortColumn).Tag = System.ComponentModel.ListSortDirection.Descending
+                _plotSettings.GridSortOrder = System.ComponentModel.ListSortDirection.Descending
             End If
         End If
 
-        grid.Data.SortByColumn(sortColumn, CType(CInt(grid.Item(0, sortColumn).Tag), ComponentModel.ListSortDirection))
+        grid.Data.SortByColumn(sortColumn, CType(CInt(grid.Item(0, sortColumn).Tag), System.ComponentModel.ListSortDirection))
 
         gw.ResizeColumnsToFitContents(0, 0, grid.RowCount, grid.ColCount, True, False)
         Dim IntTotalColumnWidth As Integer = grid.ColWidths.GetTotal(0, grid.ColCount)

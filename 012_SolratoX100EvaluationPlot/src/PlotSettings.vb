@@ -622,21 +622,21 @@ Friend Class PlotSettings
         plotDefSection = New XmlManagement.XmlSection("<" & _PLOT__XML_SECTION & ">" & _
                                                                                           "</" & _PLOT__XML_SECTION & ">")
 
-        plotDefSection.AddChildNode(_PLOT_EVAL_ITEM_NAME_XML_NODE, plotName)
-        plotDefSection.AddChildNode(_PLOT_TYPE_XML_NODE, _plotType.ToString)
-        plotDefSection.AddChildNode(_X_AXIS_REPORT_POINT_NAME_XML_NODE, _xAxisReportPointName)
-        plotDefSection.AddChildNode(_X_AXIS_RESPONSE_TYPE_XML_NODE, _xAxisResponseType.ToString)
-        plotDefSection.AddChildNode(_X_AXIS_VARIABLE_NAME_XML_NODE, _xAxisVariableName)
-        plotDefSection.AddChildNode(_Y_AXIS_REPORT_POINT_NAME_XML_NODE, _yAxisReportPointName)
-        plotDefSection.AddChildNode(_Y_AXIS_RESPONSE_TYPE_XML_NODE, _yAxisResponseType.ToString)
-        plotDefSection.AddChildNode(_X_AXIS_LABEL_FORMAT_XML_NODE, _xAxisLabelFormat.ToString)
+        plotDefSection.AddChildNode(_PLOT_EVAL_ITEM_NAME_XML_NODE, plotName, XmlManagement.XmlSectionValueNodeType.Text)
+        plotDefSection.AddChildNode(_PLOT_TYPE_XML_NODE, _plotType.ToString, XmlManagement.XmlSectionValueNodeType.Text)
+        plotDefSection.AddChildNode(_X_AXIS_REPORT_POINT_NAME_XML_NODE, _xAxisReportPointName, XmlManagement.XmlSectionValueNodeType.Text)
+        plotDefSection.AddChildNode(_X_AXIS_RESPONSE_TYPE_XML_NODE, _xAxisResponseType.ToString, XmlManagement.XmlSectionValueNodeType.Text)
+        plotDefSection.AddChildNode(_X_AXIS_VARIABLE_NAME_XML_NODE, _xAxisVariableName, XmlManagement.XmlSectionValueNodeType.Text)
+        plotDefSection.AddChildNode(_Y_AXIS_REPORT_POINT_NAME_XML_NODE, _yAxisReportPointName, XmlManagement.XmlSectionValueNodeType.Text)
+        plotDefSection.AddChildNode(_Y_AXIS_RESPONSE_TYPE_XML_NODE, _yAxisResponseType.ToString, XmlManagement.XmlSectionValueNodeType.Text)
+        plotDefSection.AddChildNode(_X_AXIS_LABEL_FORMAT_XML_NODE, _xAxisLabelFormat.ToString, XmlManagement.XmlSectionValueNodeType.Text)
 
         ' Always saved. The CycleTypes node below depends on the opened file, so it is written
         ' only for non-templates.
-        plotDefSection.AddChildNode(_SELECTED_CYCLE_TYPES_XML_NODE, _selectedCycleTypes.ToString)
+        plotDefSection.AddChildNode(_SELECTED_CYCLE_TYPES_XML_NODE, Data.EvaluationDataManagement.FirstDeclaredName(_selectedCycleTypes), XmlManagement.XmlSectionValueNodeType.Text)
 
         If Not isTemplate Then
-            plotDefSection.AddChildNode(_CYCLE_TYPE_XML_NODE, _cycleTypes.ToString)
+            plotDefSection.AddChildNode(_CYCLE_TYPE_XML_NODE, Data.EvaluationDataManagement.FirstDeclaredName(_cycleTypes), XmlManagement.XmlSectionValueNodeType.Text)
         End If
 
         Dim obj As Object
@@ -656,7 +656,7 @@ Friend Class PlotSettings
 
                 ' Looks up the same element as tempString, by position.
                 reader.GetCurveTypeAndIndex(CStr(_selectedCurveNames(index - 1)), curveType, curveIndex)
-                secSection.AddChildNode(_CURVE_TYPE_XML_NODE & CStr(index), curveType.ToString)
+                secSection.AddChildNode(_CURVE_TYPE_XML_NODE & CStr(index), curveType.ToString, XmlManagement.XmlSectionValueNodeType.Text)
                 secSection.AddChildNode(_CURVE_INDEX_XML_NODE & CStr(index), curveIndex)
                 index = index + 1
             Next
@@ -668,7 +668,7 @@ Friend Class PlotSettings
                                          "</" & _AVAILABLE_CURVE_NAMES_XML_SECTION & ">")
             index = 1
             For Each tempString In _availableCurveNames
-                secSection.AddChildNode(_CURVE_NAMES_XML_NODE & CStr(index), tempString)
+                secSection.AddChildNode(_CURVE_NAMES_XML_NODE & CStr(index), tempString, XmlManagement.XmlSectionValueNodeType.Text)
                 index = index + 1
             Next
             plotDefSection.AddChildSection(secSection)
@@ -678,7 +678,7 @@ Friend Class PlotSettings
                                               "</" & _AVAILABLE_CYCLE_ASP_XML_SECTION & ">")
             index = 1
             For Each tempString In _availableCycleASPs
-                secSection.AddChildNode(_CYCLE_TYPE_XML_NODE & CStr(index), tempString)
+                secSection.AddChildNode(_CYCLE_TYPE_XML_NODE & CStr(index), tempString, XmlManagement.XmlSectionValueNodeType.Text)
                 index = index + 1
             Next
             plotDefSection.AddChildSection(secSection)
@@ -687,13 +687,13 @@ Friend Class PlotSettings
         ' The AllowFilter node and both filter sections are written only when filtering is
         ' allowed. LoadSettings reads the sections only when AllowFilter reads as True.
         If _allowFilter Then
-            plotDefSection.AddChildNode(_ALLOW_FILTER, _allowFilter.ToString)
+            plotDefSection.AddChildNode(_ALLOW_FILTER, _allowFilter.ToString, XmlManagement.XmlSectionValueNodeType.Text)
 
             secSection = New XmlManagement.XmlSection("<" & _FILTERED_CURVE_TYPES_XML_SECTION & ">" & _
                                    "</" & _FILTERED_CURVE_TYPES_XML_SECTION & ">")
             index = 1
             For Each tempString In _filteredCurveTypes
-                secSection.AddChildNode(_CURVE_TYPE_XML_NODE & CStr(index), tempString)
+                secSection.AddChildNode(_CURVE_TYPE_XML_NODE & CStr(index), tempString, XmlManagement.XmlSectionValueNodeType.Text)
                 index = index + 1
             Next
             plotDefSection.AddChildSection(secSection)
@@ -702,7 +702,7 @@ Friend Class PlotSettings
                                             "</" & _FILTERED_CYCLE_TYPES_XML_SECTION & ">")
             index = 1
             For Each tempString In _filteredCycleASPs
-                secSection.AddChildNode(_CYCLE_TYPE_XML_NODE & CStr(index), tempString)
+                secSection.AddChildNode(_CYCLE_TYPE_XML_NODE & CStr(index), tempString, XmlManagement.XmlSectionValueNodeType.Text)
                 index = index + 1
             Next
             plotDefSection.AddChildSection(secSection)
@@ -712,7 +712,7 @@ Friend Class PlotSettings
                                      "</" & _SELECTED_CURVE_NAMES_XML_SECTION & ">")
         index = 1
         For Each tempString In _selectedCurveNames
-            secSection.AddChildNode(_CURVE_NAMES_XML_NODE & CStr(index), tempString)
+            secSection.AddChildNode(_CURVE_NAMES_XML_NODE & CStr(index), tempString, XmlManagement.XmlSectionValueNodeType.Text)
             index = index + 1
         Next
         plotDefSection.AddChildSection(secSection)
@@ -730,7 +730,7 @@ Friend Class PlotSettings
                     'Add double values as double
                     secSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & CStr(index), CDbl(obj))
                 Else
-                    secSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & CStr(index), obj.ToString)
+                    secSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & CStr(index), obj.ToString, XmlManagement.XmlSectionValueNodeType.Text)
                 End If
                 index = index + 1
             Next
@@ -745,7 +745,7 @@ Friend Class PlotSettings
                     'Add double values as double
                     secSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & CStr(index), CDbl(obj))
                 Else
-                    secSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & CStr(index), obj.ToString)
+                    secSection.AddChildNode(_VARIABLE_VALUES_XML_NODE & CStr(index), obj.ToString, XmlManagement.XmlSectionValueNodeType.Text)
                 End If
 
                 index = index + 1
@@ -753,17 +753,17 @@ Friend Class PlotSettings
             plotDefSection.AddChildSection(secSection)
         End If
 
-        plotDefSection.AddChildNode(_LABELS_VISIBLE_XML_NODE, _labelsVisible.ToString)
+        plotDefSection.AddChildNode(_LABELS_VISIBLE_XML_NODE, _labelsVisible.ToString, XmlManagement.XmlSectionValueNodeType.Text)
 
 
-        plotDefSection.AddChildNode(_COLOR_BY_XML_NODE, _colorBy)
-        plotDefSection.AddChildNode(_PLOT_FITTED_CURVES_NODE, _plotFittedCurves.ToString)
+        plotDefSection.AddChildNode(_COLOR_BY_XML_NODE, _colorBy, XmlManagement.XmlSectionValueNodeType.Text)
+        plotDefSection.AddChildNode(_PLOT_FITTED_CURVES_NODE, _plotFittedCurves.ToString, XmlManagement.XmlSectionValueNodeType.Text)
         'New properties added
-        plotDefSection.AddChildNode(_SHOW_PARAMETER_TABLE_NODE, _showParameterGrid.ToString)
-        plotDefSection.AddChildNode(_FITTING_FUNCTION_NODE, FittingFunction.ToString)
+        plotDefSection.AddChildNode(_SHOW_PARAMETER_TABLE_NODE, _showParameterGrid.ToString, XmlManagement.XmlSectionValueNodeType.Text)
+        plotDefSection.AddChildNode(_FITTING_FUNCTION_NODE, FittingFunction.ToString, XmlManagement.XmlSectionValueNodeType.Text)
         'End new properties
-        plotDefSection.AddChildNode(_FIT_BY_COLOR_NODE, _fitByColors.ToString)
-        plotDefSection.AddChildNode(_RANKING_TYPE_XML_NODE, _rankingType.ToString)
+        plotDefSection.AddChildNode(_FIT_BY_COLOR_NODE, _fitByColors.ToString, XmlManagement.XmlSectionValueNodeType.Text)
+        plotDefSection.AddChildNode(_RANKING_TYPE_XML_NODE, _rankingType.ToString, XmlManagement.XmlSectionValueNodeType.Text)
         plotDefSection.AddChildNode(_FIRST_RANKING_VALUE_XML_NODE, _firstRankingValue)
         plotDefSection.AddChildNode(_SECOND_RANKING_VALUE_XML_NODE, _secondRankingValue)
         plotDefSection.AddChildNode(_HIGH_RANKING_VALUE_XML_NODE, _highRankingValue)
@@ -780,7 +780,7 @@ Friend Class PlotSettings
             ' in document order and never parses the number.
             index = 0
             For Each tempString In _valueGridColumnListFull
-                secSection.AddChildNode(_VALUE_GRID_COLUMN_NAME_XML_NODE & CStr(index), tempString)
+                secSection.AddChildNode(_VALUE_GRID_COLUMN_NAME_XML_NODE & CStr(index), tempString, XmlManagement.XmlSectionValueNodeType.Text)
                 index = index + 1
             Next
             plotDefSection.AddChildSection(secSection)
@@ -791,7 +791,7 @@ Friend Class PlotSettings
                                     "</" & _VALUE_GRID_COLUMN_LIST_CHECKED_XML_SECTION & ">")
         index = 0
         For Each tempString In _valueGridColumnListChecked
-            secSection.AddChildNode(_VALUE_GRID_COLUMN_NAME_XML_NODE & CStr(index), tempString)
+            secSection.AddChildNode(_VALUE_GRID_COLUMN_NAME_XML_NODE & CStr(index), tempString, XmlManagement.XmlSectionValueNodeType.Text)
             index = index + 1
         Next
         plotDefSection.AddChildSection(secSection)
@@ -983,7 +983,7 @@ Friend Class PlotSettings
         ' further down replaces that value again for non-template loads.
         If Not opendFromTemplate And _availableCycleASPs.Count = 0 Then
             For Each cycleAsp As Data.EvaluationDataManagement.CycleASP In Me.GetCycleTypes
-                Me.AvailableCycleASPs.Add(cycleAsp.ToString, cycleAsp.ToString)
+                Me.AvailableCycleASPs.Add(Data.EvaluationDataManagement.FirstDeclaredName(cycleAsp), Data.EvaluationDataManagement.FirstDeclaredName(cycleAsp))
             Next
         End If
 
@@ -1453,14 +1453,14 @@ Cont:
 
         ' Rebuilt in the order Enum.GetValues returns the purposes. A purpose with value 0 never
         ' passes the bit test, and filters apply only when some exist.
-        For Each cycleType As Data.EvaluationDataManagement.CycleASP In [Enum].GetValues(GetType(Data.EvaluationDataManagement.CycleASP))
+        For Each cycleType As Data.EvaluationDataManagement.CycleASP In Plot.CycleASPs
             If CInt(_cycleTypes And cycleType) > 0 Then
                 If _filteredCycleASPs.Count > 0 Then
-                    If _filteredCycleASPs.Contains(cycleType.ToString) Then
-                        _availableCycleASPs.Add(cycleType.ToString, cycleType.ToString)
+                    If _filteredCycleASPs.Contains(Data.EvaluationDataManagement.FirstDeclaredName(cycleType)) Then
+                        _availableCycleASPs.Add(Data.EvaluationDataManagement.FirstDeclaredName(cycleType), Data.EvaluationDataManagement.FirstDeclaredName(cycleType))
                     End If
                 Else
-                    _availableCycleASPs.Add(cycleType.ToString, cycleType.ToString)
+                    _availableCycleASPs.Add(Data.EvaluationDataManagement.FirstDeclaredName(cycleType), Data.EvaluationDataManagement.FirstDeclaredName(cycleType))
                 End If
             End If
         Next

@@ -46,9 +46,9 @@ Friend Class PlotWindow
 
     Private _rankingSettingsForm As RankingSettingsForm
 
-    Private _curveNameSelectBox As ItemPreviousNextSelectBox = New ItemPreviousNextSelectBox
-    Private _cycleTypeSelectBox As ItemPreviousNextSelectBox = New ItemPreviousNextSelectBox
-    Private _variableValuesSelectBox As ItemPreviousNextSelectBox = New ItemPreviousNextSelectBox
+    Private _curveNameSelectBox As ItemPreviousNextSelectBox = New ItemPreviousNextSelectBox(1)
+    Private _cycleTypeSelectBox As ItemPreviousNextSelectBox = New ItemPreviousNextSelectBox(1)
+    Private _variableValuesSelectBox As ItemPreviousNextSelectBox = New ItemPreviousNextSelectBox(1)
     Private _tooltip As New ToolTip
     Private _cursorVisible As Boolean
     Private _selectedPoint As bcPointItem
@@ -307,10 +307,10 @@ Friend Class PlotWindow
             If _plotInstance.PlotSettings.SelectedCurveNames.Count > 0 Then
                 _curveNameSelectBox.SetSelection(_plotInstance.PlotSettings.SelectedCurveNames)
             Else
-                _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.First)
+                _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
             End If
         Catch ex As Exception
-            _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.First)
+            _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
         End Try
 
         ' ********************************************************
@@ -343,7 +343,7 @@ Friend Class PlotWindow
         If cycleTypes.Count > 0 Then
             _cycleTypeSelectBox.SetSelection(cycleTypes)
         Else
-            _cycleTypeSelectBox.SetSelection(ItemPreviousNextSelectType.First)
+            _cycleTypeSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
         End If
 
         ' ********************************************************
@@ -1229,10 +1229,10 @@ Friend Class PlotWindow
             If _plotInstance.PlotSettings.SelectedCurveNames.Count > 0 Then
                 _curveNameSelectBox.SetSelection(_plotInstance.PlotSettings.SelectedCurveNames)
             Else
-                _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.First)
+                _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
             End If
         Catch ex As Exception
-            _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.First)
+            _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
         End Try
 
         ' With ResultMode set, the selections already stored in the settings are used once
@@ -1869,11 +1869,11 @@ Friend Class PlotWindow
             If _plotInstance.PlotSettings.XAxisLabelFormat = XAxisScaleEnum.IntegerLabel Then
                 i = 30
             Else
-                ' Hidden and AutoLabel also set the tick label format of the x axis.
+                ' Hidden and DoubleLabel also set the tick label format of the x axis.
                 ' IntegerLabel leaves the tick label format as it is.
                 If _plotInstance.PlotSettings.XAxisLabelFormat = XAxisScaleEnum.Hidden Then
                     BChart5.cTickSetLabelFormat(_bchart.lChart, PlotWindow.AxisPosition.XAxis, 1)
-                ElseIf _plotInstance.PlotSettings.XAxisLabelFormat = XAxisScaleEnum.AutoLabel Then
+                ElseIf _plotInstance.PlotSettings.XAxisLabelFormat = XAxisScaleEnum.DoubleLabel Then
                     BChart5.cTickSetLabelFormat(_bchart.lChart, PlotWindow.AxisPosition.XAxis, 0)
                 End If
                 i = 28
@@ -3119,15 +3119,15 @@ Friend Class PlotWindow
 
         Try
             Select Case clickType
-                ' First and Next always change the selection, so the grids and chart are
+                ' Previous and Next always change the selection, so the grids and chart are
                 ' refreshed every time.
-                Case ItemPreviousNextClickType.First, ItemPreviousNextClickType.Next
+                Case ItemPreviousNextClickType.PreviousClick, ItemPreviousNextClickType.NextClick
                     Dim selectType As ItemPreviousNextSelectType
 
-                    If clickType = ItemPreviousNextClickType.First Then
-                        selectType = ItemPreviousNextSelectType.First
+                    If clickType = ItemPreviousNextClickType.PreviousClick Then
+                        selectType = ItemPreviousNextSelectType.SelectPrevious
                     Else
-                        selectType = ItemPreviousNextSelectType.Next
+                        selectType = ItemPreviousNextSelectType.SelectNext
                     End If
 
                     If caller Is _curveNamesItemPreviousNext Then
@@ -3151,7 +3151,7 @@ Friend Class PlotWindow
 
                 ' Browse refreshes only when the selection differs from the copy stored at the
                 ' last change.
-                Case ItemPreviousNextClickType.Browse
+                Case ItemPreviousNextClickType.DropDownClick
                     If caller Is _curveNamesItemPreviousNext Then
                         _curveNameSelectBox.DoModeless(caller.AlignmentControl, _plotInstance.PlotSettings.SelectedCurveNames, caller.MinWidth)
 
@@ -3369,9 +3369,9 @@ Friend Class PlotWindow
         Dim tempList As IEnumerable = _plotInstance.GetSelectedCycleTypes
         For Each item As Solrato.Data.EvaluationDataManagement.CycleASP In tempList
             If DSCycleASP = "" Then
-                DSCycleASP = item.ToString
+                DSCycleASP = FirstDeclaredName(item)
             Else
-                DSCycleASP &= " , " & item.ToString
+                DSCycleASP &= " , " & FirstDeclaredName(item)
             End If
         Next item
         e.Variables.SetVariable("DataSelection.CycleASP", DSCycleASP)

@@ -537,7 +537,12 @@ Public Class KinCurveItem
         ' using the three vertical bars, e.g. using a spiked conc. as assay start.
 
         If _sampleInjections.Count = 1 Then
-            ' Set x offset to 0.0 
+            ' A new offset replaces the curve's earlier one (Init's), so that one is first written into the points.
+            Dim xArray As Handle = Nothing, yArray As Handle = Nothing
+            _bDataCurve.GetArrays(BDataCurveDataType.Doubles, False, 0, 0, xArray, yArray)
+            _bDataCurve.SetArrays(xArray, yArray)
+            xArray.Free()
+            yArray.Free()
             _sampleInjections(0).AdjustStopAndDissEndTimes(-1.0 * delta)
             _bDataCurve.Transform(-1.0 * delta, 0.0)
 

@@ -58,6 +58,8 @@ namespace AxBchartLib
 		[DllImport(Lib)] static extern int cCrvGetNoPts(int lCh, int id);
 		[DllImport(Lib)] static extern int cCrvGetXY(int lCh, int id, int i, out double x, out double y);
 		[DllImport(Lib)] static extern int cCrvGetAttr(int lCh, int id, out int style, out int width, out int clr);
+		[DllImport(Lib)] static extern int cCrvGetMarker(int lCh, int id, out int marker, out int size, out int clr);
+		[DllImport(Lib)] static extern int cCrvGetShown(int lCh, int id, System.Text.StringBuilder name, int max);
 		[DllImport(Lib)] static extern int cCursorGetNext(int lCh, int after);
 		[DllImport(Lib)] static extern int cCursorGetPos(int lCh, int id, out double x, out double y);
 		[DllImport(Lib)] static extern int cCursorGetAttr(int lCh, int id, out int type, out int clr);
@@ -392,6 +394,72 @@ namespace AxBchartLib
 			return log != 0 && min > 0 && v > 0 ? Math.Log10(v / min) / Math.Log10(max / min) : (v - min) / (max - min);
 		}
 
+		static Color Rgb(int clr) { return Color.FromArgb(clr & 0xFF, (clr >> 8) & 0xFF, (clr >> 16) & 0xFF); }
+
+		/// <summary>Draws a marker of the psMarkerStyle shape (1 to 15; the low byte of a curve's marker) around x, y:
+		/// the Solid styles filled, the others hollow, half being half its width in pixels.</summary>
+		static void DrawMarker(Graphics g, Color color, int shape, float x, float y, int half)
+		{
+			float h = half;
+			PointF[] poly = null;
+			using (Pen pen = new Pen(color))
+			using (Brush brush = new SolidBrush(color)) {
+				switch (shape) {
+					case 1: g.DrawLine(pen, x - h, y, x + h, y); g.DrawLine(pen, x, y - h, x, y + h); return;
+					case 2: g.DrawLine(pen, x - h, y - h, x + h, y + h); g.DrawLine(pen, x - h, y + h, x + h, y - h); return;
+					case 3: g.DrawRectangle(pen, x - h, y - h, 2 * h, 2 * h); return;
+					case 4: g.FillRectangle(brush, x - h, y - h, 2 * h + 1, 2 * h + 1); return;
+					case 5: case 6: poly = new[] { new PointF(x, y - h), new PointF(x + h, y), new PointF(x, y + h), new PointF(x - h, y) }; break;
+					case 7: case 8: poly = new[] { new PointF(x, y - h), new PointF(x + h, y + h), new PointF(x - h, y + h) }; break;
+					case 9: case 10: poly = new[] { new PointF(x - h, y - h), new PointF(x + h, y - h), new PointF(x, y + h) }; break;
+					case 11: g.DrawEllipse(pen, x - h, y - h, 2 * h, 2 * h); return;
+					case 12: g.DrawEllipse(pen, x - h, y - h, 2 * h, 2 * h); g.DrawEllipse(pen, x - h / 2, y - h / 2, h, h); return;
+					case 13: g.DrawLine(pen, x, y - h, x, y + h); return;
+					case 14: case 15:
+						using (Font font = new Font("Arial", Math.Max(h * 1.2f, 6), FontStyle.Bold, GraphicsUnit.Pixel))
+						using (StringFormat center = new StringFormat { Alignment = StringAlignment.Center, LineAlignment = StringAlignment.Center }) {
+							g.DrawEllipse(pen, x - h, y - h, 2 * h, 2 * h);
+							g.DrawString(shape == 14 ? "i" : "?", font, brush, new RectangleF(x - h, y - h, 2 * h + 1, 2 * h + 1), center);
+						}
+						return;
+					default: return;
+				}
+				if (shape % 2 == 0) g.FillPolygon(brush, poly); else g.DrawPolygon(pen, poly);
+			}
+		}
+
+		/// <summary>Half the width of a marker of the given Size.</summary>
+		static int MarkerHalf(int size) { return Math.Max(size / 3, 2); }
+
+		/// <summary>The legend: the shown curves that are listed in it, each a sample of its line or marker and its name in its colour.
+		/// LegendPos 2 (cLegendPos.Right) puts it at the plot's right side; another ContentAlignment value (the settings' defaults) at that place
+		/// (a top one clear of the Zoom Lock check boxes the forms put over the chart's top right).</summary>
+		void DrawLegend(Graphics g, Rectangle plot)
+		{
+			List<KeyValuePair<int, string>> entries = new List<KeyValuePair<int, string>>();
+			System.Text.StringBuilder name = new System.Text.StringBuilder(256);
+			for (int id = cCrvGetNext(chart, 0); id > 0; id = cCrvGetNext(chart, id))
+				if (cCrvGetShown(chart, id, name, name.Capacity) == 3 && name.Length > 0) entries.Add(new KeyValuePair<int, string>(id, name.ToString()));
+			if (entries.Count == 0) return;
+			int row = LabelFont.Height + 2, width = 0;
+			foreach (KeyValuePair<int, string> e in entries) width = Math.Max(width, (int)g.MeasureString(e.Value, LabelFont).Width);
+			Size size = new Size(width + 32, entries.Count * row + 6);
+			ContentAlignment at = LegendPos != 2 && Enum.IsDefined(typeof(ContentAlignment), (int)LegendPos) ? (ContentAlignment)LegendPos : ContentAlignment.MiddleRight;
+			int c = (int)at, left = (c & 0x111) != 0 ? plot.Left + 4 : (c & 0x222) != 0 ? plot.Left + (plot.Width - size.Width) / 2 : plot.Right - size.Width - 4;
+			int top = c < 0x10 ? plot.Top + 14 : c < 0x100 ? plot.Top + (plot.Height - size.Height) / 2 : plot.Bottom - size.Height - 4;
+			Rectangle box = new Rectangle(left, top, size.Width, size.Height);
+			g.FillRectangle(Brushes.White, box);
+			g.DrawRectangle(Pens.Black, box);
+			for (int i = 0; i < entries.Count; i++) {
+				int style, lw, clr, marker, msize, mclr, y = top + 3 + i * row + row / 2;
+				cCrvGetAttr(chart, entries[i].Key, out style, out lw, out clr);
+				cCrvGetMarker(chart, entries[i].Key, out marker, out msize, out mclr);
+				if (style != 5) using (Pen pen = new Pen(Rgb(clr), Math.Max(lw, 1))) g.DrawLine(pen, left + 4, y, left + 22, y);
+				if ((marker & 0xFF) >= 1 && (marker & 0xFF) <= 15) DrawMarker(g, Rgb(mclr), marker & 0xFF, left + 13, y, 4);
+				using (Brush brush = new SolidBrush(Rgb(clr))) g.DrawString(entries[i].Value, LabelFont, brush, left + 26, y - LabelFont.Height / 2);
+			}
+		}
+
 		// ---- drawing: the plot frame, the labels and the curves on the bottom and left axes ----
 		protected override void OnPaint(PaintEventArgs e)
 		{
@@ -411,9 +479,14 @@ namespace AxBchartLib
 					cCCUPtoDP(cc, x, y, out px, out py);
 					pts.Add(new Point(px, py));
 				}
-				using (Pen pen = new Pen(Color.FromArgb(clr & 0xFF, (clr >> 8) & 0xFF, (clr >> 16) & 0xFF), Math.Max(width, 1)))
-					if (pts.Count > 1 && style != 5) g.DrawLines(pen, pts.ToArray());
-					else foreach (Point p in pts) g.DrawRectangle(pen, p.X - 2, p.Y - 2, 4, 4);
+				// the line (unless the style is 5, no line), then the curve's marker at each point; a curve with neither shows small squares
+				int marker, msize, mclr;
+				cCrvGetMarker(chart, id, out marker, out msize, out mclr);
+				bool line = pts.Count > 1 && style != 5, markers = (marker & 0xFF) >= 1 && (marker & 0xFF) <= 15;
+				using (Pen pen = new Pen(Rgb(clr), Math.Max(width, 1)))
+					if (line) g.DrawLines(pen, pts.ToArray());
+					else if (!markers) foreach (Point p in pts) g.DrawRectangle(pen, p.X - 2, p.Y - 2, 4, 4);
+				if (markers) foreach (Point p in pts) DrawMarker(g, Rgb(mclr), marker & 0xFF, p.X, p.Y, MarkerHalf(msize));
 			}
 			for (int id = cCursorGetNext(chart, 0); id > 0; id = cCursorGetNext(chart, id)) {
 				double x, y; int px, py, type, clr;
@@ -434,12 +507,13 @@ namespace AxBchartLib
 				cAxisGetScaleEx(chart, (int)item.YAxisId, out y0, out y1, out tick, out tick, out lg, out m);
 				float px = plot.Left + (float)(Frac(item.x, x0, x1, xlg) * plot.Width), py = plot.Bottom - (float)(Frac(item.y, y0, y1, lg) * plot.Height);
 				BchartLib.IbcPointStyle style = item.Data.Style;
-				int clr = (int)style.Color, size = Math.Max(style.Size / 2, 2);
-				using (Brush brush = new SolidBrush(Color.FromArgb(clr & 0xFF, (clr >> 8) & 0xFF, (clr >> 16) & 0xFF))) {
-					if (style.MarkerStyle != BchartLib.psMarkerStyle.bcmsNone) g.FillRectangle(brush, px - size, py - size, 2 * size, 2 * size);
+				int clr = (int)style.Color, size = MarkerHalf(style.Size);
+				DrawMarker(g, Rgb(clr), (int)style.MarkerStyle, px, py, size);
+				using (Brush brush = new SolidBrush(Rgb(clr))) {
 					if (item.LabelVisible != 0 && !string.IsNullOrEmpty(item.Data.Label)) g.DrawString(item.Data.Label, LabelFont, brush, px + size, py - size - LabelFont.Height);
 				}
 			}
+			if (LegendVisible) DrawLegend(g, plot);
 			g.ResetClip();
 			cCCDelete(cc);
 			double min = 0, max = 0, ymin = 0, ymax = 0, minor, major; int log, method;

@@ -409,6 +409,14 @@ int cCrvGetMarker(int lCh, int id, int *m, int *size, int *clr) { CRV(lCh, id); 
 int cCrvGetNoPts(int lCh, int id) { CRV(lCh, id); return crv_n(c, k); }
 int cCrvGetXY(int lCh, int id, int i, double *x, double *y) { CRV(lCh, id); if (i < 0 || i >= crv_n(c, k)) return -46; crv_pt(c, k, i, x, y); return BCE_OK; }
 
+/* For the control's own drawing: 1 when the curve is shown, 3 when it is also listed in the legend; its name goes to buf. */
+int cCrvGetShown(int lCh, int id, char *buf, int max)
+{
+	CRV(lCh, id);
+	if (buf && max > 0) snprintf(buf, max, "%s", k->name);
+	return k->show ? 1 | k->legend << 1 : 0;
+}
+
 /* The curve ids in creation order, for the control's own drawing: the id after `after` (0 for the first), 0 at the end. */
 int cCrvGetNext(int lCh, int after)
 {
