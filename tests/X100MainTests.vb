@@ -109,13 +109,20 @@ Public Class X100MainTests
         Directory.CreateDirectory(_folder)
         File.WriteAllText(text, X100ItemTestRunner.Description.Replace("keyword AssayStepPurpose = Sample", "keyword AssayStepPurpose = Sample" & vbLf & "keyword Sample_1_Sample = Analyte B"))
         Process.Start(New ProcessStartInfo(Path.Combine(BinFolder, "native", "mkblr"), """" & text & """ """ & blr & """") With {.UseShellExecute = False}).WaitForExit()
+        Dim left = Integer.MinValue
         Dim dialogs = X100ItemTestRunner.Run(blr,
             Sub(manager, main)
                 Assert.True(manager.KeywordTableAvailable)
                 manager.KeywordTable(main)
                 manager.CustomReportPoints()
-            End Sub)
+            End Sub,
+            Function(dialog)
+                If dialog.Text = "Keyword Table" Then left = dialog.Left
+                Return False
+            End Function)
         Assert.Equal({"Keyword Table", "Custom Report Points"}, dialogs.Where(Function(d) d.StartsWith("Keyword") OrElse d.StartsWith("Custom")))
+        ' Wider than the main window, the Keyword Table opens on the screen all the same (Mono centred it off its left edge).
+        Assert.True(left >= Screen.PrimaryScreen.WorkingArea.Left)
     End Sub
 
     ' The explorer's rename and remove, as MainForm passes them on to the manager.
@@ -167,6 +174,24 @@ Public Class X100MainTests
                 Assert.False(config.containsKeywordTable)
                 Assert.Equal("All", selection.GetValue(items).ToString())
             End Sub)
+    End Sub
+
+    ' The explorer sized for its shortest names keeps Edit beside Remove (Mono's wider font pushed it into the overflow).
+    <Fact>
+    Public Sub NarrowExplorerKeepsEditBesideRemove()
+        Dim asm = GetType(MainForm).Assembly
+        Using form As New Form(), panel = CType(Activator.CreateInstance(asm.GetType("Solrato.X100.Evaluation.Main.EvaluationExplorerPanel"), True), Control)
+            form.Controls.Add(panel)
+            form.Show()
+            Dim strip = CType(panel.Controls.Find("_editRemoveButtonToolStrip", True)(0), ToolStrip)
+            panel.GetType().GetMethod("ResizeExplorer").Invoke(panel, {0})
+            ' An added item shows Remove, then Edit (AddEvalItemToEvaluationExplorer).
+            strip.Items("_removeToolStripButton").Visible = True
+            strip.Items("_removeDisabledToolStripButton").Visible = False
+            panel.GetType().GetMethod("ActivateEditButton").Invoke(panel, {Activator.CreateInstance(asm.GetType("Solrato.X100.Evaluation.Main.EvaluationItemUIProperties"), "Sensorgram", "Sensorgram", "Sensorgram", True, True, True, True)})
+            strip.PerformLayout()
+            Assert.Equal(ToolStripItemPlacement.Main, strip.Items("_editToolStripButton").Placement)
+        End Using
     End Sub
 
     ' The title names the checked-in user and the file; opening and appending result files from the file system is a

@@ -238,6 +238,8 @@ Partial Public Class FitControl
                 End If
             Else
                 If _tabControl.TabPages.Contains(_qcTabPage) Then
+                    ' Mono leaves the page that takes a removed selected page's place hidden.
+                    If _tabControl.SelectedTab Is _qcTabPage Then _tabControl.SelectedTab = _reportTabPage
                     _tabControl.TabPages.Remove(_qcTabPage)
                 End If
             End If

@@ -416,8 +416,10 @@ namespace AxBchartLib
 					case 12: g.DrawEllipse(pen, x - h, y - h, 2 * h, 2 * h); g.DrawEllipse(pen, x - h / 2, y - h / 2, h, h); return;
 					case 13: g.DrawLine(pen, x, y - h, x, y + h); return;
 					case 14: case 15:
-						using (Font font = new Font("Arial", Math.Max(h * 1.2f, 6), FontStyle.Bold, GraphicsUnit.Pixel))
+						h += 2; // a letter in a circle: a little larger to be read
+						using (Font font = new Font("Arial", Math.Max(h * 1.5f, 8), FontStyle.Bold, GraphicsUnit.Pixel))
 						using (StringFormat center = new StringFormat { Alignment = StringAlignment.Center, LineAlignment = StringAlignment.Center }) {
+							g.FillEllipse(Brushes.White, x - h, y - h, 2 * h, 2 * h);
 							g.DrawEllipse(pen, x - h, y - h, 2 * h, 2 * h);
 							g.DrawString(shape == 14 ? "i" : "?", font, brush, new RectangleF(x - h, y - h, 2 * h + 1, 2 * h + 1), center);
 						}
@@ -426,6 +428,14 @@ namespace AxBchartLib
 				}
 				if (shape % 2 == 0) g.FillPolygon(brush, poly); else g.DrawPolygon(pen, poly);
 			}
+		}
+
+		/// <summary>A pen of the curve's colour, width and line style (the GDI pen styles: 1 dashed, 2 dotted, 3 dash-dot, 4 dash-dot-dot).</summary>
+		static Pen CurvePen(int clr, int width, int style)
+		{
+			Pen pen = new Pen(Rgb(clr), Math.Max(width, 1));
+			if (style >= 1 && style <= 4) pen.DashStyle = (System.Drawing.Drawing2D.DashStyle)style;
+			return pen;
 		}
 
 		/// <summary>Half the width of a marker of the given Size.</summary>
@@ -454,7 +464,7 @@ namespace AxBchartLib
 				int style, lw, clr, marker, msize, mclr, y = top + 3 + i * row + row / 2;
 				cCrvGetAttr(chart, entries[i].Key, out style, out lw, out clr);
 				cCrvGetMarker(chart, entries[i].Key, out marker, out msize, out mclr);
-				if (style != 5) using (Pen pen = new Pen(Rgb(clr), Math.Max(lw, 1))) g.DrawLine(pen, left + 4, y, left + 22, y);
+				if (style != 5) using (Pen pen = CurvePen(clr, lw, style)) g.DrawLine(pen, left + 4, y, left + 22, y);
 				if ((marker & 0xFF) >= 1 && (marker & 0xFF) <= 15) DrawMarker(g, Rgb(mclr), marker & 0xFF, left + 13, y, 4);
 				using (Brush brush = new SolidBrush(Rgb(clr))) g.DrawString(entries[i].Value, LabelFont, brush, left + 26, y - LabelFont.Height / 2);
 			}
@@ -483,7 +493,7 @@ namespace AxBchartLib
 				int marker, msize, mclr;
 				cCrvGetMarker(chart, id, out marker, out msize, out mclr);
 				bool line = pts.Count > 1 && style != 5, markers = (marker & 0xFF) >= 1 && (marker & 0xFF) <= 15;
-				using (Pen pen = new Pen(Rgb(clr), Math.Max(width, 1)))
+				using (Pen pen = CurvePen(clr, width, style))
 					if (line) g.DrawLines(pen, pts.ToArray());
 					else if (!markers) foreach (Point p in pts) g.DrawRectangle(pen, p.X - 2, p.Y - 2, 4, 4);
 				if (markers) foreach (Point p in pts) DrawMarker(g, Rgb(mclr), marker & 0xFF, p.X, p.Y, MarkerHalf(msize));

@@ -1,7 +1,5 @@
 Imports Solrato.Math.Expression
 
-' The fitted curve of the plot's points of one colour or curve: the S200 plot's (033 EvaluationPlot.vb), which
-' the X100 plot fits the same way.
 Friend Class FittedCurveItem
 
 #Region "Private constants"
@@ -242,5 +240,3 @@ Friend Class FittedCurveItem
 #End Region
 
 End Class
-
-''' <summary>
