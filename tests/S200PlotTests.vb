@@ -11,6 +11,7 @@ Public Class S200PlotTests
 
     Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
     Private ReadOnly _shown As New List(Of String)
+    Private _withReference As Boolean
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
@@ -42,6 +43,7 @@ Public Class S200PlotTests
                 text.Append(t & " " & (cycle.Base + y).ToString("R", Globalization.CultureInfo.InvariantCulture) & vbLf)
             Next
             text.Append("end" & vbLf)
+            If _withReference Then text.Append("curve Fc=1" & vbLf & "sampled" & vbLf & "keyword Fc = 1" & vbLf & "keyword AssayStepPurpose = " & cycle.Purpose & vbLf & "rpoint 55 5 1 baseline" & vbLf & "data" & vbLf & String.Concat(Enumerable.Range(0, 201).Select(Function(t) t & " " & cycle.Base & vbLf)) & "end" & vbLf)
         Next
         Directory.CreateDirectory(_folder)
         Dim description = Path.Combine(_folder, "plots.txt"), blr = Path.Combine(_folder, "plots.blr")
@@ -130,6 +132,14 @@ Public Class S200PlotTests
                                     Assert.Equal("General", residual("S4#8"))
                                     Assert.All(residual.Where(Function(p) p.Key <> "S4#8"), Sub(p) Assert.Equal("None", p.Value))
                                 End Sub)
+    End Sub
+
+    ' Clean Screen on cycles that also hold the curve Fc=1 with its own baseline report point: the two curves' points of the
+    ' six sample cycles are listed (the cycle's second report point threw KeyAlreadyExist when the x values were collected).
+    <Fact>
+    Public Sub CleanScreenOnCyclesWithAReferenceCurve()
+        _withReference = True
+        WithPlot("CleanScreen", Sub(item, window) Assert.Equal(2 * 6, DirectCast(window.Controls.Find("_valueGridControl", True).Single(), GridControl).RowCount))
     End Sub
 
     ' Binding Level Screen: the binding behaviour markers at their default sensitivity (slope 0.3 RU/s from

@@ -94,4 +94,28 @@ Public Class X100ConcentrationAnalysisTests
         Assert.Empty(dialogs)
     End Sub
 
+    ' A method saved with the item makes it again on a result file (its settings read as on create): the samples
+    ' read 20 and 30 nM as before.
+    <Fact>
+    Public Sub SavedMethodMakesTheItemAgain()
+        Dim method = Path.Combine(_folder, "conc.evalmethod")
+        Dim finish = Function(dialog As Form)
+                         If dialog.GetType().Name <> "ConcentrationAnalysisForm" Then Return False
+                         DirectCast(dialog.Controls.Find("_finishButton", True).Single(), Button).PerformClick()
+                         Return True
+                     End Function
+        Dim concentrations As Double() = Nothing
+        Dim dialogs = X100ItemTestRunner.Run(MakeResultFile(),
+            Sub(manager, main)
+                manager.CreateEvaluationItem(main, "ConcentrationAnalysis")
+                manager.SaveMethod(method)
+                manager.OpenMethod(main, method, True)
+                manager.ShowEvaluationItem(main, "Concentration Analysis")
+                Dim grid = DirectCast(Assert.Single(main.MdiChildren).Controls.Find("_sampleGrid", True).Single(), Syncfusion.Windows.Forms.Grid.GridControl)
+                concentrations = Enumerable.Range(1, grid.RowCount).Where(Function(r) grid(r, 3).Text <> "").Select(Function(r) CDbl(grid(r, 6).Text)).ToArray()
+            End Sub, finish)
+        Assert.Empty(dialogs)
+        Assert.Equal({20.0, 30.0}, concentrations.Select(Function(c) System.Math.Round(c, 2)).ToArray())
+    End Sub
+
 End Class

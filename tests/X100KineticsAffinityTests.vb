@@ -14,8 +14,8 @@ Public Class X100KineticsAffinityTests
     End Sub
 
     ' One X100 sample cycle per concentration (nM) of analyte "A" on Fc=2-1, injected from 60 s for contact seconds:
-    ' 1:1 binding with ka, kd and Rmax 100 RU plus a drift (RU/s) in every cycle, a point every 0.5 s.
-    Private Function MakeResultFile(ka As Double, kd As Double, concentrations As Double(), contact As Integer, Optional drift As Double = 0) As String
+    ' 1:1 binding with ka, kd and Rmax 100 RU plus a drift (RU/s) in every cycle, a point every 0.5 s; binding starts delay s after the injection event.
+    Private Function MakeResultFile(ka As Double, kd As Double, concentrations As Double(), contact As Integer, Optional drift As Double = 0, Optional delay As Double = 0) As String
         Dim text As New Text.StringBuilder("desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoX100" & vbLf & "env ProcessingUnit=SolratoX100" & vbLf & "env ResulfFileTime=46005.25" & vbLf & "filetag ConcUnit=nM" & vbLf)
         Dim stopTime As Integer = 60 + contact
         For c As Integer = 0 To concentrations.Length - 1
@@ -25,7 +25,7 @@ Public Class X100KineticsAffinityTests
                                       "keyword Sample_1_Sample = A" & vbLf & "keyword Sample_1_Conc# = {3}" & vbLf & "data" & vbLf,
                                       c + 1, stopTime, stopTime + 200, concentrations(c).ToString(Globalization.CultureInfo.InvariantCulture)))
             For t As Double = 0 To stopTime + 200 Step 0.5
-                Dim y As Double = If(t <= 60, 0, req * (1 - System.Math.Exp(-kobs * (System.Math.Min(t, stopTime) - 60))) * System.Math.Exp(-kd * System.Math.Max(0, t - stopTime))) + drift * t
+                Dim y As Double = If(t <= 60 + delay, 0, req * (1 - System.Math.Exp(-kobs * (System.Math.Min(t, stopTime) - 60 - delay))) * System.Math.Exp(-kd * System.Math.Max(0, t - stopTime))) + drift * t
                 text.Append(t.ToString(Globalization.CultureInfo.InvariantCulture) & " " & y.ToString("R", Globalization.CultureInfo.InvariantCulture) & vbLf)
             Next
             text.Append("end" & vbLf)
@@ -109,6 +109,37 @@ Public Class X100KineticsAffinityTests
                 Assert.Equal(100000.0, Result(window, "_parametersGrid", "ka (1/Ms)"), 100000.0 * 0.005)
                 Assert.Equal(0.001, Result(window, "_parametersGrid", "kd (1/s)"), 0.001 * 0.005)
             End Sub, Wizard("1:1 Binding", False))
+        Assert.Empty(dialogs)
+    End Sub
+
+    ' Adjust Injection Start moves the curves so that a binding recorded 5 s after the injection event starts at 0 (the curves
+    ' keep their own time and baseline offsets): the 1:1 fit then recovers the rate constants.
+    <Fact>
+    Public Sub AdjustedInjectionStartFitsDelayedBinding()
+        Dim wizard = X100KineticsAffinityTests.Wizard("1:1 Binding", False), adjusted = False
+        Dim dialogs = X100ItemTestRunner.Run(MakeResultFile(100000.0, 0.001, {6.25, 12.5, 25, 50, 100}, 90, 0, 5),
+            Sub(manager, main)
+                manager.CreateEvaluationItem(main, "KineticsAffinity")
+                Dim window As Form = Assert.Single(main.MdiChildren)
+                Assert.Equal(100000.0, Result(window, "_parametersGrid", "ka (1/Ms)"), 100000.0 * 0.005)
+                Assert.Equal(0.001, Result(window, "_parametersGrid", "kd (1/s)"), 0.001 * 0.005)
+            End Sub,
+            Function(dialog)
+                If dialog.Text = "Adjust Injection Start" Then
+                    Dim charts = dialog.Controls.Find("_chart", True)
+                    Dim control = charts.First(Function(c) c.GetType().Name = "KinChartControl")
+                    Dim cursor = control.GetType().GetField("_verticalCursorId", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(control)
+                    Solrato.Data.DataManagementBase.BChart5.cCursorMove(charts.OfType(Of AxBchartLib.AxBchart)().Single().lChart, CInt(cursor), 5.0, 0.0)
+                    DirectCast(dialog.Controls.Find("_okButton", True).Single(), Button).PerformClick()
+                    Return True
+                End If
+                If Not adjusted AndAlso dialog.Text.Contains("- Select Curves") Then
+                    adjusted = True
+                    dialog.BeginInvoke(New MethodInvoker(Sub() DirectCast(dialog.Controls.Find("_modifyInjectionStartButton", True).Single(), Button).PerformClick()))
+                    Return True
+                End If
+                Return wizard(dialog)
+            End Function)
         Assert.Empty(dialogs)
     End Sub
 

@@ -107,6 +107,11 @@ Friend Class WizardForm
         _concentrationFit.GetFitResult(fits)
     End Sub
 
+    ' Windows keeps a dialog centred on a narrower owner on the screen; Mono puts its left part (the Include column) off the screen.
+    Private Sub WizardForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        Location = New Point(System.Math.Max(Left, Screen.FromControl(Me).WorkingArea.Left), System.Math.Max(Top, Screen.FromControl(Me).WorkingArea.Top))
+    End Sub
+
     'Wiz control is shown in the beginning
     Private Sub WizardForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
         If Not Visible Then Exit Sub

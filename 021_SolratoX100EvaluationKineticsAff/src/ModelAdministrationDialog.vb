@@ -324,8 +324,8 @@ Friend Class ModelAdministrationDialog
 
             ' This handler is only enabled for user rows (see _grid_SelectionChanged), so the
             ' lookup is by name within this mode.
-            _userDefinedModels.Remove(section)
             _gridWrapper.ClearSelections()
+            _userDefinedModels.Remove(section)
             UpdateGrid()
             ' Keeps the cursor at the same position, or on the new last row when the last one was
             ' removed. For example, removing row 5 of 5 moves to row 4.

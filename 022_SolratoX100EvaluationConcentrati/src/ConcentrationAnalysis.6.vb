@@ -423,6 +423,11 @@ Partial Public Class ConcentrationAnalysis
         ' Create a new calibration data object
         Dim NewCalibrationData As New CalibrationData()
         _currentCalibrationData = NewCalibrationData
+        ' The config settings are read here as OnCreate reads them: an item made from a method has none yet.
+        _X100ConfigSettings = New ConcentrationConfigSettings()
+        Dim controlConfig As XmlSection = CType(ConfigurationManager.Instance.GetSection("ControlSamples"), XmlSection)
+        _X100ConfigSettings.UseControlSamples = controlConfig.GetBoolean("ControlSamples")
+        _X100ConfigSettings.AssayStepValid = controlConfig.GetBoolean("AssayStepValid")
         _currentCalibrationData.LoadSettings(section, message, Me, True)
 
         ' VerifySettings returning True means failure and becomes cancel. Both failure paths

@@ -33,6 +33,11 @@ Friend Class SolventCorrectionDialog
 
     End Sub
 
+    ' Windows keeps a dialog centred on a narrower owner on the screen; Mono puts its left part (the Included column) off the screen.
+    Private Sub SolventCorrectionDialog_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        Location = New Point(System.Math.Max(Left, Screen.FromControl(Me).WorkingArea.Left), System.Math.Max(Top, Screen.FromControl(Me).WorkingArea.Top))
+    End Sub
+
     ''' <summary>
     ''' Opens the dialog for one SolventCorrection. The grid is filled and every curve row selected
     ''' before the dialog shows, so the chart first plots all curves.

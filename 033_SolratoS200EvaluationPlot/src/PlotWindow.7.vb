@@ -83,8 +83,8 @@ Partial Friend Class PlotWindow
                 Case KeywordColumnType.Keyword
                   Dim keywordName As String = PlotConfigSettings.GetRealKeywordName(keyword)
                   ' Renamed keywords keep their name. All others are mapped through the variable
-                  ' names.
-                  If Not PlotConfigSettings.KeywordsToRename.Contains(keywordName) Then keywordName = _plotInstance.PlotSettings.Variables.GetRealName(keywordName)
+                  ' names; a column no variable of the selected curves names keeps its own name.
+                  If Not PlotConfigSettings.KeywordsToRename.Contains(keywordName) Then keywordName = If(_plotInstance.PlotSettings.Variables.GetRealName(keywordName), keywordName)
                   Dim keywordItem As KeywordItem = reportPointItem.Curve.Keywords(keywordName)
                   If Not keywordItem Is Nothing Then
                     Dim value As String = keywordItem.Value

@@ -86,14 +86,16 @@ int cupsTempFd(char *filename, int len)
 	return mkstemp(filename);
 }
 
-/* Copies the spooled file to <folder>/<title>-<job>.ps and returns the job number (0 on failure). */
+/* Copies the spooled file to <folder>/<title>-<job>.ps and returns the job number (0 on failure); a number whose file
+ * another program's job already holds is passed over. */
 int cupsPrintFile(const char *printer, const char *filename, const char *title, int num_options, cups_option_t *options)
 {
 	char target[4096], buf[65536];
 	size_t n;
 	FILE *in, *out;
 	if (!printer || strcmp(printer, PRINTER)) return 0;
-	snprintf(target, sizeof target, "%s/%s-%d.ps", folder(), title && *title ? title : "job", ++jobs);
+	do snprintf(target, sizeof target, "%s/%s-%d.ps", folder(), title && *title ? title : "job", ++jobs);
+	while (access(target, F_OK) == 0);
 	if (!(in = fopen(filename, "rb"))) return 0;
 	if (!(out = fopen(target, "wb"))) { fclose(in); return 0; }
 	while ((n = fread(buf, 1, sizeof buf, in)) > 0) fwrite(buf, 1, n, out);
