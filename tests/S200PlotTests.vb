@@ -122,6 +122,21 @@ Public Class S200PlotTests
                          End Sub)
     End Sub
 
+    ' A right click on a value grid row opens the window's own menu (show sensorgram, include/exclude cycle, copy), not
+    ' the grid wrapper's copy entries alone; a QC plot, which keeps no annotations, gets no annotation menu.
+    <Fact>
+    Public Sub QCPlotValueGridRightClickOpensTheCycleMenu()
+        WithPlot("Plot", Sub(item, window)
+                             Dim grid = DirectCast(window.Controls.Find("_valueGridControl", True).Single(), GridControl)
+                             Dim cell = grid.RangeInfoToRectangle(GridRangeInfo.Cell(1, 1))
+                             GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Right, 1, cell.X + 2, cell.Y + 2, 0)})
+                             Dim menu = grid.ContextMenuStrip
+                             Assert.True(menu.Visible)
+                             Assert.Subset(menu.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text).ToHashSet(), New HashSet(Of String)({"Show Sensorgram(s)", "Exclude Cycle(s)", "Copy Table"}))
+                             menu.Close()
+                         End Sub)
+    End Sub
+
     ' Clean Screen: the baseline difference to the next cycle at or above the 5 RU cut-off marks residual binding; only
     ' cycle 8 (S4) leaves the next baseline 10 RU higher.
     <Fact>

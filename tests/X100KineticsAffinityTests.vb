@@ -160,4 +160,66 @@ Public Class X100KineticsAffinityTests
         Assert.Empty(dialogs)
     End Sub
 
+    ' Models > Kinetics (Model Administration, called directly as the menu does: the menu stays behind the Plus Package
+    ' check): New with the predefined 1:1 Binding as template, named in the equation editor and saved to User.model;
+    ' opened again, the list shows the user model read back, which is removed.
+    <Fact>
+    Public Sub UserModelMadeFromTemplateIsListedAgainAndRemoved()
+        ' User.model is kept in AppData beside the program (010 GetSpecialFolder), a folder the installation holds
+        ' (build.sh makes bin/AppData); beside the test runner it is made here.
+        Dim appData = Path.Combine(Application.StartupPath, "AppData"), made = Not Directory.Exists(appData)
+        Directory.CreateDirectory(appData)
+        Dim listed As New List(Of String()), answered As New List(Of Form)
+        Try
+            Dim dialogs = X100ItemTestRunner.Run(X100ItemTestRunner.MakeResultFile(_folder),
+                Sub(manager, main)
+                    Dim create As New Solrato.X100.Evaluation.KineticsAffinity.ModelAdministration(main, "Kinetics")
+                    Dim remove As New Solrato.X100.Evaluation.KineticsAffinity.ModelAdministration(main, "Kinetics")
+                End Sub,
+                Function(dialog)
+                    If answered.Contains(dialog) Then Return True
+                    Dim click = Sub(name As String) DirectCast(dialog.Controls.Find(name, True).Single(), Button).PerformClick()
+                    Select Case dialog.Text
+                        Case "Kinetics Models"
+                            answered.Add(dialog)
+                            Dim grid = DirectCast(dialog.Controls.Find("_grid", True).Single(), GridControl)
+                            Dim names = Function() Enumerable.Range(1, grid.RowCount).Select(Function(r) grid(r, 3).Text).ToArray()
+                            Dim selectRow = Sub(name As String)
+                                                grid.Selections.Clear()
+                                                grid.Selections.SelectRange(GridRangeInfo.Row(Array.IndexOf(names(), name) + 1), True)
+                                            End Sub
+                            dialog.BeginInvoke(New MethodInvoker(Sub()
+                                                                     listed.Add(names())
+                                                                     If listed.Count = 1 Then
+                                                                         selectRow("1:1 Binding")
+                                                                         click("_newButton")
+                                                                     ElseIf names().Contains("My 1:1") Then
+                                                                         selectRow("My 1:1")
+                                                                         click("_removeButton")
+                                                                         listed.Add(names())
+                                                                     End If
+                                                                     click("_closeButton")
+                                                                 End Sub))
+                        Case "Edit Model"
+                            answered.Add(dialog)
+                            dialog.Controls.Find("_modelNameTextBox", True).Single().Text = "My 1:1"
+                            dialog.BeginInvoke(New MethodInvoker(Sub() click("_okButton")))
+                        Case Else ' the template and removal questions: Yes
+                            Dim yes = dialog.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                            If yes Is Nothing Then Return False
+                            yes.PerformClick()
+                    End Select
+                    Return True
+                End Function)
+            Assert.Empty(dialogs)
+            Assert.Contains("1:1 Binding", listed(0))
+            Assert.DoesNotContain("My 1:1", listed(0))
+            Assert.Contains("My 1:1", listed(1))
+            Assert.DoesNotContain("My 1:1", listed(2))
+            Assert.DoesNotContain("My 1:1", File.ReadAllText(Path.Combine(appData, "User.model")))
+        Finally
+            If made Then Directory.Delete(appData, True)
+        End Try
+    End Sub
+
 End Class

@@ -322,7 +322,8 @@ Partial Friend Class PlotWindow
         Try
             _valueGridContextMenu.SuspendLayout()
             Try
-                If (_plotInstance.EvaluationPlotType <> EvaluationPlotType.CurveOverlay) AndAlso (Not Me.IsResultView) Then
+                ' A QC plot keeps no annotations (Nothing), so it gets no annotation menu.
+                If (_plotInstance.EvaluationPlotType <> EvaluationPlotType.CurveOverlay) AndAlso (Not Me.IsResultView) AndAlso _plotInstance.Annotations IsNot Nothing Then
                     ' The previous handler is disposed on each opening so that annotation
                     ' items and OnAnnotationSelected handlers do not pile up.
                     If Not Me.AnnotationPopUpMenuHandler Is Nothing Then
