@@ -23,6 +23,8 @@ Public Class KineticsAffinityResultsTests
         KinAffSettings.Initialize(data.GetDataReader(), False, False)
         Dim fits As New ModelFitCollection(data.GetDataReader(), EnumsAndHelp.KineticsAffinityMode.KineticScreen, New ItemAndEvaluationName(Function() "Screen", Function() "screen"), Nothing,
                                            ThumbnailPlotType.Sensorgram, {1, 2}.Select(Function(f) New SampleMultipleRmaxKey(f, "A", 0, "L", New CurveNameCombination({"Fc=2-1"}))).ToArray())
+        ' The fit threads report through a plain context: one taken from xunit would make the test wait for their thread-pool posts.
+        Threading.SynchronizationContext.SetSynchronizationContext(New Threading.SynchronizationContext())
         Call New ParallelFit(fits.Select(Function(f) New ParallelFitModel(f)).ToArray(), New ParallelFitProgress(Sub(m)
                                                                                                                End Sub), New ParallelFitCancellation()).Run()
         Return fits

@@ -50,6 +50,8 @@ Public Class KineticsAffinityTests
                                            ThumbnailPlotType.Sensorgram, {key})
         Assert.True(String.IsNullOrEmpty(fits.AllMessages), fits.AllMessages)
         Dim fit As ModelFit = Assert.Single(fits)
+        ' The fit threads report through a plain context: one taken from xunit would make the test wait for their thread-pool posts.
+        Threading.SynchronizationContext.SetSynchronizationContext(New Threading.SynchronizationContext())
         Dim parallelFit As New ParallelFit({New ParallelFitModel(fit)}, New ParallelFitProgress(Sub(m)
                                                                                                  End Sub), New ParallelFitCancellation())
         parallelFit.Run()
@@ -106,6 +108,8 @@ Public Class KineticsAffinityTests
         Dim model = KineticsAffinity.CreateModelFromDisplayName(EnumsAndHelp.KineticsAffinityMode.AffinityScreen, "Steady State Affinity Constant Rmax")
         model.GetTemplateParameter("Rmax", False).StartValueExpression = "80"
         fit.UpdateModel(model, Nothing)
+        ' The fit threads report through a plain context: one taken from xunit would make the test wait for their thread-pool posts.
+        Threading.SynchronizationContext.SetSynchronizationContext(New Threading.SynchronizationContext())
         Call New ParallelFit({New ParallelFitModel(fit)}, New ParallelFitProgress(Sub(m)
                                                                                 End Sub), New ParallelFitCancellation()).Run()
         Assert.InRange(fit.ParameterValue(ParamName.KD_AFFINITY).Value, 0.0000000095, 0.0000000105)
