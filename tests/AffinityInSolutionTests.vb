@@ -37,18 +37,7 @@ Public Class AffinityInSolutionTests
             addCycle(3 * free + 10, "keyword AssayStepPurpose = Sample" & vbLf & "keyword AssayStep = Sample" & vbLf & "keyword Sample_1_Sample = S1" & vbLf &
                      "keyword Sample_1_ConcA-variable = " & a.ToString("R", inv) & vbLf & "keyword Sample_1_ConcB-fix = " & bFix.ToString("R", inv) & vbLf)
         Next
-        Directory.CreateDirectory(_folder)
-        Dim description = Path.Combine(_folder, "ais.txt"), blr = Path.Combine(_folder, "ais.blr")
-        File.WriteAllText(description, text.ToString())
-        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(AffinityInSolutionTests).Assembly.Location), "native", "mkblr"),
-                                                      """" & description & """ """ & blr & """") With {.UseShellExecute = False})
-        tool.WaitForExit()
-        Assert.Equal(0, tool.ExitCode)
-        Return blr
-    End Function
-
-    Private Shared Function AllControls(parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+        Return S200ItemTestRunner.MakeResultFile(_folder, text.ToString())
     End Function
 
     ' Creates the item as Evaluation > Add Affinity in Solution does: in the wizard's calibration step the linear fit

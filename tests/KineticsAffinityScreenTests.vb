@@ -47,10 +47,6 @@ Public Class KineticsAffinityScreenTests
         Assert.DoesNotContain(_shown, Function(text) text.StartsWith("Error"))
     End Sub
 
-    Private Shared Function AllControls(parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
-    End Function
-
     ' Runs the handler the screen's form runs when its menu command's dialog closes with OK (MainScreeningControl).
     Private Shared Sub Raise(main As MdiParentBaseForm, handler As String, e As EventArgs)
         Dim control = AllControls(Assert.Single(main.MdiChildren)).OfType(Of MainScreeningControl)().Single()

@@ -45,18 +45,7 @@ Public Class S200PlotTests
             text.Append("end" & vbLf)
             If _withReference Then text.Append("curve Fc=1" & vbLf & "sampled" & vbLf & "keyword Fc = 1" & vbLf & "keyword AssayStepPurpose = " & cycle.Purpose & vbLf & "rpoint 55 5 1 baseline" & vbLf & "data" & vbLf & String.Concat(Enumerable.Range(0, 201).Select(Function(t) t & " " & cycle.Base & vbLf)) & "end" & vbLf)
         Next
-        Directory.CreateDirectory(_folder)
-        Dim description = Path.Combine(_folder, "plots.txt"), blr = Path.Combine(_folder, "plots.blr")
-        File.WriteAllText(description, text.ToString())
-        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(S200PlotTests).Assembly.Location), "native", "mkblr"),
-                                                      """" & description & """ """ & blr & """") With {.UseShellExecute = False})
-        tool.WaitForExit()
-        Assert.Equal(0, tool.ExitCode)
-        Return blr
-    End Function
-
-    Private Shared Function AllControls(parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+        Return S200ItemTestRunner.MakeResultFile(_folder, text.ToString())
     End Function
 
     ' Creates className as Evaluation > Add does: its settings dialog and the result plot's window are answered with

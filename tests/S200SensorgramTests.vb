@@ -15,14 +15,19 @@ Friend Module S200ItemTestRunner
         "curve Sensorgram Fc=1" & vbLf & "sampled" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf & "data" & vbLf & "0 100" & vbLf & "30 190" & vbLf & "end" & vbLf
 
     ' Writes the description as a .blr in folder with the BData2 stand-in's tool (bin/native/mkblr).
-    Friend Function MakeResultFile(folder As String) As String
+    Friend Function MakeResultFile(folder As String, Optional description As String = S200ItemTestRunner.Description) As String
         Directory.CreateDirectory(folder)
         Dim text = Path.Combine(folder, "run.txt"), blr = Path.Combine(folder, "run.blr")
-        File.WriteAllText(text, Description)
+        File.WriteAllText(text, description)
         Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(BinFolder, "native", "mkblr"), """" & text & """ """ & blr & """") With {.UseShellExecute = False})
         tool.WaitForExit()
         Assert.Equal(0, tool.ExitCode)
         Return blr
+    End Function
+
+    ' A control and every control inside it.
+    Friend Function AllControls(parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
     Private ReadOnly Property BinFolder As String

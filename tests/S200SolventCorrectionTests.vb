@@ -45,17 +45,7 @@ Public Class S200SolventCorrectionTests
         text.Append("cycle 2" & vbLf & "event 10 33 iSample 1;F30" & vbLf & "event 25 34 F30" & vbLf & "run 1 Cycle: 2" & vbLf)
         curve("Fc=1", "Sample", "rpoint 5 2 1 Baseline" & vbLf, 40, Function(t) If(t > 10 AndAlso t <= 25, 250, 100))
         curve("Fc=2-1", "Sample", "rpoint 5 2 1 Baseline" & vbLf, 40, Function(t) If(t > 10 AndAlso t <= 25, 40 + Bulk(150), If(t > 25, 40, 0)))
-        Directory.CreateDirectory(_folder)
-        Dim description = Path.Combine(_folder, "solvent.txt"), blr = Path.Combine(_folder, "solvent.blr")
-        File.WriteAllText(description, text.ToString())
-        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(S200SolventCorrectionTests).Assembly.Location), "native", "mkblr"), """" & description & """ """ & blr & """") With {.UseShellExecute = False})
-        tool.WaitForExit()
-        Assert.Equal(0, tool.ExitCode)
-        Return blr
-    End Function
-
-    Private Shared Function AllControls(parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(AllControls(c)))
+        Return S200ItemTestRunner.MakeResultFile(_folder, text.ToString())
     End Function
 
     ' The sample's "Fc=2-1 corr" keeps the binding of 40 RU and loses the bulk of Bulk(150) RU during the injection.

@@ -43,14 +43,7 @@ Public Class ThermodynamicsTests
                 text.Append("end" & vbLf)
             Next
         Next
-        Directory.CreateDirectory(_folder)
-        Dim description = Path.Combine(_folder, "thermo.txt"), blr = Path.Combine(_folder, "thermo.blr")
-        File.WriteAllText(description, text.ToString())
-        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(ThermodynamicsTests).Assembly.Location), "native", "mkblr"),
-                                                      """" & description & """ """ & blr & """") With {.UseShellExecute = False})
-        tool.WaitForExit()
-        Assert.Equal(0, tool.ExitCode)
-        Return blr
+        Return S200ItemTestRunner.MakeResultFile(_folder, text.ToString())
     End Function
 
     ' Screens at 15 to 35 °C give KD = kd/ka, whose van't Hoff line has dH = HAss - HDiss = -50 kJ/mol and

@@ -40,13 +40,7 @@ Public Class X100CalibFreeConcTests
                 text.Append("end" & vbLf)
             Next
         Next
-        Directory.CreateDirectory(_folder)
-        Dim description = Path.Combine(_folder, "cfca.txt"), blr = Path.Combine(_folder, "cfca.blr")
-        File.WriteAllText(description, text.ToString())
-        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(X100CalibFreeConcTests).Assembly.Location), "native", "mkblr"), $"""{description}"" ""{blr}""") With {.UseShellExecute = False})
-        tool.WaitForExit()
-        Assert.Equal(0, tool.ExitCode)
-        Return blr
+        Return X100ItemTestRunner.MakeResultFile(_folder, text.ToString())
     End Function
 
     ' Applies an evaluation method with the Calibration-free Concentration item (its predefined model with the parameters

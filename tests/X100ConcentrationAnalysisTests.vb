@@ -38,13 +38,7 @@ Public Class X100ConcentrationAnalysisTests
         Next
         text.Append(Cycle(9, "Sample", "S1", 0, 5, Response(4)))
         text.Append(Cycle(10, "Sample", "S2", 0, 1, Response(30)))
-        Directory.CreateDirectory(_folder)
-        Dim description = Path.Combine(_folder, "conc.txt"), blr = Path.Combine(_folder, "conc.blr")
-        File.WriteAllText(description, text.ToString())
-        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(X100ConcentrationAnalysisTests).Assembly.Location), "native", "mkblr"), """" & description & """ """ & blr & """") With {.UseShellExecute = False})
-        tool.WaitForExit()
-        Assert.Equal(0, tool.ExitCode)
-        Return blr
+        Return X100ItemTestRunner.MakeResultFile(_folder, text.ToString())
     End Function
 
     ' Concentration Analysis, created with its dialog's defaults (Binding on Fc=2, relative response, 4-parameter

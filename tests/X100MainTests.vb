@@ -105,10 +105,7 @@ Public Class X100MainTests
     ' The keyword table lists each sample injection's keywords, so the cycle carries those of "Sample 1".
     <Fact>
     Public Sub KeywordTableAndCustomReportPointsOpenTheirDialogs()
-        Dim text = Path.Combine(_folder, "keywords.txt"), blr = Path.Combine(_folder, "keywords.blr")
-        Directory.CreateDirectory(_folder)
-        File.WriteAllText(text, X100ItemTestRunner.Description.Replace("keyword AssayStepPurpose = Sample", "keyword AssayStepPurpose = Sample" & vbLf & "keyword Sample_1_Sample = Analyte B"))
-        Process.Start(New ProcessStartInfo(Path.Combine(BinFolder, "native", "mkblr"), """" & text & """ """ & blr & """") With {.UseShellExecute = False}).WaitForExit()
+        Dim blr = X100ItemTestRunner.MakeResultFile(_folder, X100ItemTestRunner.Description.Replace("keyword AssayStepPurpose = Sample", "keyword AssayStepPurpose = Sample" & vbLf & "keyword Sample_1_Sample = Analyte B"))
         Dim left = Integer.MinValue
         Dim dialogs = X100ItemTestRunner.Run(blr,
             Sub(manager, main)

@@ -25,13 +25,7 @@ Public Class X100SensorgramTests
     End Sub
 
     Private Function MakeResultFile() As String
-        Directory.CreateDirectory(_folder)
-        Dim text = Path.Combine(_folder, "cycles.txt"), blr = Path.Combine(_folder, "cycles.blr")
-        File.WriteAllText(text, Cycles)
-        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(X100SensorgramTests).Assembly.Location), "native", "mkblr"), """" & text & """ """ & blr & """") With {.UseShellExecute = False})
-        tool.WaitForExit()
-        Assert.Equal(0, tool.ExitCode)
-        Return blr
+        Return X100ItemTestRunner.MakeResultFile(_folder, Cycles)
     End Function
 
     ' Opens a Sensorgram item, sets its Sensorgram Adjustment dialog through setUp and answers it with OK (unless setUp

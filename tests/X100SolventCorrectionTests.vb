@@ -51,13 +51,7 @@ Public Class X100SolventCorrectionTests
                 curve("Fc=2-1", "Sample", samplePoints, 40, Function(t) If(t > 10 AndAlso t <= 25, 40 + Bulk(150), If(t > 25, 40, 0)))
             End If
         Next
-        Directory.CreateDirectory(_folder)
-        Dim description = Path.Combine(_folder, "solvent.txt"), blr = Path.Combine(_folder, "solvent.blr")
-        File.WriteAllText(description, text.ToString())
-        Dim tool = Process.Start(New ProcessStartInfo(Path.Combine(Path.GetDirectoryName(GetType(X100SolventCorrectionTests).Assembly.Location), "native", "mkblr"), """" & description & """ """ & blr & """") With {.UseShellExecute = False})
-        tool.WaitForExit()
-        Assert.Equal(0, tool.ExitCode)
-        Return blr
+        Return X100ItemTestRunner.MakeResultFile(_folder, text.ToString())
     End Function
 
     ' Applies a method holding a solvent correction to blr, as the program applies a chosen method; returns the
