@@ -3,6 +3,59 @@ Imports Solrato.Data.EvaluationDataManagement
 Imports Solrato.Data.EvaluationDataManagement.UI
 Imports Syncfusion.Windows.Forms.Grid
 
+' Answers dialogs as a user does, for the dialog tests.
+Friend Module DialogSteps
+
+    ' Shows a dialog over an owner form and runs each step on the topmost shown form once its title starts with the step's
+    ' text (and it was there at the tick before, so that it is fully shown), as a user answers nested dialogs; after 30 s
+    ' every open form is closed so that a stuck dialog fails the test.
+    Friend Function Drive(show As Func(Of Form, Object), ParamArray steps As Tuple(Of String, Action(Of Form))()) As Object
+        Dim queue As New Queue(Of Tuple(Of String, Action(Of Form)))(steps)
+        Dim deadline = DateTime.Now.AddSeconds(30)
+        Dim busy = False
+        Dim seen As Form = Nothing
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   If DateTime.Now > deadline Then
+                                       For Each f In Application.OpenForms.OfType(Of Form)().ToArray() : f.Close() : Next
+                                   ElseIf queue.Count > 0 AndAlso Not busy Then
+                                       Dim top = Application.OpenForms.OfType(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
+                                       Dim shown = top IsNot Nothing AndAlso top Is seen
+                                       seen = top
+                                       If shown AndAlso top.Text.StartsWith(queue.Peek().Item1) Then
+                                           Dim stepAction = queue.Dequeue().Item2
+                                           busy = True
+                                           top.BeginInvoke(Sub()
+                                                               busy = False
+                                                               stepAction(top)
+                                                           End Sub)
+                                       End If
+                                   End If
+                               End Sub
+        timer.Start()
+        Using timer
+            Using owner As New Form()
+                Dim result = show(owner)
+                Assert.Empty(queue)
+                Return result
+            End Using
+        End Using
+    End Function
+
+    Friend Function [Step](title As String, action As Action(Of Form)) As Tuple(Of String, Action(Of Form))
+        Return Tuple.Create(title, action)
+    End Function
+
+    Friend Function Find(Of T As Control)(form As Form, name As String) As T
+        Return CType(form.Controls.Find(name, True).Single(), T)
+    End Function
+
+    Friend Sub Click(form As Form, name As String)
+        Find(Of Button)(form, name).PerformClick()
+    End Sub
+
+End Module
+
 Public Class EvaluationDataUITests
 
     ' Two sample cycles (Sample 1 injected at 10 s) with the curves of flow cells 1 and 2.
@@ -19,45 +72,6 @@ Public Class EvaluationDataUITests
         "curve Fc=1" & vbLf & "sampled" & vbLf & "keyword AssayStepPurpose = Sample" & vbLf &
         "keyword Sample_1_Sample = Analyte C" & vbLf & "keyword Sample_1_Conc# = 50" & vbLf &
         "data" & vbLf & "0 100" & vbLf & "10 100" & vbLf & "20 190" & vbLf & "30 170" & vbLf & "end" & vbLf
-
-    ' Shows a dialog over an owner form and runs each step, in turn, on the shown form whose title starts with the step's text, the way a user
-    ' answers the dialogs; after 30 s every open form is closed so that a stuck dialog fails the test.
-    Private Shared Function Drive(show As Func(Of Form, Object), ParamArray steps As Tuple(Of String, Action(Of Form))()) As Object
-        Dim queue As New Queue(Of Tuple(Of String, Action(Of Form)))(steps)
-        Dim deadline = DateTime.Now.AddSeconds(30)
-        Dim timer As New Timer With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   If DateTime.Now > deadline Then
-                                       For Each f In Application.OpenForms.OfType(Of Form)().ToArray() : f.Close() : Next
-                                   ElseIf queue.Count > 0 Then
-                                       Dim form = Application.OpenForms.OfType(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Text.StartsWith(queue.Peek().Item1))
-                                       If form IsNot Nothing Then
-                                           Dim stepAction = queue.Dequeue().Item2
-                                           form.BeginInvoke(Sub() stepAction(form))
-                                       End If
-                                   End If
-                               End Sub
-        timer.Start()
-        Using timer
-            Using owner As New Form()
-                Dim result = show(owner)
-                Assert.Empty(queue)
-                Return result
-            End Using
-        End Using
-    End Function
-
-    Private Shared Function [Step](title As String, action As Action(Of Form)) As Tuple(Of String, Action(Of Form))
-        Return Tuple.Create(title, action)
-    End Function
-
-    Private Shared Function Find(Of T As Control)(form As Form, name As String) As T
-        Return CType(form.Controls.Find(name, True).Single(), T)
-    End Function
-
-    Private Shared Sub Click(form As Form, name As String)
-        Find(Of Button)(form, name).PerformClick()
-    End Sub
 
     <Fact>
     Public Sub KeywordTableEditIsSavedToTheCurves()

@@ -18,54 +18,6 @@ Public Class ProjectManagementTests
         ProjectManager.Instance.Initialize("Solrato X100 Evaluation Tests")
     End Sub
 
-    ' Shows a dialog over an owner form and runs each step on the topmost shown form once its title starts with the step's
-    ' text (and it was there at the tick before, so that it is fully shown), as a user answers nested dialogs; after 30 s
-    ' every open form is closed so that a stuck dialog fails the test.
-    Private Shared Function Drive(show As Func(Of Form, DialogResult), ParamArray steps As Tuple(Of String, Action(Of Form))()) As DialogResult
-        Dim queue As New Queue(Of Tuple(Of String, Action(Of Form)))(steps)
-        Dim deadline = DateTime.Now.AddSeconds(30)
-        Dim busy = False
-        Dim seen As Form = Nothing
-        Dim timer As New Timer With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   If DateTime.Now > deadline Then
-                                       For Each f In Application.OpenForms.OfType(Of Form)().ToArray() : f.Close() : Next
-                                   ElseIf queue.Count > 0 AndAlso Not busy Then
-                                       Dim top = Application.OpenForms.OfType(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
-                                       Dim shown = top IsNot Nothing AndAlso top Is seen
-                                       seen = top
-                                       If shown AndAlso top.Text.StartsWith(queue.Peek().Item1) Then
-                                           Dim stepAction = queue.Dequeue().Item2
-                                           busy = True
-                                           top.BeginInvoke(Sub()
-                                                               busy = False
-                                                               stepAction(top)
-                                                           End Sub)
-                                       End If
-                                   End If
-                               End Sub
-        timer.Start()
-        Using timer
-            Using owner As New Form()
-                Dim result = show(owner)
-                Assert.Empty(queue)
-                Return result
-            End Using
-        End Using
-    End Function
-
-    Private Shared Function [Step](title As String, action As Action(Of Form)) As Tuple(Of String, Action(Of Form))
-        Return Tuple.Create(title, action)
-    End Function
-
-    Private Shared Function Find(Of T As Control)(form As Form, name As String) As T
-        Return CType(form.Controls.Find(name, True).Single(), T)
-    End Function
-
-    Private Shared Sub Click(form As Form, name As String)
-        Find(Of Button)(form, name).PerformClick()
-    End Sub
-
     Private Shared Function ItemNames(form As Form) As String()
         Return Find(Of ListView)(form, "_dataDeluxListView").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
     End Function
