@@ -166,4 +166,24 @@ Public Class DatabaseTests
         Assert.Equal(1, projects.GetProject(projectId).PROJECT.Count)
     End Sub
 
+    <Fact>
+    Public Sub ProjectItemExportedWithMetaDataIsImportedIntoAnotherFolderUnchanged()
+        Dim userId = CurrentUserId()
+        Dim projects As New ProjectService()
+        Dim items As New ProjectItemService()
+        Dim blob = Enumerable.Range(0, 50000).Select(Function(i) CByte(i Mod 253)).ToArray()
+        Dim meta As New List(Of KeyValuePair(Of String, String)) From {New KeyValuePair(Of String, String)("Ligand", "Lysozyme"), New KeyValuePair(Of String, String)("Chip", "CM5")}
+        Dim itemId = items.CreateProjectItem(projects.CreateProject("Export from", Nothing, userId), "Exported run", meta, blob, ProjectItemType.Result, userId, "<Results/>")
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".X100FObject")
+
+        items.ExportProjectItemWithMetaDataToFile(items.GetProjectItemWithMetaData(itemId), file)
+        Dim importedId = items.ImportProjectItemWithMetaDataFromFile(file, projects.CreateProject("Import into", Nothing, userId), userId)
+        System.IO.File.Delete(file)
+
+        Dim imported = items.GetProjectItem(importedId).PROJECTITEM(0)
+        Assert.Equal("Exported run", imported.NAME)
+        Assert.Equal(blob, CType(imported("DATABLOB"), Byte()))
+        Assert.Equal({"Chip=CM5", "Ligand=Lysozyme"}, items.GetMetaDataForProjectItem(importedId).PROJECTITEMMETADATA.Select(Function(r) r.KEY & "=" & r.VALUE).OrderBy(Function(t) t).ToArray())
+    End Sub
+
 End Class

@@ -109,7 +109,7 @@ Public Class ProjectItemService
         Try
             Dim formatter As BinaryFormatter = New BinaryFormatter()
             Dim stream As Stream = New FileStream(fileName, FileMode.Create)
-            projectItemDS.RemotingFormat = SerializationFormat.Binary
+            projectItemDS.RemotingFormat = SerializationFormat.Xml
             formatter.Serialize(stream, projectItemDS)
             stream.Close()
         Catch ex As Exception
@@ -121,7 +121,7 @@ Public Class ProjectItemService
         Try
             Dim formatter As BinaryFormatter = New BinaryFormatter()
             Dim stream As Stream = New FileStream(fileName, FileMode.Create)
-            projectItemWithMetaDataDS.RemotingFormat = SerializationFormat.Binary
+            projectItemWithMetaDataDS.RemotingFormat = SerializationFormat.Xml
             formatter.Serialize(stream, projectItemWithMetaDataDS)
             stream.Close()
         Catch ex As Exception
