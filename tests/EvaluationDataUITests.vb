@@ -145,4 +145,37 @@ Public Class EvaluationDataUITests
         Assert.DoesNotContain("Late", points.GetSettings())
     End Sub
 
+    <Fact>
+    Public Sub CustomReportPointWithoutACyclePurposeSaysSoAndStaysOpen()
+        Dim data = EvaluationDataTests.OpenMadeResultFile(Description)
+        Dim reader = data.GetDataReader()
+        Dim points As New CustomReportPoints(reader, data.GetCustomRptDataModifier(), "")
+        Dim message As String = Nothing, header As String = Nothing
+        ' OK with no purpose ticked (the checkbox cells untouched), then with the Sample purpose ticked.
+        Dim added = Drive(Function(owner) points.ShowDialog(owner, ""),
+            [Step]("Custom Report Points", Sub(form) Click(form, "_addButton")),
+            [Step]("Add Custom Report Point", Sub(form)
+                                                  Find(Of TextBox)(form, "_idTextBox").Text = "Late"
+                                                  Find(Of TextBox)(form, "_timeTextBox").Text = "25"
+                                                  Find(Of RadioButton)(form, "_allCyclesRadioButton").Checked = True
+                                                  Click(form, "_okButton")
+                                              End Sub),
+            [Step]("Solrato X100 Evaluation", Sub(form)
+                                                  message = CStr(form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(form))
+                                                  form.Close()
+                                              End Sub),
+            [Step]("Add Custom Report Point", Sub(form)
+                                                  Find(Of GridControl)(form, "_cycleTypeGrid")(1, 1).CellValue = "True"
+                                                  Click(form, "_okButton")
+                                              End Sub),
+            [Step]("Custom Report Points", Sub(form)
+                                               header = Find(Of GridControl)(form, "_grid")(0, 1).Text
+                                               Click(form, "_closeButton")
+                                           End Sub))
+        Assert.Equal("Select at least one Cycle Purpose to apply the report point to.", message)
+        Assert.True(CBool(added))
+        Assert.Equal(New Double() {25, 25, 25}, LateTimes(reader))
+        Assert.Equal("Id", header)
+    End Sub
+
 End Class

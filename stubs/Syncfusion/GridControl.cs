@@ -67,7 +67,7 @@ namespace Syncfusion.Windows.Forms.Grid
         public ScrollBar VScrollBar { get { return vbar; } }
         public bool EndEdit() { return CurrentCell.EndEdit(); }
         /// <summary>Empties every cell; with clearStyles the cells' own styles go too.</summary>
-        public void Clear(bool clearStyles) { model.ClearCells(GridRangeInfo.Rows(1, RowCount), clearStyles); } // the column headers stay
+        public void Clear(bool clearStyles) { if (RowCount > 0) model.ClearCells(GridRangeInfo.Rows(1, RowCount), clearStyles); } // the column headers stay (with no rows, Rows(1, 0) would be the header rows)
         public GridRangeInfo GridCellsRange { get { return GridRangeInfo.Cells(0, 0, RowCount, ColCount); } }
         public GridRangeInfo ViewLayout { get { return GridRangeInfo.Cells(TopRowIndex, LeftColIndex, RowCount, ColCount); } }
 

@@ -292,7 +292,7 @@ namespace Syncfusion.Windows.Forms.Grid
             int first = m.Rows.HeaderCount + 1, last = m.RowCount;
             if (last <= first) return;
             var rows = new List<KeyValuePair<object, GridStyleInfoStoreTable>>();
-            for (int r = first; r <= last; r++) rows.Add(new KeyValuePair<object, GridStyleInfoStoreTable>(m[r, col].CellValue, m.GetCells(r, r)));
+            for (int r = first; r <= last; r++) rows.Add(new KeyValuePair<object, GridStyleInfoStoreTable>(m[r, col].Get("CellValue"), m.GetCells(r, r)));
             Comparison<object> cmp = (a, b) =>
             {
                 if (a == null || b == null) return a == null ? (b == null ? 0 : 1) : -1;

@@ -50,7 +50,8 @@ namespace Syncfusion.Windows.Forms.Grid
             foreach (var kv in o) if (type != StyleModifyType.ApplyNew || !HasValue(kv.Key)) Set(kv.Key, kv.Value);
         }
 
-        public object CellValue { get { return Get("CellValue"); } set { Set("CellValue", value); } }
+        /// <summary>A cell without a value (never set, or cleared) reads as the empty string, as in the grid.</summary>
+        public object CellValue { get { return Get("CellValue") ?? ""; } set { Set("CellValue", value); } }
         public bool HasCellValue { get { return Get("CellValue") != null; } }
         public Type CellValueType { get { return Get("CellValueType") as Type; } set { Set("CellValueType", value); } }
 
