@@ -31,11 +31,9 @@ gcc -O2 -Wall -Wno-unused -DBDATA2_MKBLR -o bin/native/mkblr stubs/native/bdata2
 
 dotnet build Solrato.sln -nologo -v:q -clp:ErrorsOnly
 
-# SQL Server stand-in: a certificate for 127.0.0.1 that Mono trusts (the connection strings say Encrypt=True).
-# cert-sync keeps the user store to the list given; a subject of its own per build keeps an earlier one's file from
-# being taken for this one's.
+# SQL Server stand-in: a certificate for 127.0.0.1 that Mono trusts (the connection strings say Encrypt=True); run.sh
+# adds it to the user's trust store. A subject of its own per build keeps its store file apart from another build's.
 [ -f bin/sqlserver.pem ] || { openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=127.0.0.1/O=Solrato SQL Server stand-in $(date +%s%N)" -addext "subjectAltName=IP:127.0.0.1" -keyout bin/sqlserver.key -out bin/sqlserver.crt 2>/dev/null && cat bin/sqlserver.crt bin/sqlserver.key > bin/sqlserver.pem; }
-cert-sync --quiet --user bin/sqlserver.crt
 
 bash run.sh --config >/dev/null
 # the default report store that the programs print with

@@ -13,7 +13,8 @@ natives=(
   "advapi32.dll advapi32"
 )
 mkdir -p "$bin"
-{
+# bin/ belongs to the user who built: another user starts with the config written there.
+[ ! -w "$bin" ] || {
   echo "<configuration>"
   sed -e '/<\/\?configuration>/d' /etc/mono/config
   for n in "${natives[@]}"; do
@@ -23,6 +24,11 @@ mkdir -p "$bin"
   echo "</configuration>"
 } > "$bin/mono.config"
 export MONO_CONFIG="$bin/mono.config" MONO_IOMAP=all
+# Mono trusts certificates per user (~/.config/.mono): the SQL Server stand-in's (bin/sqlserver.crt, made by build.sh)
+# joins the starting user's store where it is missing. Only then: given nothing new, cert-sync drops what its list lacks.
+crt="$bin/sqlserver.crt"
+[ ! -f "$crt" ] || [ -f "${XDG_CONFIG_HOME:-$HOME/.config}/.mono/new-certs/Trust/$(openssl x509 -subject_hash -noout -in "$crt").0" ] ||
+  cert-sync --quiet --user "$crt" >/dev/null
 # Mono's WebBrowser (Help Navigator) draws pages with the plain page renderer bin/mono-webkit.dll (stubs/MonoWebKit).
 export MONO_BROWSER_ENGINE=webkit
 # The registry of these programs is kept beside them; as an installer would, it names the program folder,
