@@ -58,7 +58,7 @@ namespace Syncfusion.Windows.Forms.Grid
         /// <summary>Text is the cell value as a string; a string set is converted to CellValueType when one is given.</summary>
         public string Text
         {
-            get { var v = CellValue; return v == null ? "" : Convert.ToString(v, CultureInfo.CurrentCulture); }
+            get { return Convert.ToString(CellValue, CultureInfo.CurrentCulture); }
             set
             {
                 object v = value;
