@@ -186,4 +186,29 @@ Public Class DatabaseTests
         Assert.Equal({"Chip=CM5", "Ligand=Lysozyme"}, items.GetMetaDataForProjectItem(importedId).PROJECTITEMMETADATA.Select(Function(r) r.KEY & "=" & r.VALUE).OrderBy(Function(t) t).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub AssayWorkflowExportedWithItsProjectItemIsImportedIntoAnotherFolderUnchanged()
+        Dim userId = CurrentUserId()
+        Dim projects As New ProjectService()
+        Dim items As New ProjectItemService()
+        Dim workflows As New GuidedAssayService()
+        Dim projectId = projects.CreateProject("Workflow export from", Nothing, userId)
+        Dim blob = Enumerable.Range(0, 50000).Select(Function(i) CByte(i Mod 253)).ToArray()
+        Dim itemId = items.CreateProjectItem(projectId, "Mapped run", Nothing, blob, ProjectItemType.Result, userId, "<Results/>")
+        Dim meta As New List(Of KeyValuePair(Of String, String)) From {New KeyValuePair(Of String, String)("Ligand", "Lysozyme"), New KeyValuePair(Of String, String)("Chip", "CM5")}
+        Dim gaId = workflows.CreateGuidedAssay(projectId, "Kinetic workflow", meta, "two cycles", "Kinetics", userId, "<Properties/>", "<Results/>")
+        Call New ProjectItemMapService().AddProjectItemToGuidedAssay(itemId, gaId, True)
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".X100AWObject")
+
+        workflows.ExportGuidedAssayToFile(workflows.GetGuidedAssayWithProjectItems(gaId), file)
+        Dim importedId = workflows.ImportGuidedAssayFromFile(file, projects.CreateProject("Workflow import into", Nothing, userId), userId)
+        System.IO.File.Delete(file)
+
+        Dim imported = workflows.GetGuidedAssay(importedId).GA(0)
+        Assert.Equal({"Kinetic workflow", "two cycles", "Kinetics"}, {imported.NAME, imported.DESCRIPTION, imported.PURPOSE})
+        Assert.Equal({"Chip=CM5", "Ligand=Lysozyme"}, workflows.GetMetaDataForGuidedAssay(importedId).GUIDEDASSAYMETADATA.Select(Function(r) r.KEY & "=" & r.VALUE).OrderBy(Function(t) t).ToArray())
+        Dim mapped = New ProjectItemMapService().GetAllProjectItemsGuidedAssayBelongsTo(importedId, True).PROJECTITEM.Single()
+        Assert.Equal(blob, CType(items.GetProjectItem(mapped.PROJECTITEMID).PROJECTITEM(0)("DATABLOB"), Byte()))
+    End Sub
+
 End Class

@@ -343,7 +343,7 @@ Namespace DataServiceLayer
                 Dim binaryFormatter As BinaryFormatter = New BinaryFormatter()
                 Dim serializationStream As Stream = New FileStream(fileName, _
                         FileMode.Create)
-                gaDS.RemotingFormat = SerializationFormat.Binary
+                gaDS.RemotingFormat = SerializationFormat.Xml
                 binaryFormatter.Serialize(serializationStream, gaDS)
                 serializationStream.Close()
             Catch ex As Exception
