@@ -7,7 +7,7 @@ Imports Solrato.X100.SecurityManagement
 
 ''' <summary>
 ''' The database dialogs of project management (013) on the SQL Server stand-in: File > Open Run,
-''' Save As into a new folder, search keys of a run.
+''' Save As into a new folder, search keys of a run, the project list.
 ''' </summary>
 Public Class ProjectManagementTests
     Implements IClassFixture(Of DatabaseServerFixture)
@@ -210,6 +210,32 @@ Public Class ProjectManagementTests
         Assert.DoesNotContain(key.Name, listedAfter)
         Assert.Empty(New KeywordsService().GetAllKeywords(key.Name).KEYWORDS)
         Assert.Empty(itemKeywords.GetAllKeywordsProjectItemBelongsTo(run.ProjectItemId).KEYWORDS)
+    End Sub
+
+    <Fact>
+    Public Sub FolderWithAResultAndAWorkflowIsListedSortedAndGroupedByModified()
+        Dim folder As New Project("Workflow " & Guid.NewGuid().ToString("N"), "")
+        Dim run = NewItem(folder, "Run", ProjectItemType.Result, New Byte() {1})
+        Dim metaData As New List(Of KeyValuePair(Of String, String)) From {New KeyValuePair(Of String, String)("Ligand", "L1"), New KeyValuePair(Of String, String)("Analyte", "A1")}
+        Dim assay = New GuidedAssayService().CreateGuidedAssay(folder.ProjectId, "Assay", metaData, "", WorkflowPurpose.Kinetics.ToString, SecurityManager.Instance.CurrentUser.UserId, Nothing, Nothing)
+        Call New ProjectItemMapService().AddProjectItemToGuidedAssay(run.ProjectItemId, assay, True)
+
+        Dim listed As String() = Nothing
+        Dim view As New DataUserControl With {.Dock = DockStyle.Fill}
+        Using form As New Form With {.Text = "Projects"}
+            form.Controls.Add(view)
+            Drive(Function(owner)
+                      view.InitializeData(False)
+                      Return form.ShowDialog(owner)
+                  End Function,
+                [Step]("Projects", Sub(f)
+                                       Dim tree = Find(Of TreeView)(f, "_quickFilterTreeView")
+                                       tree.SelectedNode = tree.Nodes.Find(folder.Name, True).Single()
+                                       listed = Find(Of ListView)(f, "_dataDeluxListView").Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & " / " & i.Group.Header).ToArray()
+                                       f.Close()
+                                   End Sub))
+        End Using
+        Assert.Equal({"Assay / Modified: Today", "Run / Modified: Today"}, listed)
     End Sub
 
 End Class
