@@ -395,15 +395,15 @@ Public Class Workflow
     ''' </summary>
     Friend Shared Function GeneratePropertiesXML(ByVal chipName As String, ByVal kitName As String, ByVal ligandName As String, ByVal isCaptureAssay As Boolean, ByVal needsCaptureMolecule As Boolean, ByVal captureName As String, ByVal detection As String, ByVal defaultResults As List(Of WizardResult), ByVal setupAnswers As SetupAnswers, ByVal runtimeParameters As RuntimeParameters) As String
         Dim propertiesXML As New XmlManagement.XmlSection("<Properties></Properties>")
-        propertiesXML.AddChildNode(PROPERTIES_CHIP, chipName)
-        propertiesXML.AddChildNode(PROPERTIES_KIT, kitName)
+        propertiesXML.AddChildNode(PROPERTIES_CHIP, chipName, XmlManagement.XmlSectionValueNodeType.Text)
+        propertiesXML.AddChildNode(PROPERTIES_KIT, kitName, XmlManagement.XmlSectionValueNodeType.Text)
         ' The ligand name is written as CDATA, so characters such as < and & in it survive the
         ' round trip.
         propertiesXML.AddChildNode(PROPERTIES_LIGAND, ligandName, XmlManagement.XmlSectionValueNodeType.NodeTypeCDataSection)
-        propertiesXML.AddChildNode(PROPERTIES_CAPTURE, isCaptureAssay.ToString)
-        propertiesXML.AddChildNode(PROPERTIES_NEEDSCAPTURENAME, needsCaptureMolecule.ToString)
-        propertiesXML.AddChildNode(PROPERTIES_CAPTURENAME, captureName)
-        propertiesXML.AddChildNode(PROPERTIES_DETECTION, detection)
+        propertiesXML.AddChildNode(PROPERTIES_CAPTURE, isCaptureAssay.ToString, XmlManagement.XmlSectionValueNodeType.Text)
+        propertiesXML.AddChildNode(PROPERTIES_NEEDSCAPTURENAME, needsCaptureMolecule.ToString, XmlManagement.XmlSectionValueNodeType.Text)
+        propertiesXML.AddChildNode(PROPERTIES_CAPTURENAME, captureName, XmlManagement.XmlSectionValueNodeType.Text)
+        propertiesXML.AddChildNode(PROPERTIES_DETECTION, detection, XmlManagement.XmlSectionValueNodeType.Text)
         propertiesXML.AddChildSection(setupAnswers.ToXmlSection)
         propertiesXML.AddChildSection(runtimeParameters.ToXmlSection)
         ' When defaultResults is Nothing, no DefaultParameters element is written, and parsing
