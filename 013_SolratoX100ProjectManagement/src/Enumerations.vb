@@ -130,7 +130,7 @@ Public Enum WorkflowPurpose
     Kinetics
     BindingAnalysis
     KineticsAffinity = Kinetics
-    TCRpMHC
+    TCRpMHC = 2
 End Enum
 
 Public Enum AssayType
