@@ -90,8 +90,7 @@ Public Class LogonTests
         Dim server = "127.0.0.1," & CType(listener.LocalEndpoint, IPEndPoint).Port
         listener.Stop()
         ' The alias is saved in the connections file the program reads, as the connection editor does.
-        Dim connections = ConnectionStringHandler.GetFilePathFor("connections.config")
-        Directory.CreateDirectory(Path.GetDirectoryName(connections))
+        Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Solrato/Solrato X100"))
         Dim handler As New ConnectionsConfigFileHandler(ConnectionStringHandler.GetFilePathFor("connections.config"))
         handler.AddOrUpdate(New DatabaseConnectionSettings("LogonTests", server, "X100", DatabaseConnectionSettings.SqlClientProvider, DatabaseAuthenticationType.SqlAuthentication))
         Try
