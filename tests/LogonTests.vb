@@ -78,8 +78,12 @@ Public Class LogonTests
         Assert.Equal(New String() {"Office", "Lab 2"}, readBack.AllSettings.Select(Function(s) s.Alias).ToArray())
         Dim lab = readBack.GetSetting("Lab 2")
         Assert.Equal(New DatabaseConnectionSettings("Lab 2", "127.0.0.1,14331", "X100Test", DatabaseConnectionSettings.SqlClientProvider, DatabaseAuthenticationType.SqlAuthentication), lab)
-        Assert.StartsWith("User id='analyst';Password='it''s';Data Source=127.0.0.1,14331;Initial Catalog=X100Test;Integrated Security=false;",
-                          lab.BuildConnectionStringSettingsWithCredentials(New UserCredentials("analyst", "it's")).ConnectionString)
+        Assert.Equal("Data Source=127.0.0.1,14331;Initial Catalog=X100Test;Integrated Security=false;MultipleActiveResultSets=True;Encrypt=True;User id='analyst';Password='it''s';",
+                     lab.BuildConnectionStringSettingsWithCredentials(New UserCredentials("analyst", "it's")).ConnectionString)
+        ' A user id kept in a stored connection string gives way to the credentials entered at logon.
+        Dim stored = DatabaseConnectionSettings.FromConnectionString("Lab 3", DatabaseConnectionSettings.SqlClientProvider, DatabaseAuthenticationType.SqlAuthentication, "Data Source=db.example;User id=stored;Password=old;")
+        Dim built As New System.Data.SqlClient.SqlConnectionStringBuilder(stored.BuildConnectionStringSettingsWithCredentials(New UserCredentials("analyst", "it's")).ConnectionString)
+        Assert.Equal({"analyst", "it's"}, {built.UserID, built.Password})
     End Sub
 
     <Fact>

@@ -90,10 +90,10 @@ namespace Logon
                     }
 
                     // Values are single-quoted with embedded quotes doubled, so a password like
-                    // a'b becomes 'a''b'; credentials come before the rest so the built string
-                    // still holds them when later parts are appended.
+                    // a'b becomes 'a''b'; credentials come after the rest so they take precedence
+                    // over any user id or password already in the additional parameters.
                     connectionString =
-                        $"User id='{credentials.UserName?.Replace("'", "''")}';Password='{credentials.CleartextPassword.Replace("'", "''")}';{ConnectionString}";
+                        $"{ConnectionString.TrimEnd().TrimEnd(';')};User id='{credentials.UserName?.Replace("'", "''")}';Password='{credentials.CleartextPassword.Replace("'", "''")}';";
                     break;
 
                 default:
