@@ -129,8 +129,8 @@ namespace Logon
 
 		private void InitializeFromStoredDetails()
 		{
-			string fullUserName = Settings.Default["UserName"].ToString() ?? Environment.UserName;
-			string userDomain = fullUserName.Contains('\\') ? fullUserName.Substring(0, fullUserName.IndexOf('\\')) : (Settings.Default["DomainName"].ToString() ?? Environment.UserDomainName);
+			string fullUserName = string.IsNullOrEmpty(Convert.ToString(Settings.Default["UserName"])) ? Environment.UserName : Settings.Default["UserName"].ToString();
+			string userDomain = fullUserName.Contains('\\') ? fullUserName.Substring(0, fullUserName.IndexOf('\\')) : (string.IsNullOrEmpty(Convert.ToString(Settings.Default["DomainName"])) ? Environment.UserDomainName : Settings.Default["DomainName"].ToString());
 			var fullyQualifiedUserName = fullUserName.Contains('\\') ? fullUserName : userDomain + "\\" + fullUserName;
 			_domainLabel.Text = fullUserName.Contains('\\') ? fullUserName.Substring(0, fullUserName.IndexOf('\\')) : Environment.UserDomainName;
 			_userTextBox.Text = fullyQualifiedUserName;                       
