@@ -63,7 +63,7 @@ namespace Logon
         /// </summary>
         private void InitializeUIComponents()
         {
-            var lastLogonUserName = Properties.Settings.Default["UserName"].ToString() ?? Environment.UserName;
+            var lastLogonUserName = string.IsNullOrEmpty(Convert.ToString(Properties.Settings.Default["UserName"])) ? Environment.UserName : Properties.Settings.Default["UserName"].ToString();
 
             domainLabel.Text = (lastLogonUserName.Contains('\\')) ? lastLogonUserName.Substring(0, lastLogonUserName.IndexOf('\\')) : Environment.UserDomainName;
             nameTextBox.Text = lastLogonUserName;
