@@ -84,7 +84,7 @@ namespace Logon
         /// <param name="e"></param>
         private void testConnectionButton_Click(object sender, EventArgs e)
         {
-            string selectedConnection = _selectedConnection.ToString();
+            string selectedConnection = _selectedConnection;
 
             ConnectionStringHandler.AssignSelectedConnectionName(selectedConnection);
 

@@ -34,7 +34,7 @@ namespace Logon
 		{
 			InitializeComponent();
 			InitializeFromStoredDetails();
-			_allConnectionSettings = new ConnectionsConfigFileHandler(ConnectionStringHandler.GetFilePathFor("connections.config").ToString()).AllSettings.ToArray();
+			_allConnectionSettings = new ConnectionsConfigFileHandler(ConnectionStringHandler.GetFilePathFor("connections.config")).AllSettings.ToArray();
 			InitializeDatabaseComboBox();
 			InitializeForm();
 			// _initilized is set before ConnectionDetailsChanged, so this assignment refreshes the
@@ -139,7 +139,7 @@ namespace Logon
 		private void InitializeDatabaseComboBox()
 		{
 			var connectionNames = ConnectionStringHandler.GetConnectionNames().ToArray();
-			int selectedIndex = Array.IndexOf(connectionNames.ToArray(), LogonHandler.GetSelectedConnectionName());
+			int selectedIndex = Array.IndexOf(connectionNames, LogonHandler.GetSelectedConnectionName());
 			_databaseComboBox.Items.AddRange(connectionNames.Select(s => (object)s).ToArray());
 			// If the remembered connection is not in the list, IndexOf gives -1 and the first
 			// entry is used.
@@ -152,7 +152,7 @@ namespace Logon
 		{
 			var connectionNames = ConnectionStringHandler.GetConnectionNames();
 			// Requires a selected item in the login combobox.
-			var selectedConnection = ((string)_databaseComboBox.Items[_databaseComboBox.SelectedIndex]).ToString();
+			var selectedConnection = (string)_databaseComboBox.Items[_databaseComboBox.SelectedIndex];
 			int seletecedConnectionIndex = Array.IndexOf(connectionNames.ToArray(), selectedConnection);
 			// The index found in the connection-name list is used on _allConnectionSettings. Both
 			// lists must be in the same order.
@@ -179,7 +179,7 @@ namespace Logon
 		#region Event Handlers
 		private void loginButton_Click(object sender, EventArgs e)
 		{
-			var selectedConnection = ((string)_databaseComboBox.Items[_databaseComboBox.SelectedIndex]).ToString();
+			var selectedConnection = (string)_databaseComboBox.Items[_databaseComboBox.SelectedIndex];
 			string selectedDatabase = selectedConnection;
 			// The connection name is assigned before the logon attempt, so it is assigned whether
 			// or not the attempt succeeds.
@@ -270,7 +270,7 @@ namespace Logon
 
 		private void saveButton_Click(object sender, EventArgs e)
 		{
-			var handler = new ConnectionsConfigFileHandler(ConnectionStringHandler.GetFilePathFor("connections.config").ToString());
+			var handler = new ConnectionsConfigFileHandler(ConnectionStringHandler.GetFilePathFor("connections.config"));
 
 			DatabaseConnectionSettings settingstoStore = null;
 
@@ -300,7 +300,7 @@ namespace Logon
 			handler.AddOrUpdate(settingstoStore);
 			
 			// Update the local copy of list with any newly added property
-			_allConnectionSettings = new ConnectionsConfigFileHandler(ConnectionStringHandler.GetFilePathFor("connections.config").ToString()).AllSettings.ToArray(); ;
+			_allConnectionSettings = new ConnectionsConfigFileHandler(ConnectionStringHandler.GetFilePathFor("connections.config")).AllSettings.ToArray(); ;
 			
 			var overlays = _allConnectionSettings.Select(s => s.Alias).ToArray();
 			UpdateDatabaseComboBoxes(overlays);
@@ -316,7 +316,7 @@ namespace Logon
 
 		private void removeButton_Click(object sender, EventArgs e)
 		{
-			var handler = new ConnectionsConfigFileHandler(ConnectionStringHandler.GetFilePathFor("connections.config").ToString());
+			var handler = new ConnectionsConfigFileHandler(ConnectionStringHandler.GetFilePathFor("connections.config"));
 			// The entry is removed from the file by alias.
 			handler.Remove(_allConnectionSettings[_selectedIndex].Alias);
 
