@@ -368,7 +368,6 @@ namespace Logon
 			// Show is modeless and returns at once. The form is disabled instead, and
 			// ConnectionTest_FormClosing enables it again.
 			popUp.Show(this);
-			var popUpResult = popUp.DialogResult;
 			popUp.FormClosing += ConnectionTest_FormClosing;
 			this.Enabled = false;
 			this.BackColor = System.Drawing.Color.WhiteSmoke;
@@ -382,7 +381,6 @@ namespace Logon
 			SetConnectionTestResultColor();
 			this.Enabled = true;
 			this.BackColor = System.Drawing.Color.White;
-			var resources = new ComponentResourceManager(typeof(LogonView));
 			MimeraLogo.Show();
             HelpButton.Show();
 		}
