@@ -302,8 +302,8 @@ namespace Logon
 			// Update the local copy of list with any newly added property
 			_allConnectionSettings = new ConnectionsConfigFileHandler(ConnectionStringHandler.GetFilePathFor("connections.config")).AllSettings.ToArray(); ;
 			
-			var overlays = _allConnectionSettings.Select(s => s.Alias).ToArray();
-			UpdateDatabaseComboBoxes(overlays);
+			var aliases = _allConnectionSettings.Select(s => s.Alias).ToArray();
+			UpdateDatabaseComboBoxes(aliases);
 
 			// Highlight newly added entry in comboboxes
 			_selectedIndex = (_editDatabaseComboBox.Items.Count - 1);
@@ -320,14 +320,14 @@ namespace Logon
 			// The entry is removed from the file by alias.
 			handler.Remove(_allConnectionSettings[_selectedIndex].Alias);
 
-			var overlays = _allConnectionSettings.Select(str => str.Alias);
+			var aliases = _allConnectionSettings.Select(str => str.Alias);
 
 			// ToArray runs the filter now, while _allConnectionSettings still holds the old list.
 			// A deferred query would compare against the shortened array assigned on the next
 			// line.
-			overlays = overlays.Where(s => s != _allConnectionSettings[_selectedIndex].Alias).ToArray();
+			aliases = aliases.Where(s => s != _allConnectionSettings[_selectedIndex].Alias).ToArray();
 			_allConnectionSettings = _allConnectionSettings.Where(s => s.Alias != _allConnectionSettings[_selectedIndex].Alias).ToArray();
-			UpdateDatabaseComboBoxes(overlays);
+			UpdateDatabaseComboBoxes(aliases);
 
 			// clear current selection
 			_editDatabaseComboBox.Text = "";
