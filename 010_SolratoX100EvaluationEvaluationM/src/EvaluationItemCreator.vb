@@ -172,19 +172,19 @@ Public Class EvaluationItemCreator
 
     Public ReadOnly Property DisplayName() As String
         Get
-            Return CStr(_displayName)
+            Return _displayName
         End Get
     End Property
 
     Public ReadOnly Property DisplayChildName() As String
         Get
-            Return CStr(_displayChildName)
+            Return _displayChildName
         End Get
     End Property
 
     Public ReadOnly Property Description() As String
         Get
-            Return CStr(_description)
+            Return _description
         End Get
     End Property
 
@@ -224,7 +224,7 @@ Public Class EvaluationItemCreator
     End Property
     Public ReadOnly Property AllowMultipleInstances() As Boolean
         Get
-            Return CBool(_allowMultiInstance)
+            Return _allowMultiInstance
         End Get
     End Property
 

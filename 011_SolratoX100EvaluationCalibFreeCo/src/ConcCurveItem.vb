@@ -343,7 +343,7 @@ Public Class ConcCurveItem
         Dim y As Double
         For i3 As Integer = i1 To i2
             Call curve.GetPoint(i3, 0.0#, y)
-            yav = yav + CDbl(y)
+            yav = yav + y
             iav = iav + 1
         Next
         ' The average is negated so that Transform subtracts it. A mean baseline of 250 gives
@@ -453,10 +453,10 @@ Public Class ConcCurveItem
                 For i1 = 0 To xArray.Length - 1
                     ' Stops at the first point inside the range with a usable y. If no such
                     ' point exists, i1 ends at Length.
-                    If CDbl(xArray(i1)) >= CDbl(minX) AndAlso CDbl(yArray(i1)) < 1.0E+35 Then Exit For
+                    If xArray(i1) >= minX AndAlso yArray(i1) < 1.0E+35 Then Exit For
                 Next
                 For i2 = xArray.Length - 1 To 0 Step -1
-                    If CDbl(xArray(i2)) <= CDbl(maxX) AndAlso CDbl(yArray(i2)) < 1.0E+35 Then Exit For
+                    If xArray(i2) <= maxX AndAlso yArray(i2) < 1.0E+35 Then Exit For
                 Next
                 ' The narrowed range is read again from the curve rather than copied from the
                 ' current arrays.
@@ -481,17 +481,17 @@ Public Class ConcCurveItem
                 End If
             Else
                 For i1 = 0 To xArray.Length - 1
-                    If CDbl(xArray(i1)) >= CDbl(minX) Then Exit For
+                    If xArray(i1) >= minX Then Exit For
                 Next
                 For i2 = xArray.Length - 1 To 0 Step -1
-                    If CDbl(xArray(i2)) <= CDbl(maxX) Then Exit For
+                    If xArray(i2) <= maxX Then Exit For
                 Next
                 If i1 > 0 Or i2 < xArray.Length - 1 Then
                     Dim newXArray(i2 - i1) As Double
                     Dim newYArray(i2 - i1) As Double
                     For i3 As Integer = 0 To i2 - i1
-                        newXArray(i3) = CDbl(xArray(i1 + i3))
-                        newYArray(i3) = CDbl(yArray(i1 + i3))
+                        newXArray(i3) = xArray(i1 + i3)
+                        newYArray(i3) = yArray(i1 + i3)
                     Next
                     xArray = newXArray
                     yArray = newYArray

@@ -1374,7 +1374,7 @@ Cont:
                         ' Empty values are never offered or selected.
                         If tempVariableValue.Trim <> "" Then
                             If Not _availableVariableValues.Contains(tempVariableValue) Then
-                                _availableVariableValues.Add(tempVariableValue, CStr(tempVariableValue))
+                                _availableVariableValues.Add(tempVariableValue, tempVariableValue)
                                 ' The key keeps the raw text while the selected value goes through
                                 ' Val. Whole numbers such as "7" come out unchanged.
                                 _selectedVariableValues.Add(CStr(Val(tempVariableValue)))
@@ -1384,7 +1384,7 @@ Cont:
                         tempVariableValue = CStr(reportPoint.Curve.Cycle.FileNumber)
                         If tempVariableValue.Trim <> "" Then
                             If Not _availableVariableValues.Contains(tempVariableValue) Then
-                                _availableVariableValues.Add(tempVariableValue, CStr(tempVariableValue))
+                                _availableVariableValues.Add(tempVariableValue, tempVariableValue)
                                 _selectedVariableValues.Add(CStr(Val(tempVariableValue)))
                             End If
                         End If
@@ -1405,7 +1405,7 @@ Cont:
                         ' report point, so the setting itself changes as a side effect. Later
                         ' saves and checks use the rewritten name.
                         _xAxisVariableName = PlotConfigSettings.GetRealKeywordName(_xAxisVariableName)
-                        keyWord = reportPoint.Curve.KeyWords(plotInstance.PlotSettings.Variables.GetRealName(CStr(_xAxisVariableName)))
+                        keyWord = reportPoint.Curve.KeyWords(plotInstance.PlotSettings.Variables.GetRealName(_xAxisVariableName))
 
                         ' Only keywords that exist and are marked hidden are skipped.
                         If Not keyWord Is Nothing AndAlso _
@@ -1418,7 +1418,7 @@ Cont:
 
                         ' Numeric keywords get values passed through Val, and all other keywords
                         ' keep their text unchanged.
-                        If plotInstance.DataReader.NumericalKeywordNames.IndexOf(plotInstance.PlotSettings.Variables.GetRealName(CStr(_xAxisVariableName))) >= 0 Then
+                        If plotInstance.DataReader.NumericalKeywordNames.IndexOf(plotInstance.PlotSettings.Variables.GetRealName(_xAxisVariableName)) >= 0 Then
                             If Not keyWord Is Nothing Then
                                 tempVariableValue = keyWord.Value
                                 If tempVariableValue.Trim <> "" Then
@@ -1438,8 +1438,8 @@ Cont:
                                 tempVariableValue = keyWord.Value
                                 If tempVariableValue.Trim <> "" Then
                                     If Not _availableVariableValues.Contains(tempVariableValue) Then
-                                        _availableVariableValues.Add(tempVariableValue, CStr(tempVariableValue))
-                                        _selectedVariableValues.Add(CStr(tempVariableValue))
+                                        _availableVariableValues.Add(tempVariableValue, tempVariableValue)
+                                        _selectedVariableValues.Add(tempVariableValue)
                                     End If
                                 End If
                             End If

@@ -264,7 +264,7 @@ Public Class OpenDialogBox
             ' ShowDialog.
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Catch ex As Exception
-            ExceptionManager.Instance.ShowDialog(CType(Me, Form), ex)
+            ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
     End Sub
 
@@ -279,15 +279,15 @@ Public Class OpenDialogBox
             _openInEvaluation = True
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Catch ex As Exception
-            ExceptionManager.Instance.ShowDialog(CType(Me, Form), ex)
+            ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
     End Sub
 
     Private Sub _helpButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _helpButton.Click
         Try
-            ProjectManager.Instance.ShowHelp(CType(Me, Form), _helpTopic, True)
+            ProjectManager.Instance.ShowHelp(Me, _helpTopic, True)
         Catch ex As Exception
-            ExceptionManager.Instance.ShowDialog(CType(Me, Form), ex)
+            ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
     End Sub
 
@@ -297,9 +297,9 @@ Public Class OpenDialogBox
     ''' </summary>
     Private Sub SimpleOpenDialogBox_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Try
-            ProjectManager.Instance.ShowHelp(CType(Me, Form), _helpTopic, False)
+            ProjectManager.Instance.ShowHelp(Me, _helpTopic, False)
         Catch ex As Exception
-            ExceptionManager.Instance.ShowDialog(CType(Me, Form), ex)
+            ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
     End Sub
 
@@ -309,7 +309,7 @@ Public Class OpenDialogBox
             ' nothing selected does nothing.
             _openButton_Click(Me, Nothing)
         Catch ex As Exception
-            ExceptionManager.Instance.ShowDialog(CType(Me, Form), ex)
+            ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
     End Sub
 

@@ -44,7 +44,7 @@ Public Class AxisItem
                 SetTickSize(TickSize)
             End If
             If Not MethodMin = -1 AndAlso Not MethodMax = -1 Then
-                SetScale(CDbl(MethodMin), CDbl(MethodMax))
+                SetScale(MethodMin, MethodMax)
             End If
         Else
             _label = ""

@@ -17,7 +17,7 @@ Public MustInherit Class CycleEventItemBase
         _eventId = eventId
         ' Seconds are rounded to milliseconds, so 1.2346 s becomes 1235 ms. Times above
         ' Integer.MaxValue ms (about 24.8 days) throw OverflowException.
-        _time = CType(CType(time * 1000, Integer), Integer)
+        _time = CType(time * 1000, Integer)
         _parameters = parameters
     End Sub
 
@@ -59,7 +59,7 @@ Public MustInherit Class CycleEventItemBase
 
     Public ReadOnly Property TimeInMilliseconds() As Integer
         Get
-            Return CType(_time, Integer)
+            Return _time
         End Get
     End Property
 

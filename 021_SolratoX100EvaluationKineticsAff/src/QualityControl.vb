@@ -426,7 +426,7 @@ Public Class QualityControl
             Dim okUvalue As Boolean
             namesRa.Clear()
             namesRb.Clear()
-            Select Case CType(d, UValueDirection)
+            Select Case d
                 Case UValueDirection.ka
                     namesRa.Add("ka")
                 Case UValueDirection.kd
@@ -443,7 +443,7 @@ Public Class QualityControl
                     namesRa.Add("kd")
                     namesRb.AddRange(RmaxParameterNames())
             End Select
-            Select Case CType(d, UValueDirection)
+            Select Case d
                 Case UValueDirection.ka, UValueDirection.kd, UValueDirection.Rmax
                     okUvalue = _fit.CalculateUValue(namesRa, currentUValue)
                 Case UValueDirection.kaRmax, UValueDirection.kdRmax, UValueDirection.kakd
@@ -456,7 +456,7 @@ Public Class QualityControl
             End If
             If currentUValue > _uValue Then
                 _uValue = currentUValue
-                _uValueDirection = CType(d, UValueDirection)
+                _uValueDirection = d
             End If
         Next
 

@@ -196,7 +196,7 @@ Public Class ReferenceLine
                 ' ".
                 referenceLinePos.Append(referenceLineX.ToString("###0.0"))
                 referenceLinePos.Append(" (")
-                referenceLinePos.Append(CStr("s"))
+                referenceLinePos.Append("s")
                 referenceLinePos.Append(")  ")
 
                 If bIsInterpolated Then
@@ -207,7 +207,7 @@ Public Class ReferenceLine
                     referenceLinePos.Append("]")
                 End If
                 referenceLinePos.Append(" (")
-                referenceLinePos.Append(CStr("RU"))
+                referenceLinePos.Append("RU")
                 referenceLinePos.Append(")  ")
 
                 _sensorgramForm.StatusLabel.Text = referenceLinePos.ToString()

@@ -887,7 +887,7 @@ Friend Class SensorgramSettings
                 End With
             Next
             Me._cycleTypesArraylist = _tmpCTarr
-            Me._cycleTypes = CType(_tmpCTasp, CycleASP)
+            Me._cycleTypes = _tmpCTasp
         End If
 
     End Sub

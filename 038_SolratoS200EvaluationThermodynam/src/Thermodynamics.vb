@@ -473,7 +473,7 @@ Public Class Thermodynamics
             ' separator heights are applied on every call.
             If .GetDataSource Is Nothing Then
                 .BeginUpdate()
-                _thermodynamicUserControl.Init(_gridThermoWrapper, CType(evalMode, EvaluationMode))
+                _thermodynamicUserControl.Init(_gridThermoWrapper, evalMode)
 
                 .SetDataSource(_theDataSet.Tables(THERMODYNAMICS_PARAMETER_TABLE))
 

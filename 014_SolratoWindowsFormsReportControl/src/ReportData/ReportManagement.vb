@@ -198,7 +198,7 @@ Namespace ReportData
 			Dim strStream As String = "ParamSectInfo"
 			Dim pStorageHandle As Integer = storageHandle
 			result = dStmGetSize(pStorageHandle, strStream, dataLength)
-			bufferLength = CInt(dataLength)
+			bufferLength = dataLength
 			' The buffer is two characters larger than the stream. The actual loaded length is
 			' returned in dataLength and used to trim it below.
 			buffer = Space(bufferLength + 2)
@@ -517,7 +517,7 @@ Namespace ReportData
 			If (result) Then
 				Return result
 			End If
-			bufferLength = CInt(dataLength)
+			bufferLength = dataLength
 			buffer = Space(bufferLength + 2)
 			Dim strVarsLd As String = "Variables"
 			Dim pStorageHandleVl As Integer = storageHandle
@@ -552,7 +552,7 @@ Namespace ReportData
 			If (result) Then
 				Return result
 			End If
-			bufferLength = CInt(dataLength)
+			bufferLength = dataLength
 			buffer = Space(bufferLength + 2)
 			Dim strVarColm As String = "ColumnVariables"
 			Dim pStorageHandleColmn As Integer = storageHandle
