@@ -3791,9 +3791,7 @@ Public Class Thermodynamics
             Try
                 If BChart5.cPt2Point(theChart.lChart, e.x, e.y, selectedPoint) > 0 Then
                     'One point selected
-                    Dim currentPointItem As IbcPointItem = CType(selectedPoint, IbcPointItem)
-
-                    Dim pointInformation As ArrayList = GetPointInformation(currentPointItem.Tag)
+                    Dim pointInformation As ArrayList = GetPointInformation(selectedPoint.Tag)
                     'Read the information of the selected point from the Tag of the selected point
 
                     evalItemName = CStr(pointInformation.Item(0))
