@@ -480,19 +480,19 @@ Public Class Sensorgram
         'Y adjusment should be performed after X adjustment to avoid errors introduced by interpolaton
 
         If _sensorgramSetting.Y2AdjustmentType <> SensorgramAdjustmentType.None And _sensorgramSetting.YAdjustmentType <> SensorgramAdjustmentType.None Then
-            Dim d3 As Double
+            Dim factor As Double
 
             ' Equal offsets give a factor of 0, which flattens the curve to 0 instead of dividing
             ' by zero.
             If yOffset1 <> yOffset2 Then
-                d3 = 100 / (yOffset2 - yOffset1)
+                factor = 100 / (yOffset2 - yOffset1)
             Else
-                d3 = 0
+                factor = 0
             End If
 
             ' Str always writes a period as the decimal separator, whatever the culture, so the
             ' expression text does not depend on locale.
-            curve.Transform(-1 * xOffset, Str(d3) + "*(Y-" + Str(yOffset1) + ")")
+            curve.Transform(-1 * xOffset, Str(factor) + "*(Y-" + Str(yOffset1) + ")")
         ElseIf _sensorgramSetting.YAdjustmentType = SensorgramAdjustmentType.None Then
             curve.Transform(-1 * xOffset, 0)
         Else

@@ -742,7 +742,7 @@ StartUpdate:
             _displayedCurvesOriginalCurveName.Clear()
             _XOffsetsList.Clear()
 
-            Dim failToAlertAndAskage As Boolean
+            Dim failedToAdjust As Boolean
 
             Dim sscurveListLoopVar As SensorgramCurveListItem = New SensorgramCurveListItem(Me._dataReader, _sensorgramInstance.ConvertArrayListToStringArrayList(_sensorgramInstance.SensorgramSetting.SelectedCycles), _sensorgramInstance.ConvertArrayListToStringArrayList(_sensorgramInstance.SensorgramSetting.SelectedCurveNames), CType(_sensorgramInstance.SensorgramSetting.SelectedCycleTypes, CycleASP))
 
@@ -804,7 +804,7 @@ StartUpdate:
                     ' newOffset receives the X shift that was applied. It is stored per curve
                     ' so that cuts and event markers can be mapped between displayed and
                     ' original x.
-                    sensorgramCurve = _sensorgramInstance.AdjustSensorgramCurve(sensorgramCurve, newOffset, failToAlertAndAskage)
+                    sensorgramCurve = _sensorgramInstance.AdjustSensorgramCurve(sensorgramCurve, newOffset, failedToAdjust)
 
                     ' When Nothing is returned, the unadjusted input is disposed here, since
                     ' sensorgramCurve no longer refers to it.
@@ -812,7 +812,7 @@ StartUpdate:
                         newCurveItem.Dispose()
                     End If
 
-                    If failToAlertAndAskage Then
+                    If failedToAdjust Then
 
                         If (Not failedToAdjustSensorgram) And (Not _sensorgramInstance.DoNotShowAdjustSensorgramMessage) Then
                             Me._bChart.AutoRedraw = True
@@ -824,7 +824,7 @@ StartUpdate:
                                 'set settings to default.
                                 _sensorgramInstance.SensorgramSetting.XAdjustmentType = SensorgramAdjustmentType.None
                                 _sensorgramInstance.SensorgramSetting.YAdjustmentType = SensorgramAdjustmentType.None
-                                failToAlertAndAskage = False
+                                failedToAdjust = False
                                 'Start over to draw the original sensorgrams.
                                 GoTo StartUpdate
                             Else
@@ -846,7 +846,7 @@ StartUpdate:
                 End If
 
                 'Add the curve item only if it has been adjusted successfully.
-                If Not failToAlertAndAskage Then
+                If Not failedToAdjust Then
                     _displayedCurves.Add(sensorgramCurve)
                     _displayedCurvesOriginalCurveName.Add(originalName)
                     _XOffsetsList.Add(newOffset)
@@ -864,7 +864,7 @@ StartUpdate:
 
             BChart5Util.BChartRescale(_bChart, _zoomLockCheckBox.Checked, bChartDefaultChartWidth, bChartDefaultChartHeight)
             ' The caption and axis texts use the flag as the last processed curve left it.
-            UpdateChartLabels(failToAlertAndAskage)
+            UpdateChartLabels(failedToAdjust)
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)
         Finally

@@ -580,19 +580,19 @@ Friend Class PlotSettings
     ''' </summary>
     Private Sub GetCycleTypesFromOpenedFile(ByVal reader As Data.EvaluationDataManagement.DataReader)
         Dim typesArrayList As New ArrayList
-        Dim curcle As Data.EvaluationDataManagement.CycleASP
+        Dim cyclePurpose As Data.EvaluationDataManagement.CycleASP
         Dim sumOfTypes As Data.EvaluationDataManagement.CycleASP
 
         ' The constructor always sets this list, so the scan runs unless the field has been set to
         ' Nothing.
         If Not _cycleTypesArraylist Is Nothing Then
             For Each item As Data.EvaluationDataManagement.CycleItem In reader.Cycles
-                curcle = item.CycleASP
+                cyclePurpose = item.CycleASP
 
-                If Not typesArrayList.Contains(curcle) Then
-                    typesArrayList.Add(curcle)
+                If Not typesArrayList.Contains(cyclePurpose) Then
+                    typesArrayList.Add(cyclePurpose)
                     'Add the new type to the sum of all types
-                    sumOfTypes = sumOfTypes Or curcle
+                    sumOfTypes = sumOfTypes Or cyclePurpose
                 End If
             Next
             _cycleTypesArraylist = typesArrayList

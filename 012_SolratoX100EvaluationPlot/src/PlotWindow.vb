@@ -275,7 +275,7 @@ Friend Class PlotWindow
     ''' -----------------------------------------------------------------------------
     Friend Sub InitializePreviousNextDialogs()
         Dim tempString As String
-        Dim object1 As Object
+        Dim entry As Object
         Dim kw As Dictionary(Of String, Object)
 
         Dim cycleTypes As ArrayList = New ArrayList
@@ -290,12 +290,12 @@ Friend Class PlotWindow
         _curveNameSelectBox.AllowMultiSelect = True
         _curveNameSelectBox.AddColumn("Curve Name", False)
 
-        For Each object1 In _plotInstance.PlotSettings.AvailableCurveNames
+        For Each entry In _plotInstance.PlotSettings.AvailableCurveNames
             kw = New Dictionary(Of String, Object)
 
             ' This section will have to be expanded if/when additional
             ' columns are added to the ItemPreviousNextSelectBox
-            kw.Add("Curve Name", object1)
+            kw.Add("Curve Name", entry)
             _curveNameSelectBox.AddItem(kw)
         Next
 
@@ -375,10 +375,10 @@ Friend Class PlotWindow
             groupByUnitName = PlotConfigSettings.GetDisplayName(_plotInstance.PlotSettings.XAxisVariableName)
             _variableValuesSelectBox.AddColumn(groupByUnitName, addLegendBox)
 
-            For Each object1 In _plotInstance.PlotSettings.AvailableVariableValues
+            For Each entry In _plotInstance.PlotSettings.AvailableVariableValues
                 kw = New Dictionary(Of String, Object)
 
-                kw.Add(groupByUnitName, object1)
+                kw.Add(groupByUnitName, entry)
                 _variableValuesSelectBox.AddItem(kw)
             Next
 
@@ -1153,7 +1153,7 @@ Friend Class PlotWindow
     ''' <remarks>W-2474: Changed the DataSelection setup parameters.</remarks>
     ''' -----------------------------------------------------------------------------
     Friend Sub UpdateCurveSelectionBox()
-        Dim object1 As String
+        Dim availableCurveName As String
         Dim kw As Dictionary(Of String, Object)
         Dim selection As DataSelection = New DataSelection
         Dim curveType As CurveType
@@ -1191,22 +1191,22 @@ Friend Class PlotWindow
         End If
 
         'update the dialog box
-        For Each object1 In _plotInstance.PlotSettings.AvailableCurveNames
+        For Each availableCurveName In _plotInstance.PlotSettings.AvailableCurveNames
             ' An empty FilteredCurveTypes list means no filter, and every available curve is
             ' offered.
             If _plotInstance.PlotSettings.FilteredCurveTypes.Count > 0 Then
 
                 ' get curveType
-                curveType = _plotInstance.DataReader.GetCurveTypeFromCurveName(object1)
+                curveType = _plotInstance.DataReader.GetCurveTypeFromCurveName(availableCurveName)
 
                 If _plotInstance.PlotSettings.FilteredCurveTypes.Contains(curveType.ToString) Then
                     kw = New Dictionary(Of String, Object)
-                    kw.Add("Curve Name", object1)
+                    kw.Add("Curve Name", availableCurveName)
                     _curveNameSelectBox.AddItem(kw)
                 End If
             Else
                 kw = New Dictionary(Of String, Object)
-                kw.Add("Curve Name", object1)
+                kw.Add("Curve Name", availableCurveName)
                 _curveNameSelectBox.AddItem(kw)
             End If
         Next

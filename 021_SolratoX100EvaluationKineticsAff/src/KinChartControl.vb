@@ -149,22 +149,22 @@ Partial Public Class KinChartControl
 
     Public Sub EndUpdate()
         'A function which rescales the X or Y axes for you dependant on the values of the respective flags.
-        Dim axisSass As Integer = BChart5.eAxisRescaleFlag.AutoScaleX Or _
+        Dim xAxisOptions As Integer = BChart5.eAxisRescaleFlag.AutoScaleX Or _
                                     BChart5.eAxisRescaleFlag.LogScaleX Or _
                                     BChart5.eAxisRescaleFlag.UseFixScaleY
         Dim flags As Integer
         If _yAxisScaleMargin Then
-            flags = axisSass Or BChart5.eAxisRescaleFlag.UseMarginY
+            flags = xAxisOptions Or BChart5.eAxisRescaleFlag.UseMarginY
         Else
-            flags = axisSass
+            flags = xAxisOptions
         End If
         If Me._zoomLockChk.Visible Then
             ' The zoom-lock state is honoured only while its check box is visible; otherwise
             ' False is passed. UseMarginY is added only to the flags argument, never to the
             ' mask argument.
-            BChart5Util.BChartRescale(Me._chart, Me._zoomLockChk.Checked, axisSass, flags)
+            BChart5Util.BChartRescale(Me._chart, Me._zoomLockChk.Checked, xAxisOptions, flags)
         Else
-            BChart5Util.BChartRescale(Me._chart, False, axisSass, flags)
+            BChart5Util.BChartRescale(Me._chart, False, xAxisOptions, flags)
         End If
         'Allows us to manipulate chart properties that cannot be changed when .AutoRedraw = True
         Me._chart.AutoRedraw = True

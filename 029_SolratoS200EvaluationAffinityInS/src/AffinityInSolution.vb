@@ -3289,7 +3289,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         Dim theCycleASP As CycleASP
         Dim cycleNumber As Integer
         Dim theCalibrationItem As CalibrationItem
-        Dim pointal As BchartLib.IbcPointItem = Nothing
+        Dim selectedPoint As BchartLib.IbcPointItem = Nothing
         Dim chart As AxBchartLib.AxBchart
         Dim grid As GridControl
 
@@ -3304,14 +3304,14 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
             End If
 
             ' Get the click position
-            result = BChart5.cPt2Point(chart.lChart, e.x, e.y, pointal)
+            result = BChart5.cPt2Point(chart.lChart, e.x, e.y, selectedPoint)
             If result <= 0 Then
                 ' No point information retrieved
                 Exit Sub
             End If
 
             Dim pointInformation As ArrayList
-            pointInformation = GetPointInformation(pointal.Tag)
+            pointInformation = GetPointInformation(selectedPoint.Tag)
 
             groupId = pointInformation(0)
             calibrationItemNumber = pointInformation(1)

@@ -1184,7 +1184,7 @@ Public Class EvaluationManager
         Dim tempname As String
 
         Dim methodFailed As Boolean
-        Dim sour As Boolean = False
+        Dim notPermittedReported As Boolean = False
 
         Dim methodMessages As New List(Of String)
 
@@ -1251,10 +1251,10 @@ Public Class EvaluationManager
                     methodFailed = True
                     ' Only the first item that is not permitted adds the explanation. Later
                     ' ones add an empty message, which is not collected.
-                    If sour Then
+                    If notPermittedReported Then
                         message = ""
                     Else
-                        sour = True
+                        notPermittedReported = True
                         message = "The evaluation method includes " + evaluationItemCreator.DisplayItemName + " items that cannot be created in your current software version. These items will be ignored."
                     End If
                 End If

@@ -1784,7 +1784,7 @@ RetryUpdate:
            Dim itemId As Integer
            Dim validPoint As Boolean
            Dim includeExcludeEnabled As Boolean
-           Dim difrentPersp As SensorgramCurveItem = Nothing
+           Dim clickedCurve As SensorgramCurveItem = Nothing
            Dim cycleIsIncluded As Boolean
 
            Dim bchartErr As Integer
@@ -1816,18 +1816,18 @@ RetryUpdate:
 
                    ' Finds the displayed curve drawn from the same cycle and data curve, so the
                    ' reference line follows what was clicked. It stays Nothing when none matches.
-                   difrentPersp = Nothing
+                   clickedCurve = Nothing
                    If Not curveData Is Nothing Then
                        For Each aSensorgramCurve As SensorgramCurveItem In _displayedCurves
                            If aSensorgramCurve.Cycle Is curveData.Cycle AndAlso aSensorgramCurve.OriginalName = curveData.Name Then
-                               difrentPersp = aSensorgramCurve
+                               clickedCurve = aSensorgramCurve
                                Exit For
                            End If
                        Next
                    End If
 
                    _bChart.ActiveCrv = crvId
-                   _referenceLine.ActiveCurve = difrentPersp
+                   _referenceLine.ActiveCurve = clickedCurve
 
                Else
                    validPoint = False

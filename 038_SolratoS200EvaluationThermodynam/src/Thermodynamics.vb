@@ -673,7 +673,7 @@ Public Class Thermodynamics
         Dim rowIndex As Integer
         Dim currentRow As DataRow
 
-        Dim eyalItemrMaleKey As String
+        Dim evalItemKey As String
 
 
         theTable = _theDataSet.Tables(IMPORT_TABLE)
@@ -750,7 +750,7 @@ Public Class Thermodynamics
                 ' from chart point tags, from import table rows and in EvalItemIsIncluded, and
                 ' it is what SaveSettings writes for excluded points. Any change must be made
                 ' in all of those places.
-                eyalItemrMaleKey = evalItemName & SEPARATOR & modelNumber & SEPARATOR & evaluationItemIndex
+                evalItemKey = evalItemName & SEPARATOR & modelNumber & SEPARATOR & evaluationItemIndex
                 theKineticAffinityItem = New KineticAffinityItem(evalItemName, _
                                                                     CDbl(temperature), _
                                                                     modelName, _
@@ -776,7 +776,7 @@ Public Class Thermodynamics
                                        ligandName, _
                                        analyteName, _
                                           theKineticAffinityItem, _
-                                          eyalItemrMaleKey, _
+                                          evalItemKey, _
                                           theKineticAffinityItemCollection, _
                                           _kineticAffinityData)
 
