@@ -327,7 +327,7 @@ Public Class ConcCurveItem
         Next
         ' Keeping 30 x units before the injection start leaves room for the baseline window at
         ' -15..-5.
-        curve.GetArrays(False, firstStart - 30, lastStop + 0, xArray, yArray)
+        curve.GetArrays(False, firstStart - TIME_BEFORE_INJECTION_START, lastStop + TIME_AFTER_DISSOCIATION_END, xArray, yArray)
         _bDataCurve.SetArrays(xArray, yArray)
         ' Transform adds this offset, so the first start moves to 0. With a start of 120, the
         ' copied range 90..stop becomes -30..stop-120.
@@ -336,8 +336,8 @@ Public Class ConcCurveItem
         Dim i2 As Integer
         ' i1 and i2 are point indices on the unshifted source curve. The loop below averages
         ' every point between them, inclusive.
-        Call curve.GetPointFromX(firstStart + (-15.0#), i1, 0.0#, 0.0#)
-        Call curve.GetPointFromX(firstStart + (-5.0#), i2, 0.0#, 0.0#)
+        Call curve.GetPointFromX(firstStart + Y_TRANSFORM_AVERAGING_START, i1, 0.0#, 0.0#)
+        Call curve.GetPointFromX(firstStart + Y_TRANSFORM_AVERAGING_END, i2, 0.0#, 0.0#)
         Dim yav As Double = 0.0#
         Dim iav As Integer = 0
         Dim y As Double
@@ -359,9 +359,9 @@ Public Class ConcCurveItem
         ' sampleInjection1 still holds the last injection from the loop above. The fit starts
         ' 10 before its start and ends 5 before its stop, but only if that end still lies
         ' after the fit start. With start 0 and stop 60 the range is -10..55.
-        _xStartFit = sampleInjection1.StartTime - 10
-        If sampleInjection1.StopTime - 5 > _xStartFit Then
-            _xEndFit = sampleInjection1.StopTime - 5
+        _xStartFit = sampleInjection1.StartTime - FIT_START_OFFSET_BEFORE_INJECTION_START
+        If sampleInjection1.StopTime - FIT_STOP_OFFSET_BEFORE_INJECTION_STOP > _xStartFit Then
+            _xEndFit = sampleInjection1.StopTime - FIT_STOP_OFFSET_BEFORE_INJECTION_STOP
         Else
             _xEndFit = sampleInjection1.StopTime
         End If
