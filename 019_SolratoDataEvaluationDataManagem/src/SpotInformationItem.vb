@@ -72,8 +72,8 @@ Public Class SpotInformationItem
                 _immobilizationDate = New Date()
                 Return status
             Else
-                Dim num2 As Double = Double.Parse(s.Substring(0, status), Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo)
-                _immobilizationDate = Date.FromOADate(num2)
+                Dim oaDate As Double = Double.Parse(s.Substring(0, status), Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo)
+                _immobilizationDate = Date.FromOADate(oaDate)
             End If
 
             num = BData2.dRFGetChipSpotData(resultBlockHandle, 1, _flowCellNumber, _spotNumber, 5, s, 0)

@@ -933,7 +933,7 @@ Public Class KinCurveItem
         Dim stopTime As Double
         Dim concentration As Double
         Dim molarConcentration As Double
-        Dim react As Boolean
+        Dim rptValid As Boolean
         Dim response As Double
 
         _fileNumber = curveSection.GetInteger(_NODE_FILE_INDEX)
@@ -956,16 +956,16 @@ Public Class KinCurveItem
             ' A Response node is written only for valid affinity report points, so its presence
             ' alone marks the restored report point as valid.
             If injectionSection.GetNode(_NODE_RESPONSE) Is Nothing Then
-                react = False
+                rptValid = False
                 response = 0.0
             Else
-                react = True
+                rptValid = True
                 response = injectionSection.GetDouble(_NODE_RESPONSE)
             End If
 
             _sampleInjections.Add(New SampleInjectionItem( _
                                   startTime, stopTime, concentration, molarConcentration, _
-                                  react, response))
+                                  rptValid, response))
 
         Next
 
