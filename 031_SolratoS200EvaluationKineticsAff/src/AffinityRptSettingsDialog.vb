@@ -124,7 +124,7 @@ Partial Friend Class AffinityRptSettingsDialog
             ' The window combo is editable, so typed values are checked here: 1 to 35
             ' inclusive, matching the range in InvalidWindow's message. Text that is not an
             ' integer, or is too large, ends in the catch.
-            If window < 1 Or window > 35 Then Return InvalidWindow()
+            If window < AFFINITY_RPT_MIN_WINDOW Or window > AFFINITY_RPT_MAX_WINDOW Then Return InvalidWindow()
         Catch exp As Exception
             Return InvalidWindow()
         End Try
@@ -145,7 +145,7 @@ Partial Friend Class AffinityRptSettingsDialog
 
     Private Function InvalidWindow() As Boolean
 
-        Util.EvalMessageBox("Enter an integer window value between <VAR1> and <VAR2>.".Replace("<VAR1>", 1.ToString).Replace("<VAR2>", 35.ToString), MessageBoxButtons.OK, MessageBoxIcon.Hand)
+        Util.EvalMessageBox("Enter an integer window value between <VAR1> and <VAR2>.".Replace("<VAR1>", AFFINITY_RPT_MIN_WINDOW.ToString).Replace("<VAR2>", AFFINITY_RPT_MAX_WINDOW.ToString), MessageBoxButtons.OK, MessageBoxIcon.Hand)
 
         _windowCb.SelectAll()
         _windowCb.Focus()

@@ -157,7 +157,7 @@ Public Class KinCurveItem
                 Dim y As Single() = Nothing
                 ' Data is taken from 60 s before the earliest start up to the latest end.
                 ' Example: first = 100 and last = 400 give the range 40 to 400.
-                curve.GetArrays(False, first - 60, last + 0, x, y)
+                curve.GetArrays(False, first - TIME_BEFORE_INJECTION_START, last + TIME_AFTER_DISSOCIATION_END, x, y)
                 _bDataCurve.SetArrays(x, y)
                 '  Adjust the data in the curve against the average response from 15 to 5 sec before the first injection
                 Dim xAdj As Double = -1 * first, yAdj As Double
@@ -166,8 +166,8 @@ Public Class KinCurveItem
                 ' These are the indices of the points nearest to 15 s and 5 s before the first
                 ' start. Every point between them, both ends included, goes into the baseline
                 ' mean.
-                curve.GetPointFromX(first - 15, ind1, Nothing, Nothing)
-                curve.GetPointFromX(first - 5, ind2, Nothing, Nothing)
+                curve.GetPointFromX(first + Y_TRANSFORM_AVERAGING_START, ind1, Nothing, Nothing)
+                curve.GetPointFromX(first + Y_TRANSFORM_AVERAGING_END, ind2, Nothing, Nothing)
                 For ii As Integer = ind1 To ind2
                     curve.GetPoint(ii, Nothing, yTerm)
                     ySum += yTerm
@@ -301,7 +301,7 @@ Public Class KinCurveItem
         End If
         ' Excluded curves are lightened by adding 220 to each channel, capped at 255. Black
         ' becomes (220, 220, 220) and (200, 30, 30) becomes (255, 250, 250).
-        If Not _included Then col = Color.FromArgb(System.Math.Min(col.R + 220, 255), System.Math.Min(col.G + 220, 255), System.Math.Min(col.B + 220, 255))
+        If Not _included Then col = Color.FromArgb(System.Math.Min(col.R + EXCLUDED_INCREASE_FACTOR, 255), System.Math.Min(col.G + EXCLUDED_INCREASE_FACTOR, 255), System.Math.Min(col.B + EXCLUDED_INCREASE_FACTOR, 255))
 
         ' RGB packs the colour as R + G*256 + B*65536 for the chart library.
         Dim col2 As Integer = RGB(col.R, col.G, col.B)

@@ -737,7 +737,7 @@ Public MustInherit Class ModelAffinity
             If Not Double.IsNaN(_chi2) Then
                 ' .ColCount is the last column, which is the Chi2 column. The value is shown to 3
                 ' significant digits.
-                .Item(1, .ColCount).Text = NumberFormatter.FormatToSignificantDigits(_chi2, 3, Nothing)
+                .Item(1, .ColCount).Text = NumberFormatter.FormatToSignificantDigits(_chi2, _CHI2_DIGITS, Nothing)
             Else
                 .Item(1, .ColCount).Text = "N/A"
             End If

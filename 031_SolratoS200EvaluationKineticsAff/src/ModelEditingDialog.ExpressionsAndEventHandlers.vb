@@ -24,7 +24,7 @@ Partial Friend Class ModelEditingDialog
         bulkText = responseTextBox.Text.Trim()
         ' An empty bulk is rejected. The first tab is selected so the focused box is visible.
         If bulkText = "" Then
-            _tabControl.SelectedIndex = 0
+            _tabControl.SelectedIndex = _TAB_INTERACTION
             responseTextBox.Focus()
             Util.EvalMessageBox("Missing constant", MessageBoxButtons.OK, MessageBoxIcon.Error)
             isValid = False
@@ -39,7 +39,7 @@ Partial Friend Class ModelEditingDialog
                 If AutoCreateNewVar(bulkText, ParameterFit.FitGlobal, False, "0", "") = True Then
                     variables = variables + ";" + bulkText
                 Else
-                    _tabControl.SelectedIndex = 0
+                    _tabControl.SelectedIndex = _TAB_INTERACTION
                     responseTextBox.Focus()
                     ' With an empty errMsg the bulk is still rejected, but no message is
                     ' shown.

@@ -100,27 +100,27 @@ Partial Friend Class ModelEditingDialog
 
             .ColCount = 5
             .RowHeights(0) = 50
-            .Item(0, 1).Text = "Name"
-            .ColWidths(1) = 70
-            .Item(0, 2).Text = "Type"
-            .ColWidths(2) = 65
+            .Item(0, _COL_NAME).Text = "Name"
+            .ColWidths(_COL_NAME) = 70
+            .Item(0, _COL_FIT).Text = "Type"
+            .ColWidths(_COL_FIT) = 65
 
             Select Case _mode
                 Case EnumsAndHelp.KineticsAffinityMode.Kinetics
-                    .Item(0, 3).Text = "Initial value" & vbCrLf & "/" & vbCrLf & "Attach to"
+                    .Item(0, _COL_INIT_VAL_ATTACH_TO).Text = "Initial value" & vbCrLf & "/" & vbCrLf & "Attach to"
                 Case EnumsAndHelp.KineticsAffinityMode.Affinity
-                    .Item(0, 3).Text = "Initial value"
+                    .Item(0, _COL_INIT_VAL_ATTACH_TO).Text = "Initial value"
             End Select
 
-            .ColWidths(3) = 120
-            .Item(0, 4).Text = "Allow" & vbCrLf & "negative" & vbCrLf & "value"
-            .ColWidths(4) = 55
+            .ColWidths(_COL_INIT_VAL_ATTACH_TO) = 120
+            .Item(0, _COL_NEGATIVE).Text = "Allow" & vbCrLf & "negative" & vbCrLf & "value"
+            .ColWidths(_COL_NEGATIVE) = 55
             ' Column 4 is a check box. UpdateParameters stores "1" for a checked cell and "0"
             ' for an unchecked one.
-            _parameterGridWrapper.SetColumnCellType(4, GridCellType.checkBoxCell)
-            .ColStyles(4).HorizontalAlignment = GridHorizontalAlignment.Center
-            .Item(0, 5).Text = "Description"
-            .ColWidths(5) = 200
+            _parameterGridWrapper.SetColumnCellType(_COL_NEGATIVE, GridCellType.checkBoxCell)
+            .ColStyles(_COL_NEGATIVE).HorizontalAlignment = GridHorizontalAlignment.Center
+            .Item(0, _COL_DESCRIPTION).Text = "Description"
+            .ColWidths(_COL_DESCRIPTION) = 200
             .ReadOnly = True
         End With
 
@@ -184,19 +184,19 @@ Partial Friend Class ModelEditingDialog
         gcb.RowCount = _parameters.Count
         row = 1
         For Each item In _parameters
-            gcb(row, 1).Text = item.Name
-            gcb(row, 2).Text = item.FitAsString
+            gcb(row, _COL_NAME).Text = item.Name
+            gcb(row, _COL_FIT).Text = item.FitAsString
             If item.MapTo = EnumsAndHelp.PrmMapTo.Nada Then
-                gcb(row, 3).Text = item.StartValueExpression
+                gcb(row, _COL_INIT_VAL_ATTACH_TO).Text = item.StartValueExpression
             Else
-                gcb(row, 3).Text = item.MapToAsString
+                gcb(row, _COL_INIT_VAL_ATTACH_TO).Text = item.MapToAsString
             End If
             If item.AllowNegativeValue Then
-                gcb(row, 4).CellValue = "1"
+                gcb(row, _COL_NEGATIVE).CellValue = "1"
             Else
-                gcb(row, 4).CellValue = "0"
+                gcb(row, _COL_NEGATIVE).CellValue = "0"
             End If
-            gcb(row, 5).Text = item.Description
+            gcb(row, _COL_DESCRIPTION).Text = item.Description
             row += 1
         Next
         gcb.ReadOnly = True
@@ -690,7 +690,7 @@ Partial Friend Class ModelEditingDialog
                 If defintion = "" Then
                     ' Index 1 is the tab holding the report grid. It is selected so the
                     ' offending cell is visible when focus moves to it.
-                    _tabControl.SelectedIndex = 1
+                    _tabControl.SelectedIndex = _TAB_PARAMETERS
                     Util.EvalMessageBox("Missing definition of report parameter '" & name & "'", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     _reportGrid.Focus()
                     _reportGrid.CurrentCell.MoveTo(row, 2)
@@ -700,7 +700,7 @@ Partial Friend Class ModelEditingDialog
                 ' Report definitions are checked against the same parameter names the model
                 ' declares. A definition that uses an undeclared name fails here.
                 If Not SyntaxCheck.SyntaxCheckExpression(defintion, parameters, errorIndex, errorMessage) Then
-                    _tabControl.SelectedIndex = 1
+                    _tabControl.SelectedIndex = _TAB_PARAMETERS
                     Util.EvalMessageBox("Invalid definition of report parameter '" & name & "':" & vbCrLf & defintion, MessageBoxButtons.OK, MessageBoxIcon.Error)
                     _reportGrid.Focus()
                     _reportGrid.CurrentCell.MoveTo(row, 2)
@@ -710,7 +710,7 @@ Partial Friend Class ModelEditingDialog
                 End If
                 _reportParameters.Add(name & "|" & defintion)
             ElseIf Not (defintion = "") Then
-                _tabControl.SelectedIndex = 1
+                _tabControl.SelectedIndex = _TAB_PARAMETERS
                 Util.EvalMessageBox("No name for report parameter definition '" & defintion & "'", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 _reportGrid.Focus()
                 _reportGrid.CurrentCell.MoveTo(row, 1)

@@ -288,7 +288,7 @@ Partial Friend Class ModelEditingDialog
     ElseIf _autoDefineParameters Then
       Util.EvalMessageBox("One or more variables were automatically defined and these definitions must be verified manually", MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
       UpdateParameters()
-      _tabControl.SelectedIndex = 1
+      _tabControl.SelectedIndex = _TAB_PARAMETERS
       Return False
     End If
     ' Runs before the expression is built, so the ODE reflects the injection settings on the
@@ -471,7 +471,7 @@ Partial Friend Class ModelEditingDialog
         ' ensure concentration is defined
         Dim analyte As AnalyteItem = CType(reactant, AnalyteItem)
         If analyte.Conc = "" Then
-          _tabControl.SelectedIndex = 0
+          _tabControl.SelectedIndex = _TAB_INTERACTION
           _reactantsListBox.SelectedItem = reactant
           _concentrationTextBox.Focus()
           Util.EvalMessageBox("Missing constant", MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
@@ -481,7 +481,7 @@ Partial Friend Class ModelEditingDialog
           If Me.AutoCreateNewVar(analyte.Conc, ParameterFit.Constant, False, "", "Analyte concentration") Then
             variables &= ";" & analyte.Conc
           Else
-            _tabControl.SelectedIndex = 0
+            _tabControl.SelectedIndex = _TAB_INTERACTION
             _reactantsListBox.SelectedItem = reactant
             _concentrationTextBox.Focus()
             If message <> "" Then
@@ -502,7 +502,7 @@ Partial Friend Class ModelEditingDialog
             If Me.AutoCreateNewVar(analyte.MassTransfer, ParameterFit.Global, True, "", "") Then
               variables &= ";" & analyte.MassTransfer
             Else
-              _tabControl.SelectedIndex = 0
+              _tabControl.SelectedIndex = _TAB_INTERACTION
               _reactantsListBox.SelectedItem = reactant
               _massTransferTextBox.Focus()
               If message <> "" Then
@@ -520,7 +520,7 @@ Partial Friend Class ModelEditingDialog
             If Me.AutoCreateNewVar(analyte.MW, ParameterFit.Constant, False, "", "") Then
               variables &= ";" & analyte.MW
             Else
-              _tabControl.SelectedIndex = 0
+              _tabControl.SelectedIndex = _TAB_INTERACTION
               _reactantsListBox.SelectedItem = reactant
               _analyteMolecularWeightTextBox.Focus()
               If message <> "" Then
@@ -536,7 +536,7 @@ Partial Friend Class ModelEditingDialog
         ' ensure rmax is defined
         Dim ligand As LigandItem = CType(reactant, LigandItem)
         If ligand.RMax = "" Then
-          _tabControl.SelectedIndex = 0
+          _tabControl.SelectedIndex = _TAB_INTERACTION
           _reactantsListBox.SelectedItem = reactant
           _bindingCapacityTextBox.Focus()
           Util.EvalMessageBox("Missing constant", MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
@@ -547,7 +547,7 @@ Partial Friend Class ModelEditingDialog
           If Me.AutoCreateNewVar(ligand.RMax, ParameterFit.Global, True, "YMax-YMin", "Binding capacity") Then
             variables &= ";" & ligand.RMax
           Else
-            _tabControl.SelectedIndex = 0
+            _tabControl.SelectedIndex = _TAB_INTERACTION
             _reactantsListBox.SelectedItem = reactant
             _bindingCapacityTextBox.Focus()
             If message <> "" Then
@@ -564,7 +564,7 @@ Partial Friend Class ModelEditingDialog
             If Me.AutoCreateNewVar(ligand.MW, ParameterFit.Constant, False, "", "") Then
               variables &= ";" & ligand.MW
             Else
-              _tabControl.SelectedIndex = 0
+              _tabControl.SelectedIndex = _TAB_INTERACTION
               _reactantsListBox.SelectedItem = reactant
               _ligandMolecularWeightTextBox.Focus()
               If message <> "" Then
@@ -584,7 +584,7 @@ Partial Friend Class ModelEditingDialog
             If Me.AutoCreateNewVar(complex.MW, ParameterFit.Constant, False, "", "") Then
               variables &= ";" & complex.MW
             Else
-              _tabControl.SelectedIndex = 0
+              _tabControl.SelectedIndex = _TAB_INTERACTION
               _reactantsListBox.SelectedItem = reactant
               _complexMolecularWeightTextBox.Focus()
               If message <> "" Then
@@ -626,7 +626,7 @@ Partial Friend Class ModelEditingDialog
     If _driftCheckBox.Checked Then
       Dim value As String = _driftTextBox.Text.Trim
       If value = "" Then
-        _tabControl.SelectedIndex = 0
+        _tabControl.SelectedIndex = _TAB_INTERACTION
         _driftTextBox.Focus()
         Util.EvalMessageBox("Missing constant", MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         Return False
@@ -635,7 +635,7 @@ Partial Friend Class ModelEditingDialog
         If Me.AutoCreateNewVar(value, ParameterFit.Local, False, "0", "") Then
           variables &= ";" & value
         Else
-          _tabControl.SelectedIndex = 0
+          _tabControl.SelectedIndex = _TAB_INTERACTION
           _driftTextBox.Focus()
           If message <> "" Then
             _driftTextBox.SelectionLength = 0

@@ -1305,7 +1305,7 @@ Public MustInherit Class ModelKinetics
                     col = col + 1
                 Next
                 ' A negative Chi² means no fit. It is shown as N/A with a NaN tag.
-                .Item(1, .ColCount - 1).Text = If(_chi2 >= 0, NumberFormatter.FormatToSignificantDigits(_chi2, 3), "N/A")
+                .Item(1, .ColCount - 1).Text = If(_chi2 >= 0, NumberFormatter.FormatToSignificantDigits(_chi2, _CHI2_DIGITS), "N/A")
                 .Item(1, .ColCount - 1).Tag = If(_chi2 >= 0, _chi2, Double.NaN)
 
                 ' Setting both bits in newValue and in mask masks the inexact and invalid

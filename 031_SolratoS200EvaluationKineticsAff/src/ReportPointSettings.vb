@@ -34,8 +34,8 @@ Friend Class ReportPointSettings
    Public Property Relative() As EnumsAndHelp.RelativeToInjection
 
    Public Sub New()
-      Window = 5
-      Position = 4
+      Window = AFFINITY_RPT_WINDOW
+      Position = AFFINITY_RPT_POSITION
       Relative = EnumsAndHelp.RelativeToInjection.BeforeInjectionStop
    End Sub
 

@@ -156,10 +156,10 @@ Public MustInherit Class ScreeningItemBase
                 Dim curveNameCombinations = (From key In settings.SampleMultipleRmaxKeys From combination In key.CurveNameCombination.Value Select combination).Distinct().ToList()
                 ' More than 1000 keys asks the user first. The progress form is hidden so it
                 ' does not cover the question, and shown again if the user continues.
-                If settings.SampleMultipleRmaxKeys.Count > 1000 Then
+                If settings.SampleMultipleRmaxKeys.Count > MAX_CURVE_SETS Then
                     progressForm.Visible = False
                     If EvalMessageBox(
-                                    String.Format("The number of curve sets may exceed {0}." & vbCrLf & vbCrLf & "Evaluation of a large number of curve sets can cause performance deterioration and out-of-memory error messages." & vbCrLf & vbCrLf & "Do you want to continue anyway?", 1000), MessageBoxButtons.YesNo,
+                                    String.Format("The number of curve sets may exceed {0}." & vbCrLf & vbCrLf & "Evaluation of a large number of curve sets can cause performance deterioration and out-of-memory error messages." & vbCrLf & vbCrLf & "Do you want to continue anyway?", MAX_CURVE_SETS), MessageBoxButtons.YesNo,
                                     MessageBoxIcon.Question) = DialogResult.No Then
                         cancel = True
                         Exit Sub
