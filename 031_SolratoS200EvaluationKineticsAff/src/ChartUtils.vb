@@ -137,7 +137,7 @@ Public NotInheritable Class ChartUtils
     Public Shared Function FindPlotItem(ByVal point As BchartLib.bcPointItem, ByVal plotItems As IEnumerable(Of PlotItem)) As PlotItem
         ' Matches the plot item whose Id equals the point's ItemData. The first match wins, and no
         ' match gives Nothing. point must not be Nothing.
-        Return plotItems.Where(Function(p As PlotItem) p.Id = CType(CType(point, BchartLib.IbcPointItem).Data, BchartLib.IbcPointData).ItemData).FirstOrDefault
+        Return plotItems.Where(Function(p As PlotItem) p.Id = point.Data.ItemData).FirstOrDefault
     End Function
 
 #End Region

@@ -235,7 +235,7 @@ Public Class KaKdChartUserControl
     Private Shared Function FindModelFit(ByVal point As bcPointItem, ByVal modelFits As ModelFit()) As ModelFit
         Dim returnModelFit As ModelFit = Nothing
         For Each modelFit As ModelFit In modelFits
-            If modelFit.ID = CType(CType(point, IbcPointItem).Data, IbcPointData).ItemData Then
+            If modelFit.ID = point.Data.ItemData Then
                 returnModelFit = modelFit
                 Exit For
             End If

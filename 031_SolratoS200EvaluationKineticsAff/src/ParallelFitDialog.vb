@@ -60,7 +60,7 @@ Friend Class ParallelFitDialog
             ElseIf Owner IsNot Nothing AndAlso Owner.Visible Then
                 ExceptionManager.Instance.ShowDialog(Owner, ex)
             Else
-                ExceptionManager.Instance.ShowDialog(DirectCast(Nothing, Form), ex)
+                ExceptionManager.Instance.ShowDialog(Nothing, ex)
             End If
         End Try
     End Sub

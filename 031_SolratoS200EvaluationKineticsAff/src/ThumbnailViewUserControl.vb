@@ -901,7 +901,7 @@ Public Class ThumbnailViewUserControl
                     Exit Sub
                 End If
 
-                Dim curr = CType(CType(.Controls(.CurrentIndex), IThumbnail), IThumbnail)
+                Dim curr = CType(.Controls(.CurrentIndex), IThumbnail)
                 RaiseEvent ThumbNailViewCurrentChanged(Me, New ModelFitEventArgs(curr.Fit))
             End With
         Catch ex As Exception
