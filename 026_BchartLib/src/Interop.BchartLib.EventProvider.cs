@@ -47,7 +47,7 @@ namespace BchartLib {
         // A failing HRESULT surfaces here as an exception. That leaves m_ConnectionPoint null and
         // the list unset, so a later add retries Init.
         this.m_ConnectionPointContainer.FindConnectionPoint(ref _uuid, out _ConnectionPoint);
-        this.m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint) _ConnectionPoint;
+        this.m_ConnectionPoint = _ConnectionPoint;
         // The list is created only once a connection point exists. The remove methods treat a null
         // list as meaning no connection.
         this.m_aEventSinkHelpers = new ArrayList();
@@ -70,11 +70,11 @@ namespace BchartLib {
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
           // Advise runs before the helper is stored, so if it throws, nothing is recorded.
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           // Unadvise needs this cookie later to detach exactly this sink.
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_DlgBoxChangeDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -98,7 +98,7 @@ namespace BchartLib {
             // Delegate Equals compares target and method, so a new delegate over the same instance
             // and method matches. Helpers holding other event kinds have null in this slot and are
             // skipped.
-            if (aEventSinkHelper.m_DlgBoxChangeDelegate != null && aEventSinkHelper.m_DlgBoxChangeDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_DlgBoxChangeDelegate != null && aEventSinkHelper.m_DlgBoxChangeDelegate.Equals(handler))
             {
               // Only the first matching helper is removed per call. The loop must stop right
               // after, because indices have shifted and count is stale. A handler added twice
@@ -112,9 +112,9 @@ namespace BchartLib {
               {
                 // With no sinks left, the connection point is released and both fields are nulled.
                 // The next add then calls Init again to look it up afresh.
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -134,10 +134,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_CustomMenuDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -154,15 +154,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_CustomMenuDelegate != null && aEventSinkHelper.m_CustomMenuDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_CustomMenuDelegate != null && aEventSinkHelper.m_CustomMenuDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -182,10 +182,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_PlotAreaResizeDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -202,15 +202,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_PlotAreaResizeDelegate != null && aEventSinkHelper.m_PlotAreaResizeDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_PlotAreaResizeDelegate != null && aEventSinkHelper.m_PlotAreaResizeDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -230,10 +230,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_ScaleChangeDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -250,15 +250,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_ScaleChangeDelegate != null && aEventSinkHelper.m_ScaleChangeDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_ScaleChangeDelegate != null && aEventSinkHelper.m_ScaleChangeDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -278,10 +278,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_DlgBoxShowDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -298,15 +298,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_DlgBoxShowDelegate != null && aEventSinkHelper.m_DlgBoxShowDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_DlgBoxShowDelegate != null && aEventSinkHelper.m_DlgBoxShowDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -326,10 +326,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_ZoomDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -346,15 +346,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_ZoomDelegate != null && aEventSinkHelper.m_ZoomDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_ZoomDelegate != null && aEventSinkHelper.m_ZoomDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -374,10 +374,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_ActivateCrvDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -394,15 +394,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_ActivateCrvDelegate != null && aEventSinkHelper.m_ActivateCrvDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_ActivateCrvDelegate != null && aEventSinkHelper.m_ActivateCrvDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -422,10 +422,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_MouseDownDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -442,15 +442,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_MouseDownDelegate != null && aEventSinkHelper.m_MouseDownDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_MouseDownDelegate != null && aEventSinkHelper.m_MouseDownDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -470,10 +470,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_MouseUpDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -490,15 +490,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_MouseUpDelegate != null && aEventSinkHelper.m_MouseUpDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_MouseUpDelegate != null && aEventSinkHelper.m_MouseUpDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -518,10 +518,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_MouseMoveDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -538,15 +538,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_MouseMoveDelegate != null && aEventSinkHelper.m_MouseMoveDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_MouseMoveDelegate != null && aEventSinkHelper.m_MouseMoveDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -566,10 +566,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_MouseDblClkDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -586,15 +586,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_MouseDblClkDelegate != null && aEventSinkHelper.m_MouseDblClkDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_MouseDblClkDelegate != null && aEventSinkHelper.m_MouseDblClkDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -614,10 +614,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_CursorMoveDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -634,15 +634,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_CursorMoveDelegate != null && aEventSinkHelper.m_CursorMoveDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_CursorMoveDelegate != null && aEventSinkHelper.m_CursorMoveDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -662,10 +662,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_KeyDownDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -682,15 +682,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_KeyDownDelegate != null && aEventSinkHelper.m_KeyDownDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_KeyDownDelegate != null && aEventSinkHelper.m_KeyDownDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -710,10 +710,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_KeyPressDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -730,15 +730,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_KeyPressDelegate != null && aEventSinkHelper.m_KeyPressDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_KeyPressDelegate != null && aEventSinkHelper.m_KeyPressDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -758,10 +758,10 @@ namespace BchartLib {
             this.Init();
           _DBchartEvents_SinkHelper sinkHelper = new _DBchartEvents_SinkHelper();
           int pdwCookie = 0;
-          this.m_ConnectionPoint.Advise((object) sinkHelper, out pdwCookie);
+          this.m_ConnectionPoint.Advise(sinkHelper, out pdwCookie);
           sinkHelper.m_dwCookie = pdwCookie;
           sinkHelper.m_KeyUpDelegate = handler;
-          this.m_aEventSinkHelpers.Add((object) sinkHelper);
+          this.m_aEventSinkHelpers.Add(sinkHelper);
         }
       }
 
@@ -778,15 +778,15 @@ namespace BchartLib {
           for (int index = 0; index < count; ++index)
           {
             _DBchartEvents_SinkHelper aEventSinkHelper = (_DBchartEvents_SinkHelper) this.m_aEventSinkHelpers[index];
-            if (aEventSinkHelper.m_KeyUpDelegate != null && aEventSinkHelper.m_KeyUpDelegate.Equals((object) handler))
+            if (aEventSinkHelper.m_KeyUpDelegate != null && aEventSinkHelper.m_KeyUpDelegate.Equals(handler))
             {
               this.m_aEventSinkHelpers.RemoveAt(index);
               this.m_ConnectionPoint.Unadvise(aEventSinkHelper.m_dwCookie);
               if (count <= 1)
               {
-                Marshal.ReleaseComObject((object) this.m_ConnectionPoint);
-                this.m_ConnectionPoint = (IConnectionPoint) null;
-                this.m_aEventSinkHelpers = (ArrayList) null;
+                Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                this.m_ConnectionPoint = null;
+                this.m_aEventSinkHelpers = null;
                 break;
               }
               break;
@@ -808,8 +808,8 @@ namespace BchartLib {
       {
         // Runs this object's Finalize by reflection, with virtual dispatch reaching any override.
         // It then suppresses finalization so the garbage collector does not call it a second time.
-        typeof(object).GetMethod("Finalize", BindingFlags.NonPublic | BindingFlags.Instance).Invoke((object) this, null);
-        GC.SuppressFinalize((object) this);
+        typeof(object).GetMethod("Finalize", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(this, null);
+        GC.SuppressFinalize(this);
       }
     }
 }
