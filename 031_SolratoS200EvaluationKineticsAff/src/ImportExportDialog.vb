@@ -288,7 +288,7 @@ Partial Friend Class ImportExportDialog
      Handles _availableGrid.CellDrawn, _selectedGrid.CellDrawn
 
         Try
-            ' Bug #16536 In grid, there is no highlight when the list loses the focus for the current row.
+            ' In grid, there is no highlight when the list loses the focus for the current row.
 
             Dim grid As GridControl = DirectCast(sender, GridControl)
 

@@ -58,7 +58,6 @@ Public Class KineticsAffinity
         End Get
     End Property
 
-    'VSTS#153 Changes for Kinetics Summary Help
     Public Shared Property KineticsSummaryHelp() As Boolean
         Get
             Return _KineticsSummaryHelp
