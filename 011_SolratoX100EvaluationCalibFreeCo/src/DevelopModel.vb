@@ -357,9 +357,8 @@ Public Class TemplateParameterItem
         ' the six names below; every other name gets Always. Any other text must be a valid
         ' PrmInjection name.
         If String.IsNullOrEmpty(val) OrElse val = "Never" Then
-            ' if no value in XML use "Always" as default (followed the individual and occurrence feature in the past) (ITSWX-4406)
+            ' if no value in XML use "Always" as default (followed the individual and occurrence feature in the past)
             ' it is now changed to "Never"
-            ' changes done to comply with SPR-5917 starts
             ' if no value in xml, use "Never" as default for catridge parameters given in XML
             If section.GetString(_NODE_NAME) = "KS" Or section.GetString(_NODE_NAME) = "MOLWT" _
                 Or section.GetString(_NODE_NAME) = "MONO/DI" Or section.GetString(_NODE_NAME) = "KA" _
@@ -369,7 +368,6 @@ Public Class TemplateParameterItem
             Else
                 _injection = EnumsAndHelp.PrmInjection.Always
             End If
-            ' changes done to comply with SPR-5917 ends
         Else
             _injection = CType(System.Enum.Parse(GetType(EnumsAndHelp.PrmInjection), val), EnumsAndHelp.PrmInjection)
         End If

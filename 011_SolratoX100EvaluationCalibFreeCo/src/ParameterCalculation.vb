@@ -27,7 +27,7 @@ Public NotInheritable Class ParameterCalculation
     'Diffusion calculation temperature base line
     Private Const _DIFF_DEN As Double = 0.6666666666666666
     'Mol weight calculation conversion constant
-    Private Const _MOL_WEIGHT_CONV_CONST As Double = 0.81           'change 1.21 --> 0.81 SPR-6148
+    Private Const _MOL_WEIGHT_CONV_CONST As Double = 0.81           'change 1.21 --> 0.81
 
 #End Region
 

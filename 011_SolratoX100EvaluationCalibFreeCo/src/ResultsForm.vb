@@ -124,10 +124,10 @@ Public Class ResultsForm
         Try
             ' Both size checks are always evaluated. The larger size is used only when the
             ' parent exceeds 1100 in width and 800 in height.
-            If (Me.Parent.Size.Width > 1100 And Me.Parent.Size.Height > 800) Then  'Adding check for window size.(SPR-6219)
+            If (Me.Parent.Size.Width > 1100 And Me.Parent.Size.Height > 800) Then  'Adding check for window size.
                 Me.Size = New System.Drawing.Size(1024, 768)
             Else
-                Me.Size = New System.Drawing.Size(800, 600) 'Changed this from 1024, 768 to 800,600 (SPR-6219).
+                Me.Size = New System.Drawing.Size(800, 600) 'Changed this from 1024, 768 to 800,600.
             End If
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me.MdiParent, ex)

@@ -35,10 +35,9 @@ Public Class SampleSeriesInformation
 
 #Region "Constructors"
 
-    ''Changed for SPR-7963(ITSWX-3480)
     Public Sub New(ByVal fileNumber As Integer, ByVal sampleName As String, ByVal temperature As Integer, _
                    ByVal ligand As String, ByVal curveName As String, _
-                   ByVal molecularWeight As Double, ByVal diffusionConstant As Double, ByVal flowCellNumber As Integer, ByVal flowcellInfo As FlowCellInformation, ByVal dilutionFactor As Double) 'New parameter DilutionFactor added- ITSWX-11474
+                   ByVal molecularWeight As Double, ByVal diffusionConstant As Double, ByVal flowCellNumber As Integer, ByVal flowcellInfo As FlowCellInformation, ByVal dilutionFactor As Double) 'New parameter DilutionFactor added
 
         'Create key
         _fileNumber = fileNumber
@@ -47,13 +46,13 @@ Public Class SampleSeriesInformation
         _temperature = temperature
         _ligand = ligand
         _curveName = curveName
-        _flowCellNumber = flowCellNumber 'User can overide the flow cell number. As part fix for SPR-7031.
+        _flowCellNumber = flowCellNumber 'User can overide the flow cell number.
         _molecularWeight = molecularWeight
         _diffusionConstant = diffusionConstant
         ' Every new series starts included, and its Index stays 0 until it is set.
         _included = True
         _flowCellInformation = flowcellInfo
-        _dilutionFactor = dilutionFactor 'Added for ITSWX-11474
+        _dilutionFactor = dilutionFactor
         ' Numbers are rendered with the current culture, so the same series gives a different
         ' Key under another decimal separator. The parts are joined with no separator.
         _key = curveName & sampleName & ligand & Temp.ToString & molecularWeight.ToString & diffusionConstant.ToString & fileNumber.ToString & dilutionFactor.ToString
@@ -158,7 +157,6 @@ Public Class SampleSeriesInformation
         End Get
     End Property
 
-    'Newly added property ITSWX-11474
     Friend Property DilutionFactor() As Double
         Get
             Return _dilutionFactor

@@ -79,11 +79,11 @@ Public Class SeriesSelectBox
         _sampleSeriesSelectBox.AllowMultiSelect = False
         _sampleSeriesSelectBox.AddColumn("Key", False)
         _sampleSeriesSelectBox.AddColumn(My.Resources.HEADER_COL_FILE, False)
-        _sampleSeriesSelectBox.AddColumn(My.Resources.HEADER_COL_CURVE, False) 'CDBB-1583 Replace GC_STR_SAMPLE_CURVE with HEADER_COL_CURVE. 
+        _sampleSeriesSelectBox.AddColumn(My.Resources.HEADER_COL_CURVE, False)
         _sampleSeriesSelectBox.AddColumn(My.Resources.HEADER_COL_LIGAND, False)
         _sampleSeriesSelectBox.AddColumn(My.Resources.HEADER_COL_SAMPLE, False)
 
-        'CDBB-1188   These units must be added before the columns are hided, otherwise the order will not be correct!!!
+        'These units must be added before the columns are hided, otherwise the order will not be correct!!!
         '"Temp" is short for Temperature, this is more space-saving during layout
         Dim temperatureString As String = My.Resources.HEADER_COL_TEMP + " (" + CalibrationFreeConcSettings.TemperatureUnit + ")"
         _sampleSeriesSelectBox.AddColumn(temperatureString, True)
@@ -96,7 +96,7 @@ Public Class SeriesSelectBox
 
         ' Hide the key only after every column exists; the key stays in each row and is what a
         ' selection returns as its first value.
-        _sampleSeriesSelectBox.HideColumn("Key") 'CDBB-1188
+        _sampleSeriesSelectBox.HideColumn("Key")
 
 
         Dim sampleSeriesInfoList As ArrayList = _calibrationFreeConcInstance.GetSampleSeriesInfoList()
@@ -111,7 +111,7 @@ Public Class SeriesSelectBox
                 Dim aNewRow As New Dictionary(Of String, Object)
                 aNewRow.Add("Key", selectedSampleSeriesInfo.Key)
                 aNewRow.Add(My.Resources.HEADER_COL_FILE, selectedSampleSeriesInfo.FileNumber)
-                aNewRow.Add(My.Resources.HEADER_COL_CURVE, selectedSampleSeriesInfo.Curve)  'CDBB-1583
+                aNewRow.Add(My.Resources.HEADER_COL_CURVE, selectedSampleSeriesInfo.Curve)
                 aNewRow.Add(My.Resources.HEADER_COL_LIGAND, selectedSampleSeriesInfo.Ligand)
                 aNewRow.Add(My.Resources.HEADER_COL_SAMPLE, selectedSampleSeriesInfo.Sample)
                 aNewRow.Add(temperatureString, selectedSampleSeriesInfo.Temp)

@@ -3,7 +3,7 @@
 ''' Class	 : APPDATASTREAM
 ''' 
 ''' -----------------------------------------------------------------------------
-'#85825 -  Moved over from Ambassador when it was decided that AppDataStream enum should
+'Moved over from Ambassador when it was decided that AppDataStream enum should
 'be publicly available; options.
 ''' <summary>
 ''' Enumerates data streams available for a given Application Results.
