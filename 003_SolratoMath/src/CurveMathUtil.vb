@@ -27,7 +27,7 @@ Public Module CurveMathUtil
         Select Case Result
             Case 0
 
-            Case -20
+            Case Bmath2.BME_NOPTS
                 Throw New SolratoMathException(SolratoMathExceptionType.NoPointsLeftInCurve)
 
             Case Else
@@ -84,10 +84,10 @@ Public Module CurveMathUtil
         Select Case result
             Case 0
 
-            Case -14
+            Case Bmath2.BME_FUNCDESCR
                 Throw New SolratoMathException(SolratoMathExceptionType.InvalidExpression)
 
-            Case -12
+            Case Bmath2.BME_FPE
                 Throw New SolratoMathException(SolratoMathExceptionType.FloatingPointException)
 
             Case Else
@@ -134,10 +134,10 @@ Public Module CurveMathUtil
         Select Case result
             Case 0
 
-            Case -14
+            Case Bmath2.BME_FUNCDESCR
                 Throw New SolratoMathException(SolratoMathExceptionType.InvalidExpression)
 
-            Case -12
+            Case Bmath2.BME_FPE
                 Throw New SolratoMathException(SolratoMathExceptionType.FloatingPointException)
 
             Case Else
@@ -229,10 +229,10 @@ Public Module CurveMathUtil
                 Case 0
                     Return result
 
-                Case -14
+                Case Bmath2.BME_FUNCDESCR
                     Throw New SolratoMathException(SolratoMathExceptionType.InvalidExpression)
 
-                Case -12
+                Case Bmath2.BME_FPE
                     Throw New SolratoMathException(SolratoMathExceptionType.FloatingPointException)
 
                 Case Else
@@ -295,7 +295,7 @@ Public Module CurveMathUtil
             End If
             ' Only negative codes count as errors here.
             If r < 0 Then
-                If r = -12 Then
+                If r = Bmath2.BME_FPE Then
                     Throw New SolratoMathException(SolratoMathExceptionType.FloatingPointException)
                 Else
                     Throw New BMath2Exception("mCrvCalculate", r)
@@ -338,7 +338,7 @@ Public Module CurveMathUtil
             Dim r As Int32 = Bmath2.mCrvODECalculateComp(expression, prmDescription, xHandle.NoPoints, xHandle.HandleValue, _
                 yArrayHandle, 0, 0)
             If r < 0 Then
-                If r = -12 Then
+                If r = Bmath2.BME_FPE Then
                     Throw New SolratoMathException(SolratoMathExceptionType.FloatingPointException)
                 Else
                     Throw New BMath2Exception("mCrvODECalculate", r)
@@ -375,7 +375,7 @@ Public Module CurveMathUtil
         Try
             Dim r As Int32 = Bmath2.mCrvRIODECalculate(expression, xHandle.NoPoints, xHandle.HandleValue, yArrayHandle)
             If r < 0 Then
-                If r = -12 Then
+                If r = Bmath2.BME_FPE Then
                     Throw New SolratoMathException(SolratoMathExceptionType.FloatingPointException)
                 Else
                     Throw New BMath2Exception("mCrvRIODECalculate", r)
@@ -407,7 +407,7 @@ Public Module CurveMathUtil
         Try
             Dim r As Int32 = Bmath2.mCrvRIODECalculateComp(expression, xHandle.NoPoints, xHandle.HandleValue, yArrayHandle, noMaxComponents, yCompArrayHandle(0))
             If r < 0 Then
-                If r = -12 Then
+                If r = Bmath2.BME_FPE Then
                     Throw New SolratoMathException(SolratoMathExceptionType.FloatingPointException)
                 Else
                     Throw New BMath2Exception("mCrvRIODECalculate", r)

@@ -32,13 +32,13 @@ Public Module SyntaxCheck
         Select Case r
             Case 0
                 Return True
-            Case -14
+            Case Bmath2.BME_FUNCDESCR
                 errorMessage = "Errors in expression."
                 Return False
-            Case -15
+            Case Bmath2.BME_PRMDESCR
                 errorMessage = "Errors in parameter description."
                 Return False
-            Case -34
+            Case Bmath2.BME_ODEORDER
                 errorMessage = "Too high order of ODE."
                 Return False
             Case Else
@@ -54,17 +54,17 @@ Public Module SyntaxCheck
         Select Case r
             Case 0
                 Return True
-            Case -14
+            Case Bmath2.BME_FUNCDESCR
                 errorMessage = "Errors in expression."
                 Return False
-            Case -15
+            Case Bmath2.BME_PRMDESCR
                 errorMessage = "Errors in parameter description."
                 Return False
-            Case -34
+            Case Bmath2.BME_ODEORDER
                 errorMessage = "Too high order of ODE."
                 Return False
             ' Besides the ODE codes, RIODE checking adds -42 for the restart description.
-            Case -42
+            Case Bmath2.BME_RESTARTDESC
                 errorMessage = "Errors in restart description."
                 Return False
             Case Else

@@ -156,7 +156,7 @@ Namespace Expression
                 Case 0
                     Return True
 
-                Case -12, -43
+                Case Bmath2.BME_FPE, Bmath2.BME_NEWTON_RAPHSON
                     xEst = Double.NaN
                     Return False
 

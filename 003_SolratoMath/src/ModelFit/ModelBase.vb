@@ -99,9 +99,9 @@ Namespace ModelFit
 			retValue = Bmath2.mFitBegin(_type, _expression, parameterDescription, noCurves, _parameters.Count, typeArray(0))
 			If (retValue <> 0) Then
 				Select Case retValue
-					Case -35
+					Case Bmath2.BME_2MANYPRMS
 						Throw New SolratoMathException(SolratoMathExceptionType.TooManyParameters)
-					Case -36
+					Case Bmath2.BME_2MANYCRVS
 						Throw New SolratoMathException(SolratoMathExceptionType.TooManyCurves)
 					Case Else
 						Throw New BMath2Exception("mFitBegin", retValue)
@@ -165,7 +165,7 @@ Namespace ModelFit
 					noInterations = _noIterations
 					_fittingSuccessful = True
 					Return True
-				Case -12
+				Case Bmath2.BME_FPE
 					Throw New SolratoMathException(SolratoMathExceptionType.FloatingPointException)
 				Case Else
 					Throw New BMath2Exception("mFitDoIteration", retValue)
