@@ -16,8 +16,8 @@ Public Module Util
                     OrElse (parameterName.Length = 0)) Then
             errorMessage = "Parameter name missing."
             Return False
-        ElseIf (parameterName.Length > 6) Then
-            errorMessage = "Parameter name too long. Enter a name using 1-<VARIABLE> characters.".Replace("<VARIABLE>", 6.ToString)
+        ElseIf (parameterName.Length > PRM_NAME_MAX_LENGTH) Then
+            errorMessage = "Parameter name too long. Enter a name using 1-<VARIABLE> characters.".Replace("<VARIABLE>", PRM_NAME_MAX_LENGTH.ToString)
             Return False
         ElseIf (Not(Char.IsLetter(parameterName.Chars(0)))) Then
             errorMessage = "The name must begin with a letter."
