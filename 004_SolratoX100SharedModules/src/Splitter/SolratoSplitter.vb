@@ -238,10 +238,10 @@ Namespace Splitter
                     middle = CType(Me.Height / 2 - _image.Height / 2, Integer)
                     ' The thickness comes from the image height plus 3, plus the 2 added in
                     ' DrawHandle: a 10 px image makes the splitter 15 px wide.
-                    DrawHandle(theGraphics, _START_X_VALUE, middle, _image.Height + 3, Me.Height, True)
+                    DrawHandle(theGraphics, _START_X_VALUE, middle, _image.Height + __ADJUSTMENT_WIDTH_FOR_RAISED_SPLITTER, Me.Height, True)
                 Else
                     middle = CType(Me.Width / 2 - _image.Width / 2, Integer)
-                    DrawHandle(theGraphics, middle, _START_X_VALUE, Me.Width, _image.Height + 3, True)
+                    DrawHandle(theGraphics, middle, _START_X_VALUE, Me.Width, _image.Height + __ADJUSTMENT_WIDTH_FOR_RAISED_SPLITTER, True)
                 End If
             Else
                 If IsVertical Then
