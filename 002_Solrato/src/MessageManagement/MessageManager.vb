@@ -805,12 +805,12 @@ Namespace MessageManagement
 				' surfaces before any attribute parsing error.
 				text = Me.ReplaceInMessage(messageNode.FirstChild.Value.Trim(), arguments)
 
-				attribute = CType(messageNode.Attributes(_CAPTION_ATTRIBUTE), XmlAttribute)
+				attribute = messageNode.Attributes(_CAPTION_ATTRIBUTE)
 				If Not attribute Is Nothing Then
-					caption = CType(attribute.Value, String)
+					caption = attribute.Value
 				End If
 
-				attribute = CType(messageNode.Attributes(_ICON_ATTRIBUTE), XmlAttribute)
+				attribute = messageNode.Attributes(_ICON_ATTRIBUTE)
 				If Not (attribute Is Nothing) Then
 					' Enum names match case-insensitively, so "warning" and "Warning" both work.
 					' An unknown name throws ArgumentException. A missing attribute means no icon.
@@ -819,12 +819,12 @@ Namespace MessageManagement
 					icon = MessageBoxIcon.None
 				End If
 
-				attribute = CType(messageNode.Attributes(_HELPREF_ATTRIBUTE), XmlAttribute)
+				attribute = messageNode.Attributes(_HELPREF_ATTRIBUTE)
 				If Not (attribute Is Nothing) Then
-					helpRef = CType(attribute.Value, String)
+					helpRef = attribute.Value
 				End If
 
-				attribute = CType(messageNode.Attributes(_CUSTOM_BUTTONS_ATTRIBUTE), XmlAttribute)
+				attribute = messageNode.Attributes(_CUSTOM_BUTTONS_ATTRIBUTE)
 				If Not attribute Is Nothing Then
 					' custom message
 					Dim customButtons As String
@@ -832,7 +832,7 @@ Namespace MessageManagement
 
 					customButtons = attribute.Value
 
-					attribute = CType(messageNode.Attributes(_DEFAULT_BUTTON_INDEX_ATTRIBUTE), XmlAttribute)
+					attribute = messageNode.Attributes(_DEFAULT_BUTTON_INDEX_ATTRIBUTE)
 					If Not attribute Is Nothing Then
 						' The value is converted as a Visual Basic numeric string, and text that
 						' is not a number throws InvalidCastException. Absent index attributes
@@ -842,14 +842,14 @@ Namespace MessageManagement
 						defaultButtonIndex = 0
 					End If
 
-					attribute = CType(messageNode.Attributes(_CANCEL_BUTTON_INDEX_ATTRIBUTE), XmlAttribute)
+					attribute = messageNode.Attributes(_CANCEL_BUTTON_INDEX_ATTRIBUTE)
 					If Not attribute Is Nothing Then
 						cancelButtonIndex = CType(attribute.Value, Integer)
 					Else
 						cancelButtonIndex = 0
 					End If
 
-					attribute = CType(messageNode.Attributes(_CLOSE_BUTTON_INDEX_ATTRIBUTE), XmlAttribute)
+					attribute = messageNode.Attributes(_CLOSE_BUTTON_INDEX_ATTRIBUTE)
 					If Not attribute Is Nothing Then
 						closeButtonIndex = CType(attribute.Value, Integer)
 					Else
@@ -863,7 +863,7 @@ Namespace MessageManagement
 					Dim buttons As MessageBoxButtons
 					Dim defaultButton As MessageBoxDefaultButton
 
-					attribute = CType(messageNode.Attributes(_BUTTONS_ATTRIBUTE), XmlAttribute)
+					attribute = messageNode.Attributes(_BUTTONS_ATTRIBUTE)
 					If Not attribute Is Nothing Then
 						' This is case-insensitive like the icon. A missing attribute means a
 						' single OK button.
@@ -872,7 +872,7 @@ Namespace MessageManagement
 						buttons = MessageBoxButtons.OK
 					End If
 
-					attribute = CType(messageNode.Attributes(_DEFAULT_BUTTON_ATTRIBUTE), XmlAttribute)
+					attribute = messageNode.Attributes(_DEFAULT_BUTTON_ATTRIBUTE)
 					If Not attribute Is Nothing Then
 						' A missing attribute makes the first button the default.
 						defaultButton = CType(System.Enum.Parse(GetType(MessageBoxDefaultButton), attribute.Value, True), MessageBoxDefaultButton)
