@@ -288,7 +288,7 @@ Public Module CurveMathUtil
             ' With no parameters, prmValues(0) does not exist, so a literal 0.0 is passed in its
             ' place.
             If noParam = 0 Then
-                r = Bmath2.mCrvExprCalculate(expression, prmDescriptionOut, 0, CType(0.0, Double), _
+                r = Bmath2.mCrvExprCalculate(expression, prmDescriptionOut, 0, 0.0, _
                     xHandle.NoPoints, xHandle.HandleValue, yArrayHandle)
             Else
                 r = Bmath2.mCrvExprCalculate(expression, prmDescriptionOut, noParam, prmValues(0), xHandle.NoPoints, xHandle.HandleValue, yArrayHandle)
