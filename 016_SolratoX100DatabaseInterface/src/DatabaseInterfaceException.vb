@@ -36,7 +36,7 @@ Public Class DatabaseInterfaceException : Inherits Solrato.ExceptionManagement.S
         Get
             ' Parsing ignores case. A base type string that is not a member of
             ' DatabaseInterfaceExceptionType makes Enum.Parse throw ArgumentException.
-            Return CType(System.Enum.Parse(GetType(DatabaseInterfaceExceptionType), (CType(MyBase.Type, String)), True), DatabaseInterfaceExceptionType)
+            Return CType(System.Enum.Parse(GetType(DatabaseInterfaceExceptionType), MyBase.Type, True), DatabaseInterfaceExceptionType)
         End Get
     End Property
 #End Region
