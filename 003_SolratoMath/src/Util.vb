@@ -14,19 +14,19 @@ Public Module Util
     Public Function VerifyParameterName(ByVal parameterName As String, ByRef errorMessage As String) As Boolean
         If ((String.IsNullOrEmpty(parameterName)) _
                     OrElse (parameterName.Length = 0)) Then
-            errorMessage = "Parameter name missing."
+            errorMessage = EM_PRM_NAME_MISSING
             Return False
         ElseIf (parameterName.Length > PRM_NAME_MAX_LENGTH) Then
-            errorMessage = "Parameter name too long. Enter a name using 1-<VARIABLE> characters.".Replace("<VARIABLE>", PRM_NAME_MAX_LENGTH.ToString)
+            errorMessage = EM_PRM_NAME_TOO_LONG.Replace(EM_VARIABLE, PRM_NAME_MAX_LENGTH.ToString)
             Return False
         ElseIf (Not(Char.IsLetter(parameterName.Chars(0)))) Then
-            errorMessage = "The name must begin with a letter."
+            errorMessage = EM_PRM_NAME_MUST_BEGIN_WITH_A_LETTER
             Return False
         Else
             Dim c As Char
             For Each c In parameterName.ToCharArray
                 If (Not (Char.IsLetterOrDigit(c) Or (c = "_"c))) Then
-                    errorMessage = "The name must not contain the character '<VARIABLE>'.".Replace("<VARIABLE>", c)
+                    errorMessage = EM_PRM_NAME_MUST_NOT_CONTAIN.Replace(EM_VARIABLE, c)
                     Return False
                 End If
             Next c
