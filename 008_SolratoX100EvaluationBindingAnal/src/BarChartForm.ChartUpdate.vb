@@ -369,15 +369,15 @@ Partial Class BarChartForm
             For Each currentBar In _barChartInstance.BarItemsCol(groupFileCycle)
                 _resultGrid.RowCount = rowCount
 
-                _resultGrid(rowCount, 1).CellValue = currentBar.File
-                _resultGrid(rowCount, 2).CellValue = currentBar.Cycle
-                _resultGrid(rowCount, 3).CellValue = currentBar.Curve
-                _resultGrid(rowCount, 4).CellValue = _barChartInstance.GetCyclePurposeDisplayName(currentBar.Purpose)
-                _resultGrid(rowCount, 5).CellValue = currentBar.SampleName
+                _resultGrid(rowCount, _RESULT_FILE_COL).CellValue = currentBar.File
+                _resultGrid(rowCount, _RESULT_CYCLE_COL).CellValue = currentBar.Cycle
+                _resultGrid(rowCount, _RESULT_CURVE_COL).CellValue = currentBar.Curve
+                _resultGrid(rowCount, _RESULT_CYCLE_PURPOSE_COL).CellValue = _barChartInstance.GetCyclePurposeDisplayName(currentBar.Purpose)
+                _resultGrid(rowCount, _RESULT_SAMPLE_COL).CellValue = currentBar.SampleName
                 ' The concentration is written only if it parses as an invariant-culture
                 ' number; otherwise the cell is not set.
                 If Double.TryParse(currentBar.Concentration, NumberStyles.Float, NumberFormatInfo.InvariantInfo, concentration) Then
-                    _resultGrid(rowCount, 6).CellValue = concentration
+                    _resultGrid(rowCount, _RESULT_CONC_COL).CellValue = concentration
                 End If
 
                 ' titration columns (concentrations)
@@ -414,8 +414,8 @@ Partial Class BarChartForm
             End If
 
             _barChartInstance.Settings.ResponseType = CStr(_responseTypeComboBox.SelectedItem)
-            _barChartInstance.Settings.SelectedCurves = GetSelection(_curveGrid, 2)
-            _barChartInstance.Settings.SelectedReportPoints = GetSelection(_reportPointGrid, 2)
+            _barChartInstance.Settings.SelectedCurves = GetSelection(_curveGrid, _CURVE_COL)
+            _barChartInstance.Settings.SelectedReportPoints = GetSelection(_reportPointGrid, _REPORT_POINT_COL)
             _barChartInstance.Settings.SelectedCycles = GetSelectedCycles(_cycleGrid)
             ' From now on, every update clears the selection lists before reading them again.
             _barChartInstance.Settings.OpenedFromMethod = False
@@ -652,9 +652,9 @@ Partial Class BarChartForm
             _cycleGrid.BeginUpdate()
             ' Header clicks on columns after the colour column sort the cycle grid. The
             ' selection is reapplied because sorting moves rows.
-            If e.RowIndex = 0 AndAlso e.ColIndex > 1 Then
+            If e.RowIndex = 0 AndAlso e.ColIndex > _COLOR_COL Then
                 _cyclegridWrapper.MultiColumnSort(False, e.ColIndex, ListSortDirection.Ascending)
-                SetSelection(_cycleGrid, _barChartInstance.Settings.SelectedCycles, 2, 3)
+                SetSelection(_cycleGrid, _barChartInstance.Settings.SelectedCycles, _FILE_COL, _CYCLE_COL)
 
             End If
         Catch ex As Exception
@@ -680,7 +680,7 @@ Partial Class BarChartForm
 
             ' In column 1 of data rows, draws a colour swatch taken from the cell Tag. A Tag
             ' that is not a Color falls back to the window colour.
-            If e.ColIndex <> 1 OrElse e.RowIndex = 0 Then
+            If e.ColIndex <> _COLOR_COL OrElse e.RowIndex = 0 Then
                 Return ' color not shown
             End If
             Dim fillColor As Color = Drawing.SystemColors.Window
@@ -715,7 +715,7 @@ Partial Class BarChartForm
         Try
 
             ' Same swatch drawing as _curveGrid_DrawCell.
-            If e.ColIndex <> 1 OrElse e.RowIndex = 0 Then
+            If e.ColIndex <> _COLOR_COL OrElse e.RowIndex = 0 Then
                 Return ' color not shown
             End If
             Dim fillColor As Color = Drawing.SystemColors.Window
@@ -747,7 +747,7 @@ Partial Class BarChartForm
         Try
 
             ' Same swatch drawing as _curveGrid_DrawCell.
-            If e.ColIndex <> 1 OrElse e.RowIndex = 0 Then
+            If e.ColIndex <> _COLOR_COL OrElse e.RowIndex = 0 Then
                 Return ' color not shown
             End If
             Dim fillColor As Color = Drawing.SystemColors.Window

@@ -136,12 +136,12 @@ Partial Friend Class BarChartForm
         ' end of the method.
         _curveGrid.IgnoreReadOnly = True
         _curveWrapper.AddColToGridModel()
-        _curveGrid(0, 1).CellValue = "Color"
-        _curveGrid.ColStyles(1).BaseStyle = "Static"
+        _curveGrid(0, _COLOR_COL).CellValue = "Color"
+        _curveGrid.ColStyles(_COLOR_COL).BaseStyle = "Static"
 
         _curveWrapper.AddColToGridModel()
-        _curveGrid.ColStyles(2).HorizontalAlignment = GridHorizontalAlignment.Right
-        _curveGrid(0, 2).CellValue = "Curve"
+        _curveGrid.ColStyles(_CURVE_COL).HorizontalAlignment = GridHorizontalAlignment.Right
+        _curveGrid(0, _CURVE_COL).CellValue = "Curve"
 
         _curveGrid.IgnoreReadOnly = False
     End Sub
@@ -151,13 +151,13 @@ Partial Friend Class BarChartForm
         InitializeGrid(_reportPointGrid, _reportPointWrapper)
         _reportPointGrid.IgnoreReadOnly = True
         _reportPointWrapper.AddColToGridModel()
-        _reportPointGrid(0, 1).CellValue = "Color"
-        _reportPointGrid.ColStyles(1).BaseStyle = "Static"
+        _reportPointGrid(0, _COLOR_COL).CellValue = "Color"
+        _reportPointGrid.ColStyles(_COLOR_COL).BaseStyle = "Static"
 
         _reportPointWrapper.AddColToGridModel()
-        _reportPointGrid.ColStyles(2).HorizontalAlignment = GridHorizontalAlignment.Right
+        _reportPointGrid.ColStyles(_REPORT_POINT_COL).HorizontalAlignment = GridHorizontalAlignment.Right
 
-        _reportPointGrid(0, 2).CellValue = _REPORT_POINT
+        _reportPointGrid(0, _REPORT_POINT_COL).CellValue = _REPORT_POINT
 
         _reportPointGrid.IgnoreReadOnly = False
     End Sub
@@ -167,24 +167,24 @@ Partial Friend Class BarChartForm
         InitializeGrid(_cycleGrid, _cyclegridWrapper)
         _cycleGrid.IgnoreReadOnly = True
         _cyclegridWrapper.AddColToGridModel()
-        _cycleGrid(0, 1).CellValue = "Color"
-        _cycleGrid.ColStyles(1).BaseStyle = "Static"
+        _cycleGrid(0, _COLOR_COL).CellValue = "Color"
+        _cycleGrid.ColStyles(_COLOR_COL).BaseStyle = "Static"
 
         _cyclegridWrapper.AddColToGridModel()
-        _cycleGrid(0, 2).CellValue = "File"
-        _cycleGrid.ColStyles(2).HorizontalAlignment = GridHorizontalAlignment.Right
+        _cycleGrid(0, _FILE_COL).CellValue = "File"
+        _cycleGrid.ColStyles(_FILE_COL).HorizontalAlignment = GridHorizontalAlignment.Right
 
         _cyclegridWrapper.AddColToGridModel()
-        _cycleGrid(0, 3).CellValue = "Cycle #"
-        _cycleGrid.ColStyles(3).HorizontalAlignment = GridHorizontalAlignment.Right
+        _cycleGrid(0, _CYCLE_COL).CellValue = "Cycle #"
+        _cycleGrid.ColStyles(_CYCLE_COL).HorizontalAlignment = GridHorizontalAlignment.Right
 
         _cyclegridWrapper.AddColToGridModel()
-        _cycleGrid(0, 4).CellValue = "Cycle Purpose"
-        _cycleGrid.ColStyles(4).HorizontalAlignment = GridHorizontalAlignment.Right
+        _cycleGrid(0, _CYCLE_PURPOSE_COL).CellValue = "Cycle Purpose"
+        _cycleGrid.ColStyles(_CYCLE_PURPOSE_COL).HorizontalAlignment = GridHorizontalAlignment.Right
 
         _cyclegridWrapper.AddColToGridModel()
-        _cycleGrid(0, 5).CellValue = "Sample Name"
-        _cycleGrid.ColStyles(5).HorizontalAlignment = GridHorizontalAlignment.Right
+        _cycleGrid(0, _SAMPLE_COL).CellValue = "Sample Name"
+        _cycleGrid.ColStyles(_SAMPLE_COL).HorizontalAlignment = GridHorizontalAlignment.Right
 
         Dim listOfCurveNames As New List(Of String)
 
@@ -206,9 +206,9 @@ Partial Friend Class BarChartForm
 
         If _barChartInstance.Settings.Variables.GetDisplayNames().Contains("Conc") Then
             _cyclegridWrapper.AddColToGridModel()
-            _cycleGrid(0, 6).CellValue = "Conc" + vbLf + _barChartInstance.Settings.ConcentrationUnit
-            _cycleGrid.ColStyles(6).HorizontalAlignment = GridHorizontalAlignment.Left
-            _cycleGrid.ColWidths(6) = 70
+            _cycleGrid(0, _CONC_COL).CellValue = "Conc" + vbLf + _barChartInstance.Settings.ConcentrationUnit
+            _cycleGrid.ColStyles(_CONC_COL).HorizontalAlignment = GridHorizontalAlignment.Left
+            _cycleGrid.ColWidths(_CONC_COL) = 70
 
             ' The flag is only ever set to True here; it is never reset when Conc is absent.
             _barChartInstance.Settings.HasConcColumn = True

@@ -34,25 +34,25 @@ Partial Friend Class BarChartForm
 
         ' Each column has to be added before its header cell and column style can be set.
         Me._resultGridWrapper.AddColToGridModel()
-        Me._resultGrid(0, 1).CellValue = "File"
-        Me._resultGrid.ColStyles(1).HorizontalAlignment = GridHorizontalAlignment.Center
+        Me._resultGrid(0, _RESULT_FILE_COL).CellValue = "File"
+        Me._resultGrid.ColStyles(_RESULT_FILE_COL).HorizontalAlignment = GridHorizontalAlignment.Center
 
 
         Me._resultGridWrapper.AddColToGridModel()
-        Me._resultGrid(0, 2).CellValue = "Cycle #"
-        Me._resultGrid.ColStyles(2).HorizontalAlignment = GridHorizontalAlignment.Center
+        Me._resultGrid(0, _RESULT_CYCLE_COL).CellValue = "Cycle #"
+        Me._resultGrid.ColStyles(_RESULT_CYCLE_COL).HorizontalAlignment = GridHorizontalAlignment.Center
 
         Me._resultGridWrapper.AddColToGridModel()
-        Me._resultGrid(0, 3).CellValue = "Curve"
-        Me._resultGrid.ColStyles(3).HorizontalAlignment = GridHorizontalAlignment.Center
+        Me._resultGrid(0, _RESULT_CURVE_COL).CellValue = "Curve"
+        Me._resultGrid.ColStyles(_RESULT_CURVE_COL).HorizontalAlignment = GridHorizontalAlignment.Center
 
         Me._resultGridWrapper.AddColToGridModel()
-        Me._resultGrid(0, 4).CellValue = "Cycle Purpose"
-        Me._resultGrid.ColStyles(4).HorizontalAlignment = GridHorizontalAlignment.Center
+        Me._resultGrid(0, _RESULT_CYCLE_PURPOSE_COL).CellValue = "Cycle Purpose"
+        Me._resultGrid.ColStyles(_RESULT_CYCLE_PURPOSE_COL).HorizontalAlignment = GridHorizontalAlignment.Center
 
         Me._resultGridWrapper.AddColToGridModel()
-        Me._resultGrid(0, 5).CellValue = "Sample Name"
-        Me._resultGrid.ColStyles(5).HorizontalAlignment = GridHorizontalAlignment.Center
+        Me._resultGrid(0, _RESULT_SAMPLE_COL).CellValue = "Sample Name"
+        Me._resultGrid.ColStyles(_RESULT_SAMPLE_COL).HorizontalAlignment = GridHorizontalAlignment.Center
 
         Dim n As Integer
 
@@ -60,13 +60,13 @@ Partial Friend Class BarChartForm
         If Me._barChartInstance.Settings.Variables.GetDisplayNames().Contains("Conc") Then
             Me._resultGridWrapper.AddColToGridModel()
             ' The unit goes on a second header line; row 0 is resized to fit it further down.
-            Me._resultGrid(0, 6).CellValue = "Conc" & Constants.vbLf & Me._barChartInstance.Settings.ConcentrationUnit
-            Me._resultGrid.ColStyles(6).HorizontalAlignment = GridHorizontalAlignment.Left
-            Me._resultGrid.ColWidths(6) = 70
+            Me._resultGrid(0, _RESULT_CONC_COL).CellValue = "Conc" & Constants.vbLf & Me._barChartInstance.Settings.ConcentrationUnit
+            Me._resultGrid.ColStyles(_RESULT_CONC_COL).HorizontalAlignment = GridHorizontalAlignment.Left
+            Me._resultGrid.ColWidths(_RESULT_CONC_COL) = 70
             ' Columns 1 to 5 are fixed. With Conc and titration columns A and B the map is
             ' Conc=6, A=7, B=8, report point=9, response=10. Without Conc, every later column
             ' moves one to the left.
-            Me._resultMappingTable.Add("Conc", 6)
+            Me._resultMappingTable.Add("Conc", _RESULT_CONC_COL)
             n = 7
         Else
             n = 6
@@ -103,10 +103,10 @@ Partial Friend Class BarChartForm
         If Me._dataReader.NumberOfResultFiles < 2 Then
             ' With a single result file, the file column is hidden both by width 0 and by
             ' HideColumn.
-            Me._resultGrid.ColWidths(1) = 0
-            Me.HideColumn(Me._resultGridWrapper, 1)
+            Me._resultGrid.ColWidths(_RESULT_FILE_COL) = 0
+            Me.HideColumn(Me._resultGridWrapper, _RESULT_FILE_COL)
         Else
-            Me._resultGrid.ColWidths(1) = 50
+            Me._resultGrid.ColWidths(_RESULT_FILE_COL) = 50
         End If
 
         ' Row 0 grows to fit the two-line concentration headers.
@@ -365,15 +365,15 @@ Partial Friend Class BarChartForm
 
         Me._curveGrid.RowCount = AllcurveNameList.Count
         ' Column 1 keeps only the colour, in its Tag; column 2 holds the curve name.
-        Me._curveGrid.ColStyles(2).HorizontalAlignment = GridHorizontalAlignment.Left
+        Me._curveGrid.ColStyles(_CURVE_COL).HorizontalAlignment = GridHorizontalAlignment.Left
         defaultSelectRow = 1
 
         For Each CurveName In AllcurveNameList
-            Me._curveGrid(defaultSelectRow, 2).CellValue = CurveName
+            Me._curveGrid(defaultSelectRow, _CURVE_COL).CellValue = CurveName
 
             colorValue = Me.GetNextColor()
 
-            Me._curveGrid(defaultSelectRow, 1).Tag = colorValue
+            Me._curveGrid(defaultSelectRow, _COLOR_COL).Tag = colorValue
 
             ' Dictionary.Add throws if a curve name comes twice. The dictionary is cleared
             ' above so that a refill does not collide with old entries.
@@ -388,13 +388,13 @@ Partial Friend Class BarChartForm
 
         Try
             If Me._barChartInstance.Settings.SelectedCurves.Count > 0 Then
-                SetSelection(Me._curveGrid, Me._barChartInstance.Settings.SelectedCurves, 2, 0)
+                SetSelection(Me._curveGrid, Me._barChartInstance.Settings.SelectedCurves, _CURVE_COL, 0)
             Else
-                SetSelection(Me._curveGrid, defaultList, 2, 0)
+                SetSelection(Me._curveGrid, defaultList, _CURVE_COL, 0)
             End If
         Catch ex As Exception
             ' fall back to the default selection
-            SetSelection(Me._curveGrid, defaultList, 2, 0)
+            SetSelection(Me._curveGrid, defaultList, _CURVE_COL, 0)
         End Try
         
         Me._curveGrid.EndUpdate()
@@ -430,7 +430,7 @@ Partial Friend Class BarChartForm
             dataSelection.AddFileNumber(i)
         Next
 
-        Me.GetSelection(Me._curveGrid, 2)
+        Me.GetSelection(Me._curveGrid, _CURVE_COL)
 
         Me._barChartInstance.Settings.FileAndCycleAndColorDict.Clear()
         Me._barChartInstance.Settings.FileAndColorDict.Clear()
@@ -453,8 +453,8 @@ Partial Friend Class BarChartForm
 
             Dim curve As CurveItem = cycleItem.Curves.AnyCurve
 
-            Me._cycleGrid(selectionNumber, 2).CellValue() = cycleItem.FileNumber
-            Me._cycleGrid(selectionNumber, 3).CellValue() = cycleItem.CycleNumber
+            Me._cycleGrid(selectionNumber, _FILE_COL).CellValue() = cycleItem.FileNumber
+            Me._cycleGrid(selectionNumber, _CYCLE_COL).CellValue() = cycleItem.CycleNumber
 
             ' Selection keys have the form "FileNumber-CycleNumber", e.g. "2-3", as GetSelectedCycles builds them. On update,
             ' saved cycles matching none of these keys are dropped. With no saved selection,
@@ -468,11 +468,11 @@ Partial Friend Class BarChartForm
 
             If Not String.IsNullOrEmpty(assayStepPurpose) Then
 
-                Me._cycleGrid(selectionNumber, 4).CellValue = _
+                Me._cycleGrid(selectionNumber, _CYCLE_PURPOSE_COL).CellValue = _
                     Me._barChartInstance.GetCyclePurposeDisplayName(assayStepPurpose)
 
             Else
-                Me._cycleGrid(selectionNumber, 4).CellValue = ""
+                Me._cycleGrid(selectionNumber, _CYCLE_PURPOSE_COL).CellValue = ""
                 ' A cycle without a purpose shows an empty cell, but all such cycles share one
                 ' colour under the _UNKOWN_CYCLE_PURPOSE key.
                 assayStepPurpose = _UNKOWN_CYCLE_PURPOSE
@@ -482,10 +482,10 @@ Partial Friend Class BarChartForm
             cycle = curve.GetKeyword(KeywordType.CYCLE_NAME, curve.FirstSampleInjectionName)
 
             If Not cycle Is Nothing AndAlso Not cycle.Value = "" Then
-                Me._cycleGrid(selectionNumber, 5).CellValue = cycle.Value
+                Me._cycleGrid(selectionNumber, _SAMPLE_COL).CellValue = cycle.Value
                 comparision_string = cycle.Value
             Else
-                Me._cycleGrid(selectionNumber, 5).CellValue = ""
+                Me._cycleGrid(selectionNumber, _SAMPLE_COL).CellValue = ""
                 ' Missing or empty sample names leave the cell empty and share one colour
                 ' under _UNKOWN_SAMPLE_NAME.
                 comparision_string = _UNKOWN_SAMPLE_NAME
@@ -501,7 +501,7 @@ Partial Friend Class BarChartForm
                 ' Parsing uses the invariant culture, so "1.5" parses on any system locale and
                 ' "1,5" does not. An unparsed value leaves the cell empty.
                 If Double.TryParse(cycle.Value, NumberStyles.Float, NumberFormatInfo.InvariantInfo, concentration) Then
-                    Me._cycleGrid(selectionNumber, 6).CellValue = concentration
+                    Me._cycleGrid(selectionNumber, _CONC_COL).CellValue = concentration
 
                     modus_string = cycle.Value
                 End If
@@ -533,7 +533,7 @@ Partial Friend Class BarChartForm
             End If
             ' store the values that should become collect data on graph later into cycle column 
 
-            Me._cycleGrid(selectionNumber, 3).Tag = _
+            Me._cycleGrid(selectionNumber, _TAG_COLUMN).Tag = _
                 CStr(cycleItem.FileNumber) & "-" & cycleItem.Name & ":" & curve.Name
 
             'color grid with same color as bar char cycle id
@@ -548,7 +548,7 @@ Partial Friend Class BarChartForm
                     Me._barChartInstance.Settings.FileAndColorDict.Add(comparision_string, colorValue)
                 End If
 
-                Me._cycleGrid(selectionNumber, 1).Tag = colorValue
+                Me._cycleGrid(selectionNumber, _COLOR_COL).Tag = colorValue
 
             ElseIf (Me._barChartInstance.Settings.ColorBy = ColorBy.FileAndCycle) Then
 
@@ -560,7 +560,7 @@ Partial Friend Class BarChartForm
                     Me._barChartInstance.Settings.FileAndCycleAndColorDict.Add(comparision_string & "-" & cycleItem.Name, colorValue)
                 End If
 
-                Me._cycleGrid(selectionNumber, 1).Tag = colorValue
+                Me._cycleGrid(selectionNumber, _COLOR_COL).Tag = colorValue
 
             ElseIf (Me._barChartInstance.Settings.ColorBy = ColorBy.Cycle) Then
 
@@ -571,7 +571,7 @@ Partial Friend Class BarChartForm
                     Me._barChartInstance.Settings.CycleAndColorDict.Add(cycleItem.Name, colorValue)
                 End If
 
-                Me._cycleGrid(selectionNumber, 1).Tag = colorValue
+                Me._cycleGrid(selectionNumber, _COLOR_COL).Tag = colorValue
 
             ElseIf (Me._barChartInstance.Settings.ColorBy = ColorBy.SampleName) Then
 
@@ -585,7 +585,7 @@ Partial Friend Class BarChartForm
                     colorValue = Me.GetNextColor()
                     Me._barChartInstance.Settings.SampleNameAndColorDict.Add(comparision_string, colorValue)
                 End If
-                Me._cycleGrid(selectionNumber, 1).Tag = colorValue
+                Me._cycleGrid(selectionNumber, _COLOR_COL).Tag = colorValue
 
             ElseIf Me._barChartInstance.Settings.ColorBy = ColorBy.Conc Then
 
@@ -595,7 +595,7 @@ Partial Friend Class BarChartForm
                     colorValue = Me.GetNextColor()
                     Me._barChartInstance.Settings.ConcAndColorDict.Add(modus_string, colorValue)
                 End If
-                Me._cycleGrid(selectionNumber, 1).Tag = colorValue
+                Me._cycleGrid(selectionNumber, _COLOR_COL).Tag = colorValue
 
             ElseIf Me._barChartInstance.Settings.ColorBy = ColorBy.AssayStepPurpose Then
                 ' do the same thing as conc. 
@@ -606,7 +606,7 @@ Partial Friend Class BarChartForm
                     colorValue = Me.GetNextColor()
                     Me._barChartInstance.Settings.AssayStepPurposeAndColorDict.Add(assayStepPurpose, colorValue)
                 End If
-                Me._cycleGrid(selectionNumber, 1).Tag = colorValue
+                Me._cycleGrid(selectionNumber, _COLOR_COL).Tag = colorValue
 
             End If
 
@@ -642,15 +642,15 @@ Partial Friend Class BarChartForm
         ' final row order.
         Try
             If Me._barChartInstance.Settings.SelectedCycles.Count > 0 Then
-                SetSelection(Me._cycleGrid, Me._barChartInstance.Settings.SelectedCycles, 2, 3)
+                SetSelection(Me._cycleGrid, Me._barChartInstance.Settings.SelectedCycles, _FILE_COL, _CYCLE_COL)
             Else
-                SetSelection(Me._cycleGrid, defaultSelectedCurvesFromEvalChart, 2, 3)
+                SetSelection(Me._cycleGrid, defaultSelectedCurvesFromEvalChart, _FILE_COL, _CYCLE_COL)
             End If
         Catch ex As Exception
 
 
             ' If restoring the saved selection throws, every cycle is selected.
-            SetSelection(Me._cycleGrid, defaultSelectedCurvesFromEvalChart, 2, 3)
+            SetSelection(Me._cycleGrid, defaultSelectedCurvesFromEvalChart, _FILE_COL, _CYCLE_COL)
 
         End Try
 
@@ -685,16 +685,16 @@ Partial Friend Class BarChartForm
         Me._colorIndexCounter = 0
 
         Me._reportPointGrid.RowCount = Me._barChartInstance.ListOfReportPointNames().Count
-        Me._reportPointGrid.ColStyles(2).HorizontalAlignment = GridHorizontalAlignment.Left
+        Me._reportPointGrid.ColStyles(_REPORT_POINT_COL).HorizontalAlignment = GridHorizontalAlignment.Left
         selectionNumber = 1
         Me._barChartInstance.ReportPointNames.Sort()
         For Each name In Me._barChartInstance.ListOfReportPointNames()
 
 
-            Me._reportPointGrid(selectionNumber, 2).CellValue = name
+            Me._reportPointGrid(selectionNumber, _REPORT_POINT_COL).CellValue = name
 
             colorValue = Me.GetNextColor()
-            Me._reportPointGrid(selectionNumber, 1).Tag = colorValue
+            Me._reportPointGrid(selectionNumber, _COLOR_COL).Tag = colorValue
             ' The same duplicate rule applies to report point names.
             Me._barChartInstance.Settings.ReportPointAndColorDict.Add(name, colorValue)
 
@@ -736,15 +736,15 @@ Partial Friend Class BarChartForm
 
         Try
             If Me._barChartInstance.Settings.SelectedReportPoints.Count > 0 Then
-                SetSelection(Me._reportPointGrid, Me._barChartInstance.Settings.SelectedReportPoints, 2, 0)
+                SetSelection(Me._reportPointGrid, Me._barChartInstance.Settings.SelectedReportPoints, _REPORT_POINT_COL, 0)
             Else
-                SetSelection(Me._reportPointGrid, defaultSelectReportPointList, 2, 0)
+                SetSelection(Me._reportPointGrid, defaultSelectReportPointList, _REPORT_POINT_COL, 0)
             End If
         Catch ex As Exception
 
             ' On failure this selects every report point, not the single default used in the
             ' Else branch.
-            SetSelection(Me._reportPointGrid, defaultSelectReportPoint, 2, 0)
+            SetSelection(Me._reportPointGrid, defaultSelectReportPoint, _REPORT_POINT_COL, 0)
 
         End Try
 

@@ -76,15 +76,15 @@ Partial Friend Class BarChartForm
         End If
 
         If _barChartInstance.Settings.ColorBy = ColorBy.Curve Then
-            ShowColumn(_curveWrapper, 1)
+            ShowColumn(_curveWrapper, _COLOR_COL)
         Else
-            HideColumn(_curveWrapper, 1)
+            HideColumn(_curveWrapper, _COLOR_COL)
         End If
 
         ' The colour column is 40 wide. The name column takes the rest, less the scroll bar when
         ' one is shown. For example, 300 - 17 - 40 = 243.
-        _curveGrid.ColWidths(1) = 40
-        _curveGrid.ColWidths(2) = _curveGrid.Width - scrollBarWidth - _curveGrid.ColWidths(1)
+        _curveGrid.ColWidths(_COLOR_COL) = 40
+        _curveGrid.ColWidths(_CURVE_COL) = _curveGrid.Width - scrollBarWidth - _curveGrid.ColWidths(_COLOR_COL)
 
     End Sub
 
@@ -97,13 +97,13 @@ Partial Friend Class BarChartForm
         End If
 
         If _barChartInstance.Settings.ColorBy = ColorBy.ReportPoint Then
-            ShowColumn(_reportPointWrapper, 1)
+            ShowColumn(_reportPointWrapper, _COLOR_COL)
         Else
-            HideColumn(_reportPointWrapper, 1)
+            HideColumn(_reportPointWrapper, _COLOR_COL)
         End If
 
-        _reportPointGrid.ColWidths(1) = 40
-        _reportPointGrid.ColWidths(2) = _reportPointGrid.Width - scrollBarWidth - _reportPointGrid.ColWidths(1)
+        _reportPointGrid.ColWidths(_COLOR_COL) = 40
+        _reportPointGrid.ColWidths(_REPORT_POINT_COL) = _reportPointGrid.Width - scrollBarWidth - _reportPointGrid.ColWidths(_COLOR_COL)
     End Sub
 
     Private Sub ResizeCycleGrid()
@@ -117,10 +117,10 @@ Partial Friend Class BarChartForm
         ' With fewer than two result files, the file column (2) gets width 0 so that it adds
         ' nothing to the space sum below.
         If _dataReader.NumberOfResultFiles < 2 Then
-            _cycleGrid.ColWidths(2) = 0
-            HideColumn(_cyclegridWrapper, 2)
+            _cycleGrid.ColWidths(_FILE_COL) = 0
+            HideColumn(_cyclegridWrapper, _FILE_COL)
         Else
-            _cycleGrid.ColWidths(2) = 30
+            _cycleGrid.ColWidths(_FILE_COL) = 30
         End If
 
         ' These are the colour modes whose colours come from the cycle table, so only these show
@@ -131,24 +131,24 @@ Partial Friend Class BarChartForm
             Or _barChartInstance.Settings.ColorBy = ColorBy.SampleName _
             Or _barChartInstance.Settings.ColorBy = ColorBy.Conc _
             Or _barChartInstance.Settings.ColorBy = ColorBy.AssayStepPurpose Then
-            ShowColumn(_cyclegridWrapper, 1)
+            ShowColumn(_cyclegridWrapper, _COLOR_COL)
         Else
-            HideColumn(_cyclegridWrapper, 1)
+            HideColumn(_cyclegridWrapper, _COLOR_COL)
         End If
 
-        _cycleGrid.ColWidths(3) = 50
-        _cycleGrid.ColWidths(4) = 90
-        _cycleGrid.ColWidths(1) = 40
+        _cycleGrid.ColWidths(_CYCLE_COL) = 50
+        _cycleGrid.ColWidths(_CYCLE_PURPOSE_COL) = 90
+        _cycleGrid.ColWidths(_COLOR_COL) = 40
 
         ' The fixed columns are subtracted before the concentration columns are counted. What
         ' remains is the space left for the name column (5) and the concentration columns. For
         ' example, a width of 600 with no vertical scroll bar and several files gives 600 - 50 -
         ' 90 - 30 - 40 = 390.
         Dim stubcolAndVScrollWidth As Integer = _cycleGrid.Width - scrollBarWidth - _
-            _cycleGrid.ColWidths(3) - _
-            _cycleGrid.ColWidths(4) - _
-            _cycleGrid.ColWidths(2) - _
-            _cycleGrid.ColWidths(1)
+            _cycleGrid.ColWidths(_CYCLE_COL) - _
+            _cycleGrid.ColWidths(_CYCLE_PURPOSE_COL) - _
+            _cycleGrid.ColWidths(_FILE_COL) - _
+            _cycleGrid.ColWidths(_COLOR_COL)
 
         _cycleGrid.BeginUpdate()
 
@@ -157,7 +157,7 @@ Partial Friend Class BarChartForm
         ' When the settings report a concentration column, it sits at index 6 and counts toward
         ' the total. The per-concentration columns then start at 7 instead of 6.
         If _barChartInstance.Settings.HasConcColumn Then
-            concCellTotWidth = _cycleGrid.ColWidths(6)
+            concCellTotWidth = _cycleGrid.ColWidths(_CONC_COL)
             firstConcColIndex = 7
         Else
             firstConcColIndex = 6
@@ -175,15 +175,15 @@ Partial Friend Class BarChartForm
 
         ' This must run before the comparison below, because that comparison reads column 5's
         ' content width. Only column 5 is refit; the range covers rows 0 to RowCount.
-        _cyclegridWrapper.ResizeColumnsToFitContents(0, 5, _
-            _cycleGrid.RowCount, 5, True, True)
+        _cyclegridWrapper.ResizeColumnsToFitContents(0, _SAMPLE_COL, _
+            _cycleGrid.RowCount, _SAMPLE_COL, True, True)
 
 
         ' make the name column fill the available area
-        If (stubcolAndVScrollWidth - concCellTotWidth) < _cycleGrid.ColWidths(5) Then
+        If (stubcolAndVScrollWidth - concCellTotWidth) < _cycleGrid.ColWidths(_SAMPLE_COL) Then
             _cycleGrid.HScrollBehavior = Syncfusion.Windows.Forms.Grid.GridScrollbarMode.Enabled
         Else
-            _cycleGrid.ColWidths(5) = stubcolAndVScrollWidth - concCellTotWidth
+            _cycleGrid.ColWidths(_SAMPLE_COL) = stubcolAndVScrollWidth - concCellTotWidth
             _cycleGrid.HScrollBehavior = Syncfusion.Windows.Forms.Grid.GridScrollbarMode.Disabled
         End If
 

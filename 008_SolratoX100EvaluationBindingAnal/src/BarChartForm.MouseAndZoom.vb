@@ -58,7 +58,7 @@ Partial Friend Class BarChartForm
                 For i As Integer = 0 To selectedRanges.Count - 1
                     Dim gr As GridRangeInfo = selectedRanges.Item(i)
                     For j As Integer = gr.Top To gr.Bottom
-                        _selectedRowsTag.Add(_cycleGrid.Item(j, 3).Tag)
+                        _selectedRowsTag.Add(_cycleGrid.Item(j, _TAG_COLUMN).Tag)
                     Next
                 Next
 
@@ -131,7 +131,7 @@ Partial Friend Class BarChartForm
 
         For Each id In selectedItems
             For i As Integer = 1 To _resultGrid.RowCount
-                If id.Equals(CStr(_resultGrid(i, 1).CellValue)) Then
+                If id.Equals(CStr(_resultGrid(i, _RESULT_FILE_COL).CellValue)) Then
                     _resultGrid.Selections.SelectRange(GridRangeInfo.Row(i), True)
                 End If
             Next
@@ -152,7 +152,7 @@ Partial Friend Class BarChartForm
         list = _resultGrid.Selections.GetSelectedRows(True, False)
         For Each gridRange As GridRangeInfo In list
             For i As Integer = gridRange.Top To gridRange.Bottom
-                itemTable.Add(_resultGrid(i, 1).CellValue.ToString)
+                itemTable.Add(_resultGrid(i, _RESULT_FILE_COL).CellValue.ToString)
             Next
         Next
         Return itemTable

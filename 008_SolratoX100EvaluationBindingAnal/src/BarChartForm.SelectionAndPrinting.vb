@@ -168,8 +168,8 @@ Partial Class BarChartForm
         Dim itRange As GridRangeInfo
         For Each itRange In rangeList
             For i As Integer = itRange.Top To itRange.Bottom
-                fileNumber = grid(i, 2).CellValue.ToString()
-                cycleNumber = grid(i, 3).CellValue.ToString()
+                fileNumber = grid(i, _FILE_COL).CellValue.ToString()
+                cycleNumber = grid(i, _CYCLE_COL).CellValue.ToString()
                 result.Add(fileNumber & "-" & cycleNumber)
             Next
         Next
@@ -633,10 +633,10 @@ Partial Class BarChartForm
         Dim list As New ArrayList()
 
         For i As Integer = 1 To _cycleGrid.RowCount
-            fileNumber = _cycleGrid(i, 3).Text.ToString()
-            cycleNumber = Util.FileAndCycleAsString(_cycleGrid(i, 2).Text.ToString(), fileNumber)
+            fileNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
+            cycleNumber = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), fileNumber)
             If _barChartInstance.Settings.SelectedCycles.Contains(cycleNumber) Then
-                fileAndCycle = _cycleGrid(i, 5).Text.ToString()
+                fileAndCycle = _cycleGrid(i, _SAMPLE_COL).Text.ToString()
                 If list.Contains(fileAndCycle) = False Then
                     list.Add(fileAndCycle)
                 End If
@@ -656,10 +656,10 @@ Partial Class BarChartForm
         Dim list As New ArrayList()
 
         For i As Integer = 1 To _cycleGrid.RowCount
-            fileNumber = _cycleGrid(i, 3).Text.ToString()
-            cycleNumber = Util.FileAndCycleAsString(_cycleGrid(i, 2).Text.ToString(), fileNumber)
+            fileNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
+            cycleNumber = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), fileNumber)
             If _barChartInstance.Settings.SelectedCycles.Contains(cycleNumber) Then
-                fileAndCycle = _cycleGrid(i, 6).Text.ToString()
+                fileAndCycle = _cycleGrid(i, _CONC_COL).Text.ToString()
                 If list.Contains(fileAndCycle) = False Then
                     list.Add(fileAndCycle)
                 End If
@@ -679,10 +679,10 @@ Partial Class BarChartForm
         Dim list As New ArrayList()
 
         For i As Integer = 1 To _cycleGrid.RowCount
-            fileNumber = _cycleGrid(i, 3).Text.ToString()
-            cycleNumber = Util.FileAndCycleAsString(_cycleGrid(i, 2).Text.ToString(), fileNumber)
+            fileNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
+            cycleNumber = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), fileNumber)
             If _barChartInstance.Settings.SelectedCycles.Contains(cycleNumber) Then
-                fileAndCycle = _cycleGrid(i, 4).Text.ToString()
+                fileAndCycle = _cycleGrid(i, _CYCLE_PURPOSE_COL).Text.ToString()
                 If list.Contains(fileAndCycle) = False Then
                     list.Add(fileAndCycle)
                 End If
