@@ -548,7 +548,7 @@ Partial Class BarChartForm
 
         For Each originalCycles As String In _barChartInstance.Settings.SelectedCycles
             If Util.GetFileNumber(originalCycles) = fileNumber Then
-                cycleNumbers.Add(Integer.Parse((Util.GetCycleNumber(originalCycles)).ToString()))
+                cycleNumbers.Add(Util.GetCycleNumber(originalCycles))
             End If
         Next
 
