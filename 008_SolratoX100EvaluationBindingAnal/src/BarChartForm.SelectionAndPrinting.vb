@@ -626,19 +626,19 @@ Partial Class BarChartForm
     ''' SelectedCycles. Returns the distinct column 5 texts in row order.
     ''' </summary>
     Private Function GetSelectedSampleNames() As ArrayList
-        Dim fileNumber As String = ""
         Dim cycleNumber As String = ""
-        Dim fileAndCycle As String
+        Dim fileAndCycle As String = ""
+        Dim sampleName As String
 
         Dim list As New ArrayList()
 
         For i As Integer = 1 To _cycleGrid.RowCount
-            fileNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
-            cycleNumber = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), fileNumber)
-            If _barChartInstance.Settings.SelectedCycles.Contains(cycleNumber) Then
-                fileAndCycle = _cycleGrid(i, _SAMPLE_COL).Text.ToString()
-                If list.Contains(fileAndCycle) = False Then
-                    list.Add(fileAndCycle)
+            cycleNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
+            fileAndCycle = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), cycleNumber)
+            If _barChartInstance.Settings.SelectedCycles.Contains(fileAndCycle) Then
+                sampleName = _cycleGrid(i, _SAMPLE_COL).Text.ToString()
+                If list.Contains(sampleName) = False Then
+                    list.Add(sampleName)
                 End If
             End If
         Next
@@ -649,19 +649,19 @@ Partial Class BarChartForm
     ''' Same row filter as GetSelectedSampleNames, but returns the distinct column 6 texts.
     ''' </summary>
     Private Function GetSelectedConcentrations() As ArrayList
-        Dim fileNumber As String = ""
         Dim cycleNumber As String = ""
-        Dim fileAndCycle As String
+        Dim fileAndCycle As String = ""
+        Dim concentration As String
 
         Dim list As New ArrayList()
 
         For i As Integer = 1 To _cycleGrid.RowCount
-            fileNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
-            cycleNumber = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), fileNumber)
-            If _barChartInstance.Settings.SelectedCycles.Contains(cycleNumber) Then
-                fileAndCycle = _cycleGrid(i, _CONC_COL).Text.ToString()
-                If list.Contains(fileAndCycle) = False Then
-                    list.Add(fileAndCycle)
+            cycleNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
+            fileAndCycle = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), cycleNumber)
+            If _barChartInstance.Settings.SelectedCycles.Contains(fileAndCycle) Then
+                concentration = _cycleGrid(i, _CONC_COL).Text.ToString()
+                If list.Contains(concentration) = False Then
+                    list.Add(concentration)
                 End If
             End If
         Next
@@ -672,19 +672,19 @@ Partial Class BarChartForm
     ''' Same row filter as GetSelectedSampleNames, but returns the distinct column 4 texts.
     ''' </summary>
     Private Function GetSelectedAssayStepPurposes() As ArrayList
-        Dim fileNumber As String = ""
         Dim cycleNumber As String = ""
-        Dim fileAndCycle As String
+        Dim fileAndCycle As String = ""
+        Dim cyclePurpose As String
 
         Dim list As New ArrayList()
 
         For i As Integer = 1 To _cycleGrid.RowCount
-            fileNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
-            cycleNumber = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), fileNumber)
-            If _barChartInstance.Settings.SelectedCycles.Contains(cycleNumber) Then
-                fileAndCycle = _cycleGrid(i, _CYCLE_PURPOSE_COL).Text.ToString()
-                If list.Contains(fileAndCycle) = False Then
-                    list.Add(fileAndCycle)
+            cycleNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
+            fileAndCycle = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), cycleNumber)
+            If _barChartInstance.Settings.SelectedCycles.Contains(fileAndCycle) Then
+                cyclePurpose = _cycleGrid(i, _CYCLE_PURPOSE_COL).Text.ToString()
+                If list.Contains(cyclePurpose) = False Then
+                    list.Add(cyclePurpose)
                 End If
             End If
         Next
