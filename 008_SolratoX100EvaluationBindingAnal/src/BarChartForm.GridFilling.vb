@@ -149,7 +149,6 @@ Partial Friend Class BarChartForm
         grid.ColCount = 0
         grid.RowCount = 0
 
-        'Bug #9644 rolled back.
         ' wholly cell is white in result grid :
         grid.Model.Properties.BackgroundColor = Color.White
 
@@ -162,7 +161,7 @@ Partial Friend Class BarChartForm
         grid.ActivateCurrentCellBehavior = GridCellActivateAction.None
         grid.AllowSelection = GridSelectionFlags.Row
 
-        ' select whole row if click on row header bug 9611
+        ' select whole row if click on row header
         grid.AllowSelection = _
           GridSelectionFlags.Row Or _
           GridSelectionFlags.Table Or _
