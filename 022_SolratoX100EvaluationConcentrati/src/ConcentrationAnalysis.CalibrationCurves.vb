@@ -357,11 +357,11 @@ Partial Public Class ConcentrationAnalysis
         Dim errorMsg As String = ""
         Dim noOfPts As Integer = GetNumberOfPointsInCurve(calibrationCurveNumber, theCalibrationData, True, concOfExcludedCycle)
         If theCalibrationData.FittingFunction = LINEAR Then
-            If noOfPts <= 2 Then
+            If noOfPts <= NUMBER_OF_MINIMUM_POINTS_IN_LINEAR_FIT Then
                 errorMsg = "Failed to exclude cycle. Current fitting function requires at least 2 points."
             End If
         ElseIf theCalibrationData.FittingFunction = PARAMETER_FUNCTION Then
-            If noOfPts <= 4 Then
+            If noOfPts <= NUMBER_OF_MINIMUM_POINTS_IN_PARAMETER_FIT Then
                 errorMsg = "Failed to exclude cycle. Current fitting function requires at least 4 points."
             End If
         End If
@@ -572,7 +572,7 @@ Partial Public Class ConcentrationAnalysis
                         pointItem.Data.Label = pointLabel
                         pointItem.LabelOrientation = BchartLib.piLabelOrientation.bcPLOVertical
                         pointItem.LabelPlacement = BchartLib.piLabelPlacement.bcPLUpperLeft
-                        pointItem.Style.Size = 15
+                        pointItem.Style.Size = MARKER_SIZE
                         pointItem.AllowExport = True
                         If _isPointLabelsIncludedControlSampleChart Then
                             pointItem.LabelVisible = 1
@@ -610,7 +610,7 @@ Partial Public Class ConcentrationAnalysis
         SetXAxisUnitAndLabel("#", _CYCLE, chart)
 
         'yunit
-        SetYAxisUnitAndLabel(_currentCalibrationData.ConcentrationUnit, "Calculated Concentration", chart)
+        SetYAxisUnitAndLabel(_currentCalibrationData.ConcentrationUnit, _CALC_CONCENTRATION_LABEL, chart)
 
         chart.AutoRedraw = True
         Dim chartWidth As Integer = 28

@@ -239,16 +239,16 @@ Partial Public Class ConcentrationAnalysis
 
             ' Or evaluates both sides, so the points are always counted. The result is a list
             ' of groups too small for a 4-parameter fit, e.g. "1, 3, ".
-            If groupitem.CalibrationItemSet.Count < 4 Or _
-            GetNumberOfPointsInCurve(i, theCalibrationData, False, 0.0) < 4 Then
+            If groupitem.CalibrationItemSet.Count < NUMBER_OF_MINIMUM_POINTS_IN_PARAMETER_FIT Or _
+            GetNumberOfPointsInCurve(i, theCalibrationData, False, 0.0) < NUMBER_OF_MINIMUM_POINTS_IN_PARAMETER_FIT Then
                 invalidCalibGpIds1 &= i & ", "
 
             End If
 
             ' The point count is checked for the two-point limit only when the function is
             ' linear.
-            If groupitem.CalibrationItemSet.Count < 2 Or _
-                (theCalibrationData.FittingFunction = LINEAR And GetNumberOfPointsInCurve(i, theCalibrationData, False, 0.0) < 2) Then
+            If groupitem.CalibrationItemSet.Count < NUMBER_OF_MINIMUM_POINTS_IN_LINEAR_FIT Or _
+                (theCalibrationData.FittingFunction = LINEAR And GetNumberOfPointsInCurve(i, theCalibrationData, False, 0.0) < NUMBER_OF_MINIMUM_POINTS_IN_LINEAR_FIT) Then
                 invalidCalibGpIds2 &= i & ", "
             End If
         Next

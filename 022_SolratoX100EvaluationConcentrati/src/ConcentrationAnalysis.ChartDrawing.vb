@@ -134,7 +134,7 @@ Partial Public Class ConcentrationAnalysis
 
                         newPointItem.LabelOrientation = psLabelOrientation.psVertical
                         newPointItem.LabelPlacement = psLabelPlacement.psCenterTop
-                        newPointItem.Style.Size = 15
+                        newPointItem.Style.Size = MARKER_SIZE
                         newPointItem.AllowExport = -1 ' True
 
 
@@ -538,7 +538,7 @@ Partial Public Class ConcentrationAnalysis
             newPointItem.y = CSng(response)
 
             newPointItem.Style.MarkerStyle = markerStyle
-            newPointItem.Style.Size = 15
+            newPointItem.Style.Size = MARKER_SIZE
             ' RGB puts red in the low byte, e.g. (255, 0, 0) gives 255, and the result is
             ' passed to the chart as an unsigned value.
             newPointItem.Style.Color = System.Convert.ToUInt32(RGB(CInt(color.R), CInt(color.G), CInt(color.B)))
@@ -599,7 +599,7 @@ Partial Public Class ConcentrationAnalysis
                 If _dilutionFactorIncluded = True Then
                     SetXAxisUnitAndLabel(Me._currentCalibrationData.ConcentrationUnit, Me._CHART_X_AXIS_SAMPLES_WITH_DILUTION, chart)
                 Else
-                    SetXAxisUnitAndLabel(Me._currentCalibrationData.ConcentrationUnit, "Calculated Concentration", chart)
+                    SetXAxisUnitAndLabel(Me._currentCalibrationData.ConcentrationUnit, Me._CHART_X_AXIS_SAMPLES_NO_DILUTION, chart)
                 End If
 
                 If Me._sampleChartCurveMap.Contains(retVal) = False Then

@@ -181,7 +181,7 @@ Partial Public Class ConcentrationAnalysis
             ' The IDs are the chart menu items: 10/11 exclude or include a curve, and 13/14
             ' exclude or include a point.
             Select Case e.nID
-                Case 10
+                Case MENU_EXCLUDECURVE_INDEX
                     text = CanCurveBeExcluded(vCurves)
                     If text = "" Then
                         item.Included = False
@@ -190,12 +190,12 @@ Partial Public Class ConcentrationAnalysis
                     Else
                         [Shared].Util.EvalMessageBox(text, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
-                Case 11
+                Case MENU_INCLUDECURVE_INDEX
                     item.Included = True
                     UpdateCalculation(_currentCalibrationData)
                     PopulateGridsandCharts(_currentCalibrationData)
 
-                Case 13
+                Case MENU_EXCLUDECYCLE_INDEX
                     ' Only calibration points are checked before exclusion. Points in the
                     ' other charts are excluded without a check.
                     If theCycleType = CycleASP.CalibrationCycle Then
@@ -213,7 +213,7 @@ Partial Public Class ConcentrationAnalysis
                         [Shared].Util.EvalMessageBox(text, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
 
-                Case 14
+                Case MENU_INCLUDECYCLE_INDEX
                     TrackSelectedRowAllGrids(True)
                     calItem.Included = True
                     UpdateCalculation(_currentCalibrationData)
@@ -488,7 +488,7 @@ Partial Public Class ConcentrationAnalysis
         Dim curve As CurveItem
         Dim reportPoint As ReportPointItem
         For Each cycle In _dataReader.Cycles
-            If cycle.CycleASP = 128 And cycle.IsIncluded = True Then
+            If cycle.CycleASP = CycleASP.Calibration And cycle.IsIncluded = True Then
 
                 curve = CType(cycle.Curves.Item(CStr(_concAnalysisUserContol.FlowCellComboBox.Items(0))), CurveItem)
 

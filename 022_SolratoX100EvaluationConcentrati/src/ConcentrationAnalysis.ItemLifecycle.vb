@@ -826,11 +826,11 @@ Partial Public Class ConcentrationAnalysis
                 myChart.CustomMenuVisible(MENU_SEPARATOR1_INDEX) = (curveIndex > 0) And Not _resultMode And Not (sender Is _concAnalysisUserContol.SampleChart)
 
 
-                ' The cycle items follow the same pattern for the clicked point. Item 15 has
-                ' no named constant and is shown for any hit point outside result mode.
+                ' The cycle items follow the same pattern for the clicked point. The separator
+                ' below them is shown for any hit point outside result mode.
                 myChart.CustomMenuVisible(MENU_EXCLUDECYCLE_INDEX) = (pointIndex > 0) And ok_to_include_cycle And Not _resultMode
                 myChart.CustomMenuVisible(MENU_INCLUDECYCLE_INDEX) = (pointIndex > 0) And Not ok_to_include_cycle And Not _resultMode
-                myChart.CustomMenuVisible(15) = (pointIndex > 0) And Not _resultMode
+                myChart.CustomMenuVisible(MENU_SEPARATOR2_INDEX) = (pointIndex > 0) And Not _resultMode
                 ' These two do not depend on _resultMode, so a sensorgram can also be opened
                 ' from the result form.
                 myChart.CustomMenuVisible(MENU_SHOWSENSORGRAM_INDEX) = (pointIndex > 0)

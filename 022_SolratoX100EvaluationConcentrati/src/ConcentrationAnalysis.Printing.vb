@@ -264,7 +264,7 @@ Partial Public Class ConcentrationAnalysis
             If theCalibrationCurveItem.Included Then    'If the calibration curve is in included
 
                 If calibration.Included Then   'If the calibration SAMPLE is included
-                    markerStyle = CType(6, psMarkerStyle)
+                    markerStyle = MARKER_STYLE_INCLUDED
                     markerColor = 6
 
                     'Find min and max x value 
