@@ -404,10 +404,10 @@ Partial Public Class ConcentrationAnalysis
         RESPONSE_COL As Integer, CALCCONC_COL As Integer, CV_COL As Integer, CALIBCURVE_COL As Integer
 
 
-        ' The value of MENU_SHOWSENSORGRAM_INDEX selects the control-sample layout and
+        ' CycleASP.ControlSample selects the control-sample layout and
         ' ControlSampleGroupCollection throughout this method. The sample layout has no
         ' concentration or recovery column: CONC_COL is 0 and RECOVERY_COL keeps its default of 0.
-        If theCycleType = MENU_SHOWSENSORGRAM_INDEX Then
+        If theCycleType = CycleASP.ControlSample Then
             NUMERIC_NAME_COL = 1
             CYCLENUMBER_COL = 2
             SAMPLEID_COL = 3
@@ -463,7 +463,7 @@ Partial Public Class ConcentrationAnalysis
             Case CycleASP.Sample
                 groupCollection = theCalibrationData.SampleGroupCollection
                 gridWrapper.Grid.Item(0, CALCCONC_COL).Text = "Calc. Conc.   (" & theCalibrationData.ConcentrationUnit & ")"
-            Case MENU_SHOWSENSORGRAM_INDEX
+            Case CycleASP.ControlSample
                 groupCollection = theCalibrationData.ControlSampleGroupCollection
                 gridWrapper.Grid.Item(0, CONC_COL).Text = "Conc.   (" & theCalibrationData.ConcentrationUnit & ")"
                 gridWrapper.Grid.Item(0, CALCCONC_COL).Text = "Calc. Conc.   (" & theCalibrationData.ConcentrationUnit & ")"
@@ -507,7 +507,7 @@ Partial Public Class ConcentrationAnalysis
                     gridWrapper.Grid.Item(FillIncrementer, DILFACTOR_COL).Text = DblToStr(tempCalibItem.DilutionFactor)
                 End If
 
-                If theCycleType = MENU_SHOWSENSORGRAM_INDEX Then
+                If theCycleType = CycleASP.ControlSample Then
 
                     gridWrapper.Grid.Item(FillIncrementer, CONC_COL).Text = DblToStr(tempCalibItem.SampleConcentration)
 
@@ -536,7 +536,7 @@ Partial Public Class ConcentrationAnalysis
                         calcconc_avgList.Add(smplConc.ToString(System.Globalization.NumberFormatInfo.InvariantInfo))
                     End If
 
-                    If theCycleType = MENU_SHOWSENSORGRAM_INDEX Then
+                    If theCycleType = CycleASP.ControlSample Then
 
                         Dim calcConcRec As Double
                         Dim calConc As String
@@ -624,7 +624,7 @@ Partial Public Class ConcentrationAnalysis
                         gridWrapper.Grid.Item(FillIncrementer, CALCCONC_COL).CellValue = "N/A"
                     End Try
 
-                    If theCycleType = MENU_SHOWSENSORGRAM_INDEX Then
+                    If theCycleType = CycleASP.ControlSample Then
                         avgCV2 = ArrayListToDouble(avgCVList)
                         Try
                             ststsConc_Avg = Statistics.Average(avgCV2)
@@ -656,7 +656,7 @@ Partial Public Class ConcentrationAnalysis
                 ' control-sample box does not. For example, columns totalling 600 with a 17-pixel
                 ' scroll bar give 629 for samples and 619 for control samples.
                 _concAnalysisUserContol._sampleGroupBox.Width = gridWrapper.Grid.ColWidths.GetTotal(0, gridWrapper.Grid.ColCount) + 2 + SystemInformation.VerticalScrollBarWidth + MENU_EXCLUDECURVE_INDEX
-            Case MENU_SHOWSENSORGRAM_INDEX
+            Case CycleASP.ControlSample
                 _concAnalysisUserContol._controlSampleGroupBox.Width = gridWrapper.Grid.ColWidths.GetTotal(0, gridWrapper.Grid.ColCount) + 2 + SystemInformation.VerticalScrollBarWidth
         End Select
         gridWrapper.Grid.ReadOnly = True
