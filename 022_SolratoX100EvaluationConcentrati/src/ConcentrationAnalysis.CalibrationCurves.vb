@@ -108,8 +108,8 @@ Partial Public Class ConcentrationAnalysis
                     End If
 
                     If theCalibrationItem.Included Then
-                        theMinValue = System.Math.Min(theMinValue, CDbl(theCalibrationItem.SampleConcentration))
-                        theMaxValue = System.Math.Max(theMaxValue, CDbl(theCalibrationItem.SampleConcentration))
+                        theMinValue = System.Math.Min(theMinValue, theCalibrationItem.SampleConcentration)
+                        theMaxValue = System.Math.Max(theMaxValue, theCalibrationItem.SampleConcentration)
                         ' The arrays grow by one per included point, and excluded points are
                         ' left out of both the fit and the min/max range.
                         ReDim Preserve xValues(index)

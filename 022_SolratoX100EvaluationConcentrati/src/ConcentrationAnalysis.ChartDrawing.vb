@@ -300,9 +300,9 @@ Partial Public Class ConcentrationAnalysis
                         If item.Included Then
                             currentPsMarkerStyle = psMarkerStyle.psMarkerTriangle
                             curLineStylevalue = 6
-                            minimum = System.Math.Min(minimum, CDbl(item.SampleConcentration))
-                            maximum = System.Math.Max(maximum, CDbl(item.SampleConcentration))
-                            XArray(j) = CDbl(item.SampleConcentration)
+                            minimum = System.Math.Min(minimum, item.SampleConcentration)
+                            maximum = System.Math.Max(maximum, item.SampleConcentration)
+                            XArray(j) = item.SampleConcentration
                             YArray(j) = response
                         Else
                             currentPsMarkerStyle = psMarkerStyle.psMarkerSquare
@@ -325,7 +325,7 @@ Partial Public Class ConcentrationAnalysis
                     'End of Fix for issue id-4108
 
                     j = j + 1
-                    Call AddPointInPlot(calibrationCurveNumber, CDbl(item.SampleConcentration), response, item.CycleNumber, item.FileNumber, _chartColorArray(colorIndex), currentPsMarkerStyle, labelText, chart)
+                    Call AddPointInPlot(calibrationCurveNumber, item.SampleConcentration, response, item.CycleNumber, item.FileNumber, _chartColorArray(colorIndex), currentPsMarkerStyle, labelText, chart)
 
 
                 Next
@@ -541,7 +541,7 @@ Partial Public Class ConcentrationAnalysis
             newPointItem.Style.Size = MARKER_SIZE
             ' RGB puts red in the low byte, e.g. (255, 0, 0) gives 255, and the result is
             ' passed to the chart as an unsigned value.
-            newPointItem.Style.Color = System.Convert.ToUInt32(RGB(CInt(color.R), CInt(color.G), CInt(color.B)))
+            newPointItem.Style.Color = System.Convert.ToUInt32(RGB(color.R, color.G, color.B))
             newPointItem.Tag = labelText
             'Fix for id-3758 Save labels in Calibration curve chart
             newPointItem.Data.Label = labelText
@@ -575,7 +575,7 @@ Partial Public Class ConcentrationAnalysis
         Dim retVal As Integer
         Dim WIDTH As Integer = 1
         Try
-            retVal = bchart5.cCrvExprCreate(chart.lChart, curveName, expression, minValue, maxValue, lineStyle, WIDTH, RGB(CInt(color.R), CInt(color.G), CInt(color.B)))
+            retVal = bchart5.cCrvExprCreate(chart.lChart, curveName, expression, minValue, maxValue, lineStyle, WIDTH, RGB(color.R, color.G, color.B))
             ' A negative return is a chart error code. It is only reported, and the rest of
             ' the method still runs.
             If retVal < 0 Then

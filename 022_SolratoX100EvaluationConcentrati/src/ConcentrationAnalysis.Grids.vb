@@ -214,12 +214,10 @@ Partial Public Class ConcentrationAnalysis
                 grid.Item(FillIncrementer, CYCLE_COL_INDEX).Text = tempCalibItem.CycleNumber
                 grid.Item(FillIncrementer, CONC_COL_INDEX).Text = DblToStr(tempCalibItem.SampleConcentration)
 
-                Dim temp2 As Double
                 If theCalibrationData.CalibResponseType = RELATIVE_RESPONSE_TYPE Then
                     ' The response is carried as an invariant-culture string, so parsing here and
                     ' in the averaged list gives back the same number whatever the user's locale.
-                    temp2 = Double.Parse(strrelativeResponse, System.Globalization.NumberFormatInfo.InvariantInfo)
-                    grid.Item(FillIncrementer, RESPONSE_COL_INDEX).Text = temp2.ToString("F1")
+                    grid.Item(FillIncrementer, RESPONSE_COL_INDEX).Text = Double.Parse(strrelativeResponse, System.Globalization.NumberFormatInfo.InvariantInfo).ToString("F1")
                 ElseIf theCalibrationData.CalibResponseType = SLOPE_TYPE Then
                     grid.Item(FillIncrementer, RESPONSE_COL_INDEX).Text = DblToStr(Double.Parse(strrelativeResponse, System.Globalization.NumberFormatInfo.InvariantInfo))
                 End If

@@ -362,7 +362,7 @@ Partial Public Class ConcentrationAnalysis
         ' Multi-window editing CR2312
         If (_concentrationAnalysisWindow.DoModal(parent, Me, MyBase._evaluationManager.PublishedMode, _EDIT_MODE, Me._X100ConfigSettings.UseControlSamples) <> DialogResult.OK) Then
             ' un selecting the calibration folder, clear the setting
-            _currentCalibrationData = CType(_tempCalibrationData, CalibrationData)
+            _currentCalibrationData = _tempCalibrationData
             ' On cancel the user control reference returns to the result form's control. This
             ' means _concentrationResultForm must already exist when editing starts.
             _resultMode = True

@@ -193,7 +193,7 @@ Partial Public Class ConcentrationAnalysis
             Else
                 ' The number is the text after the last space, e.g. "Calibration 3" gives 3. A
                 ' tail that is not an integer throws InvalidCastException.
-                Dim calibCurveItem As Integer = CInt(CType(strPrint.Substring(strPrint.LastIndexOf(" ") + 1), Integer))
+                Dim calibCurveItem As Integer = CType(strPrint.Substring(strPrint.LastIndexOf(" ") + 1), Integer)
                 PrintCalibration(calibCurveItem, e)
             End If
         End If
@@ -389,7 +389,7 @@ Partial Public Class ConcentrationAnalysis
 
             'Add the chi2 value
             Dim versionCounter As String = "CurveFitting.Parameter" + counter.ToString()
-            chi2 = CType(theCalibrationCurveItem.Chi2, Double)
+            chi2 = theCalibrationCurveItem.Chi2
             e.Variables.SetVariable(versionCounter, "Chi" + ChrW(&HB2))
             e.Variables.SetVariable(versionCounter + "Value", DblToStr(chi2))
 
@@ -750,7 +750,7 @@ Partial Public Class ConcentrationAnalysis
             Next
 
             ' Add the last average row
-            If CInt(grid.RowCount) <> 0 Then
+            If grid.RowCount <> 0 Then
                 ' Add a new row in the grid
                 With CType(grid.Model.Data, GridData)
                     ' The final group has no following concentration change, so its Avg. row
