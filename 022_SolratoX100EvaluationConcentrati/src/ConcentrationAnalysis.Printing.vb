@@ -175,10 +175,10 @@ Partial Public Class ConcentrationAnalysis
 #Region "Protected Methods"
 
     Protected Overrides Sub Print(ByVal e As PrepareReportSectionEventArgs)
-        Dim xyz As String = e.ReportSection.DisplayName
+        Dim displayName As String = e.ReportSection.DisplayName
         ' This takes the text after the last "-". For example, "...-Sample" gives "Sample" and
         ' "...-Calibration 3" gives "Calibration 3".
-        Dim strPrint As String = xyz.Substring(xyz.LastIndexOf("-") + 1)
+        Dim strPrint As String = displayName.Substring(displayName.LastIndexOf("-") + 1)
 
         If strPrint <> "Control" Then
             If strPrint = "Sample" Then
@@ -388,10 +388,10 @@ Partial Public Class ConcentrationAnalysis
             Next
 
             'Add the chi2 value
-            Dim versionCounter As String = "CurveFitting.Parameter" + counter.ToString()
+            Dim chi2VariableName As String = "CurveFitting.Parameter" + counter.ToString()
             chi2 = theCalibrationCurveItem.Chi2
-            e.Variables.SetVariable(versionCounter, "Chi" + ChrW(&HB2))
-            e.Variables.SetVariable(versionCounter + "Value", DblToStr(chi2))
+            e.Variables.SetVariable(chi2VariableName, "Chi" + ChrW(&HB2))
+            e.Variables.SetVariable(chi2VariableName + "Value", DblToStr(chi2))
 
         End If
 
