@@ -206,7 +206,7 @@ Partial Public Class ConcentrationAnalysis
                         calibrationCurve = GetCalibrationCurve(CInt(theCalibrationItem.CycleNumber), theCalibrationItem.FileNumber, groupId, theCalibrationData)
                     End If
 
-                    ' Pin issue 1014. Handle sample less than lowest FIT range of the calibration curve.
+                    ' Handle sample less than lowest FIT range of the calibration curve.
                     ' if log is negative make all values closer to zero so that minValue can be calculated as min to max of reponse (sensitive for concentration).
                     Dim minValue As Double = calibrationCurve.MinValue - (0.5 * (calibrationCurve.MaxValue - calibrationCurve.MinValue))
                     Dim maxValue As Double = calibrationCurve.MaxValue + (0.5 * (calibrationCurve.MaxValue - calibrationCurve.MinValue))

@@ -10,7 +10,7 @@ Partial Public Class ConcentrationAnalysis
 
 
 
-    ' 100-20171210   : Adding Member to store the Report Points of the data opened
+    ' Adding Member to store the Report Points of the data opened
 
     'To Integrate INI file X100Configsettings
 
@@ -189,7 +189,7 @@ Partial Public Class ConcentrationAnalysis
                 'If in case  the data is valid for performing the fit, then trying to calculate the unknown concentrations 
                 'of the calibration, sample and control group
 
-                ' 100-20171210   : pointTable should be reste to null as it is not required any more
+                ' pointTable should be reste to null as it is not required any more
                 pointTable = Nothing
                 InitializePreviousNextDialogs(_calibCurveSelectBox, theCalibrationData.CalibrationGroupCollection.Count)
                 InitializePreviousNextDialogs(_sampleSelectBox, theCalibrationData.CalibrationGroupCollection.Count)
@@ -360,8 +360,8 @@ Partial Public Class ConcentrationAnalysis
     End Sub
 
 
-    ' 100-20171210   : Need to restore the code to get the report points from stratagem and not from 
-    '                  the LoadFile_EventEventHandler since when the Calibration is opened, the LoadFile_EventEventHandler is not invoked.
+    ' Need to restore the code to get the report points from stratagem and not from 
+    ' the LoadFile_EventEventHandler since when the Calibration is opened, the LoadFile_EventEventHandler is not invoked.
 
     Friend Function GetReportPointNames(Optional ByVal curveName As String = "") As ArrayList
 

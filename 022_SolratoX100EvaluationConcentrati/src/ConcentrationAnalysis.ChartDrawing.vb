@@ -36,7 +36,7 @@ Partial Public Class ConcentrationAnalysis
     ''' the chart are not touched.
     ''' </summary>
     Friend Sub PlotSamples(ByVal chart As AxBChart, ByVal theCalibrationData As CalibrationData)
-        'Fix for Issue id-4038 Do not include control samples in the Sample Chart
+        'Do not include control samples in the Sample Chart
         Dim uncontrolledSampleGroups As Hashtable = theCalibrationData.SampleGroupCollection
         Dim uncontrolledCalibrationGroups As Hashtable = theCalibrationData.CalibrationGroupCollection
 
@@ -83,8 +83,8 @@ Partial Public Class ConcentrationAnalysis
                             noDataMarkerStyleValue = psMarkerStyle.psMarkerSquare
                         End If
 
-                        ' Fix for issue id-3398 cycle stored in external file
-                        'Fix for issue id-4108   Problem with tooltips in Sample graph when stored in external file
+                        ' Cycle stored in external file
+                        'Problem with tooltips in Sample graph when stored in external file
                         labelText = "#"
                         ' The file prefix appears only when results span several files, e.g.
                         ' "#2-15: Sample=..." instead of "#15: Sample=...".
@@ -102,7 +102,6 @@ Partial Public Class ConcentrationAnalysis
                         labelText &= DblToStr(Double.Parse(theCalibrationItem.CalculatedConcentration, System.Globalization.NumberFormatInfo.InvariantInfo))
                         labelText &= " "
                         labelText &= theCalibrationData.ConcentrationUnit
-                        'End of Fix for issue id-4108
                         newPointItem = New bcPointItem
                         ' CalculatedConcentration is a string parsed with the invariant
                         ' culture, so it must use '.' as its decimal separator in every
@@ -150,11 +149,10 @@ Partial Public Class ConcentrationAnalysis
                         minFromCalGrp = currentCalibrationGroup.MinValue
                         Dim maxFromCalGrp As Double
                         maxFromCalGrp = currentCalibrationGroup.MaxValue
-                        'Fix for issue id-3978-Restrict samples out of range(of conc.) being drawn on Sample graph
+                        'Restrict samples out of range(of conc.) being drawn on Sample graph
                         If newPointItem.x > minFromCalGrp And newPointItem.x < maxFromCalGrp Then
                             Call BChart5.cPointAdd(chart.lChart, newPointItem)
                         End If
-                        'End of fix for id-3978
                     End If
                 Next
             Next
@@ -181,7 +179,7 @@ Partial Public Class ConcentrationAnalysis
             chart.LabelId = CShort(1)
 
         End If
-        ' Fix for issue Id - 3324 Concentration should be displayed in samples chart.
+        ' Concentration should be displayed in samples chart.
         SetXAxisUnitAndLabel(Me._currentCalibrationData.ConcentrationUnit, Me._CHART_X_AXIS_CALIBRATION, chart)
 
         ' For the sample chart, DrawCurve replaces the X label set above once a fitted curve
@@ -200,11 +198,9 @@ Partial Public Class ConcentrationAnalysis
 
 
     End Sub
-    ' Fix for issue id-3370 ,The concentration label should be on both the Conc. Cal. & Conc. Samples graphs
-    ' Fix for issue id-3003 Fix axis labels misplacement
-    ' Fix for issue id-2263,id-2262
-    ' Fix for issue id-1059
-    ' Fix for issue id-1236 Draw curves in calibration chart.
+    ' The concentration label should be on both the Conc. Cal. & Conc. Samples graphs
+    ' Fix axis labels misplacement
+    ' Draw curves in calibration chart.
     Friend Sub PlotCurvesInCalibrationChart(ByVal theCalibrationData As CalibrationData)
 
         Dim chart As AxBchartLib.AxBchart = Me._concAnalysisUserContol.CalibrationChart
@@ -237,7 +233,7 @@ Partial Public Class ConcentrationAnalysis
         ' The title is cleared first so it stays empty when no fitted curve is drawn.
         chart.LabelId = CShort(1)
         chart.LabelText = ""
-        ' Fix for issue id-1299 Finish button should be disabled when no curves are drawn.
+        ' Finish button should be disabled when no curves are drawn.
         Me._concAnalysisUserContol.FinishButton.Enabled = True
 
         Call BChart5.cPointRemoveAll(chart.lChart)
@@ -247,7 +243,7 @@ Partial Public Class ConcentrationAnalysis
         ' new curve that gets the same handle, leaving the old curve number mapped.
         Call BChart5.cCrvDeleteAll(chart.lChart)
 
-        'Fix for issue id-5062 Wrong Calibration curve comes when one curve is de selected and older med selected from Calibration Curve menu
+        'Wrong Calibration curve comes when one curve is de selected and older med selected from Calibration Curve menu
         Me._calibrationChartCurveMap.Clear()
 
         If calibrationGroups.Count > 0 Then
@@ -258,8 +254,8 @@ Partial Public Class ConcentrationAnalysis
             selectedCalCurve = Me._calibCurveSelectBox.GetSelection()
 
 
-            ' Fix for Issue id-3545 Maintain consistency betweens spin caption and spin text.
-            ' Fix for the issue number 2843(Spincaption should show sampleId instead of m or d for control samples)
+            ' Maintain consistency betweens spin caption and spin text.
+            ' Spincaption should show sampleId instead of m or d for control samples
 
             Me._concAnalysisUserContol.CurveNamesCalibrationChart = selectedCalCurve
 
@@ -267,11 +263,6 @@ Partial Public Class ConcentrationAnalysis
                 Call SetSpinSelectCaptions(selectedCalCurve, Me._concAnalysisUserContol._calibrationSpinSelector)
 
             End If
-
-            ' End of Fix for the issue number 2843
-
-            ' End of Fix for Id 3545
-
 
             For Each calibrationCurveNumber In selectedCalCurve
 
@@ -314,15 +305,14 @@ Partial Public Class ConcentrationAnalysis
 
                     End If
 
-                    ' Fix for issue id-3398 cycle stored in external file
-                    'Fix for issue id-4108   Problem with tooltips in Sample graph when stored in external file
+                    ' Cycle stored in external file
+                    'Problem with tooltips in Sample graph when stored in external file
                     labelText = "#"
                     If _dataReader.NumberOfResultFiles > 1 Then
                         labelText &= item.FileNumber & "-"
                     End If
                     labelText &= item.CycleNumber & ": " & "Conc=" & DblToStr(item.SampleConcentration) _
                         & " " & theCalibrationData.ConcentrationUnit
-                    'End of Fix for issue id-4108
 
                     j = j + 1
                     Call AddPointInPlot(calibrationCurveNumber, item.SampleConcentration, response, item.CycleNumber, item.FileNumber, _chartColorArray(colorIndex), currentPsMarkerStyle, labelText, chart)
@@ -337,7 +327,7 @@ Partial Public Class ConcentrationAnalysis
                 ' fitting succeeded. It spans that curve's MinValue to MaxValue.
                 If theCalibration.FittingSuccessful Then
 
-                    ' Fix for issue Id 3335 Draw notation in the calibration chart showing the number of samples.
+                    ' Draw notation in the calibration chart showing the number of samples.
                     maxMinInfo = GetChartTitle(calibrationGroups, calibrationItems, selectedCalCurve.Count)
 
                     DrawCurve(calibrationCurveNumber, "Calibration curve " & CStr(calibrationCurveNumber), chart, theCalibration.BChart5Expression, theCalibration.MaxValue, theCalibration.MinValue, _chartColorArray(colorIndex), curLineStylevalue, maxMinInfo)
@@ -351,7 +341,7 @@ Partial Public Class ConcentrationAnalysis
 
             Next
 
-            ' Fix for issue id- 2838 Add variable parameters column in result grid
+            ' Add variable parameters column in result grid
             AddParameters(theCalibrationData.FittingFunction, theCalibration, selectedCalCurve.Count, calibrationCurveNumber)
 
 
@@ -402,7 +392,7 @@ Partial Public Class ConcentrationAnalysis
         End If
 
 
-        ' Fix for issue number 2874 Graph should contain all the samples name for overlaid curve instead of showing mixed analyte
+        ' Graph should contain all the samples name for overlaid curve instead of showing mixed analyte
 
         If noOfCurves > 1 Then
             If singleSampleId = "Mixed analytes" Then
@@ -459,7 +449,6 @@ Partial Public Class ConcentrationAnalysis
             maxMinInfo = singleSampleId
 
         End If
-        ' End of Issue Id 3335
 
         Return maxMinInfo
     End Function
@@ -481,7 +470,7 @@ Partial Public Class ConcentrationAnalysis
 
         If Me._X100ConfigSettings.UseControlSamples = True Then
             controlSampleChart = Me._concAnalysisUserContol.ControlSampleChart
-            '  Fix for issue id-3314 Plot control samples in different color in Control Sample chart.
+            '  Plot control samples in different color in Control Sample chart.
             Me.PlotControlSamples(controlSampleChart, theCalibrationData)
         End If
 
@@ -496,11 +485,9 @@ Partial Public Class ConcentrationAnalysis
 
         Call BChart5.cCrvDeleteAll(sampleChart.lChart)
 
-        'Fix for issue id-5062 Wrong Calibration curve comes when one curve is de selected and older med selected from Calibration Curve menu
+        'Wrong Calibration curve comes when one curve is de selected and older med selected from Calibration Curve menu
         Me._sampleChartCurveMap.Clear()
 
-        ' Fix for Issue id- 2789
-        ' Fix for issue id-2516
         If (calibrationGroups.Count > 0) And (Me._currentCalibCurve > 0) Then
             ' A _currentCalibCurve of 0 means no curve is current. Then only sample points are
             ' shown and the title stays empty.
@@ -543,12 +530,12 @@ Partial Public Class ConcentrationAnalysis
             ' passed to the chart as an unsigned value.
             newPointItem.Style.Color = System.Convert.ToUInt32(RGB(color.R, color.G, color.B))
             newPointItem.Tag = labelText
-            'Fix for id-3758 Save labels in Calibration curve chart
+            'Save labels in Calibration curve chart
             newPointItem.Data.Label = labelText
-            ' Fix for issue id-3003 ,To fix the misplacement of points.
+            ' To fix the misplacement of points.
             newPointItem.LabelOrientation = psLabelOrientation.psVertical
             newPointItem.LabelPlacement = psLabelPlacement.psCenterTop
-            ' Fix for issue id-2264 Related the cal curve fitting to the proper point clicked in the concentration analysis graph.
+            ' Related the cal curve fitting to the proper point clicked in the concentration analysis graph.
             newPointItem.Data.Tag = calibrationCurve.ToString & ":" & cycleNumber & ":" & fileNumber.ToString
             newPointItem.AllowExport = -1 'True
             If Me._isPointLabelsIncludedCalibChart Then
@@ -586,7 +573,6 @@ Partial Public Class ConcentrationAnalysis
             ElseIf Me._currentCalibrationData.CalibResponseType = Me.SLOPE_TYPE Then
                 SetYAxisUnitAndLabel(Me._SLOPE_UNIT, Me.SLOPE_TYPE, chart)
             End If
-            'Fix for Issue id-3497
             If chart Is Me._concAnalysisUserContol.CalibrationChart Then
                 SetXAxisUnitAndLabel(Me._currentCalibrationData.ConcentrationUnit, Me._CHART_X_AXIS_CALIBRATION, chart)
                 ' Contains guards Hashtable.Add, which throws on a duplicate key. The first
@@ -595,7 +581,6 @@ Partial Public Class ConcentrationAnalysis
                     Me._calibrationChartCurveMap.Add(retVal, calibrationCurveNumber)
                 End If
             ElseIf chart Is Me._concAnalysisUserContol.SampleChart Then
-                'Fix for ID-3467
                 If _dilutionFactorIncluded = True Then
                     SetXAxisUnitAndLabel(Me._currentCalibrationData.ConcentrationUnit, Me._CHART_X_AXIS_SAMPLES_WITH_DILUTION, chart)
                 Else
@@ -606,7 +591,6 @@ Partial Public Class ConcentrationAnalysis
                     Me._sampleChartCurveMap.Add(retVal, calibrationCurveNumber)
                 End If
             End If
-            ' End of Fix for issue id-3352 Change axis label of Concentration analysis
 
             chart.LabelId = CShort(1)
             ' Title slot 1 is overwritten for each curve, so the last drawn curve's title is

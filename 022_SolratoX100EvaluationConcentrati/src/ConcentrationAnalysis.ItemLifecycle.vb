@@ -22,7 +22,7 @@ Partial Public Class ConcentrationAnalysis
     'map a bchart curve number to a group number
 
 
-    'Multi-window editing variable CR2312
+    'Multi-window editing variable
 
 #End Region
 
@@ -111,13 +111,12 @@ Partial Public Class ConcentrationAnalysis
         Dim curveItem = cycleItem.Curves.Item(theCalibrationData.FlowCell)
 
         Dim sensorgramWindow As New ShowSensorgramForm(_dataReader)
-        ' Bug fix#758.
         Dim title As String
         ' This keeps the text after the last "-", so "A-B-3" becomes "3". A name without "-"
         ' is kept whole, because LastIndexOf returns -1 and Substring then starts at 0.
         Dim revisedcyclename = cycleItem.Name.Substring(cycleItem.Name.LastIndexOf("-") + 1)
-        ' fix the  bug 2520 Sensorgram menu name is wrong for a multi-file data set   
-        ' the source of the bug 2520  is when user have mutiple result file, cycle name TTC-1 might be TTC-2 in the sencond result file
+        ' Sensorgram menu name is wrong for a multi-file data set   
+        ' the source of the problem is when user have mutiple result file, cycle name TTC-1 might be TTC-2 in the sencond result file
         ' therefore, if have only one result file, we will not going to show file name in the menu, because user does not see the confusion
         ' anymore if it have multiple file, we will always showing the file name in the menu, so no more confusion
         If _dataReader.NumberOfResultFiles > 1 Then
@@ -128,10 +127,9 @@ Partial Public Class ConcentrationAnalysis
             title = "Cycle:" & revisedcyclename & "      Report Point:" & theCalibrationData.ReportPoint & "      Flow cell:" & theCalibrationData.FlowCell
         End If
 
-        ' Bug #481
         sensorgramWindow.AddSensorgram(fileNumber, cycleNumber, curveItem.Name, title)
 
-        'Bug5740- created a private resource for Help key (index)
+        'created a private resource for Help key (index)
         sensorgramWindow.DoModal(Me._concAnalysisUserContol.ParentForm, title, "Concentration_" & HelpTopic.ShowSensorgram.ToString, 800, 600)
         ' This runs only after the modal sensorgram window has closed.
         Me._concAnalysisUserContol.ShowHelpTopic(False)
@@ -188,7 +186,6 @@ Partial Public Class ConcentrationAnalysis
             num += 1
         Loop
 
-        ' Bug 2341
         ' Check calibration order and set config settings
         _X100ConfigSettings = New ConcentrationConfigSettings()
         ' These settings must be read before DoModal below, which takes UseControlSamples.
@@ -342,7 +339,7 @@ Partial Public Class ConcentrationAnalysis
 
         Next
 
-        'BR4167: don't change the selection if user selected a report point in grid
+        'don't change the selection if user selected a report point in grid
         If Not RPfound Then
             _concAnalysisUserContol.ReportPointComboBox.SelectedIndex = -1
         End If
@@ -359,7 +356,7 @@ Partial Public Class ConcentrationAnalysis
         _concAnalysisUserContol.FittingFunctionComboBox.SelectedItem = _currentCalibrationData.FittingFunction
 
 
-        ' Multi-window editing CR2312
+        ' Multi-window editing
         If (_concentrationAnalysisWindow.DoModal(parent, Me, MyBase._evaluationManager.PublishedMode, _EDIT_MODE, Me._X100ConfigSettings.UseControlSamples) <> DialogResult.OK) Then
             ' un selecting the calibration folder, clear the setting
             _currentCalibrationData = _tempCalibrationData
@@ -393,7 +390,6 @@ Partial Public Class ConcentrationAnalysis
 
         _currentCalibrationData = NewCalibrationData
 
-        ' Bug 2341 
         ' Init the config settings if they are null. For example, for migration cases
         If Me._X100ConfigSettings Is Nothing Then
             Me._X100ConfigSettings = New ConcentrationConfigSettings()
@@ -410,7 +406,7 @@ Partial Public Class ConcentrationAnalysis
             Me.DisplayErrorMessage(message, False)
         End If
 
-        ' RB00014246 Crashed while processing different ctm file 
+        ' Crashed while processing different ctm file 
         ' sometime the controls are null when user tries to display
         ' the result this is a fix for this issue.
 
@@ -532,7 +528,6 @@ Partial Public Class ConcentrationAnalysis
 
 #Region "Code Region: Public methods"
 
-    ' BR4629
     Private Sub SetSpinSelectCaptions(ByVal curveNames As ArrayList, ByVal spinSelector As ItemPreviousNext)
         Dim maxNum As Integer = curveNames.Count
 
@@ -593,15 +588,12 @@ Partial Public Class ConcentrationAnalysis
     End Sub
 
     Private Sub _concAnalysisUserContol_SampleSpinSelectorDropDown(ByVal alignmentControl As Control, ByVal minWidth As Integer) Handles _concAnalysisUserContol.SampleSpinSelectorDropDown
-        ' Bug #595
         Dim cycleNames As New ArrayList
 
         _sampleSelectBox.DoModeless(alignmentControl, cycleNames, minWidth)
         PlotCurvesInSampleChart(_currentCalibrationData)
     End Sub
 
-    '
-    ' BR4629 
     '
     ' When spinner next is clicked.
     '
@@ -634,7 +626,6 @@ Partial Public Class ConcentrationAnalysis
     ' When spinner drop down is clicked.
     '
     Private Sub _concAnalysisUserContol_CalibSpinSelectorDropDown(ByVal alignmentControl As Control, ByVal minWidth As Integer) Handles _concAnalysisUserContol.CalibSpinSelectorDropDown
-        ' Bug #595
         Dim cycleNames As New ArrayList
         _calibCurveSelectBox.DoModeless(alignmentControl, cycleNames, minWidth)
         PlotCurvesInCalibrationChart(_currentCalibrationData)
@@ -667,7 +658,6 @@ Partial Public Class ConcentrationAnalysis
                 ' Only a return of 300 goes on to select a grid row. Any other value ends the
                 ' left-click handling here and leaves the grids unchanged.
                 If (pointIndex <> 300) Then
-                    'CR 477
                     Exit Sub
                 End If
 
@@ -779,8 +769,6 @@ Partial Public Class ConcentrationAnalysis
                     Select Case theCycleType
                         Case CycleASP.ControlSampleCycle
 
-                            ' Bug #544
-
                             If _currentCalibrationData.ControlSampleGroupCollection.Contains(groupNumber) Then
 
                                 calibGroupItem = CType(_currentCalibrationData.ControlSampleGroupCollection(groupNumber), CalibrationCurveItem)
@@ -812,7 +800,6 @@ Partial Public Class ConcentrationAnalysis
 
                 Else
                     ' don't want to keep showing sensorgram for the last point that was chosen with right mouse key
-                    ' BUG #1704
                     _selectedPoint = Nothing
                 End If
 
@@ -822,7 +809,7 @@ Partial Public Class ConcentrationAnalysis
                 ' curveIndex > 0 is then False anyway.
                 myChart.CustomMenuVisible(MENU_EXCLUDECURVE_INDEX) = (curveIndex > 0) And ok_to_include_curve And Not _resultMode And Not (sender Is _concAnalysisUserContol.SampleChart)
                 myChart.CustomMenuVisible(MENU_INCLUDECURVE_INDEX) = (curveIndex > 0) And Not ok_to_include_curve And Not _resultMode And Not (sender Is _concAnalysisUserContol.SampleChart)
-                ' 0005761: Sample chart does not allow context menu on right click.
+                ' Sample chart does not allow context menu on right click.
                 myChart.CustomMenuVisible(MENU_SEPARATOR1_INDEX) = (curveIndex > 0) And Not _resultMode And Not (sender Is _concAnalysisUserContol.SampleChart)
 
 

@@ -25,7 +25,6 @@ Partial Public Class ConcentrationAnalysis
 
 #Region " Preserved class item definitions "
 
-    ' Subject to TT bug #897:
     Public Enum LabelPosition As Short
         LeftTop
         CenterTop
@@ -37,7 +36,6 @@ Partial Public Class ConcentrationAnalysis
         RightBottom
     End Enum
 
-    ' Subject to TT bug #897:
     Public Enum LabelOrientation As Short
         Horizontal
         VerticalTopDown
@@ -61,7 +59,7 @@ Partial Public Class ConcentrationAnalysis
 #Region " Members "
 
 
-    ' TT #752 This list contains the list of dilution factors for the samplegrid context menu
+    ' This list contains the list of dilution factors for the samplegrid context menu
 
 
     Private d As Integer
@@ -107,12 +105,10 @@ Partial Public Class ConcentrationAnalysis
 
         Dim summaryHashtable As Hashtable = _currentCalibrationData.CalibrationGroupCollection
 
-        ' ******** TT#356  SD --> PDX *********
         Dim midRespList As New ArrayList
         Dim responseArray() As Double
         Dim allSampleConcentrationList As New ArrayList
         Dim calcConcentration As Double
-        ' ******** END TT#356  SD --> PDX *********
 
         If theCycleType = CycleASP.ControlSample Then
             ' Control-sample layout: expected concentration sits in column 4 and comparison to
@@ -155,7 +151,6 @@ Partial Public Class ConcentrationAnalysis
         grid(0, inIncludedColumn).Text = "Included"
 
         Try
-            ' TT #752
             ' Check if dilution factor has been set to a value... else don't show it
             ' in the context menu
             If theCycleType = CycleASP.Sample Then
@@ -280,7 +275,7 @@ Partial Public Class ConcentrationAnalysis
                             ' '.' as the decimal separator whatever the UI culture.
                             calcConcentration = Double.Parse(sampleItem.CalculatedConcentration, NumberFormatInfo.InvariantInfo)
 
-                            ' TT #752 Apply the dilution factor to the curve conc here:
+                            ' Apply the dilution factor to the curve conc here:
                             If existDilFact Then
                                 ' Example: a curve concentration of 2.5 with a dilution factor
                                 ' of 10 gives 25.

@@ -131,7 +131,7 @@ Partial Public Class ConcentrationAnalysisForm
 
     ' ********** SD_CONC *********
 
-    ' ********** TT1091  Concentration Analysis does not get removed if cancel had been used ***********************
+    ' ********** Concentration Analysis does not get removed if cancel had been used ***********************
     ''' <summary>
     ''' Shows an AskUser (your changes will be lost message) when closing the window
     ''' by cancel button or X (red) button.
