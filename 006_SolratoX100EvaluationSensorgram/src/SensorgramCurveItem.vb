@@ -24,7 +24,7 @@ Friend Class SensorgramCurveItem
       _originalName = templateCurve.Name
       _cycle = templateCurve.Cycle
 
-      ' Bug 1302. Bug 118. BDataCurve should be only one instance per curve. cloned BDataCurves cause memory leaks because second instance was only disposed once, first instance never disposed
+      ' BDataCurve should be only one instance per curve. cloned BDataCurves cause memory leaks because second instance was only disposed once, first instance never disposed
       If MyBase._bDataCurve IsNot Nothing Then
          ' compare with CurveItem for correct disposable 
          MyBase._bDataCurve.Dispose()

@@ -723,7 +723,7 @@ StartUpdate:
             If (returnValue < 0) Then
                 Throw New BChartException("cCrvDeleteAll", returnValue)
             End If
-            'Delete all points. Fix for bug 6706.
+            'Delete all points.
             returnValue = BChart5.cPointRemoveAll(_bChart.lChart)
             If (returnValue < 0) Then
                 Throw New BChartException("cPointRemoveAll", returnValue)

@@ -557,7 +557,6 @@ Public Class ItemPreviousNextSelectBox
         _gridWrapper.SetMultiColumnSortEnabled(True)
         _model = _grid.Model
 
-        'TFS 96020, 97360
         _grid.CellModels.Add("ColumnHeaderCell", New GridSortColumnHeaderCellModel(_grid.Model))
         _grid.BorderStyle = BorderStyle.FixedSingle
         _grid.NumberedRowHeaders = False

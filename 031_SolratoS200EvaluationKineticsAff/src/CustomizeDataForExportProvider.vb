@@ -22,7 +22,7 @@ Imports Solrato.XmlManagement
 Public Class CustomizeDataForExportProvider
     Implements ICustomizeDataForExportProvider
     '''following constant defines strings for the f-value (needs special handling)
-    ''' the f value in the Flow method (bug 4446) resulted in an incosisten naming
+    ''' the f value in the Flow method resulted in an incosisten naming
     ''' 	-The f is printed as "f", after the display flow parameter has changed to "Flow", the f record remained mapped to f
     ''' 	as there was no real match in the model of f to Flow, therefore the latter name was not recognized as parameter name and registered as userdefined
     ''' 	and printed in the result with the name given by the user
@@ -460,7 +460,6 @@ Public Class CustomizeDataForExportProvider
         Next
 
         'check if there are any columns with the same Name values instead of CG and/or Flow, the FlowParameter value needs special handling 
-        'for bug 4446: 
         'in case of the Flow value 2 rows will be present in the reportData:
         ' 1. f (ul/min)
         ' 2. Flow (ul/min)

@@ -132,7 +132,7 @@ Friend Class ScreeningMethodForm
                 .Item(defaultZero, _INCLUDED_COLUMN).Text = "Use As" & Environment.NewLine & "Defaults"
                 .ColStyles(_INCLUDED_COLUMN).CellType = "RadioButton"
 
-                'Bug 4378: Grid Displays First Column Too Close to Edge at High Resolution
+                'Grid Displays First Column Too Close to Edge at High Resolution
                 .ColStyles(_INCLUDED_COLUMN).ChoiceList = New StringCollection() From {""} 'fix for check box location on high resolution
 
                 .ColStyles(_INCLUDED_COLUMN).HorizontalAlignment = GridHorizontalAlignment.Center
