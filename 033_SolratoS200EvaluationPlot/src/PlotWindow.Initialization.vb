@@ -21,7 +21,7 @@ Imports Syncfusion.Windows.Forms
 Partial Friend Class PlotWindow
     Inherits MDIChildBaseForm
 
-    ' The window's fields are declared once, in PlotWindow.3.vb.
+    ' The window's fields are declared once, in PlotWindow.FieldsAndDispose.vb.
 
     ''' -- <b>Description</b>
     ''' 		Constructor
