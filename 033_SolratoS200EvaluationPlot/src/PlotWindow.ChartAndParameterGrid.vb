@@ -489,28 +489,28 @@ Partial Friend Class PlotWindow
     _parameterGridWrapper.BeginUpdate()
     _parameterGridControl.ReadOnly = False
     headers.Add(_CURVE_NAME_TEXT)
-    headersAlign.Add(0)
+    headersAlign.Add(_COL_ALIGN_LEFT)
     headers.Add(_FUNCTION_NAME_TEXT)
-    headersAlign.Add(0)
+    headersAlign.Add(_COL_ALIGN_LEFT)
 
     If _plotInstance.PlotSettings.FittingFunction = FittingFunction.Linear Then
       headers.Add(_SLOPE_TEXT)
-      headersAlign.Add(1)
+      headersAlign.Add(_COL_ALIGN_RIGHT)
       headers.Add(_INTERCEPT_TEXT)
-      headersAlign.Add(1)
+      headersAlign.Add(_COL_ALIGN_RIGHT)
       headers.Add(_R2_TEXT)
-      headersAlign.Add(1)
+      headersAlign.Add(_COL_ALIGN_RIGHT)
     ElseIf _plotInstance.PlotSettings.FittingFunction = FittingFunction.Parameter Then
       headers.Add(_RHI_TEXT)
-      headersAlign.Add(1)
+      headersAlign.Add(_COL_ALIGN_RIGHT)
       headers.Add(_RLO_TEXT)
-      headersAlign.Add(1)
+      headersAlign.Add(_COL_ALIGN_RIGHT)
       headers.Add(_A1_TEXT)
-      headersAlign.Add(1)
+      headersAlign.Add(_COL_ALIGN_RIGHT)
       headers.Add(_A2_TEXT)
-      headersAlign.Add(1)
+      headersAlign.Add(_COL_ALIGN_RIGHT)
       headers.Add(_CHI2_TEXT)
-      headersAlign.Add(1)
+      headersAlign.Add(_COL_ALIGN_RIGHT)
     End If
 
     ' Old rows are cleared first. Without fitted curves, only the header row remains.

@@ -264,7 +264,7 @@ Partial Friend Class PlotWindow
       ' cycle and sensorgram.
       Select Case e.nID
         'Caption Settings...
-        Case 10
+        Case _CUSTOM_MENU_CAPTION
           Dim dlg As New CaptionDialog
           dlg.ShowModal(Me, _plotInstance.PlotSettings.PlotName, _
             _plotInstance.PlotSettings.ShowCaption, _plotInstance.PlotSettings.CustomCaption, _
@@ -273,7 +273,7 @@ Partial Friend Class PlotWindow
 
           UpdateChart()
         'Labels
-        Case 11
+        Case _CUSTOM_MENU_LABELS
           If _plotInstance.PlotSettings.LabelsVisible Then
             SetChartCustomMenuChecked(_CUSTOM_MENU_LABELS, False, _bchart)
             _plotInstance.PlotSettings.LabelsVisible = False
@@ -285,7 +285,7 @@ Partial Friend Class PlotWindow
           End If
 
         'Exclude cycle
-        Case 12
+        Case _CUSTOM_MENU_EXCLUDE_CYCLE
           If _selectedPoint IsNot Nothing Then
             Try
               ' The Finally block turns the controls on again even when excluding the curve
@@ -308,7 +308,7 @@ Partial Friend Class PlotWindow
             End Try
           End If
         'Sensorgram
-        Case 13
+        Case _CUSTOM_MENU_SENSORGRAM
           If _selectedPoint IsNot Nothing Then
             selectedCurves.Add(_selectedPoint.Tag)
             'When a sensorgram window is about to be opened, remove pre-existing tooltip

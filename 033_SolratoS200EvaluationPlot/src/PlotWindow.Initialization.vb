@@ -348,7 +348,7 @@ Partial Friend Class PlotWindow
         ' the counts differ.
         For m As Integer = 0 To _plotInstance.PlotSettings.ValueGridColumnListChecked.Count - 1
             width.Add(VALUE_GRID_COLUMN_WIDTH)
-            alignment.Add(1)
+            alignment.Add(VALUE_GRID_ALIGN)
         Next
 
         FormatGrid(_valueGridControl, _plotInstance.PlotSettings.ValueGridColumnListChecked, width, alignment, _valueGridWrapper)
