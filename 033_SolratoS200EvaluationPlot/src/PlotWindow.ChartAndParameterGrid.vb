@@ -539,17 +539,17 @@ Partial Friend Class PlotWindow
           For i As Integer = 3 To item.ParameterValues.Count + 2
             ' G4 keeps four significant digits: 1234.5678 shows as "1235", and 12345.6 shows as
             ' "1.235E+04".
-            _parameterGridControl.Item(rowIndex, i).CellValue = CStr(item.ParameterValues(i - 3).ToString(_NUMERICAL_FORMAT_G4))
+            _parameterGridControl.Item(rowIndex, i).CellValue = item.ParameterValues(i - 3).ToString(_NUMERICAL_FORMAT_G4)
           Next
           If _plotInstance.PlotSettings.FittingFunction = FittingFunction.Parameter Then
             ' A Chi² of zero or less is shown as "N/A" rather than as a number.
             If item.Chi2 > 0 Then
-              _parameterGridControl.Item(rowIndex, item.ParameterValues.Count + 3).CellValue = CStr(item.Chi2.ToString(_NUMERICAL_FORMAT_G4))
+              _parameterGridControl.Item(rowIndex, item.ParameterValues.Count + 3).CellValue = item.Chi2.ToString(_NUMERICAL_FORMAT_G4)
             Else
               _parameterGridControl.Item(rowIndex, item.ParameterValues.Count + 3).CellValue = "N/A"
             End If
           Else
-            _parameterGridControl.Item(rowIndex, item.ParameterValues.Count + 3).CellValue = CStr(item.R2.ToString(_NUMERICAL_FORMAT_G4))
+            _parameterGridControl.Item(rowIndex, item.ParameterValues.Count + 3).CellValue = item.R2.ToString(_NUMERICAL_FORMAT_G4)
           End If
         Else
           ' The error message is appended with no separator, and the whole row turns red.

@@ -92,7 +92,7 @@ Partial Friend Class PlotWindow
                     ' The dialog was filled from tempColumnList, a new list, so the list
                     ' cleared above is a different object from the one assigned here.
                     _plotInstance.PlotSettings.ValueGridColumnListFull = _tableColumnsDialog.ColumnListFull
-                    UpdateValueGridColumns(CType(columnToSelect, String))
+                    UpdateValueGridColumns(columnToSelect)
                     UpdateValueGrid()
                 Finally
                     Me.Cursor = saveCursor
