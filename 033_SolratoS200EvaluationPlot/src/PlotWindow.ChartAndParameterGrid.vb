@@ -414,9 +414,7 @@ Partial Friend Class PlotWindow
       ' Double.Equals treats NaN as equal to NaN, unlike the = operator, so this is the test that
       ' skips drawing when no cut-off level is set. The cursor id stays -1 in that case.
       If Not CurrentCutOff.Level.Equals(Double.NaN) Then
-        Dim cutOFflineCursorId As Integer
-        cutOFflineCursorId = CreateRankingLine(CurrentCutOff.Level, Color.Red)
-        CurrentCutOff.CursorId = cutOFflineCursorId
+        CurrentCutOff.CursorId = CreateRankingLine(CurrentCutOff.Level, Color.Red)
       End If
     End If
 

@@ -246,7 +246,6 @@ Partial Friend Class PlotWindow
     Else
       For Each cycle As CycleItem In _plotInstance.DataReader.Cycles
         If cycle.IsIncluded Then
-          rpsInCapture = New List(Of ReportPointItem)
           rpsInCapture = (From rp In cycle.Curves.AnyCurve.ReportPoints
                           Where Not rp Is Nothing AndAlso DirectCast(rp, ReportPointItem).Name = reportPointName
                           Select DirectCast(rp, ReportPointItem)).ToList()
@@ -313,7 +312,6 @@ Partial Friend Class PlotWindow
     Dim result As Integer
 
     Dim assayStepPurposeDisplayName As String = PlotConfigSettings.GetDisplayName("AssayStepPurpose")
-    Dim variableNameInfoTemp As String
     Dim variableNameDisplayName As String
 
     Dim curveNameNbr As Integer = theCurveNames.Count
@@ -333,8 +331,7 @@ Partial Friend Class PlotWindow
       _cycleTypesItemPreviousNext.Text = assayStepPurposeDisplayName & ": <Overlay>"
     End If
 
-    variableNameInfoTemp = variableName
-    variableNameDisplayName = PlotConfigSettings.GetDisplayName(variableNameInfoTemp)
+    variableNameDisplayName = PlotConfigSettings.GetDisplayName(variableName)
 
     result = theVariableValues.Count
     If (result = 1) Then

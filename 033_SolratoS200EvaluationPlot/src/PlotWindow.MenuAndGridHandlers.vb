@@ -454,7 +454,6 @@ Partial Friend Class PlotWindow
 
 #Region " Parameter grid"
     Private Sub _valueGridControl_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles _valueGridControl.MouseDown
-        Dim tempRange As New GridRangeInfo
         Dim row, column As Integer
         ' Check if the right button was pressed
         Dim currentRanges As New GridRangeInfoList
