@@ -226,7 +226,7 @@ Public Class ControlSampleSeries
         End If
 
         'This is to prevent plotting points with infinite values in X/Y-axis. 
-        'NOTE : T141 also prevents updating Plot Curve Parameters and Report Point context menu display options from showing up when Reportpoint's YAxisValue gets invalid.
+        'NOTE : This also prevents updating Plot Curve Parameters and Report Point context menu display options from showing up when Reportpoint's YAxisValue gets invalid.
         If Single.IsInfinity(value) Or Single.IsNaN(value) Then
             Return False
         End If

@@ -1611,7 +1611,6 @@ Public Class [Plot]
             UpdateResultPlotCurves(ds)
 
             'What datapoints should belong to the selected curves?
-            'New for bug Bugz 26828.
             'This sub should be the same as in ExecuteSelectedCurveNamesChanged. 
             Me.PlotSettings.PopulateAvaliableCurvesAndReportPointsAndVariables(Me, GetDataSelection(), False)
 

@@ -56,7 +56,7 @@ Partial Friend Class PlotWindow
             AddHandler _bchart.GotFocus, AddressOf _bChart_GotFocus
 
             '###############################################################
-            '''''' Prepare Column name for ValueGrid, BCP 3726 09/21/2005
+            '''''' Prepare Column name for ValueGrid
             For Each name In _plotInstance.PlotSettings.Variables.GetDisplayNames
                 ' Hidden keywords never become value grid columns.
                 If (PlotConfigSettings.HideKeyword(name) = False) Then variableList.Add(name)
@@ -177,7 +177,7 @@ Partial Friend Class PlotWindow
                 End If
             End If
 
-            'BCP3726 changed to use the stored columns from property window
+            'Changed to use the stored columns from property window
             InitializePreviousNextDialogs()
             InitializeParameterGrid()
             InitializeValueGrid()
@@ -198,7 +198,6 @@ Partial Friend Class PlotWindow
             'This is important for updating the when new results are opened.
             UpdateGridsAndChart()
 
-            'R1.1 #67449
             _selectedCurves = CopyArraylist(_plotInstance.PlotSettings.SelectedCurveNames)
             _selectedVariablesValues = CopyArraylist(_plotInstance.PlotSettings.SelectedVariableValues)
 
@@ -233,7 +232,6 @@ Partial Friend Class PlotWindow
     Friend Sub InitializePreviousNextDialogs()
         Dim row As Dictionary(Of String, Object)
         Dim dispName As String = ""
-        '68420
 
         'Curve Name
         Dim selectionList As ArrayList = New ArrayList
@@ -353,7 +351,6 @@ Partial Friend Class PlotWindow
 
         FormatGrid(_valueGridControl, _plotInstance.PlotSettings.ValueGridColumnListChecked, width, alignment, _valueGridWrapper)
 
-        'BCP3726 
         If _plotInstance.PlotSettings.ValueGridColumnListChecked.Count = 0 Then
             _valueGridWrapper.SetMultiColumnSortEnabled(False)
         Else
@@ -409,7 +406,7 @@ Partial Friend Class PlotWindow
         ' Allow cut, copy and paste of values from spreadsheet.
         grid.Model.CutPaste.ClipboardFlags = grid.Model.CutPaste.ClipboardFlags Or CType(3, GridClipboardFlags)
 
-        'Blocking the #21467. Not Active CurrentCell on single click
+        'Not Active CurrentCell on single click
         grid.ActivateCurrentCellBehavior = GridCellActivateAction.None
 
         theGridWrapper.DisableDragNDrop()

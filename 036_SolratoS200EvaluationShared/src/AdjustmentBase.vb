@@ -160,7 +160,7 @@ Public Class AdjustmentBase
       'add reportpoint
       Dim reportPoint As ReportPointItem = curve.ReportPoints(_reportPointAdjustment.ReportpointName)
 
-      'Bug# 7632 Support Accessing Curve Items after Cycle Deletion
+      'Support Accessing Curve Items after Cycle Deletion
       If reportPoint IsNot Nothing Then
         Dim adjustmentPoint As New PointItem(cycleIsIncludedInfoProvider, reportPoint)
         adjustmentPoint.YValue = GetResponseValue(reportPoint)
