@@ -34,6 +34,9 @@ Namespace Collections
             If Not (item Is Nothing) Then
                 Return True
             Else
+                For Each storedKey As String In BaseGetAllKeys()
+                    If String.Compare(storedKey, key.ToString, StringComparison.InvariantCultureIgnoreCase) = 0 Then Return True
+                Next
                 Return False
             End If
         End Function
@@ -199,10 +202,10 @@ Namespace Collections
             sbuilder.Append("values[")
             If Me.Count > 0 Then
                 For i = 0 To Me.Count - 2
-                    sbuilder.Append(Me.BaseGet(i).ToString)
+                    sbuilder.Append(Convert.ToString(Me.BaseGet(i)))
                     sbuilder.Append(",")
                 Next
-                sbuilder.Append(Me.BaseGet(i).ToString)
+                sbuilder.Append(Convert.ToString(Me.BaseGet(i)))
             End If
             sbuilder.Append("]")
 
