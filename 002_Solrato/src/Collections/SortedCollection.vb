@@ -168,7 +168,7 @@ Namespace Collections
                 ' at each position stay the same entry.
                 If _sort Then
                     If Not _comparer Is Nothing Then
-                        _sortedList.Sort(_comparer)
+                        _sortedList.Sort(New SortWrapperComparer(_comparer))
                         _foreachList.Sort(_comparer)
                     Else
                         _sortedList.Sort()
@@ -241,7 +241,7 @@ Namespace Collections
             ' Uses the same choice of comparison as Add, so a manual Sort restores the order Add
             ' would have produced.
             If Not _comparer Is Nothing Then
-                _sortedList.Sort(_comparer)
+                _sortedList.Sort(New SortWrapperComparer(_comparer))
                 _foreachList.Sort(_comparer)
             Else
                 _sortedList.Sort()
@@ -261,7 +261,7 @@ Namespace Collections
             If myLog.IsDebugEnabled Then myLog.Debug("Sort: before sort " & vbCrLf & Me.ToString)
             ' The given comparer is used for this call only. _comparer is unchanged, so the next
             ' Add resorts with the stored comparer or the default.
-            _sortedList.Sort(comparer)
+            _sortedList.Sort(New SortWrapperComparer(comparer))
             _foreachList.Sort(comparer)
             If myLog.IsDebugEnabled Then myLog.Debug("Sort: after sort " & vbCrLf & Me.ToString)
         End Sub
@@ -369,6 +369,23 @@ Namespace Collections
                 ' in the same order as _foreachList. Comparing against anything that is not a
                 ' SortWrapper throws InvalidCastException.
                 Return _item.CompareTo(CType(obj, SortWrapper).Item)
+            End Function
+        End Class
+
+        ''' <summary>
+        ''' Applies an item comparer to the items held by two SortWrapper objects.
+        ''' </summary>
+        Private Class SortWrapperComparer
+            Implements System.Collections.IComparer
+            Private _itemComparer As System.Collections.IComparer
+
+            Public Sub New(ByVal itemComparer As System.Collections.IComparer)
+                If itemComparer Is Nothing Then itemComparer = System.Collections.Comparer.Default
+                _itemComparer = itemComparer
+            End Sub
+
+            Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
+                Return _itemComparer.Compare(CType(x, SortWrapper).Item, CType(y, SortWrapper).Item)
             End Function
         End Class
 #End Region
