@@ -113,7 +113,7 @@ Namespace ConfigurationManagement.Configuration
             ' IsReadOnly rather than NoFilePath.
             If Not _readonly Then
                 If Not _filePath Is Nothing Then
-                    Dim stream As StreamWriter
+                    Dim stream As StreamWriter = Nothing
                     ' The text is built before the file is opened. Opening with append False
                     ' empties the existing file.
                     Dim configuration As String = GenerateText()
@@ -132,6 +132,15 @@ Namespace ConfigurationManagement.Configuration
                         stream.Close()
                     Catch ex As Exception
                         ExceptionManager.Instance.LogException(ex)
+                    Finally
+                        If Not stream Is Nothing Then
+                            ' A close after a failed write retries the flush and throws again; the
+                            ' handle is released all the same.
+                            Try
+                                stream.Close()
+                            Catch
+                            End Try
+                        End If
                     End Try
                 Else
                     Throw New ConfigurationException(ConfigurationExceptionType.NoFilePath)
@@ -149,7 +158,7 @@ Namespace ConfigurationManagement.Configuration
             ' Writes to the given file only. _filePath is not changed, so later saves and
             ' refreshes still use the original file.
             If Not _readonly Then
-                Dim stream As StreamWriter
+                Dim stream As StreamWriter = Nothing
                 Dim configuration As String = GenerateText()
 
                 Try
@@ -164,6 +173,13 @@ Namespace ConfigurationManagement.Configuration
                     ExceptionManager.Instance.LogException(ex)
                     ' Wraps the original exception so the cause of the failed write is kept.
                     Throw New ConfigurationException(ConfigurationExceptionType.ConfigurationCouldNotBeSaved, ex)
+                Finally
+                    If Not stream Is Nothing Then
+                        Try
+                            stream.Close()
+                        Catch
+                        End Try
+                    End If
                 End Try
             Else
                 Throw New ConfigurationException(ConfigurationExceptionType.IsReadOnly)
@@ -548,7 +564,7 @@ Namespace ConfigurationManagement.Configuration
             line = Nothing
             currentLoweredSection = Nothing
             keyName = Nothing
-            Dim curInput As StreamReader
+            Dim curInput As StreamReader = Nothing
             Dim removeName As String = Nothing
 
             ' All maps are replaced before reading, so a failed read leaves an empty
@@ -669,6 +685,10 @@ Namespace ConfigurationManagement.Configuration
                 Throw New ConfigurationException(ConfigurationExceptionType.CannotReadFile, _
                                                  filePath, _
                                                  ex.Message)
+            Finally
+                If Not curInput Is Nothing Then
+                    curInput.Close()
+                End If
             End Try
         End Sub
 
