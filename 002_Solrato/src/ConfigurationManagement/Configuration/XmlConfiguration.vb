@@ -276,13 +276,14 @@ Namespace ConfigurationManagement.Configuration
                                 _log.Debug("LoadConfiguration: found group")
                             End If
 
-                            ' Only the first child of a sectionGroup is read, and its name is
+                            ' Only the first child element of a sectionGroup is read, and its name is
                             ' joined to the group's name. For example, group "app" with section
-                            ' "db" gives "app/db". GenerateConfigSectionsXml writes one
+                            ' "db" gives "app/db". An empty group is skipped. GenerateConfigSectionsXml writes one
                             ' sectionGroup element per two-level section, which keeps this shape
                             ' when the file is reloaded.
-                            section = section.FirstChild
+                            section = section.SelectSingleNode("*")
 
+                            If section IsNot Nothing Then
                             sectionName = sectionGroupName & "/" & section.Attributes(_NAME_ATTRIBUTE).Value
 
                             typeName = section.Attributes(_TYPE_ATTRIBUTE).Value
@@ -303,6 +304,7 @@ Namespace ConfigurationManagement.Configuration
                             ' name makes Hashtable.Add throw ArgumentException.
                             ProcessSection(sectionName, assemblyName, handlerTypeName)
                             Me._handlers.Add(sectionName, New HandlerWrapper(assemblyName, handlerTypeName))
+                            End If
                         ElseIf section.Name.Equals(_SECTION) Then
                             sectionName = section.Attributes(_NAME_ATTRIBUTE).Value
                             typeName = section.Attributes(_TYPE_ATTRIBUTE).Value
@@ -569,12 +571,18 @@ Namespace ConfigurationManagement.Configuration
 
         ''' <summary>
         ''' Reloads from the file and discards in-memory setting and section edits.
-        ''' LoadConfigurationFile empties _sections, while _handlers is left as it was.
+        ''' LoadConfigurationFile empties _sections, and _handlers is emptied here. A writable
+        ''' instance rebuilds both at once, as its constructor does.
         ''' </summary>
         Public Overridable Sub Refresh() Implements IConfiguration.Refresh
 
             Me.LoadConfigurationFile()
+            Me._handlers = New Hashtable
+            Me._dirty = False
             Me.ProcessAppSettings()
+            If Not Me._readonly Then
+                Me.LoadConfiguration()
+            End If
 
         End Sub
 
@@ -726,7 +734,11 @@ Namespace ConfigurationManagement.Configuration
                 ' Assembly.Load takes a display name, so the text after the comma may also carry
                 ' Version, Culture and PublicKeyToken parts. With those parts present, the
                 ' simple-name match above never succeeds.
-                handlerAssembly = System.Reflection.Assembly.Load(assemblyName)
+                Try
+                    handlerAssembly = System.Reflection.Assembly.Load(assemblyName)
+                Catch ex As FileNotFoundException
+                    handlerAssembly = Nothing
+                End Try
 
                 If Not handlerAssembly Is Nothing Then
 
@@ -738,7 +750,7 @@ Namespace ConfigurationManagement.Configuration
 
                     Dim illegalAssemblyName As String
 
-                    illegalAssemblyName = System.IO.Path.GetDirectoryName(Me._filePath) + "\" + assemblyName + ".dll"
+                    illegalAssemblyName = System.IO.Path.GetDirectoryName(Me._filePath) + System.IO.Path.DirectorySeparatorChar + assemblyName + ".dll"
 
                     If _log.IsDebugEnabled Then
                         _log.Debug("ProcessSection: Failed to load " & assemblyName & " from ApplicationDirectory or GAC, trying " & illegalAssemblyName)
