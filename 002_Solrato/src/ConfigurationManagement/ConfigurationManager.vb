@@ -153,10 +153,13 @@ Namespace ConfigurationManagement
                 ' Lock on the interned literal "instance" so concurrent first calls build at most
                 ' one instance.
                 System.Threading.Monitor.Enter("instance")
-                If _instance Is Nothing Then
-                    _instance = New ConfigurationManager
-                End If
-                System.Threading.Monitor.Exit("instance")
+                Try
+                    If _instance Is Nothing Then
+                        _instance = New ConfigurationManager
+                    End If
+                Finally
+                    System.Threading.Monitor.Exit("instance")
+                End Try
                 Return _instance
 
             End Get
@@ -245,7 +248,7 @@ Namespace ConfigurationManagement
             ' Refresh all settings
             Dim configEntries As IDictionaryEnumerator = _configurations.GetEnumerator()
             While configEntries.MoveNext()
-                config = CType(configEntries.Current, IConfiguration)
+                config = CType(configEntries.Value, IConfiguration)
                 config.Refresh()
             End While
 
@@ -282,14 +285,18 @@ Namespace ConfigurationManagement
                     ' A writable request always loads a fresh instance and replaces the cached
                     ' one. Read-only callers then receive that writable instance.
                     GetConfiguration = CType(FindXmlConfiguration(callingAssembly, callingAssemblyname, callingAssemblyLocation, isReadOnly), IConfiguration)
-                    _configurations.Item(callingAssemblyname) = GetConfiguration
+                    If Not GetConfiguration Is Nothing Then
+                        _configurations.Item(callingAssemblyname) = GetConfiguration
+                    End If
                 End If
             Else
                 ' First request for this file name. The Add below is guarded by the ContainsKey
                 ' check, since Hashtable.Add throws on a key already present.
                 GetConfiguration = CType(FindXmlConfiguration(callingAssembly, callingAssemblyname, callingAssemblyLocation, isReadOnly), IConfiguration)
                 ' Remember it
-                _configurations.Add(callingAssemblyname, GetConfiguration)
+                If Not GetConfiguration Is Nothing Then
+                    _configurations.Add(callingAssemblyname, GetConfiguration)
+                End If
             End If
 
 
@@ -916,7 +923,9 @@ Namespace ConfigurationManagement
             Else
                 Dim newConfig As IConfiguration = FindIniConfiguration(fileName)
                 ' Remember it
-                _configurations.Add(fileName, newConfig)
+                If Not newConfig Is Nothing Then
+                    _configurations.Add(fileName, newConfig)
+                End If
                 Return newConfig
             End If
 
@@ -1148,7 +1157,9 @@ Namespace ConfigurationManagement
 
                     If Not configObject Is Nothing Then
                         ' Remember the configuration
-                        _configurations.Add(callingAssemblyConfigName, configObject)
+                        SyncLock _configurations
+                            _configurations.Item(callingAssemblyConfigName) = configObject
+                        End SyncLock
                         result = configObject.GetSection(sectionName, callingAssembly)
                     Else
                         If (_log.IsDebugEnabled) Then
@@ -1216,7 +1227,9 @@ Namespace ConfigurationManagement
 
                         If Not configObject Is Nothing Then
                             ' Remember the configuration
-                            _configurations.Add(callingAssemblyConfigName, configObject)
+                            SyncLock _configurations
+                                _configurations.Item(callingAssemblyConfigName) = configObject
+                            End SyncLock
                             result = configObject.GetSetting(name)
                         Else
                             Return Nothing
