@@ -105,8 +105,9 @@ Namespace ExceptionManagement
                                                     ByVal detailedMessage As ExceptionMessage) As DialogResult
             ' Identical to ShowDialog. Both are modal and always return DialogResult.OK, whichever
             ' button closes the box.
-            Dim box As New ExceptionDialogBox
-            Return box.ShowMessageBox(owner, exception, message, detailedMessage)
+            Using box As New ExceptionDialogBox
+                Return box.ShowMessageBox(owner, exception, message, detailedMessage)
+            End Using
         End Function
         ''' <summary> 
         ''' Displays a MessageDialogBox with the specified text that also includes a 
@@ -116,8 +117,9 @@ Namespace ExceptionManagement
                                                     ByVal exception As Exception, _
                                                     ByVal message As ExceptionMessage, _
                                                     ByVal detailedMessage As ExceptionMessage) As DialogResult
-            Dim box As New ExceptionDialogBox
-            Return box.ShowMessageBox(owner, exception, message, detailedMessage)
+            Using box As New ExceptionDialogBox
+                Return box.ShowMessageBox(owner, exception, message, detailedMessage)
+            End Using
         End Function
 
         ''' <summary> 
@@ -598,7 +600,7 @@ Namespace ExceptionManagement
                     ' Open stream
                     Dim sw As StreamWriter
                     ' Only the detailed message text is written. Any failure inside this Try is
-                    ' caught and discarded, and the user sees no message.
+                    ' caught and reported to the user in a message box.
                     sw = File.CreateText(.FileName)
 
                     ' Write and close
@@ -606,6 +608,8 @@ Namespace ExceptionManagement
                     sw.Close()
                 End With
             Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show(Me, ex.Message, Me.Text, _
+                                MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End Try
         End Sub
 
