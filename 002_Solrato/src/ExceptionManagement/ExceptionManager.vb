@@ -384,8 +384,9 @@ Public Class ExceptionManager
             ' TryEnter on the singleton lets only one thread at a time run the dialog path. A call
             ' from another thread while a dialog is open is only logged, with no UI. Monitor is
             ' re-entrant, so a nested call on the same thread still gets through. The lock is
-            ' released by the Monitor.Exit calls in both branches below.
+            ' released in the Finally block below.
             If Monitor.TryEnter(_instance) Then
+                Try
                 If (owner Is Nothing) Then
                     owner = Solrato.Windows.Forms.DialogBoxManager.Instance.GetTopForm()
                 End If
@@ -410,7 +411,6 @@ Public Class ExceptionManager
                         End While
                     End If
                     ExceptionDialogBox.ShowDialog(owner, exception, message, detailedMessage)
-                    Monitor.Exit(_instance)
                 Else
                     ' When no form can be found at all, the dialog is shown modelessly without an
                     ' owner, even from ShowDialog.
@@ -419,8 +419,10 @@ Public Class ExceptionManager
                     Dim detailedMessage As ExceptionMessage = exceptionHandlerWrapper.Handler.GetDetailedMessage(exception, exceptionHandlerWrapper.ExceptionTypeName)
                     LogException(exception, detailedMessage)
                     ExceptionDialogBox.Show(Nothing, exception, message, detailedMessage)
-                    Monitor.Exit(_instance)
                 End If
+                Finally
+                    Monitor.Exit(_instance)
+                End Try
             Else
                 ' Reached only when another thread holds the dialog lock. The exception is logged
                 ' here and not shown.
@@ -562,6 +564,7 @@ Public Class ExceptionManager
         ' Every read and write of the handler cache happens under a lock on the table itself,
         ' because lookups may add entries.
         Monitor.Enter(_exceptionHandlerHashtable)
+        Try
         If _log.IsDebugEnabled Then
             _log.Debug("Trying to find an exception handler for exception type:" + exceptionType.FullName)
         End If
@@ -604,9 +607,8 @@ Public Class ExceptionManager
                         ' up the base types. The root handler is used instead, and nothing is
                         ' cached, so the configuration is read again on every such exception.
                         Dim rootWrapper As ExceptionHandlerWrapper = _exceptionHandlerHashtable(_ROOT_EXCEPTION_TYPE)
-                        ' The table lock must be released before this early return as well as at
-                        ' the normal exit.
-                        Monitor.Exit(_exceptionHandlerHashtable)
+                        ' The table lock is released by the Finally block on this early return as
+                        ' well as at the normal exit.
                         Return rootWrapper
                     End If
                 Else
@@ -620,8 +622,10 @@ Public Class ExceptionManager
             End If
         End While
 
-        Monitor.Exit(_exceptionHandlerHashtable)
         Return exceptionWrapper
+        Finally
+            Monitor.Exit(_exceptionHandlerHashtable)
+        End Try
     End Function
 
     ''' <summary>
@@ -680,6 +684,8 @@ Public Class ExceptionManager
                 End If
             Catch ex5 As NullReferenceException
                 _log.Error(String.Format(_resourceManager.GetString("INVALID_HANDLER_NODE"), XmlSection.Node2Xml(handlerNode)))
+            Catch ex6 As System.IO.FileNotFoundException
+                _log.Error(String.Format(_resourceManager.GetString("ASSEMBLY_NOT_FOUND"), handlerAssemblyName))
             End Try
         Else
             _log.Error(String.Format(_resourceManager.GetString("HANDLER_NODE_DOES_NOT_EXIST"), _
