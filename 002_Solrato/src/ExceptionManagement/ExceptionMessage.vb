@@ -61,6 +61,7 @@ Namespace ExceptionManagement
 			_replacedMessage = CType(info.GetValue("_replacedMessage", GetType(String)), String)
 			_code = CType(info.GetValue("_code", GetType(String)), String)
 			_measure = CType(info.GetValue("_measure", GetType(String)), String)
+			_resourceManager = New ResourceManager("ExceptionManagement", Me.GetType().Assembly)
 		End Sub
 
 		Public Overridable Sub GetObjectData(ByVal info As SerializationInfo, _
@@ -164,8 +165,8 @@ Namespace ExceptionManagement
 			End If
 			Dim i As Integer
 			' Finds the first frame whose method is named LogException, matching on the name
-			' alone, and uses the frame above it as the caller. A match in the last two frames is
-			' ignored: with 5 frames, a match at index 3 yields nothing. With no usable match,
+			' alone, and uses the frame above it as the caller. A match in the last frame is
+			' ignored: with 5 frames, a match at index 4 yields nothing. With no usable match,
 			' {method} stays in the text.
 			If _replacedMessage.IndexOf(_METHOD_ARGUMENT) > -1 Then
 				Dim st As New StackTrace()
@@ -174,7 +175,7 @@ Namespace ExceptionManagement
 				For i = 0 To st.FrameCount - 1
 					sf = st.GetFrame(i)
 					If sf.GetMethod().Name.Equals("LogException") Then
-						If i < st.FrameCount - 2 Then
+						If i < st.FrameCount - 1 Then
 							callingSf = st.GetFrame(i + 1)
 							Exit For
 						End If
