@@ -135,10 +135,13 @@ Namespace ExceptionManagement
 		Public Shared ReadOnly Property Instance() As ExceptionMessageManager
 			Get
 				Monitor.Enter(_MONITOR)
-				If _instance Is Nothing Then
-					_instance = New ExceptionMessageManager
-				End If
-				Monitor.Exit(_MONITOR)
+				Try
+					If _instance Is Nothing Then
+						_instance = New ExceptionMessageManager
+					End If
+				Finally
+					Monitor.Exit(_MONITOR)
+				End Try
 				Return _instance
 			End Get
 		End Property
@@ -252,7 +255,7 @@ Namespace ExceptionManagement
 		''' decides for all later callers whichever config file they pass. Fallback order is the
 		''' requested type, then this exception's "default", then the System.Exception "default".
 		''' For example, "Detailed" requested from a section that has only "default" returns that
-		''' "default". Every return path must call Monitor.Exit.
+		''' "default". The lock is released in a Finally block on every path.
 		''' </summary>
 		Private Function GetExceptionMessage(ByVal callingAssemblyConfigName As String, _
 			ByVal callingAssemblyLocation As String, ByVal exceptionTypeName As String, _
@@ -264,6 +267,7 @@ Namespace ExceptionManagement
 			Dim exceptionSection As XmlSection
 			Dim exceptionTypeHashtable As Hashtable
 			Monitor.Enter(_exceptionTypeHashtable)
+			Try
 			' Lowercased to match the keys stored by GetMessages, which makes message type lookup
 			' case-insensitive.
 			type = type.ToLower()
@@ -294,18 +298,18 @@ Namespace ExceptionManagement
 			End If
 
 			If exceptionTypeHashtable.ContainsKey(type) Then
-				Monitor.Exit(_exceptionTypeHashtable)
 				Return CType(exceptionTypeHashtable(type), ExceptionMessage)
 			Else
 				If exceptionTypeHashtable.ContainsKey(DEFAULT_TYPE) Then
-					Monitor.Exit(_exceptionTypeHashtable)
 					Return CType(exceptionTypeHashtable(DEFAULT_TYPE), ExceptionMessage)
 				Else
 					exceptionTypeHashtable = CType(_exceptionTypeHashtable(_ROOT_EXCEPTION_TYPE), Hashtable)
-					Monitor.Exit(_exceptionTypeHashtable)
 					Return CType(exceptionTypeHashtable(DEFAULT_TYPE), ExceptionMessage)
 				End If
 			End If
+			Finally
+				Monitor.Exit(_exceptionTypeHashtable)
+			End Try
 		End Function
 
 		''' <summary>
@@ -323,6 +327,7 @@ Namespace ExceptionManagement
 			Dim exceptionTypeHashtable As Hashtable
 			Dim exceptionTypeName As String = exceptionType.FullName
 			Monitor.Enter(_exceptionTypeHashtable)
+			Try
 			type = type.ToLower()
 			If _exceptionTypeHashtable.ContainsKey(exceptionTypeName) Then
 				exceptionTypeHashtable = CType(_exceptionTypeHashtable(exceptionTypeName), Hashtable)
@@ -347,18 +352,18 @@ Namespace ExceptionManagement
 			End If
 
 			If exceptionTypeHashtable.ContainsKey(type) Then
-				Monitor.Exit(_exceptionTypeHashtable)
 				Return CType(exceptionTypeHashtable(type), ExceptionMessage)
 			Else
 				If exceptionTypeHashtable.ContainsKey(DEFAULT_TYPE) Then
-					Monitor.Exit(_exceptionTypeHashtable)
 					Return CType(exceptionTypeHashtable(DEFAULT_TYPE), ExceptionMessage)
 				Else
 					exceptionTypeHashtable = CType(_exceptionTypeHashtable(_ROOT_EXCEPTION_TYPE), Hashtable)
-					Monitor.Exit(_exceptionTypeHashtable)
 					Return CType(exceptionTypeHashtable(DEFAULT_TYPE), ExceptionMessage)
 				End If
 			End If
+			Finally
+				Monitor.Exit(_exceptionTypeHashtable)
+			End Try
 		End Function
 
 		''' <summary>
