@@ -36,12 +36,13 @@ Namespace Help
 				' The lock is held only while the instance is checked and created, so concurrent
 				' first calls build a single HelpManager.
 				Monitor.Enter(_MONITOR)
-
-				If (_instance Is Nothing) Then
-					_instance = New HelpManager
-				End If
-
-				Monitor.Exit(_MONITOR)
+				Try
+					If (_instance Is Nothing) Then
+						_instance = New HelpManager
+					End If
+				Finally
+					Monitor.Exit(_MONITOR)
+				End Try
 
 				Return _instance
 			End Get
