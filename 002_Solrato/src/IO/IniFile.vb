@@ -216,8 +216,9 @@ Namespace IO
 			' The default is passed as text, so a missing key comes back as the default's digits
 			' and passes IsInteger, for example "-5" gives -5.
 			strValue = GetString(section, keyName, defaultValue.ToString)
-			If IsInteger(strValue) Then
-				Return CInt(Val(strValue))
+			Dim intValue As Integer
+			If IsInteger(strValue) AndAlso Integer.TryParse(strValue.Trim(), NumberStyles.Integer, CultureInfo.InvariantCulture, intValue) Then
+				Return intValue
 			Else
 				Return defaultValue
 			End If
@@ -247,6 +248,9 @@ Namespace IO
 			' The default is passed as "Y" or "N", so a missing key falls into the matching case
 			' below and returns the default.
 			strValue = GetString(section, keyName, CType(IIf(defaultValue, "Y", "N"), String))
+			If strValue.Length = 0 Then
+				Return defaultValue
+			End If
 			strFirstChar = strValue.Substring(0, 1).ToUpper()
 			Select Case strFirstChar
 				' Only the first character counts, in upper case, so "Yes", "true", "1" and "-1"
