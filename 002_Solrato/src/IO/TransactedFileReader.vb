@@ -144,7 +144,12 @@ Namespace IO
 			End Try
 
 			'Load source file content to temp file
-			UpdateTempFile()
+			Try
+				UpdateTempFile()
+			Catch
+				Close()
+				Throw
+			End Try
 		End Sub
 
 #End Region
@@ -189,6 +194,11 @@ Namespace IO
 			' of them.
 			Dim chunk(_BUFFER_SIZE) As Byte
 			Dim size As Integer
+
+			'Reopen the temp file if a previous update closed it
+			If Not myTempStream.CanWrite Then
+				myTempStream = New FileStream(myTempFile.TempFileName, FileMode.Create, FileAccess.Write, FileShare.Read, _BUFFER_SIZE)
+			End If
 
 			'Move to the starting point of both files
 			mySourceStream.Seek(0, SeekOrigin.Begin)
