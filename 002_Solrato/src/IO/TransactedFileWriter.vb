@@ -134,7 +134,13 @@ Namespace IO
 				' Only needed for OpenExisting, because a new destination is empty and already
 				' matches the truncated temp file. UpdateTempFile closes the temp stream when
 				' done.
-				UpdateTempFile()
+				Try
+					UpdateTempFile()
+				Catch
+					myDestinationStream.Close()
+					myTempFile.Dispose()
+					Throw
+				End Try
 			End If
 		End Sub
 
@@ -262,7 +268,9 @@ Namespace IO
 			If Not (myTempStream Is Nothing) Then
 				myTempStream.Close()
 				myTempStream = Nothing
+			End If
 
+			If Not (myTempFile Is Nothing) Then
 				myTempFile.Dispose()
 				myTempFile = Nothing
 			End If
