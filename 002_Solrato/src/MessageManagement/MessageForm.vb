@@ -452,19 +452,19 @@ Namespace MessageManagement
 
             ' display Yes button (will be abort)
             _firstButton.Visible = True
-            AddHandler _firstButton.Click, AddressOf OnYesClick
+            AddHandler _firstButton.Click, AddressOf OnAbortClick
 
             ' display No button (will be Retry)
             _secondButton.Text = "&Retry"
             _secondButton.Left = _firstButton.Left + _firstButton.Width + _BUTTON_SPACING
             _secondButton.Visible = True
-            AddHandler _secondButton.Click, AddressOf OnNoClick
+            AddHandler _secondButton.Click, AddressOf OnRetryClick
 
             ' Display Cancel (will be ignore)
             _thirdButton.Text = "&Ignore"
             _thirdButton.Left = _secondButton.Left + _secondButton.Width + _BUTTON_SPACING
             _thirdButton.Visible = True
-            AddHandler _thirdButton.Click, AddressOf OnCancelClick
+            AddHandler _thirdButton.Click, AddressOf OnIgnoreClick
 
             ' display Help button
             _helpButton.Left = _thirdButton.Left + _thirdButton.Width + _BUTTON_SPACING
@@ -481,19 +481,19 @@ Namespace MessageManagement
 
             ' display Yes button (will be abort)
             _firstButton.Visible = True
-            AddHandler _firstButton.Click, AddressOf OnYesClick
+            AddHandler _firstButton.Click, AddressOf OnAbortClick
 
             ' display No button (will be Retry)
             _secondButton.Text = "&Retry"
             _secondButton.Left = _firstButton.Left + _firstButton.Width + _BUTTON_SPACING
             _secondButton.Visible = True
-            AddHandler _secondButton.Click, AddressOf OnNoClick
+            AddHandler _secondButton.Click, AddressOf OnRetryClick
 
             ' Display Cancel (will be ignore)
             _thirdButton.Text = "&Ignore"
             _thirdButton.Left = _secondButton.Left + _secondButton.Width + _BUTTON_SPACING
             _thirdButton.Visible = True
-            AddHandler _thirdButton.Click, AddressOf OnCancelClick
+            AddHandler _thirdButton.Click, AddressOf OnIgnoreClick
           End If
       End Select
 
