@@ -143,6 +143,7 @@ Public Class CloseableBaseForm
 		End If
 
 		If DialogBoxManager.Instance.ShowDialogState = ShowDialogState.CloseAllDialogs Then
+			Exit Sub
 		End If
 
 		' Add itself to the forms collection.
@@ -208,6 +209,7 @@ Public Class CloseableBaseForm
     Public Overloads Sub Show()
 
 		If DialogBoxManager.Instance.ShowDialogState = ShowDialogState.CloseAllDialogs Then
+			Exit Sub
 		End If
 
 		' Add itself to the forms collection.
