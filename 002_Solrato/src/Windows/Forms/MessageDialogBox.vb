@@ -67,8 +67,9 @@ Namespace Windows.Forms
     ''' Each call builds a new instance, so no dialog state is shared between calls.
     ''' </summary>
     Public Overloads Shared Function ShowDialog(ByVal owner As System.Windows.Forms.Form, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
-      Dim mdb As New MessageDialogBox
-      Return mdb.ShowMessageBox(owner, Nothing, message, buttons, icon)
+      Using mdb As New MessageDialogBox
+        Return mdb.ShowMessageBox(owner, Nothing, message, buttons, icon)
+      End Using
     End Function
 
     Public Overloads Shared Sub Show(ByVal owner As System.Windows.Forms.Form, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon)
@@ -81,16 +82,17 @@ Namespace Windows.Forms
       Return ShowDialog(message, buttons, icon)
     End Function
     Public Overloads Shared Function ShowDialog(ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      ' Without an owner argument the top form from DialogBoxManager is used. If there is none,
-      ' this exception reaches the caller, unlike setup errors, which are reported through
-      ' ExceptionManager.
-      Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
-      If owner Is Nothing Then
-        Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
-      End If
-      Return mdb.ShowMessageBox(owner, Nothing, message, buttons, icon)
+        ' Without an owner argument the top form from DialogBoxManager is used. If there is none,
+        ' this exception reaches the caller, unlike setup errors, which are reported through
+        ' ExceptionManager.
+        Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
+        If owner Is Nothing Then
+          Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
+        End If
+        Return mdb.ShowMessageBox(owner, Nothing, message, buttons, icon)
+      End Using
     End Function
 
     Public Overloads Shared Sub Show(ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon)
@@ -108,9 +110,10 @@ Namespace Windows.Forms
       Return ShowDialog(owner, caption, message, buttons, icon)
     End Function
     Public Overloads Shared Function ShowDialog(ByVal owner As System.Windows.Forms.Form, ByVal caption As String, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Return mdb.ShowMessageBox(owner, caption, message, buttons, icon)
+        Return mdb.ShowMessageBox(owner, caption, message, buttons, icon)
+      End Using
     End Function
 
     Public Overloads Shared Sub Show(ByVal owner As System.Windows.Forms.Form, ByVal caption As String, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon)
@@ -124,13 +127,14 @@ Namespace Windows.Forms
       Return ShowDialog(caption, message, buttons, icon)
     End Function
     Public Overloads Shared Function ShowDialog(ByVal caption As String, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
-      If owner Is Nothing Then
-        Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
-      End If
-      Return mdb.ShowMessageBox(owner, caption, message, buttons, icon)
+        Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
+        If owner Is Nothing Then
+          Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
+        End If
+        Return mdb.ShowMessageBox(owner, caption, message, buttons, icon)
+      End Using
     End Function
 
     Public Overloads Shared Sub Show(ByVal caption As String, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon)
@@ -148,9 +152,10 @@ Namespace Windows.Forms
       Return ShowDialog(owner, message, buttons, icon, defaultButton)
     End Function
     Public Overloads Shared Function ShowDialog(ByVal owner As System.Windows.Forms.Form, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, ByVal [defaultButton] As MessageBoxDefaultButton) As DialogResult
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Return mdb.ShowMessageBox(owner, message, buttons, icon, [defaultButton])
+        Return mdb.ShowMessageBox(owner, message, buttons, icon, [defaultButton])
+      End Using
     End Function
 
     Public Overloads Shared Sub Show(ByVal owner As System.Windows.Forms.Form, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, ByVal [defaultButton] As MessageBoxDefaultButton)
@@ -164,13 +169,14 @@ Namespace Windows.Forms
       Return ShowDialog(message, buttons, icon, defaultButton)
     End Function
     Public Overloads Shared Function ShowDialog(ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, ByVal [defaultButton] As MessageBoxDefaultButton) As DialogResult
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
-      If owner Is Nothing Then
-        Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
-      End If
-      Return mdb.ShowMessageBox(owner, message, buttons, icon, [defaultButton])
+        Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
+        If owner Is Nothing Then
+          Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
+        End If
+        Return mdb.ShowMessageBox(owner, message, buttons, icon, [defaultButton])
+      End Using
     End Function
 
     Public Overloads Shared Sub Show(ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, ByVal [defaultButton] As MessageBoxDefaultButton)
@@ -188,9 +194,10 @@ Namespace Windows.Forms
       Return ShowDialog(owner, caption, message, buttons, icon, defaultButton)
     End Function
     Public Overloads Shared Function ShowDialog(ByVal owner As System.Windows.Forms.Form, ByVal caption As String, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, ByVal [defaultButton] As MessageBoxDefaultButton) As DialogResult
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Return mdb.ShowMessageBox(owner, caption, message, buttons, icon, [defaultButton])
+        Return mdb.ShowMessageBox(owner, caption, message, buttons, icon, [defaultButton])
+      End Using
     End Function
 
     Public Overloads Shared Sub Show(ByVal owner As System.Windows.Forms.Form, ByVal caption As String, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, ByVal [defaultButton] As MessageBoxDefaultButton)
@@ -204,13 +211,14 @@ Namespace Windows.Forms
       Return ShowDialog(caption, message, buttons, icon, defaultButton)
     End Function
     Public Overloads Shared Function ShowDialog(ByVal caption As String, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, ByVal [defaultButton] As MessageBoxDefaultButton) As DialogResult
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
-      If owner Is Nothing Then
-        Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
-      End If
-      Return mdb.ShowMessageBox(owner, caption, message, buttons, icon, [defaultButton])
+        Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
+        If owner Is Nothing Then
+          Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
+        End If
+        Return mdb.ShowMessageBox(owner, caption, message, buttons, icon, [defaultButton])
+      End Using
     End Function
 
     Public Overloads Shared Sub Show(ByVal caption As String, ByVal message As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, ByVal [defaultButton] As MessageBoxDefaultButton)
@@ -228,8 +236,9 @@ Namespace Windows.Forms
       Return ShowDialog(owner, message)
     End Function
     Public Overloads Shared Function ShowDialog(ByVal owner As System.Windows.Forms.Form, ByVal message As Message) As DialogResult
-      Dim mdb As New MessageDialogBox
-      Return mdb.ShowMessageBox(owner, message.Caption, message.Text, message.Buttons, message.Icon)
+      Using mdb As New MessageDialogBox
+        Return mdb.ShowMessageBox(owner, message.Caption, message.Text, message.Buttons, message.Icon)
+      End Using
     End Function
 
     Public Overloads Shared Sub Show(ByVal owner As System.Windows.Forms.Form, ByVal message As Message)
@@ -242,13 +251,14 @@ Namespace Windows.Forms
       Return ShowDialog(message)
     End Function
     Public Overloads Shared Function ShowDialog(ByVal message As Message) As DialogResult
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
-      If owner Is Nothing Then
-        Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
-      End If
-      Return mdb.ShowMessageBox(owner, message.Caption, message.Text, message.Buttons, message.Icon)
+        Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
+        If owner Is Nothing Then
+          Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
+        End If
+        Return mdb.ShowMessageBox(owner, message.Caption, message.Text, message.Buttons, message.Icon)
+      End Using
     End Function
 
     Public Overloads Shared Sub Show(ByVal message As Message)
@@ -271,9 +281,10 @@ Namespace Windows.Forms
     ''' closeButtonIndex must name an existing button because GetReply reads it.
     ''' </summary>
     Public Shared Function CustomShowDialog(ByVal owner As System.Windows.Forms.Form, ByVal message As String, ByVal buttonsString As String, ByVal icon As MessageBoxIcon, ByVal [defaultButtonIndex] As Integer, ByVal [cancelButtonIndex] As Integer, ByVal [closeButtonIndex] As Integer) As Integer
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Return mdb.ShowCustomMessageBox(owner, message, buttonsString, icon, [defaultButtonIndex], [cancelButtonIndex], [closeButtonIndex])
+        Return mdb.ShowCustomMessageBox(owner, message, buttonsString, icon, [defaultButtonIndex], [cancelButtonIndex], [closeButtonIndex])
+      End Using
     End Function
 
     ''' <summary>
@@ -290,13 +301,14 @@ Namespace Windows.Forms
       Return CustomShowDialog(message, buttonsString, icon, defaultButtonIndex, cancelButtonIndex, closeButtonIndex)
     End Function
     Public Shared Function CustomShowDialog(ByVal message As String, ByVal buttonsString As String, ByVal icon As MessageBoxIcon, ByVal [defaultButtonIndex] As Integer, ByVal [cancelButtonIndex] As Integer, ByVal [closeButtonIndex] As Integer) As Integer
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
-      If owner Is Nothing Then
-        Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
-      End If
-      Return mdb.ShowCustomMessageBox(owner, message, buttonsString, icon, [defaultButtonIndex], [cancelButtonIndex], [closeButtonIndex])
+        Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
+        If owner Is Nothing Then
+          Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
+        End If
+        Return mdb.ShowCustomMessageBox(owner, message, buttonsString, icon, [defaultButtonIndex], [cancelButtonIndex], [closeButtonIndex])
+      End Using
     End Function
 
     Public Shared Sub CustomShow(ByVal message As String, ByVal buttonsString As String, ByVal icon As MessageBoxIcon, ByVal [defaultButtonIndex] As Integer)
@@ -314,9 +326,10 @@ Namespace Windows.Forms
       Return CustomShowDialog(owner, caption, message, buttonsString, icon, defaultButtonIndex, cancelButtonIndex, closeButtonIndex)
     End Function
     Public Shared Function CustomShowDialog(ByVal owner As System.Windows.Forms.Form, ByVal caption As String, ByVal message As String, ByVal buttonsString As String, ByVal icon As MessageBoxIcon, ByVal [defaultButtonIndex] As Integer, ByVal [cancelButtonIndex] As Integer, ByVal [closeButtonIndex] As Integer) As Integer
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Return mdb.ShowCustomMessageBox(owner, caption, message, buttonsString, icon, [defaultButtonIndex], [cancelButtonIndex], [closeButtonIndex])
+        Return mdb.ShowCustomMessageBox(owner, caption, message, buttonsString, icon, [defaultButtonIndex], [cancelButtonIndex], [closeButtonIndex])
+      End Using
     End Function
 
     Public Shared Sub CustomShow(ByVal owner As System.Windows.Forms.Form, ByVal caption As String, ByVal message As String, ByVal buttonsString As String, ByVal icon As MessageBoxIcon, ByVal [defaultButtonIndex] As Integer)
@@ -331,13 +344,14 @@ Namespace Windows.Forms
 
     End Function
     Public Shared Function CustomShowDialog(ByVal caption As String, ByVal message As String, ByVal buttonsString As String, ByVal icon As MessageBoxIcon, ByVal [defaultButtonIndex] As Integer, ByVal [cancelButtonIndex] As Integer, ByVal [closeButtonIndex] As Integer) As Integer
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
-      If owner Is Nothing Then
-        Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
-      End If
-      Return mdb.ShowCustomMessageBox(owner, caption, message, buttonsString, icon, [defaultButtonIndex], [cancelButtonIndex], [closeButtonIndex])
+        Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
+        If owner Is Nothing Then
+          Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
+        End If
+        Return mdb.ShowCustomMessageBox(owner, caption, message, buttonsString, icon, [defaultButtonIndex], [cancelButtonIndex], [closeButtonIndex])
+      End Using
     End Function
 
     Public Shared Sub CustomShow(ByVal caption As String, ByVal message As String, ByVal buttonsString As String, ByVal icon As MessageBoxIcon, ByVal [defaultButtonIndex] As Integer)
@@ -356,9 +370,10 @@ Namespace Windows.Forms
       Return CustomShowDialog(owner, message.Caption, message.Text, message.CustomButtons, message.Icon, message.DefaultButtonIndex, message.CancelButtonIndex, message.CloseButtonIndex)
     End Function
     Public Shared Function CustomShowDialog(ByVal owner As System.Windows.Forms.Form, ByVal message As Message) As Integer
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Return mdb.ShowCustomMessageBox(owner, message.Caption, message.Text, message.CustomButtons, message.Icon, message.DefaultButtonIndex, message.CancelButtonIndex, message.CloseButtonIndex)
+        Return mdb.ShowCustomMessageBox(owner, message.Caption, message.Text, message.CustomButtons, message.Icon, message.DefaultButtonIndex, message.CancelButtonIndex, message.CloseButtonIndex)
+      End Using
     End Function
 
     Public Shared Sub CustomShow(ByVal owner As System.Windows.Forms.Form, ByVal message As Message)
@@ -372,13 +387,14 @@ Namespace Windows.Forms
       Return CustomShowDialog(message.Caption, message.Text, message.CustomButtons, message.Icon, message.DefaultButtonIndex, message.CancelButtonIndex, message.CloseButtonIndex)
     End Function
     Public Shared Function CustomShowDialog(ByVal message As Message) As Integer
-      Dim mdb As New MessageDialogBox
+      Using mdb As New MessageDialogBox
 
-      Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
-      If owner Is Nothing Then
-        Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
-      End If
-      Return mdb.ShowCustomMessageBox(owner, message.Caption, message.Text, message.CustomButtons, message.Icon, message.DefaultButtonIndex, message.CancelButtonIndex, message.CloseButtonIndex)
+        Dim owner As System.Windows.Forms.Form = DialogBoxManager.Instance.GetTopForm
+        If owner Is Nothing Then
+          Throw New DialogBoxException(DialogBoxExceptionType.UnknownOwnerForm)
+        End If
+        Return mdb.ShowCustomMessageBox(owner, message.Caption, message.Text, message.CustomButtons, message.Icon, message.DefaultButtonIndex, message.CancelButtonIndex, message.CloseButtonIndex)
+      End Using
     End Function
 
     Public Shared Sub CustomShow(ByVal message As Message)
@@ -488,6 +504,15 @@ Namespace Windows.Forms
     Sub New()
       MyBase.New()
       InitializeComponent()
+      AddHandler Me.Disposed, AddressOf ReleaseIcon
+    End Sub
+
+    ' ReleaseIcon
+    ' Frees the icon bitmap created by SetupIcon when the form is disposed.
+    Private Sub ReleaseIcon(ByVal sender As Object, ByVal e As EventArgs)
+      If _iconPictureBox.Image IsNot Nothing Then
+        _iconPictureBox.Image.Dispose()
+      End If
     End Sub
 
     Private Declare Function MessageBeep Lib "user32" (ByVal wType As Integer) As Integer
@@ -698,7 +723,7 @@ Namespace Windows.Forms
           ' and a 13-pixel line move the text 32 \ 2 - 13 \ 2 = 16 - 6 = 10 pixels.
           _messageRectangle.Offset(0, _iconPictureBox.Height \ 2 - _messageRectangle.Height \ 2)
         Else
-          _iconPictureBox.Location.Offset(0, _messageRectangle.Height \ 2 - _iconPictureBox.Height \ 2)
+          _iconPictureBox.Location = New Point(_iconPictureBox.Left, _iconPictureBox.Top + _messageRectangle.Height \ 2 - _iconPictureBox.Height \ 2)
         End If
       End If
       ' Must run after CalculateTextLayout and the vertical centering above, because button
@@ -1009,6 +1034,7 @@ Namespace Windows.Forms
           SetDefaultButton(defaultButtonIndex)
         End If
         If cancelButtonIndex >= 0 Then
+          Me._cancelButtonIndex = cancelButtonIndex
           Me.CancelButton = _buttonArray(cancelButtonIndex)
         End If
         ' GetReply reads this index when no button was clicked.
