@@ -134,14 +134,14 @@ Namespace XmlManagement
             ' order than they were loaded.
             For Each _key As String In MyBase.Keys
 
-                ' The value goes through a text node so markup characters are escaped, e.g. "a<b"
-                ' is written as "a&lt;b".
+                ' The key and value go through a text node so markup characters are escaped, and
+                ' quotes are escaped for the attribute, e.g. "a<b" is written as "a&lt;b".
                 Dim _value As XmlText = _doc.CreateTextNode(Item(_key))
 
                 _sb.Append("<add key=""")
-                _sb.Append(_key)
+                _sb.Append(_doc.CreateTextNode(_key).OuterXml.Replace("""", "&quot;"))
                 _sb.Append(""" value=""")
-                _sb.Append(_value.OuterXml)
+                _sb.Append(_value.OuterXml.Replace("""", "&quot;"))
                 _sb.Append(""" />")
 
             Next
@@ -239,7 +239,7 @@ Namespace XmlManagement
         Public Overloads Function Item(ByVal key As String, ByVal defaultValue As Double) As Double
 
             If MyBase.ContainsKey(key) Then
-                Return CDbl(MyBase.Item(key))
+                Return Convert.ToDouble(MyBase.Item(key), Globalization.CultureInfo.InvariantCulture)
             End If
 
             Return defaultValue
