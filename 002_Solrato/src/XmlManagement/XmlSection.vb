@@ -404,9 +404,9 @@ Namespace XmlManagement
   End Function
 
   Public Function CreateChildSection(name As String) As XmlSection
-    ' The element text is built by concatenation, so name has to be a valid XML name. The new
-    ' section is not appended to this one.
-    Return New XmlSection("<" & name & "></" & name & ">", _document)
+    ' The element is created in this section's document, so name has to be a valid XML name. The
+    ' new section is not appended to this one.
+    Return New XmlSection(_document.CreateElement(name))
   End Function
 
   Public Sub AddAttributes(attributes As Hashtable)
@@ -600,11 +600,11 @@ Namespace XmlManagement
     Public Function AddChildSection(childSection As XmlSection) As XmlSection
         If Root.IsReadOnly Then Throw New XmlManagementException(XmlManagementExceptionType.NodeIsReadonly)
 
-        ' A section from another document is reparsed into _document before it is appended. The
+        ' A section from another document is imported into _document before it is appended. The
         ' returned section is that copy, so later edits go through the return value, not the
         ' argument.
         If Not childSection.Root.OwnerDocument Is _document Then
-            childSection = New XmlSection(childSection.ToXml, _document)
+            childSection = New XmlSection(_document.ImportNode(childSection.Root, True))
         End If
 
         Try
@@ -1077,8 +1077,8 @@ Namespace XmlManagement
             exception = New XmlManagementException(XmlManagementExceptionType.InvalidArgument, e.Message)
         Finally
             ' Only a captured ArgumentException leads to the rollback. Children appended before
-            ' any other exception stay in the tree. myDirty remains True after a rollback.
-            If Not exception Is Nothing AndAlso myDirty Then
+            ' any other exception stay in the tree. myDirty is not reset by a rollback.
+            If Not exception Is Nothing Then
                 ' An exception was caught. Remove the children that was appended
                 ' to the parent node because we don't do partial add.
                 myLog.Debug("removing children")
@@ -1733,11 +1733,11 @@ Namespace XmlManagement
       Try
         UpdateNode(xpath, updatedSection.Root)
       Catch e As XmlManagementException
-        ' Only a document mismatch is retried, with updatedSection reparsed into _document. Other
+        ' Only a document mismatch is retried, with updatedSection imported into _document. Other
         ' XmlManagementException types are rethrown.
         If e.Type = XmlManagementExceptionType.InvalidOwnerDocument Then
           ' Try again with a new XmlSection created.
-          Dim myNewSection As New XmlSection(updatedSection.ToXml(), _document)
+          Dim myNewSection As New XmlSection(_document.ImportNode(updatedSection.Root, True))
           Try
             UpdateNode(xpath, myNewSection.Root)
           Catch newException As XmlManagementException
@@ -1748,9 +1748,10 @@ Namespace XmlManagement
           Throw e
         End If
       Catch ex As Exception
-        ' Exceptions that are not XmlManagementException are logged here and not rethrown to the
+        ' Exceptions that are not XmlManagementException are logged here and rethrown to the
         ' caller.
         myLog.Error(ex.ToString)
+        Throw
       End Try
     End Sub
 
@@ -1771,14 +1772,15 @@ Namespace XmlManagement
                     parentNode = oldChildNode.ParentNode
                     If oldChildNode.IsReadOnly Then Throw New XmlManagementException(XmlManagementExceptionType.NodeIsReadonly)
                     ' ReplaceChild needs both nodes in the same document. A mismatch is reported
-                    ' as InvalidOwnerDocument so that UpdateSection can retry with a reparsed
+                    ' as InvalidOwnerDocument so that UpdateSection can retry with an imported
                     ' copy.
-                    If Not updatedNode.OwnerDocument Is parentNode.OwnerDocument Then
+                    If Not updatedNode.OwnerDocument Is oldChildNode.OwnerDocument Then
                         Throw New XmlManagementException(XmlManagementExceptionType.InvalidOwnerDocument)
                     End If
 
                     Try
                         parentNode.ReplaceChild(updatedNode, oldChildNode)
+                        If oldChildNode Is myRoot AndAlso TypeOf updatedNode Is XmlElement Then myRoot = CType(updatedNode, XmlElement)
                         myDirty = True
                     Catch e As ArgumentException
                         Throw New XmlManagementException(XmlManagementExceptionType.InvalidArgument, e.Message)
@@ -2476,8 +2478,12 @@ Namespace XmlManagement
     ' Every node the XPath matches under parentNode is removed. No match leaves the tree and the
     ' dirty flag unchanged.
     nodeList = parentNode.SelectNodes(name)
-
+    Dim matchedNodes As New ArrayList
     For Each node In nodeList
+      matchedNodes.Add(node)
+    Next
+
+    For Each node In matchedNodes
       parentNode.RemoveChild(node)
       myDirty = True
     Next
