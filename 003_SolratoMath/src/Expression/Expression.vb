@@ -87,6 +87,7 @@ Namespace Expression
         <SuppressMessage("Microsoft.Design", "CA1031:DoNotCatchGeneralExceptionTypes")> _
         Public Overrides Sub Fit(ByVal xArrayIn As Double(), ByVal yArrayIn As Double())
             ' Sorting below works on copies, so the caller's arrays keep their order.
+            CheckArrays(xArrayIn, yArrayIn)
             Dim xArray As Double() = New Double(xArrayIn.Length - 1) {}
             Dim yArray As Double() = New Double(yArrayIn.Length - 1) {}
             Array.Copy(xArrayIn, xArray, xArray.Length)
