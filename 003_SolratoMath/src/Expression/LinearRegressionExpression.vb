@@ -110,7 +110,7 @@ Namespace Expression
 
       '2. Calculate the regression coefficients in the linear regression equation
       '   Slope = Sxy/Sxx
-      If Sxx <> 0 And SumX <> 0 Then
+      If Sxx <> 0 Then
         _intercept = (SumY - ((Sxy / Sxx) * SumX)) / temp
       Else
         Throw New SolratoMathException(SolratoMathExceptionType.FittingFailed, "A linear fitting could not be performed.")
