@@ -134,7 +134,13 @@ Namespace ModelFit
 				End If
 				' The handles are freed in Finally even when mFitAdd returns an error.
 				Dim xArray As Handle = New Handle(curve.XArray)
-				Dim yArray As Handle = New Handle(curve.YArray)
+				Dim yArray As Handle
+				Try
+					yArray = New Handle(curve.YArray)
+				Catch
+					xArray.Free()
+					Throw
+				End Try
 				Try
 					retValue = Bmath2.mFitAdd(xArray.NoPoints, xArray.HandleValue, yArray.HandleValue, noRestartPoints, restartPoints(0), _
 							_parameters.Count, parameterArray(0))
