@@ -27,7 +27,7 @@ Namespace ModelFit
             Dim retString As String = _expression.Substring(0, (pos2 + 1))
             Dim restString As String = _expression.Substring((pos2 + 1))
             Dim parameter As FitCurveParameter
-            For Each parameter In parameters
+            For Each parameter In parameters.OrderByDescending(Function(p) p.Name.Length)
                 ' Only the "=name" form is replaced, so a name elsewhere in the text is left as it
                 ' is.
                 restString = restString.Replace(("=" & parameter.Name), ("=" & parameter.Value.ToString("G4", System.Globalization.NumberFormatInfo.InvariantInfo)))
