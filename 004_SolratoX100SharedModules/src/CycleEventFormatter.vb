@@ -395,7 +395,7 @@ Public Class CycleEventFormatter
                 If injectId <> "" Then
                     If _settings.IsInternalServiceModeActive OrElse _settings.EvaluationSoftware Then
                         Dim injectIDformat As String = GetResourceString("InternalInjectId")
-                        localizedFormat += String.Format(injectIDformat, rackName)
+                        localizedFormat += String.Format(injectIDformat, injectId)
                     End If
                 End If
                 localizedString = localizedFormat
@@ -405,7 +405,7 @@ Public Class CycleEventFormatter
                 If injectId <> "" Then
                     If _settings.IsInternalServiceModeActive OrElse _settings.EvaluationSoftware Then
                         Dim injectIDformat As String = GetResourceString("InternalInjectId")
-                        localizedFormat += String.Format(injectIDformat, rackName)
+                        localizedFormat += String.Format(injectIDformat, injectId)
                     End If
                 End If
                 localizedString = localizedFormat
