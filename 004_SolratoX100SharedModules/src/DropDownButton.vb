@@ -61,6 +61,11 @@ Public Partial Class DropDownButton
         End Select
     End Sub
 
+    Protected Overrides Sub OnMouseUp(ByVal mevent As System.Windows.Forms.MouseEventArgs)
+        MyBase.OnMouseUp(mevent)
+        _clickedInDropDownZone = False
+    End Sub
+
     Protected Overrides Sub OnClick(ByVal e As EventArgs)
         ' In Always style every click raises DropDown and the normal Click event is never raised.
         If _clickedInDropDownZone = True OrElse _dropDownStyle = Solrato.X100.SharedModules.DropDownStyle.Always Then
