@@ -55,7 +55,9 @@ Public Class ExcelWorkBook
         ' multiple threads of execution which can each host windows message loops.
         ' In other types of applications (e.g. WinForms) it will occur.
 
-        _workbooksBeingSaved_st.Add(_myWorkBook)
+        SyncLock _workbooksBeingSaved_st
+            _workbooksBeingSaved_st.Add(_myWorkBook)
+        End SyncLock
         ' The shared list keeps the workbook referenced until OnFileSaved runs or the save throws.
         ' Both paths remove the handler and the list entry.
         AddHandler _myWorkBook.OnFileSaved, AddressOf OnFileSavedHandler
@@ -66,7 +68,9 @@ Public Class ExcelWorkBook
             ' Undo both registrations before rethrowing, so a failed save leaves no handler or
             ' list entry behind.
             RemoveHandler _myWorkBook.OnFileSaved, AddressOf OnFileSavedHandler
-            _workbooksBeingSaved_st.Remove(_myWorkBook)
+            SyncLock _workbooksBeingSaved_st
+                _workbooksBeingSaved_st.Remove(_myWorkBook)
+            End SyncLock
             ' Most likely an exception will occur if the problem occurs
             ' so we need to make sure the event handler is removed anyways.
             Throw
@@ -83,7 +87,9 @@ Public Class ExcelWorkBook
     Public Sub OnFileSavedHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             RemoveHandler _myWorkBook.OnFileSaved, AddressOf OnFileSavedHandler
-            _workbooksBeingSaved_st.Remove(_myWorkBook)
+            SyncLock _workbooksBeingSaved_st
+                _workbooksBeingSaved_st.Remove(_myWorkBook)
+            End SyncLock
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.LogException(ex)
         End Try
