@@ -45,6 +45,7 @@ namespace Syncfusion.XlsIO
         IRange Range(int row, int column);
         IRange Range(int row, int column, int lastRow, int lastColumn);
         IRange[] Columns { get; }
+        IRange UsedRange { get; }
         int FirstVisibleRow { get; }
         int FirstVisibleColumn { get; }
         IPictures Pictures { get; }
@@ -58,6 +59,7 @@ namespace Syncfusion.XlsIO
         string Text { get; }
         int Row { get; }
         int Column { get; }
+        int LastRow { get; }
         void AutofitColumns();
     }
 
@@ -117,6 +119,9 @@ namespace Syncfusion.XlsIO
             }
         }
 
+        /// <summary>From the first to the last row holding a cell (row 1 of an empty sheet), over the used columns.</summary>
+        public IRange UsedRange { get { return new Range(this, sheet.FirstRowNum + 1, 1, sheet.LastRowNum + 1, Math.Max(1, Columns.Length)); } }
+
         internal ICell Cell(int row, int column, bool create)
         {
             var r = sheet.GetRow(row - 1);
@@ -157,6 +162,7 @@ namespace Syncfusion.XlsIO
         internal Range(Worksheet ws, int top, int left, int bottom, int right) { this.ws = ws; this.top = top; this.left = left; this.bottom = bottom; this.right = right; }
         public int Row { get { return top; } }
         public int Column { get { return left; } }
+        public int LastRow { get { return bottom; } }
 
         /// <summary>Numbers, dates and booleans are kept as such, anything else as text.</summary>
         public object Value2

@@ -86,8 +86,7 @@ Namespace ExportToExcel
 			'Never go back up the current row or column with this method 
 			_currentRow = System.Math.Max(_currentRow, newRow)
 			' Example: cursor (5, 3) and SetCurrentCell(2, 7) gives (5, 7). GotoNextRow,
-			' InsertEmptyRows, InsertTabSeparatedText and InsertBDataCurve write the cursor fields
-			' directly instead.
+			' InsertEmptyRows and InsertTabSeparatedText write the cursor fields directly instead.
 			_currentColumn = System.Math.Max(_currentColumn, newColumn)
 		End Sub
 		#End Region
@@ -455,20 +454,23 @@ Namespace ExportToExcel
 			Dim drawingSurface As System.Drawing.Graphics = Nothing
 			Dim drawingsurfaceHandle As IntPtr
 			Dim metafileHandle As Integer = Nothing
+			Dim tempForm As Form = Nothing
 
 			Try
 				' The form only supplies a screen device context for cChartCreateMemEMF.
-				Dim tempForm As Form = New Form
+				tempForm = New Form
 				drawingSurface = tempForm.CreateGraphics
 				drawingsurfaceHandle = drawingSurface.GetHdc
 
 				metafileHandle = cChartCreateMemEMF(chart.lChart, drawingsurfaceHandle.ToInt32, 2000, 2000)
 				Dim metafileImage As Imaging.Metafile = New Imaging.Metafile(New IntPtr(metafileHandle), True)
+				' The metafile image now owns the handle and deletes it when it is released.
+				metafileHandle = Nothing
 
 				InsertImage(metafileImage, topLeftPosition, bottomRightPosition)
 			Finally
-				' Nothing is 0 for an Integer, so deletion is skipped when no metafile handle was
-				' obtained.
+				' Nothing is 0 for an Integer, so deletion is skipped when no metafile handle is
+				' left to delete.
 				If Not metafileHandle = Nothing Then
 					DeleteEnhMetaFile(metafileHandle)
 				End If
@@ -481,6 +483,9 @@ Namespace ExportToExcel
 				If drawingSurface IsNot Nothing Then
 					drawingSurface.Dispose()
 					drawingSurface = Nothing
+				End If
+				If tempForm IsNot Nothing Then
+					tempForm.Dispose()
 				End If
 			End Try
 		End Sub
@@ -590,22 +595,22 @@ Namespace ExportToExcel
 
 			GetArrays(bdataCurveHandle, xValues, yValues)
 
-			' Three label rows start at the cursor. The x and y values then run down two adjacent
-			' columns from the fourth row.
-			_myWorkSheet.Item(_currentRow , _currentColumn).Value2 = "Cycle number:"
-			_myWorkSheet.Item(_currentRow , _currentColumn + 1).Value2 = cycleName
-			_myWorkSheet.Item(_currentRow + 1 , _currentColumn).Value2 = "Curve name:"
-			_myWorkSheet.Item(_currentRow + 1 , _currentColumn + 1).Value2  = curveName
-			_myWorkSheet.Item(_currentRow + 2 , _currentColumn).Value2 = "Time [s]"
-			_myWorkSheet.Item(_currentRow + 2 , _currentColumn + 1).Value2  = "Response [RU]"
+			' Three label rows start at the destination cell. The x and y values then run down two
+			' adjacent columns from the fourth row.
+			_myWorkSheet.Item(destinationLocation.RowIndex , destinationLocation.ColumnIndex).Value2 = "Cycle number:"
+			_myWorkSheet.Item(destinationLocation.RowIndex , destinationLocation.ColumnIndex + 1).Value2 = cycleName
+			_myWorkSheet.Item(destinationLocation.RowIndex + 1 , destinationLocation.ColumnIndex).Value2 = "Curve name:"
+			_myWorkSheet.Item(destinationLocation.RowIndex + 1 , destinationLocation.ColumnIndex + 1).Value2  = curveName
+			_myWorkSheet.Item(destinationLocation.RowIndex + 2 , destinationLocation.ColumnIndex).Value2 = "Time [s]"
+			_myWorkSheet.Item(destinationLocation.RowIndex + 2 , destinationLocation.ColumnIndex + 1).Value2  = "Response [RU]"
 
-			_myWorkSheet.ImportArray(xValues, _currentRow + 3, _currentColumn, True)
-			_myWorkSheet.ImportArray(yValues, _currentRow + 3, _currentColumn + 1, True)
+			_myWorkSheet.ImportArray(xValues, destinationLocation.RowIndex + 3, destinationLocation.ColumnIndex, True)
+			_myWorkSheet.ImportArray(yValues, destinationLocation.RowIndex + 3, destinationLocation.ColumnIndex + 1, True)
 			
 			' Only the column moves, so several curves sit side by side. Example: at (1, 1) with
 			' 100 points, rows 1 to 103 of columns 1 and 2 are filled, and the next curve starts
 			' at column 3.
-			_currentColumn += 2
+			SetCurrentCell(destinationLocation.RowIndex, destinationLocation.ColumnIndex + 2)
 		End Sub
 		#End Region
 
@@ -677,10 +682,10 @@ Namespace ExportToExcel
 		''' </remarks>
 		''' -----------------------------------------------------------------------------------
 		Public Sub AutoFitColumns()
-			' The range is one row tall. Its columns run from the first visible one up to
-			' Columns.Length.
+			' The range runs from the first visible row down to the last used row. Its columns run
+			' from the first visible one up to Columns.Length.
 			_myWorksheet.Range (_myWorksheet.FirstVisibleRow, _myWorksheet.FirstVisibleColumn _
-								  , _myWorksheet.FirstVisibleRow, _myWorksheet.Columns.Length).AutofitColumns ()
+								  , System.Math.Max(_myWorksheet.FirstVisibleRow, _myWorksheet.UsedRange.LastRow), _myWorksheet.Columns.Length).AutofitColumns ()
 		End Sub
 
 		''' -------------------------------------------------------------------------------------
@@ -694,9 +699,10 @@ Namespace ExportToExcel
 		''' </remarks>
 		''' -----------------------------------------------------------------------------------
 		Public Sub AutoFitColumns (firstColumn As Integer , lastColumn As Integer)
-			' Both bounds are inclusive. The range covers only the first visible row.
+			' Both bounds are inclusive. The range covers the first visible row down to the last
+			' used row.
 			_myWorksheet.Range (_myWorksheet.FirstVisibleRow, firstColumn _
-								  , _myWorksheet.FirstVisibleRow, lastColumn).AutofitColumns ()
+								  , System.Math.Max(_myWorksheet.FirstVisibleRow, _myWorksheet.UsedRange.LastRow), lastColumn).AutofitColumns ()
 		End Sub
 
 
@@ -730,7 +736,7 @@ Namespace ExportToExcel
 		Private Const _TEXT_VALUE_PREFIX As String = "'"
 
 		<DllImport("gdi32", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True, EntryPoint:="DeleteEnhMetaFile")> _
-		Private Shared Function DeleteEnhMetaFile(hemf As Long) As Long
+		Private Shared Function DeleteEnhMetaFile(hemf As Integer) As Integer
 		End Function
 		#End Region
 
