@@ -227,9 +227,11 @@ Public Class GradientProgressbar
                     ' At 30 percent of 150 pixels, the band is 105 pixels wide starting at x = 45.
                     rect = New Rectangle((panel.ClientSize.Width - CInt(panel.ClientSize.Width * ((100 - percentValue) / 100))), 0, CInt(panel.ClientSize.Width * ((100 - percentValue) / 100)), panel.ClientSize.Height)
 
-                    lgb = New LinearGradientBrush(rect, clrFirst, clrSecond, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
+                    If rect.Width > 0 AndAlso rect.Height > 0 Then
+                        lgb = New LinearGradientBrush(rect, clrFirst, clrSecond, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
 
-                    grphx.FillRectangle(lgb, rect)
+                        grphx.FillRectangle(lgb, rect)
+                    End If
                 End If
 
                 If (_text IsNot Nothing AndAlso _text.Length > 0) Then
@@ -275,6 +277,11 @@ Public Class GradientProgressbar
 
         ' Releases the Graphics created from the panel at the start of the handler.
         grphx.Dispose()
+        If lgb IsNot Nothing Then lgb.Dispose()
+        SpecifiedFont.Dispose()
+        path.Dispose()
+        format.Dispose()
+        matRotate.Dispose()
 
     End Sub
 
