@@ -1406,6 +1406,7 @@ Namespace Grid
 
                 ' PointToRowCol gives -1 outside the cells, and then no menu opens.
                 If Not (theMousePointRowIndex = -1 Or theMousePointColumnIndex = -1) Then
+                    _grid.BeginUpdate()
                     _grid.Selections.GetSelectedRanges(theSelectedRowsGridRangeInfoList, True)
 
                     If Not theSelectedRowsGridRangeInfoList.AnyRangeIntersects(CreateCellRange(theMousePointRowIndex, theMousePointColumnIndex, theMousePointRowIndex, theMousePointColumnIndex)) Then
@@ -1493,6 +1494,7 @@ Namespace Grid
                                 theDataRow = theFilterBarDataTable.NewRow
                                 theDataRow(0) = theValueOfFilterBarColumn
                                 theFilterBarDataTable.Rows.Add(theDataRow)
+                                j = j + 1
 
                             End If
 
@@ -1773,6 +1775,7 @@ Namespace Grid
                     If rows > 0 Then cols = lines(0).Split(vbTab).GetLength(0)
 
                     If rows = 1 And cols = 1 Then
+                        Dim theCellValue As String = lines(0).TrimEnd(ControlChars.Cr)
 
                         If Not e.RangeList Is Nothing Then
                             _grid.BeginUpdate()
@@ -1787,12 +1790,12 @@ Namespace Grid
 
                                         ' The first non-numeric value for a Double column stops
                                         ' the fill. Cells already written keep the new text.
-                                        If InputIsNumerical(theDataString) = False And theDataTable.Columns(c - 1).DataType Is GetType(Double) Then
+                                        If InputIsNumerical(theCellValue) = False And theDataTable.Columns(c - 1).DataType Is GetType(Double) Then
                                             _grid.EndUpdate()
                                             Exit Sub
                                         End If
 
-                                        _grid.Item(r, c).Text = theDataString
+                                        _grid.Item(r, c).Text = theCellValue
 
                                     Next c
                                 Next r
