@@ -87,9 +87,9 @@ Namespace Grid
 				' A Double is ranked before a String in the ascending order, and after it when
 				' descending, so numbers and text in one column form two blocks instead of failing
 				' in IComparable.CompareTo.
-				If leftValue.GetType() Is GetType(Double) And rightValue.GetType() Is GetType(String) Then
+				If TypeOf leftValue Is Double AndAlso TypeOf rightValue Is String Then
 					ret = -1
-				ElseIf leftValue.GetType() Is GetType(String) And rightValue.GetType() Is GetType(Double) Then
+				ElseIf TypeOf leftValue Is String AndAlso TypeOf rightValue Is Double Then
 					ret = 1
 				Else
 					If _rowValues(_sortedCol - 1) Is Nothing AndAlso sortedRow(_sortedCol - 1) Is Nothing Then
@@ -1148,11 +1148,11 @@ Namespace Grid
 									Dim range As GridRangeInfo = CType(selectionEnum.Current, GridRangeInfo)
 									For row As Integer = range.Top To range.Bottom
 										For col As Integer = range.Left To range.Right
-											' The whole clipboard text goes into every cell of
+											' The copied cell value goes into every cell of
 											' every selected range, and the change is reported
 											' once per cell.
-											_grid(row, col).Text = CStr(text)
-											RaiseEvent GridCellTextChanged(_grid, row, col, CStr(text))
+											_grid(row, col).Text = rows(0).TrimEnd(ControlChars.Cr)
+											RaiseEvent GridCellTextChanged(_grid, row, col, rows(0).TrimEnd(ControlChars.Cr))
 										Next
 									Next
 								End While
