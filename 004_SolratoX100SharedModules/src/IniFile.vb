@@ -153,8 +153,9 @@ Public Class IniFile
         ' The default is passed as text so that a missing key yields it unchanged. It is then
         ' checked like any stored value.
         Dim value As String = GetString(section, keyName, defaultValue.ToString())
-        If IsInteger(value) Then
-            Return CInt(Val(value))
+        Dim result As Integer
+        If IsInteger(value) AndAlso Integer.TryParse(value, System.Globalization.NumberStyles.Integer, System.Globalization.NumberFormatInfo.InvariantInfo, result) Then
+            Return result
         Else
             Return defaultValue
         End If
@@ -166,7 +167,11 @@ Public Class IniFile
         ' Only the first character counts, case-insensitively, so "Yes", "true" and "1" all
         ' read as True. SetBoolean writes "Yes" or "No", which read back here. A missing key
         ' returns the default's letter.
-        Dim value As String = GetString(section, keyName, defAsTextValue).Substring(0, 1).ToUpper()
+        Dim text As String = GetString(section, keyName, defAsTextValue)
+        If text.Length = 0 Then
+            Return defaultValue
+        End If
+        Dim value As String = text.Substring(0, 1).ToUpper()
         Select Case value
             Case "Y", "T", "1", "-"
                 Return True
@@ -256,6 +261,8 @@ Public Class IniFile
                 Finally
                     sr.Close()
                 End Try
+            Catch ex As IniFileException
+                Throw
             Catch ex As Exception
                 Throw New IniFileException(IniFileExceptionTypes.ReadSectionOpenFileFailure, ex)
             End Try
