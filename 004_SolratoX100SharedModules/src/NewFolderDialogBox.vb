@@ -60,16 +60,17 @@ Public Class NewFolderDialogBox
     Public Shared Function DoModal(ByVal parent As Form, ByVal workingFolder As String, ByRef newFolderName As String) As DialogResult
 
         ' Create instance of dialog
-        Dim dialog As NewFolderDialogBox = New NewFolderDialogBox()
-        dialog._workingFolder = workingFolder
-        dialog.StartPosition = FormStartPosition.CenterParent
+        Using dialog As NewFolderDialogBox = New NewFolderDialogBox()
+            dialog._workingFolder = workingFolder
+            dialog.StartPosition = FormStartPosition.CenterParent
 
-        ' Start the form
-        Dim result As DialogResult = dialog.ShowDialog(parent)
-        If result = DialogResult.OK Then
-            newFolderName = dialog._nameTextBox.Text.Trim
-        End If
-        Return result
+            ' Start the form
+            Dim result As DialogResult = dialog.ShowDialog(parent)
+            If result = DialogResult.OK Then
+                newFolderName = dialog._nameTextBox.Text.Trim
+            End If
+            Return result
+        End Using
 
     End Function
 
