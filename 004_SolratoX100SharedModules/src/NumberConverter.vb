@@ -99,7 +99,7 @@ Public Class NumberConverter
 		' 4700. Case matters: "m" is milli and "M" is mega.
 		Dim LastPart As String = Right(value, 1)
 		' asuming that only the scale specifier is used.
-		If IsNumeric(LastPart) = False Then
+		If LastPart.Length > 0 AndAlso IsNumeric(LastPart) = False Then
 			'--------------
 			' Take out the last character so that the string can be converted
 			'-----
