@@ -21,7 +21,7 @@ Partial Public Class SimplePrinterDialog
             Return DialogResult.Cancel
         End If
 
-        Dim dialog As New SimplePrinterDialog
+        Using dialog As New SimplePrinterDialog
         dialog.InitializePrinters()
 
         dialog.Icon = parent.Icon
@@ -31,6 +31,7 @@ Partial Public Class SimplePrinterDialog
             printerName = dialog._printersComboBox.Text
         End If
         Return dialog.DialogResult
+        End Using
     End Function
 
     Private Sub InitializePrinters()
