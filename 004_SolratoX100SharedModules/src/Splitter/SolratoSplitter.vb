@@ -12,8 +12,8 @@ Namespace Splitter
     Partial Public Class SolratoSplitter
 
         ''' <summary>
-        ''' DrawHandle casts these numbers directly to ButtonBorderStyle, so the number, not the
-        ''' name or the note beside it, decides the drawn style.
+        ''' DrawHandle maps Dashed and Dotted by name and casts the other numbers directly to
+        ''' ButtonBorderStyle, so for those the number, not the name or the note beside it, decides the drawn style.
         ''' </summary>
         Public Enum Border
             Raised = 3 'ButtonBorderStyle.Outset
@@ -76,7 +76,9 @@ Namespace Splitter
             ' Returns Nothing when the resource is missing. The incoming picture value is never
             ' used; only the new bitmap is returned.
             If Not pictureStream Is Nothing Then
-                picture = CType(New Bitmap(pictureStream), Bitmap)
+                Using source As New Bitmap(pictureStream)
+                    picture = New Bitmap(source)
+                End Using
                 pictureStream.Close()
                 Return picture
             End If
@@ -157,7 +159,7 @@ Namespace Splitter
                     Else
                         ' Only None, Dashed and Dotted reach this cast: Raised always arrives with
                         ' style3D True, and Solid is handled above.
-                        ControlPaint.DrawBorder(theGraphics, myRect, System.Drawing.Color.Black, CType(_border, ButtonBorderStyle))
+                        ControlPaint.DrawBorder(theGraphics, myRect, System.Drawing.Color.Black, ToButtonBorderStyle(_border))
                     End If
                 End If
             Else
@@ -168,7 +170,7 @@ Namespace Splitter
                     If _border = Border.Solid Then
                         ControlPaint.DrawBorder3D(theGraphics, 0, 0, Me.Width, Me.Height, Border3DStyle.Flat, Border3DSide.Top Or Border3DSide.Bottom)
                     Else
-                        ControlPaint.DrawBorder(theGraphics, myRect, System.Drawing.Color.Black, CType(_border, ButtonBorderStyle))
+                        ControlPaint.DrawBorder(theGraphics, myRect, System.Drawing.Color.Black, ToButtonBorderStyle(_border))
                     End If
 
                 End If
@@ -177,6 +179,17 @@ Namespace Splitter
             ' found.
             theGraphics.DrawImage(_image, xPos, yPos, _image.Width, _image.Height)
         End Sub
+
+        Private Function ToButtonBorderStyle(ByVal value As Border) As ButtonBorderStyle
+            Select Case value
+                Case Border.Dashed
+                    Return ButtonBorderStyle.Dashed
+                Case Border.Dotted
+                    Return ButtonBorderStyle.Dotted
+                Case Else
+                    Return CType(value, ButtonBorderStyle)
+            End Select
+        End Function
 
 #End Region
 
