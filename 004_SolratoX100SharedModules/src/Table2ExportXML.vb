@@ -25,6 +25,7 @@ Public Class Table2ExportXML
         Dim result As String = ""
         Dim row As Integer = 0
         Dim column As Integer = 0
+        Dim firstField As Boolean = True
         ' Row and column bounds are inclusive; startRow greater than endRow returns "". Hidden
         ' rows and columns are skipped entirely, leaving no empty field.
         For row = startRow To endRow
@@ -36,7 +37,7 @@ Public Class Table2ExportXML
                         ' value.
                         If grid(row, column).CellValueType Is GetType(Double) Then
                             If grid(row, column).Text.Length > 0 Then
-                                If line.Length = 0 Then
+                                If firstField Then
                                     ' Invariant culture keeps "." as the decimal mark: 1234.5
                                     ' is written "1234.5" under any locale.
                                     line = CType(grid(row, column).CellValue, Double).ToString(NumberFormatInfo.InvariantInfo)
@@ -48,7 +49,7 @@ Public Class Table2ExportXML
                                 line += vbTab
                             End If
                         Else
-                            If line.Length = 0 Then
+                            If firstField Then
                                 ' Non-numeric cells are written as displayed, including any
                                 ' display formatting.
                                 line = grid(row, column).FormattedText
@@ -56,7 +57,7 @@ Public Class Table2ExportXML
                                 line += vbTab & grid(row, column).FormattedText
                             End If
                         End If
-
+                        firstField = False
                     End If
                 Next column
 
@@ -68,6 +69,7 @@ Public Class Table2ExportXML
                     result += vbLf & line
                 End If
                 line = ""
+                firstField = True
             End If
         Next row
         Return result
@@ -78,6 +80,7 @@ Public Class Table2ExportXML
         Dim result As String = ""
         Dim row As Integer = 0
         Dim column As Integer = 0
+        Dim firstField As Boolean = True
         For row = startRow To endRow
             If Not grid.Model.Rows.Hidden(row) Then
                 For column = startColumn To endColumn
@@ -86,7 +89,7 @@ Public Class Table2ExportXML
                         ' time; other numeric types use their formatted text.
                         If TypeOf (grid(row, column).CellValue) Is Double Then
                             If grid(row, column).Text.Length > 0 Then
-                                If line.Length = 0 Then
+                                If firstField Then
                                     line = CType(grid(row, column).CellValue, Double).ToString(NumberFormatInfo.InvariantInfo)
                                 Else
                                     line += vbTab & CType(grid(row, column).CellValue, Double).ToString(NumberFormatInfo.InvariantInfo)
@@ -96,13 +99,13 @@ Public Class Table2ExportXML
                                 line += vbTab
                             End If
                         Else
-                            If line.Length = 0 Then
+                            If firstField Then
                                 line = grid(row, column).FormattedText
                             Else
                                 line += vbTab & grid(row, column).FormattedText
                             End If
                         End If
-
+                        firstField = False
                     End If
                 Next column
 
@@ -112,6 +115,7 @@ Public Class Table2ExportXML
                     result += vbLf & line
                 End If
                 line = ""
+                firstField = True
             End If
         Next row
         Return result
