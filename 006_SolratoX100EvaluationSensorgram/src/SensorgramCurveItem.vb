@@ -144,6 +144,7 @@ Friend Class SensorgramCurveItem
          ' Clear the curve if its range is sub set of the XCut range
          If minX > fromX And maxX < toX Then
             _bDataCurve.Clear()
+            CalculateReportPoints()
             Return
          End If
 
@@ -195,7 +196,7 @@ Friend Class SensorgramCurveItem
       _bDataCurve.GetPointFromX(fromX, x, y)
    End Sub
 
-   Friend Shadows Sub InterpolateY(ByVal fromX As Double, ByVal interpolatedY As Double)
+   Friend Shadows Sub InterpolateY(ByVal fromX As Double, ByRef interpolatedY As Double)
       _bDataCurve.InterpolateY(fromX, interpolatedY)
    End Sub
 
