@@ -132,6 +132,7 @@ Public Class StringParser
         '
         If (currentCharacter = _numberFormat.NegativeSign) Or (currentCharacter = _numberFormat.PositiveSign) Then
             PeekIndex += 1
+            If PeekIndex > _maxIndex Then Return False
         End If
 
         '
