@@ -98,14 +98,14 @@ Public Class Token
     '</summary>
     Public ReadOnly Property Priority() As Integer
         Get
-            'Return known value if it has already been initialized
-            If MyPriority <> -1 Then
-                Return MyPriority
-            End If
-
             'If it's an operand, then return -1.
             If MyTokenType = TokenTypes.Operand Then
                 Return -1
+            End If
+
+            'Return known value if it has already been initialized
+            If MyPriority <> -1 Then
+                Return MyPriority
             End If
 
             'Get and save the operator priority from the operator table.
