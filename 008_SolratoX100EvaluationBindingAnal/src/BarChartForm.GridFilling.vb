@@ -323,6 +323,7 @@ Partial Friend Class BarChartForm
         Me.FillResponseTypeCombo()
 
         Me._initialisationFinished = True
+        Return True
     End Function
 
     Private Sub FillCurveGrid(ByVal update As Boolean)
