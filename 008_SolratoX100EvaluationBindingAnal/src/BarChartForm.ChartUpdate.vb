@@ -479,7 +479,9 @@ Partial Class BarChartForm
             ' 270 degrees, so this width is their vertical extent.
             For Each label As String In _listOfColumnLables
 
-                TitlesizeTest = CreateGraphics().MeasureString(label, _barChart.Font).ToSize()
+                Using g As Drawing.Graphics = CreateGraphics()
+                    TitlesizeTest = g.MeasureString(label, _barChart.Font).ToSize()
+                End Using
 
                 If TitlesizeTest.Width > labelSizeTest.Width Then
                     labelSizeTest = TitlesizeTest
@@ -556,11 +558,11 @@ Partial Class BarChartForm
             _barChart.PrimaryYAxis.Range.Min = newYMin
             _barChart.PrimaryYAxis.Range.Interval = majorUnit
 
-            ' Labels are placed at newYMin + k * majorUnit for k = 0 to nbrMajors - 1.
-            ' Example: 0 to 40 with step 5 gives eight labels, 0 to 35.
+            ' Labels are placed at newYMin + k * majorUnit for k = 0 to nbrMajors.
+            ' Example: 0 to 40 with step 5 gives nine labels, 0 to 40.
             Dim nbrMajors As Integer = CInt((newYMax - newYMin) / majorUnit)
             Dim pos As Double = newYMin
-            For i As Integer = 1 To nbrMajors
+            For i As Integer = 0 To nbrMajors
 
                 _barChart.PrimaryYAxis.Labels.Add(New ChartAxisLabel(pos.ToString(), System.Drawing.Color.Black, New Font("Arial", 8, FontStyle.Regular), pos, "", ChartValueType.Custom))
                 ' CDec rounds the Double to 15 significant digits, trimming accumulated binary
