@@ -525,7 +525,7 @@ Partial Class BarChartForm
                         ": " & GetDisplayedCycles(fileNumber)
                 End If
             Next
-        Else
+        ElseIf files.Count = 1 Then
             displayFilesAndCycles = GetDisplayedCycles(CInt(files(0)))
         End If
 
@@ -606,11 +606,15 @@ Partial Class BarChartForm
 
         colorMetafile = New Metafile(windowsDeviceContext, New Rectangle(0, 0, positionWidth, positionHeight), MetafileFrameUnit.Pixel)
         Dim graphicsMetafile As Graphics = Graphics.FromImage(colorMetafile)
-        graphicsMetafile.DrawRectangle(New Pen(Color.Black, 1), 0, 0, positionWidth, positionHeight)
+        Using borderPen As New Pen(Color.Black, 1)
+            graphicsMetafile.DrawRectangle(borderPen, 0, 0, positionWidth, positionHeight)
+        End Using
 
         Dim rect As New Rectangle(0, 0, positionWidth, positionHeight)
 
-        graphicsMetafile.FillRectangle(New SolidBrush(fillColor), rect)
+        Using fillBrush As New SolidBrush(fillColor)
+            graphicsMetafile.FillRectangle(fillBrush, rect)
+        End Using
         ControlPaint.DrawBorder(graphicsMetafile, rect, SystemColors.WindowFrame, ButtonBorderStyle.Solid)
         graphicsMetafile.Dispose()
         formGraphics.ReleaseHdc(windowsDeviceContext)
