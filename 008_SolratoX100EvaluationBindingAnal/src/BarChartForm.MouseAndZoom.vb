@@ -5,6 +5,8 @@ Imports Syncfusion.Windows.Forms.Chart
 Partial Friend Class BarChartForm
     Inherits Solrato.X100.Evaluation.EvaluationManagement.MDIChildBaseForm
 
+    Private Shared ReadOnly _yAxisLabelFont As New Font("Arial", 8, FontStyle.Regular)
+
 
     Private Sub _reportPointGrid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles _reportPointGrid.MouseUp
         ' Not binds tighter than Or, so this runs when the instance was not created by the default
@@ -281,7 +283,7 @@ Partial Friend Class BarChartForm
         ' This adds numberOfLabels labels starting at minValueY. Example: min 0, max 100, unit 20
         ' gives 5 labels: 0, 20, 40, 60, 80.
         For i As Integer = 1 To numberOfLabels
-            _barChart.PrimaryYAxis.Labels.Add(New ChartAxisLabel(currentValue.ToString(), Color.Black, New Font("Arial", 8, FontStyle.Regular), currentValue, "", ChartValueType.Custom))
+            _barChart.PrimaryYAxis.Labels.Add(New ChartAxisLabel(currentValue.ToString(), Color.Black, _yAxisLabelFont, currentValue, "", ChartValueType.Custom))
             ' Passing the sum through Decimal rounds it to 15 significant digits, which limits
             ' binary drift in the label text. Values outside the Decimal range throw.
             currentValue = CDec(currentValue + majorUnit)
