@@ -492,6 +492,7 @@ Public Class BindingAnalysis : Inherits EvaluationItemBase
             workSheet.InsertText("(No bar chart data)", New ExportToExcel.ExcelCell(workSheet.CurrentRowNumber, 2))
             workSheet.InsertEmptyRows(2)
         End If
+        grid.Dispose()
 
     End Sub
 
@@ -512,6 +513,7 @@ Public Class BindingAnalysis : Inherits EvaluationItemBase
             Dim tableSection As New XmlSection(Table2ExportXML.Table2XML("Table", list, Nothing, Table2ExportXML.Grid2String(grid, 1, 1, grid.RowCount, grid.ColCount)))
             section.AddChildSection(tableSection)
         End If
+        grid.Dispose()
     End Sub
 
 #End Region
