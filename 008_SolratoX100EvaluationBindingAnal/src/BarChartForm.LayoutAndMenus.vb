@@ -204,6 +204,8 @@ Partial Friend Class BarChartForm
         Dim groupByActions As New ArrayList
         Dim groupByText As String = ""
         Try
+            ' The check follows the stored setting, which a loaded method may have switched on.
+            _showColumnLabelsMenuItem.Checked = _barChartInstance.Settings.ShowColumnLabels
             groupByActions.Add("Curve")
             If _barChartInstance.MultipleFiles Then
                 groupByActions.Add("File")

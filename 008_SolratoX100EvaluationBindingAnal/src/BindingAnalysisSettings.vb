@@ -351,6 +351,12 @@ Public Class BindingAnalysisSettings
       _colorBy = ColorBy.Curve
     End If
 
+    ' Load Show Column Labels
+    Dim showColumnLabelsStr As String = settingSection.GetString(_SHOW_COLUMN_LABLES_XML_NODE)
+    If showColumnLabelsStr IsNot Nothing AndAlso showColumnLabelsStr.Trim <> "" Then
+      _showColumnLabels = Boolean.Parse(showColumnLabelsStr.Trim)
+    End If
+
     ' Load selected curve types and cruve indexes
     settingChildSection = settingSection.GetSection(_SELECTED_CURVE_TYPES_AND_INDEXES_XML_SECTION)
     If Not settingChildSection Is Nothing Then
