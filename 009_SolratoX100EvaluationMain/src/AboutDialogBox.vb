@@ -25,7 +25,7 @@ Public Class AboutDialogBox : Inherits CloseableBaseForm
     Public Shared Sub ShowSplashScreen(ByVal parentForm As Form)
         ' An existing splash is only given a new owner; its timer keeps running and it is not
         ' shown again.
-        If _instance_st IsNot Nothing Then
+        If _instance_st IsNot Nothing AndAlso Not _instance_st.IsDisposed Then
             _instance_st._parentForm = parentForm
             _instance_st.Owner = parentForm
         Else
@@ -165,6 +165,7 @@ Public Class AboutDialogBox : Inherits CloseableBaseForm
 
 
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
+        MyBase.OnResize(e)
         'Check if Plus Package active
         If X100EvalSettings.PlusPackageInstalled Then
             _plusPackageLabel.Visible = True
