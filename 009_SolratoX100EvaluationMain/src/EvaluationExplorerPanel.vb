@@ -167,6 +167,7 @@ Partial Friend Class EvaluationExplorerPanel
             Dim childNode As TreeNode
             While eventEnumerator.MoveNext
                 theEntry = DirectCast(eventEnumerator.Current, DictionaryEntry)
+                Dim blocked As Boolean = False
                 For Each treeNode In _treeview.Nodes
                     For Each childNode In treeNode.Nodes
                         If Not childNode.Tag Is Nothing Then
@@ -178,7 +179,8 @@ Partial Friend Class EvaluationExplorerPanel
                                 ' covers only nodes one level below the top nodes, and with no
                                 ' item nodes no entry is changed.
                                 myMenuEntry.Enabled = Uiprops.AllowMultipleInstances
-                            Else
+                                blocked = blocked OrElse Not Uiprops.AllowMultipleInstances
+                            ElseIf Not blocked Then
                                 myMenuEntry.Enabled = enabled
                             End If
                         End If
@@ -202,6 +204,9 @@ Partial Friend Class EvaluationExplorerPanel
     ' open the item with the TreeView doubleclick
     Private Sub _treeview_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles _treeview.DoubleClick
         Try
+            If _treeview.SelectedNode Is Nothing Then
+                Return
+            End If
             If _treeview.SelectedNode.GetNodeCount(False) > 0 Then
                 If _treeview.SelectedNode.IsExpanded Then
                     _treeview.SelectedNode.ImageIndex = FOLDER_OPEN
@@ -215,8 +220,11 @@ Partial Friend Class EvaluationExplorerPanel
             UpdateUI()
 
             'open item
-            RaiseEvent OnEvaluationItemAction(Me, New EvaluationExplorerEventArgs(EvaluationItemAction.ShowItem, CType(_treeview.SelectedNode.Tag, EvaluationItemUIProperties).EvaluationItemName, ""))
-        Catch
+            If Not _treeview.SelectedNode.Tag Is Nothing Then
+                RaiseEvent OnEvaluationItemAction(Me, New EvaluationExplorerEventArgs(EvaluationItemAction.ShowItem, CType(_treeview.SelectedNode.Tag, EvaluationItemUIProperties).EvaluationItemName, ""))
+            End If
+        Catch ex As Exception
+            ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.FindForm(), ex)
         End Try
 
     End Sub
@@ -237,7 +245,10 @@ Partial Friend Class EvaluationExplorerPanel
     End Sub
     Public Function LenghtOfNodeName(ByVal evalItemName As String) As Integer
 
-        Dim sizeF As Drawing.SizeF = CreateGraphics().MeasureString(evalItemName, _treeview.Font)
+        Dim sizeF As Drawing.SizeF
+        Using g As Drawing.Graphics = CreateGraphics()
+            sizeF = g.MeasureString(evalItemName, _treeview.Font)
+        End Using
         ' ToSize truncates, so 87.6 px becomes 87.
         Dim sizeI As Drawing.Size = sizeF.ToSize()
         Return sizeI.Width
@@ -554,6 +565,10 @@ Partial Friend Class EvaluationExplorerPanel
 
         ' Expanded folders are recorded before the nodes go, so a rebuild can restore them.
         _treeview.Nodes.Clear()
+
+        While _treeviewImageList.Images.Count > _noImageIndex + 1
+            _treeviewImageList.Images.RemoveAt(_treeviewImageList.Images.Count - 1)
+        End While
 
         _removeToolStripButton.Visible = False
         _removeDisabledToolStripButton.Visible = True
