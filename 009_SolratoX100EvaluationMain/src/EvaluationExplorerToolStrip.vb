@@ -84,6 +84,7 @@ Public Class EvaluationExplorerToolStrip
                 ' Pinned means the strip is hidden and the panel sits at the strip's left
                 ' edge.
                 Visible = False
+                _panelTimer.Stop()
                 _currentControl.Location = New Point(_evaluationToolStrip.Location.X, _explorerYLocation)
                 _cachedControlPoint = _currentControl.Location
             Else
@@ -94,6 +95,7 @@ Public Class EvaluationExplorerToolStrip
                 ' With _doFade False the panel is already at the strip's right edge, so the
                 ' first tick only stops the timer and sets _doFade. The next mouse leave then
                 ' slides it out.
+                _doFade = False
                 _panelTimer.Start()
             End If
 
