@@ -46,6 +46,7 @@ Friend Class FilePropertiesDialog
 			evaluationManager.EvaluationFileNotebook = newDialog._notebookTextBox.Text
 		End If
 		result = newDialog.DialogResult
+		newDialog.Dispose()
 
 		Return result
 	End Function
