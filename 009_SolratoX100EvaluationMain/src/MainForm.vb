@@ -209,9 +209,9 @@ Public Class MainForm
                             For Each evalItemCreator In evalCreatorsWithSameIndex
                                 displayName = evalItemCreator.DisplayName
 
-                                ' firstLabel is only cleared when the creator is shown in the
-                                ' toolbar. Each pass through this block adds the key DisplayName,
-                                ' and Hashtable.Add throws on a repeated key.
+                                ' firstLabel is cleared after the first creator, whether or not it
+                                ' is shown in the toolbar. Each pass through this block adds the
+                                ' key DisplayName, and Hashtable.Add throws on a repeated key.
                                 If firstLabel Then
                                     ' The group entry passes False as the last argument, and the
                                     ' child entries below pass True.
@@ -228,8 +228,8 @@ Public Class MainForm
 
                                     If evalItemCreator.ShowInToolbar Then
                                         AddToolbarDropDownButton(evalItemCreator.DisplayName, evaluationItemUIProperties, toolbarDropDownButton, evalItemCreator.DisabledIcon, evalItemCreator.Icon)
-                                        firstLabel = False
                                     End If
+                                    firstLabel = False
                                     ' create menu
                                     menuItem = _evaluationPopupMenuItem.DropDownItems.Add("Add " & evalItemCreator.DisplayName & "...", evalItemCreator.Icon.ToBitmap(), statusbarButtonActionMenuEventHandler)
                                     menuItem.Tag = evaluationItemUIProperties
@@ -348,8 +348,11 @@ Public Class MainForm
         End If
 
         DisableUI()
-        _evaluationManager.OpenFile(Me, fileName)
-        EnableUI()
+        Try
+            _evaluationManager.OpenFile(Me, fileName)
+        Finally
+            EnableUI()
+        End Try
         UpdateUI()
         _evaluationExplorer.SetDefaultSettingsOfPanelUI()
 
@@ -381,9 +384,12 @@ Public Class MainForm
         DisableUI()
         ' The recent list stores the name and the id. The recent-file handlers reopen by the id
         ' only.
-        _recentFileList.AddFileInEval(projectItem.Name, projectItem.ProjectItemId)
-        _evaluationManager.OpenFileFromDB(Me, projectItem)
-        EnableUI()
+        Try
+            _recentFileList.AddFileInEval(projectItem.Name, projectItem.ProjectItemId)
+            _evaluationManager.OpenFileFromDB(Me, projectItem)
+        Finally
+            EnableUI()
+        End Try
         'Open file position and size could be changed depending on the screen size. This mismatch from the modal dialog where file pos and size are remembered
         'causes problem if anything is done to the evaluation explorer in the meantime. This is the case when creating a binding curve and check for steady state abilities
         'for proper curve with automatic baseline.
@@ -426,13 +432,16 @@ Public Class MainForm
         End If
         Dim projectItem As New ProjectItem(resultProjectItem)
         DisableUI()
-        _evaluationManager.AppendFileFromDB(Me, projectItem)
-        EnableUI()
+        Try
+            _evaluationManager.AppendFileFromDB(Me, projectItem)
+        Finally
+            EnableUI()
+        End Try
         UpdateUI()
     End Sub
 
     ''' <summary>
-    ''' Returns False when the user cancels a dialog or a database error occurs, and True otherwise.
+    ''' Returns False when the user cancels a dialog or an error occurs, and True otherwise.
     ''' FileClose relies on False to abort closing. Runs that exist in the database are saved
     ''' through the database dialogs, all others as .x100Eval files.
     ''' </summary>
@@ -510,12 +519,13 @@ Public Class MainForm
             End If
 
         Catch ex As DatabaseInterface.DatabaseInterfaceException
-            ' Database errors make the save count as failed. Other exceptions are shown and fall
-            ' through to the normal return value.
+            ' Database errors make the save count as failed. Other exceptions are shown and also
+            ' count as failed.
             DatabaseInterface.DatabaseErrors.ShowDatabaseInterfaceExceptionDialog(Me.FindForm, ex)
             Return False
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
+            Return False
         Finally
             ' Runs on every exit path. DisableUI may have been called several times, including in
             ' recursive calls.
@@ -927,7 +937,7 @@ Public Class MainForm
                 ' from its left edge. With a 1920 screen and X = 0, widthInit = 1440 and widthNav
                 ' = 480. With X = 10, (5760 - 10) / 4 = 1437.5, which rounds to even as 1438.
                 Dim widthInit As Integer = (3 * Screen.PrimaryScreen.Bounds.Width - Location.X) / 4
-                Dim widthNav As Integer = Screen.PrimaryScreen.Bounds.Width - widthInit
+                Dim widthNav As Integer = Screen.PrimaryScreen.Bounds.Width - Location.X - widthInit
                 ' A navigator is only created when openIfClosed is set. Otherwise a closed
                 ' navigator stays closed and the call does nothing.
                 If _helpNavigator Is Nothing Then
@@ -1755,7 +1765,7 @@ Public Class MainForm
             If mdiChildBase Is Nothing Then
                 ShowHelpNavigator(Me, Util.HelpTopic.Welcome.ToString, "gs_emptyeval", False, True)
             Else
-                ShowHelpNavigator(mdiChildBase, mdiChildBase.HelpTopic, mdiChildBase.HelpTopic, False, True)
+                ShowHelpNavigator(mdiChildBase, mdiChildBase.HelpTopic, mdiChildBase.TutorialHelpTopic, False, True)
             End If
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
@@ -1917,7 +1927,7 @@ Public Class MainForm
             ' pixels, and 150 at 33 gives 49.5, rounded to 50.
             Dim bounds As New Rectangle(e.Bounds.Location, New Size(e.Bounds.Size.Width * panel.StatusIndicator.Progress / 100, e.Bounds.Size.Height))
 
-            e.Graphics.FillRectangle(New SolidBrush(SystemColors.ActiveCaption), bounds)
+            e.Graphics.FillRectangle(SystemBrushes.ActiveCaption, bounds)
 
         ElseIf panel.StatusIndicator.Type = StatusIndicatorType.Message Then
             Dim boldFont As Font = CType(Font.Clone(), Font)
@@ -1928,6 +1938,7 @@ Public Class MainForm
             Else
                 e.Graphics.DrawString(panel.StatusIndicator.Text, Font, Brushes.Black, e.Bounds.Left, e.Bounds.Top)
             End If
+            boldFont.Dispose()
         End If
 
     End Sub
