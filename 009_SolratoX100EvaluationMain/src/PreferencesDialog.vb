@@ -22,7 +22,7 @@ Public Class PreferencesDialog
 	Public Shared Function DoModal(ByVal parent As Form) As DialogResult
 
 		Debug.Assert(Not parent Is Nothing)
-		Dim newDialog As New PreferencesDialog
+		Using newDialog As New PreferencesDialog
 
 		newDialog.InitializeDialog()
 		newDialog.Icon = parent.Icon
@@ -35,6 +35,7 @@ Public Class PreferencesDialog
 			newDialog.SaveChanges()
 		End If
 		Return result
+		End Using
 	End Function
 	#End Region ' "public methods"
 
