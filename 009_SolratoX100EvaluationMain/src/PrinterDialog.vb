@@ -1,11 +1,13 @@
 Option Strict On
 Option Explicit On
 
+Imports System.Collections.Generic
 Imports Solrato.X100.Evaluation.EvaluationManagement
 
 Friend Class PrinterDialog
 
     Dim _configuration As PrinterDialogConfiguration
+    Private _originalInclusions As New Dictionary(Of PrintSection, PrintInclusionStatus)
     Private Const _IMG_IDX_CHECKED As Integer = 1
     Private Const _IMG_IDX_UNCHECKED As Integer = 0
 
@@ -16,6 +18,7 @@ Friend Class PrinterDialog
 
         _selectPrinterControl.Initialize(X100EvalGlobal.APPLICATION_FULLNAME)
 
+        _originalInclusions.Clear()
         Call InitializePrintOutContent(configuration)
 
         ' owner must not be Nothing; its icon is read here.
@@ -25,6 +28,9 @@ Friend Class PrinterDialog
 
         ' On Cancel or close, printerName and configuration are returned untouched.
         If Me.ShowDialog(owner) <> DialogResult.OK Then
+            For Each pair As KeyValuePair(Of PrintSection, PrintInclusionStatus) In _originalInclusions
+                pair.Key.Inclusion = pair.Value
+            Next
             Return Me.DialogResult
         End If
 
@@ -252,6 +258,7 @@ Friend Class PrinterDialog
                         If section.Inclusion = PrintInclusionStatus.Selected Then
                             If _evaluationItemsTreeView.CheckBoxes = True Then
                                 root.Checked = True
+                                curNode.Checked = True
                             Else
                                 root.ImageIndex = _IMG_IDX_CHECKED
                             End If
@@ -316,6 +323,9 @@ Friend Class PrinterDialog
             Else
                 ' Every child node carries the PrintSection it was built from as its Tag.
                 Dim range As PrintSection = CType(e.Node.Tag, PrintSection)
+                If Not _originalInclusions.ContainsKey(range) Then
+                    _originalInclusions.Add(range, range.Inclusion)
+                End If
                 If e.Node.Checked Then
                     range.Inclusion = PrintInclusionStatus.Selected
                     e.Node.Parent.Checked = True
