@@ -109,6 +109,8 @@ Partial Friend Class SelectPrinterControl
 			Else
 				_status = New PrinterStatus(_printerComboBox.SelectedItem.ToString)
 			End If
+			' A status read that failed stopped the timer; a new choice starts it again.
+			If _timer IsNot Nothing Then _timer.Start()
 		Catch ex As Exception
 			' Exceptions, including from creating the status, go to a dialog instead of
 			' escaping the handler.
@@ -128,6 +130,9 @@ Partial Friend Class SelectPrinterControl
 				_commentLabel.Text = _status.Comment
 			End If
 		Catch ex As Exception
+			' Stopped until another printer is chosen, so a status that keeps failing shows one
+			' dialog, not one every tick.
+			_timer.Stop()
 			ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.FindForm, ex)
 		End Try
 	End Sub
