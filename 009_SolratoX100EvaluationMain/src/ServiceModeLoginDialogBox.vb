@@ -12,7 +12,7 @@ Public Class ServiceModeLoginDialogBox
 #Region " Static methods "
 
     Public Shared Sub DoModal()
-        Dim dlg As New ServiceModeLoginDialogBox
+        Using dlg As New ServiceModeLoginDialogBox
 
         If X100EvalGlobal.MainForm Is Nothing Then
             dlg.ShowInTaskbar = True
@@ -22,6 +22,7 @@ Public Class ServiceModeLoginDialogBox
             dlg.Icon = X100EvalGlobal.MainForm.Icon
             dlg.ShowDialog(X100EvalGlobal.MainForm)
         End If
+        End Using
 
         Return
     End Sub
@@ -50,7 +51,7 @@ Public Class ServiceModeLoginDialogBox
 
     Private Sub _okButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _okButton.Click
         Try
-            If (ServiceModeLogin(_passwordTextBox.Text)) Then
+            If (ServiceModeLogin(_passwordTextBox.Text)) AndAlso X100EvalGlobal.MainForm IsNot Nothing Then
                 X100EvalGlobal.MainForm.UpdateUI()
             End If
             Me.DialogResult = DialogResult.OK
