@@ -324,7 +324,11 @@ Public Class VariableItems
     End Sub
 
     Public Sub RemoveVariable(ByVal displayName As String)
-        ' The keyword type stays registered under the real name.
+        ' The keyword type registered under the real name is removed as well.
+        Dim realName As String = CStr(_variables(displayName))
+        If realName IsNot Nothing Then
+            _variablesKeyWordTypes.Remove(realName)
+        End If
         _variables.Remove(displayName)
         _variablesAsArrayList.Remove(displayName)
     End Sub
@@ -384,10 +388,13 @@ Public Class VariableItems
         firstSampleSpotName = firstSampleSpotName.Replace(" ", "_")
         If keywordRealName.StartsWith(_SAMPLE) Then
             If firstSampleSpotName.Contains("#") Then
-                ' Cutting at IndexOf("#") - 1 drops the '#' and the character before it, so
-                ' "Spot A #2" becomes "Spot_A_#2" and is cut to "Spot_A". A '#' in first place
-                ' gives a negative length and throws.
-                firstSampleSpotName = firstSampleSpotName.Substring(0, firstSampleSpotName.IndexOf("#") - 1)
+                ' The name is cut at the '#', together with one underscore just before it, so
+                ' "Spot A #2" becomes "Spot_A_#2" and is cut to "Spot_A".
+                Dim hashIndex As Integer = firstSampleSpotName.IndexOf("#")
+                If hashIndex > 0 AndAlso firstSampleSpotName(hashIndex - 1) = "_"c Then
+                    hashIndex -= 1
+                End If
+                firstSampleSpotName = firstSampleSpotName.Substring(0, hashIndex)
             End If
             If keywordRealName.Contains(firstSampleSpotName) Then
                 Return True
