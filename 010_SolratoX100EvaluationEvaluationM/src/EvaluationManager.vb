@@ -565,6 +565,7 @@ Public Class EvaluationManager
         If fStgHandle = 0 Then
             Return Bdata2.dGetLastErr()
         End If
+        Try
         Dim numberOfSections As Integer = 0
         Dim sectionIndex As Integer = 0
         ' Stream names must run without gaps from EvaluationItem0. This first pass stops at
@@ -618,6 +619,9 @@ Public Class EvaluationManager
                 RaiseEvent FileIOProgress(CInt(sectionIndex / numberOfSections * 100))
             End If
         End While
+        Finally
+            Bdata2.dStgClose(fStgHandle)
+        End Try
 
         'Ordering of the eval items
         _evaluationItems.SortByDisplayOrder()
@@ -705,6 +709,12 @@ Public Class EvaluationManager
 
                 'Create the evaluation item object
                 Dim evalCreator As EvaluationItemCreator = _evaluationItemCreators.Item(name)
+                If evalCreator Is Nothing Then
+                    errorMessages.Add("Evaluation item type " & name & " is not available.")
+                    methodApplied = False
+                    itemCount += 1
+                    Continue For
+                End If
                 Dim evalItem As EvaluationItemBase = evalCreator.CreateInstance
                 evalItem.Initialize(evalCreator)
 
@@ -1288,7 +1298,9 @@ Public Class EvaluationManager
         'Name cannot contain any invalid characters
         Dim index As Integer = name.IndexOfAny(INVALID_CHARACTERS.ToCharArray())
         If index >= 0 Then
-            Util.DisplayInvalidCharactersErrorMessage("Name", INVALID_CHARACTERS)
+            If Not silent Then
+                Util.DisplayInvalidCharactersErrorMessage("Name", INVALID_CHARACTERS)
+            End If
             Return False
         End If
 
