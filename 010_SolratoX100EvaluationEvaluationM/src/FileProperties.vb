@@ -228,9 +228,9 @@ Public Class FileProperties
                                      Optional ByVal projectItem As ProjectItem = Nothing, _
                                      Optional ByVal evalProjectitem As ProjectItem = Nothing)
 
-        ' An existing reader is kept, so the argument is used only when this instance has none
-        ' yet.
-        If Me._dataReader Is Nothing Then
+        ' The passed reader replaces any earlier one. An existing reader is kept only when no
+        ' reader is passed.
+        If dataReader IsNot Nothing Then
             Me._dataReader = dataReader
         End If
 
