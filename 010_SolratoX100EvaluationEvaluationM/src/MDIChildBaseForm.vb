@@ -43,7 +43,7 @@ Public Class MDIChildBaseForm
 		Try
 			' The flag is set before MyBase.WndProc, because the Closing event runs inside that
 			' call and must already see it.
-			If m.Msg = WM_SYSCOMMAND And m.WParam.ToInt32() = SC_CLOSE Then
+			If m.Msg = WM_SYSCOMMAND And (m.WParam.ToInt32() And &HFFF0) = SC_CLOSE Then
 				' bypass closing by the system 'X' button or Alt+F4
 				_dontCloseMdiChild = True
 			End If
