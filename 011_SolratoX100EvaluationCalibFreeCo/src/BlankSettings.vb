@@ -497,7 +497,7 @@ Partial Friend Class BlankSettings
 
             selectedCurves = New ArrayList
             For Each rangeInfo As GridRangeInfo In _grid.Selections.GetSelectedRows(True, False)
-                For i As Integer = rangeInfo.Top To rangeInfo.Bottom
+                For i As Integer = System.Math.Max(rangeInfo.Top, 1) To rangeInfo.Bottom
                     curveIndex = CInt(_grid(i, BLANK_SETTING_COL_INDEX).Text)
                     ' Key is "curveIndex|rowIndex", for example curve 12 in row 3 gives
                     ' "12|3".
