@@ -364,7 +364,10 @@ Friend Class BlankCurveInfo : Implements IComparable
         ' example, file 2 and cycle 37 give "00002" & "00037".
         Dim sCycleNumber As String = cycleNumber.ToString().PadLeft(5, "0"c)
         Dim sFileNumber As String = file.ToString.PadLeft(5, "0"c)
-        _key = sFileNumber & sCycleNumber & curve & ligand & sample & temp.ToString
+        _key = sFileNumber & sCycleNumber & _
+               Len(curve).ToString.PadLeft(5, "0"c) & curve & _
+               Len(ligand).ToString.PadLeft(5, "0"c) & ligand & _
+               Len(sample).ToString.PadLeft(5, "0"c) & sample & temp.ToString
     End Sub
 
     Friend ReadOnly Property Key() As String
