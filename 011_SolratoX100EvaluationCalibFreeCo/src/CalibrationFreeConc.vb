@@ -221,6 +221,9 @@ Public Class CalibrationFreeConc
             ' Order matters: the flag is still False here, so CurveSet returns the edited
             ' _curveSet and it becomes the result set. If the flag were set first, this line would
             ' assign the result set to itself.
+            If Not (_resultCurveSet Is Nothing) AndAlso Not (_resultCurveSet Is _curveSet) Then
+                _resultCurveSet.Dispose()
+            End If
             _resultCurveSet = CurveSet
             _useResultCurveSet = True
             _resultsWindow.UpdateResults(True, _wizardSettings)
