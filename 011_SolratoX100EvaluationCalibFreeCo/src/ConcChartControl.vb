@@ -391,7 +391,7 @@ Public Class ConcChartControl
         AddTemporaryCurve(id)
         res = cCrvShowInLegend(_chart.lChart, id, CShort(showInLegend))
         If (id < 0 Or res <> cResults.CR_OK) Then
-            Throw New Solrato.X100.Evaluation.Shared.BChartException("cCrvShowInLegend", id)
+            Throw New Solrato.X100.Evaluation.Shared.BChartException("cCrvShowInLegend", res)
         End If
 
         Return id
@@ -545,6 +545,7 @@ Public Class ConcChartControl
         If (display) Then
             _chart.LegendVisible = True
             _chart.LegendPos = BchartLib.cLegendPos.Right
+        Else
             _chart.LegendVisible = False
         End If
     End Sub
