@@ -552,10 +552,9 @@ Public Class ConcCurveItem
                 lineStyle = 1
             Case EnumsAndHelp.CurveDisplayStyle.WASHED_OUT
                 lineStyle = 6
-                ' This lightens the color argument, not displayColor, capping each channel at
-                ' 255. (100, 50, 200) becomes (255, 230, 255), and Color.Empty becomes (180,
-                ' 180, 180).
-                displayColor = System.Drawing.Color.FromArgb(System.Math.Min(color.R + 180, 255), System.Math.Min(color.G + 180, 255), System.Math.Min(color.B + 180, 255))
+                ' This lightens displayColor, capping each channel at 255. (100, 50, 200)
+                ' becomes (255, 230, 255).
+                displayColor = System.Drawing.Color.FromArgb(System.Math.Min(displayColor.R + 180, 255), System.Math.Min(displayColor.G + 180, 255), System.Math.Min(displayColor.B + 180, 255))
         End Select
         ' The VB RGB function packs the color as R + G*256 + B*65536.
         v = RGB(displayColor.R, displayColor.G, displayColor.B)
@@ -991,6 +990,7 @@ Public Class ConcCurveItem
         v._xStartFit = _xStartFit
         v._xEndFit = _xEndFit
         v._index = _index
+        v._curveIndex = _curveIndex
         v._displayStyle = _displayStyle
         v._initialRate = _initialRate
         Return v
