@@ -308,13 +308,13 @@ Public Class ConcentrationFitControl
             Application.DoEvents()
         Next curveSeriesIndex
 
-        If _abortRemaining Then ' update rows..
-            _grid.Grid.EndUpdate()
+' Reached at the normal end and from both GoTo jumps.
+FitDone:
+        If cancelled Then ' update rows..
+            _grid.EndUpdate()
             _grid.Grid.Refresh()
         End If
 
-' Reached at the normal end and from both GoTo jumps.
-FitDone:
         If Not silent Then
             Application.DoEvents() ' updates screen ready for next step..
         End If
@@ -585,6 +585,7 @@ FitDone:
         With _grid.Grid
             ' Row 0 is the header row, so the header is written as the first sheet row.
             For rowIndex As Int32 = 0 To .RowCount
+                If .HideRows.Item(rowIndex) = False Then
                 ' column 'included'
                 If .ColWidths.Item(6) > 0 Then
                     If rowIndex = 0 Then
@@ -601,7 +602,6 @@ FitDone:
                     End If
                 End If
 
-                If .HideRows.Item(rowIndex) = False Then
                     For colIndex As Int32 = 0 To .ColCount
                         If Not .HideCols.Item(colIndex) And .ColWidths.Item(colIndex) > 0 Then
                             If TypeOf .Item(rowIndex, colIndex).CellValue Is Double Then
@@ -812,7 +812,11 @@ FitDone:
             If _fits.Count > 0 Then
                 ' FitIndex gives the series' position in _fits (see Fit).
                 Dim fitIndex As Int32 = _calibrationFreeConcInstance.CurveSet.GetSeries(seriesIndex).FitIndex
-                CType(_fits.Item(fitIndex), ModelBase).DisplayInChart(Me, seriesIndex)
+                If fitIndex < _fits.Count Then
+                    CType(_fits.Item(fitIndex), ModelBase).DisplayInChart(Me, seriesIndex)
+                Else
+                    DisplaySeriesInChart(seriesIndex)
+                End If
             Else
                 _calibrationFreeConcInstance.DisplayResultsInChart(Me, seriesIndex)
             End If
