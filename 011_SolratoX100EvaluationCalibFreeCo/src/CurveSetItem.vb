@@ -513,9 +513,7 @@ Public Class CurveSetItem
 
             'only one flow or no flow exists for seriers
             If seriesIndexDic.Count < 2 Then
-                For Each seriesIndexStr As String In seriesIndexDic.Values()
-                    invalidSeriesList.Add(seriesIndexStr)
-                Next
+                invalidSeriesList.Add(CStr(curvesSeriesEntry.Key))
             End If
         Loop
         For Each seriesKey As String In invalidSeriesList
@@ -651,6 +649,7 @@ Public Class CurveSetItem
         If dataReader.GetCurves(dataSelection).Count = 0 Then
             'try another curve type
             dataSelection.Clear()
+            dataSelection.AddCycleASP(CycleASP.Sample)
             referenceSubtracted = Not referenceSubtracted
             If referenceSubtracted Then
                 dataSelection.AddCurveType(CurveType.Reference_Subtracted)
@@ -738,18 +737,15 @@ Public Class CurveSetItem
             Return sampleInfoStatus
         End If
 
-        'check if the curve status is Ok
-        If concCurve.Status = CurveStatus.Ok Then
+        'check the curve status
+        Select Case concCurve.Status
+            Case CurveStatus.Ok
+                concCurve.Included = True
 
-            Select Case concCurve.Status
-                Case CurveStatus.Ok
-                    concCurve.Included = True
-
-                Case CurveStatus.IncompleteSampleInjection
-                    concCurve.Dispose()
-                    Return SampleInformationStatus.IncompleteSampleInjection
-            End Select
-        End If
+            Case CurveStatus.IncompleteSampleInjection
+                concCurve.Dispose()
+                Return SampleInformationStatus.IncompleteSampleInjection
+        End Select
         Return SampleInformationStatus.Ok
     End Function
 
