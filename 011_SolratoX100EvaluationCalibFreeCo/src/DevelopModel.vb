@@ -353,10 +353,9 @@ Public Class TemplateParameterItem
         _description = section.GetString(_NODE_DESCRIPTION)
 
         val = section.GetString(_NODE_INJECTION)
-        ' An empty value and an explicit "Never" are handled alike. They give Never only for
-        ' the six names below; every other name gets Always. Any other text must be a valid
-        ' PrmInjection name.
-        If String.IsNullOrEmpty(val) OrElse val = "Never" Then
+        ' An empty value gives Never only for the six names below; every other name gets
+        ' Always. Any other text must be a valid PrmInjection name.
+        If String.IsNullOrEmpty(val) Then
             ' if no value in XML use "Always" as default (followed the individual and occurrence feature in the past)
             ' it is now changed to "Never"
             ' if no value in xml, use "Never" as default for catridge parameters given in XML
@@ -624,7 +623,7 @@ Public Class ParameterFitOptionsItem
     ''' when no option matches.
     ''' </summary>
     Friend Function GetInitVal(ByVal fit As ParameterFit) As String
-        For i As Integer = 0 To _fit.Count - 1
+        For i As Integer = 0 To Count() - 1
             If _fit(i) = fit Then
                 Return _startValue(i)
             End If
