@@ -286,6 +286,10 @@ Public Class FlowCellInformation
                         tmpWidth = -1
                         For Each tmpFlowCellNode In node.ChildNodes
                             If tmpFlowCellNode.Name = _NODE_IFC_FLOWCELL Then
+                                tmpNumber = -1
+                                tmpHeight = -1
+                                tmpLength = -1
+                                tmpWidth = -1
                                 For Each tmpFlowCellProp In tmpFlowCellNode.ChildNodes
                                     Select Case tmpFlowCellProp.Name
                                         Case _NODE_IFC_FLOWCELL_NUMBER
@@ -312,13 +316,13 @@ Public Class FlowCellInformation
                                             End If
                                     End Select
                                 Next
-                            End If
-                            ' Cells without a positive number are dropped. A number repeated
-                            ' within the matched IFC makes Hashtable.Add throw ArgumentException.
-                            If tmpNumber > 0 Then
-                                _flowCellHeightsHash.Add(tmpNumber, tmpHeight)
-                                _flowCellWidthsHash.Add(tmpNumber, tmpWidth)
-                                _flowCellLengthsHash.Add(tmpNumber, tmpLength)
+                                ' Cells without a positive number are dropped. A number repeated
+                                ' within the matched IFC makes Hashtable.Add throw ArgumentException.
+                                If tmpNumber > 0 Then
+                                    _flowCellHeightsHash.Add(tmpNumber, tmpHeight)
+                                    _flowCellWidthsHash.Add(tmpNumber, tmpWidth)
+                                    _flowCellLengthsHash.Add(tmpNumber, tmpLength)
+                                End If
                             End If
                         Next
                     Else
