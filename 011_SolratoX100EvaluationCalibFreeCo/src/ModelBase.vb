@@ -365,7 +365,7 @@ Public MustInherit Class ModelBase
     ' The text is "key|value|stdError" entries joined by ';', for example
     ' "0:Cycle1:Rmax|12.5|0.3;0:Cycle1:k1|0.02|0.001". Keys and parameter names must therefore
     ' never contain '|' or ';'.
-    paramArrayArray = modelSection.GetString(_SECTION_PARAMETERS).Split(";"c)
+    paramArrayArray = modelSection.GetString(_SECTION_PARAMETERS).Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
     For Each paramText As String In paramArrayArray
       [paramArray] = paramText.Split("|"c)
       ' Numbers are parsed with the invariant culture to match Save, so files read the same on
@@ -398,11 +398,12 @@ Public MustInherit Class ModelBase
     Dim fittedParameter As FittedParameterItem
     For Each key As String In _parameters.Keys
       fittedParameter = CType(_parameters(key), FittedParameterItem)
-      ' With no fitted parameters the builder is empty and Remove(-1, 1) throws, so at least one
-      ' entry in _parameters is required here.
+      ' With no fitted parameters the builder stays empty and nothing is removed below.
       [paramArray].Append(key & "|" & fittedParameter.Value.ToString(Globalization.NumberFormatInfo.InvariantInfo) & "|" & fittedParameter.StandardError.ToString(Globalization.NumberFormatInfo.InvariantInfo) & ";")
     Next
-    [paramArray].Remove([paramArray].Length - 1, 1) ' Remove last unnecessary ";".
+    If [paramArray].Length > 0 Then
+      [paramArray].Remove([paramArray].Length - 1, 1) ' Remove last unnecessary ";".
+    End If
     modelSection.AddChildNode(_SECTION_PARAMETERS, [paramArray].ToString, XmlSectionValueNodeType.Attribute)
   End Sub
 
@@ -484,7 +485,7 @@ Public Class ModelCreatorCollection
 
               ' Walks up to the topmost base below Object, so models derived from ModelBase
               ' through any number of levels are found.
-              Do While currentType.BaseType IsNot GetType(Object)
+              Do While currentType.BaseType IsNot Nothing AndAlso currentType.BaseType IsNot GetType(Object)
                 currentType = currentType.BaseType
               Loop
 
