@@ -181,6 +181,7 @@ Public MustInherit Class ModelCalibrationFreeConc
 					Try
 						fitModel.BeginFit()
 					Catch ex As Math.SolratoMathException
+						fitControl.Chart.AutoRedraw = True
 						Select Case ex.Type
 							Case Math.SolratoMathExceptionType.TooManyParameters
 								message = My.Resources.MESSAGE_TOO_MANY_PARAMETERS & " " & (64).ToString() & "."
@@ -284,6 +285,8 @@ Public MustInherit Class ModelCalibrationFreeConc
 						If ex.Type = Math.SolratoMathExceptionType.FloatingPointException Then
 							message = My.Resources.MESSAGE_FLOATING_POINT_ERROR
 							Me._fitStatus = EnumsAndHelp.FitResultStatus.Aborted
+						Else
+							Throw
 						End If
 					Finally
 						' Runs for every exit from the iteration loop, including exceptions.
