@@ -85,6 +85,8 @@ Friend Class SampleInjectionItem
         obj._stopTime = _stopTime
         obj._dissociationEndTime = _dissociationEndTime
         obj._dissociationValid = _dissociationValid
+        obj._status = _status
+        obj._blank = _blank
         Return obj
     End Function
 
