@@ -23,7 +23,7 @@ Public Class SampleSeriesItem
     Private _sampleSeriesInformation As SampleSeriesInformation
     Private _seriesIndex As Integer
     ''' <summary>
-    ''' Starts at Integer.MaxValue and is lowered by AddCurves; Open does not set it.
+    ''' Starts at Integer.MaxValue and is lowered by AddCurves and Open.
     ''' </summary>
     Friend _lowestCycleNumber As Integer = Integer.MaxValue
     Private _fitIndex As Integer
@@ -799,6 +799,9 @@ Public Class SampleSeriesItem
             'File number and sample name are passed in order to be able to retrieve the raw curve for blank subtraction.
             curve.Open(cncCurveSection, dataReader, curveName, fileNumber, sampleName)
             _blankSubtractedSampleCurves.Add(curve.SortKey, curve)
+            If curve.CycleNumber < _lowestCycleNumber Then
+                _lowestCycleNumber = curve.CycleNumber
+            End If
 
             count += 1
         Loop
