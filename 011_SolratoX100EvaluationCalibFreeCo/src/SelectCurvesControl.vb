@@ -363,6 +363,7 @@ Friend Class SelectCurvesControl
                         End If
                     Else
                         _referenceSubtractedDataCheckBox.Enabled = False
+                        _useReferenceSubtractedData = Not _referenceSubtractedDataCheckBox.Checked
                         _ignoreCheckOnce = True
                         _referenceSubtractedDataCheckBox.Checked = _useReferenceSubtractedData
                         Util.EvalMessageBox(My.Resources.MESSAGE_NO_REF_SUB_DATA_EXIST, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -510,6 +511,10 @@ Friend Class SelectCurvesControl
                 If numberOfChildrenSelected = numberOfChildren Then
                     _grid.Grid(seriesGridRowIndex, 2).CellValue = True
                     _grid.Grid(seriesGridRowIndex, 2).TriState = False
+                    If numberOfChildrenSelected = 1 Then
+                        _grid_SampleSeriesRowChanged(seriesIndex, includeState, seriesGridRowIndex, False)
+                        Return
+                    End If
 
                 Else
                     _grid.Grid(seriesGridRowIndex, 2).TriState = True
