@@ -201,7 +201,7 @@ Public Class SeriesSelectBox
 
         _sampleSeriesPreviousNext.Text = tmpSelectBoxString
 
-        If includedStudiesCount > 0 Then
+        If includedStudiesCount > 0 AndAlso setSelectBoxText Then
             _sampleSeriesPreviousNext.Enabled = True
         Else
             _sampleSeriesPreviousNext.Enabled = False
