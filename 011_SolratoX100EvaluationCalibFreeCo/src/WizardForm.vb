@@ -180,6 +180,7 @@ Friend Class WizardForm
             _backButton.Enabled = True
             _nextButtonPanel.Visible = False
             _finishButtonPanel.Visible = True
+            _finishButtonPanel.Enabled = True
             _cancelButtonPanel.Visible = True
             _includedBlanksButton.Visible = False
             _advancedButton.Visible = False
