@@ -251,6 +251,7 @@ Public Class WizardSettingsItem
         newItem._openFromEvalMethod = _openFromEvalMethod
         newItem.SelectedSampleSeriesIndex = SelectedSampleSeriesIndex
         newItem.SelectedSampleSeriesKey = SelectedSampleSeriesKey
+        newItem.SelectedSampleSeriesKeyRange = SelectedSampleSeriesKeyRange
         Return newItem
     End Function
     '
