@@ -229,6 +229,7 @@ Public Class Plot
                         End If
                     Next
                 End If
+                combo.SelectedIndex = System.Math.Max(0, combo.Items.IndexOf(rptWithRltRespName))
             Else
 
                 selection = combo.Items.IndexOf(name)
@@ -709,9 +710,11 @@ Public Class Plot
                 result.IsKeyWordNumerical = True
                 result.NumberFormat = PlotPoint.ValueFormat.None
 
-                ' SelectedVariableValues must hold at least one element here. The type of the
+                ' An empty SelectedVariableValues hides the point. Otherwise the type of the
                 ' first element decides whether values are matched as Double or as text.
-                If TypeOf _plotSettings.SelectedVariableValues(0) Is Double Then
+                If _plotSettings.SelectedVariableValues.Count = 0 Then
+                    pointValid = False
+                ElseIf TypeOf _plotSettings.SelectedVariableValues(0) Is Double Then
                     If Not _plotSettings.SelectedVariableValues.Contains(Val(result.x)) Then pointValid = False
                 Else
                     If Not _plotSettings.SelectedVariableValues.Contains(result.x.ToString) Then pointValid = False
@@ -725,7 +728,9 @@ Public Class Plot
                 result.IsKeyWordNumerical = True
                 result.NumberFormat = PlotPoint.ValueFormat.None
 
-                If TypeOf _plotSettings.SelectedVariableValues(0) Is Double Then
+                If _plotSettings.SelectedVariableValues.Count = 0 Then
+                    pointValid = False
+                ElseIf TypeOf _plotSettings.SelectedVariableValues(0) Is Double Then
                     If Not _plotSettings.SelectedVariableValues.Contains(Val(result.x)) Then pointValid = False
                 Else
                     If Not _plotSettings.SelectedVariableValues.Contains(result.x.ToString) Then pointValid = False
@@ -848,7 +853,9 @@ Public Class Plot
                         If result.IsKeyWordNumerical And kw.Value <> "" Then
                             ' The value is parsed with the invariant culture, so "0.5" means
                             ' one half whatever the user's locale.
-                            result.DefaultXValue = CType(Double.Parse(kw.Value, Globalization.NumberFormatInfo.InvariantInfo), Single)
+                            Dim nr As Double
+                            If Not Double.TryParse(kw.Value, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.NumberFormatInfo.InvariantInfo, nr) Then pointValid = False
+                            result.DefaultXValue = CType(nr, Single)
                         Else
                             result.DefaultXValue = CType(keyWordToXAxisNumber(kw.Value), Single)
                         End If
