@@ -473,7 +473,8 @@ Public Class VariableItems
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
         Dim newItems As New VariableItems
-        For Each displayName As String In _variables.Keys
+        For Each displayName As String In _variablesAsArrayList
+            newItems.AddVariable(CStr(_variables(displayName)), displayName, GetKeyWordType(CStr(_variables(displayName))))
         Next
         Return newItems
     End Function

@@ -1149,7 +1149,7 @@ Cont:
                         ' When curve types are filtered, the filter must allow the Standard type
                         ' for the fallback to be used.
                         If _filteredCurveTypes.Count > 0 Then
-                            If Not _filteredCurveTypes.Contains(Data.EvaluationDataManagement.CurveType.Standard) Then
+                            If Not _filteredCurveTypes.Contains(Data.EvaluationDataManagement.CurveType.Standard.ToString) Then
                                 message = _ERROR_MESSAGE_CURVE_TYPE_MISSING.Replace(PLOT_NAME, _plotName)
                                 Return True
                             End If
@@ -1521,7 +1521,7 @@ Cont:
             ._yAxisResponseType = _yAxisResponseType
             ._xAxisVariableName = _xAxisVariableName
             ._variables = CType(_variables.Clone, EvaluationManagement.VariableItems)
-            .Variables = _variables
+            .Variables = ._variables
             For Each i As String In _selectedCurveNames
                 ._selectedCurveNames.Add(i)
             Next
@@ -1543,19 +1543,25 @@ Cont:
             ._colorBy = _colorBy
             ._showParameterGrid = _showParameterGrid
             ._rankingType = _rankingType
+            ._firstRankingValue = _firstRankingValue
+            ._secondRankingValue = _secondRankingValue
             ._highRankingValue = _highRankingValue
             ._lowRankingValue = _lowRankingValue
             ._gridSortOrder = _gridSortOrder
             ._sortedColumn = _sortedColumn
             ' New lists, so changes to the copy's column lists do not reach this instance.
             ._valueGridColumnListFull = New ArrayList
-            For Each i As String In _valueGridColumnListFull
-                ._valueGridColumnListFull.Add(i)
-            Next
+            If Not _valueGridColumnListFull Is Nothing Then
+                For Each i As String In _valueGridColumnListFull
+                    ._valueGridColumnListFull.Add(i)
+                Next
+            End If
             ._valueGridColumnListChecked = New ArrayList
-            For Each i As String In _valueGridColumnListChecked
-                ._valueGridColumnListChecked.Add(i)
-            Next
+            If Not _valueGridColumnListChecked Is Nothing Then
+                For Each i As String In _valueGridColumnListChecked
+                    ._valueGridColumnListChecked.Add(i)
+                Next
+            End If
         End With
         Return tempEvaluationItem
     End Function
