@@ -9,6 +9,7 @@ Partial Friend Class PlotSettingsForm
     Private _parent As System.Windows.Forms.Form
     Private Const Y_AXIS_LABEL As String = "Y-Axis"
     Private Const LEFT_Y_AXIS_LABEL As String = "Left Y-Axis"
+    Private _initializationFailed As Boolean
     Friend Event ClosePlotSettings()
 #End Region
 
@@ -27,10 +28,12 @@ Partial Friend Class PlotSettingsForm
         Me.Icon = Me._plotInstance.Icon
 
         ' A False result means either no report point data or an exception already shown
-        ' inside InitializePlotSettingsForm, since falling off its end returns False; both
-        ' cases get this message and the dialog is never shown.
+        ' inside InitializePlotSettingsForm, since falling off its end returns False; only
+        ' the first case gets this message, and the dialog is never shown.
         If InitializePlotSettingsForm() = False Then
-            Util.EvalMessageBox("File does not contain any report points.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            If Not Me._initializationFailed Then
+                Util.EvalMessageBox("File does not contain any report points.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            End If
             Return System.Windows.Forms.DialogResult.Cancel
         End If
         ' The start position has to be set before ShowDialog to take effect.
@@ -51,6 +54,7 @@ Partial Friend Class PlotSettingsForm
         Dim avaliableVariableDisplayNames As List(Of String) = New List(Of String)
         'A variable full name (BaseName + Unit) for a variable name
         Dim fullName As String
+        Me._initializationFailed = False
         Try
             'Disable all the control to prevent any editing since its created 
             'using template or default
@@ -150,6 +154,7 @@ Partial Friend Class PlotSettingsForm
             ' This returns the report point fill result even when everything else succeeded.
             Return hasReportPointData
         Catch exc As Exception
+            Me._initializationFailed = True
             ExceptionManager.Instance.ShowDialog(_parent, exc)
         End Try
         ' Since exception occurred and hence false should be returned
@@ -265,6 +270,7 @@ Partial Friend Class PlotSettingsForm
             End With
         Catch exc As System.Exception
             ExceptionManager.Instance.ShowDialog(Me, exc)
+            Return False
         Finally
             _parent.Cursor = Cursors.Default
         End Try
