@@ -1042,7 +1042,7 @@ Friend Class PlotWindow
         ' them below.
         hCurve = BChart5.cCrvCreate(chart.lChart, curveName, markerStyle, _
                                               markerSize, lineStyle, lineWidth, RGB(markerColor.R, markerColor.G, markerColor.B))
-        If hCurve < 0 Then Throw New BChartException("cCrvCreate", rc)
+        If hCurve < 0 Then Throw New BChartException("cCrvCreate", hCurve)
 
         rc = BChart5.cCrvSetMarker(chart.lChart, hCurve, markerStyle, markerSize, RGB(markerColor.R, markerColor.G, markerColor.B))
         If rc < 0 Then Throw New BChartException("cCrvSetMarker", rc)
@@ -1297,6 +1297,7 @@ Friend Class PlotWindow
             With _valueGridControl
                 'this prevents the scrollbar form flickering back to the position it was originally when the gridwrapper sets ReadOnly=TRUE
                 .BeginUpdate()
+                Try
                 'performance improvements
                 .ReadOnly = False
                 .RowCount = 0
@@ -1387,10 +1388,12 @@ Friend Class PlotWindow
                 End If
 
                 .Width = totalWidth
+                Finally
                 .ReadOnly = True
 
                 'End the update computations in a way that get the current cell rectangle recalculated
                 Me._valueGridControl.EndUpdate()
+                End Try
 
                 'somehow Refresh must be done not to lose the rect selection wrongly shown on screen
                 _valueGridControl.Refresh()
@@ -3047,7 +3050,7 @@ Friend Class PlotWindow
         Dim ScaleRx1, ScaleDx As Double
         Dim ScaleRx2, ScaleDy As Double
         Dim x1, x2 As Integer
-        Dim LocalGraphics As Drawing.Graphics
+        Dim LocalGraphics As Drawing.Graphics = Nothing
         Dim NewCC As Integer
         Dim LinePoint As bcPointItem
         Dim LineStringSize As System.Drawing.Size
@@ -3071,7 +3074,7 @@ Friend Class PlotWindow
             If retcode < 0 Then Throw New BChartException("cAxisGetScaleEx", retcode)
 
             NewCC = BChart5.cCCCreate(_bchart.lChart)
-            If retcode < 0 Then Throw New BChartException("cCCCreate", NewCC)
+            If NewCC < 0 Then Throw New BChartException("cCCCreate", NewCC)
 
             LocalGraphics = _bchart.CreateGraphics
 
@@ -3082,6 +3085,7 @@ Friend Class PlotWindow
                 f = New Drawing.Font(LinePoint.Data.Style.FontName, CType(LinePoint.Data.Style.FontSize, Single))
 
                 LineStringSize = LocalGraphics.MeasureString(LineLabel, f).ToSize
+                f.Dispose()
 
                 ' The device origin and the text size are both converted, so their difference
                 ' is the text width in user units, independent of where the origin maps.
@@ -3105,11 +3109,12 @@ Friend Class PlotWindow
             LocalGraphics.Dispose()
 
             retcode = BChart5.cCCDelete(NewCC)
-            If retcode < 0 Then Throw New BChartException("cCCDelete", NewCC)
+            If retcode < 0 Then Throw New BChartException("cCCDelete", retcode)
 
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
         Finally
+            If Not LocalGraphics Is Nothing Then LocalGraphics.Dispose()
             _bchart.AutoRedraw = True
 
         End Try
@@ -3324,6 +3329,7 @@ Friend Class PlotWindow
 
         ' The reference DC is only needed while the EMF is created, so it is released at once.
         referenceComposite.Dispose()
+        If rc < 0 Then Throw New BChartException("cChartCreateMemEMF", rc)
 
         ' The Metafile is built with deleteEmf True, so it takes ownership of the EMF handle
         ' and deletes it when disposed.
