@@ -19,13 +19,14 @@ Public Class CreateFolderDialogBox
     ''' </summary>
     Public Shared Function DoModal(ByVal parent As Form, ByRef project As Project) As DialogResult
 
-        Dim newUserDialogBox As New CreateFolderDialogBox()
+        Using newUserDialogBox As New CreateFolderDialogBox()
 
         If newUserDialogBox.ShowDialog(parent) = DialogResult.OK Then
             project = newUserDialogBox._project
         End If
 
         Return newUserDialogBox.DialogResult
+        End Using
     End Function
 
     Private Function Verify() As Boolean
