@@ -601,6 +601,7 @@ Public Class DataUserControl
                 _dataDeluxListView_SelectedIndexChanged(Me, Nothing)
                 _filterTextLabel.Text = ""
                 Me.UpdateButtonEnableState()
+                _dataDeluxListView.ListViewItemSorter = oldListViewItemSorter
                 Exit Sub
             End If
 
