@@ -717,7 +717,7 @@ Public Class Filter
       ' A value translated to "Concentration Analysis" is shown as the wizard name the filter was
       ' given. The summary therefore displays "Concentration (calibrated)" rather than the search
       ' key.
-      If metadata.Value.Equals("Concentration Analysis") Then
+      If metadata.Key.Equals(FilterKeys.WizardName.ToString) AndAlso metadata.Value.Equals("Concentration Analysis") Then
         filterText.Append(_wizardName)
       Else
         filterText.Append(metadata.Value)
@@ -727,12 +727,14 @@ Public Class Filter
 
     If Me.IsFilteredOnSearchKeys Then
       filterText.Append(" Search Keys=")
+      Dim keywordCount As Integer = 0
       For Each keyword As String In _keywords
         ' A comma separates keywords after the first, so "a" and "b" give " Search Keys=a,b".
-        If _keywords.IndexOf(keyword) > 0 Then
+        If keywordCount > 0 Then
           filterText.Append(",")
         End If
         filterText.Append(keyword)
+        keywordCount += 1
       Next
     End If
 
