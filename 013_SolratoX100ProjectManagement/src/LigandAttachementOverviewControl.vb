@@ -59,18 +59,18 @@ Public Class LigandAttachementOverviewControl
             Return _showHeader
         End Get
         Set(ByVal value As Boolean)
+            If value = _showHeader Then Exit Property
             _showHeader = value
-            ' Each False assignment shifts all children up again; True neither shows the header
-            ' nor moves them back.
-            If Not _showHeader Then
-                _headerLabel.Visible = False
+            ' Hiding the header shifts the children up by its height; showing it shifts them back.
+            _headerLabel.Visible = _showHeader
+            Dim offset As Integer = If(_showHeader, _headerLabel.Height, -_headerLabel.Height)
 
-                For Each control As Control In Me.Controls
-                    ' The hidden header and picture box move too; with height 20, Top 29 becomes 9
-                    ' and the picture box goes from 11 to -9.
-                    control.Top -= _headerLabel.Height
-                Next
-            End If
+            For Each control As Control In Me.Controls
+                ' The header and picture box keep their position.
+                If control IsNot _headerLabel AndAlso control IsNot _assayPictureBox Then
+                    control.Top += offset
+                End If
+            Next
         End Set
     End Property
 
@@ -81,9 +81,13 @@ Public Class LigandAttachementOverviewControl
     ''' </summary>
     Public Shared Function GetImage(ByVal isCaptureAssay As Boolean, ByVal needsCapturesolution As Boolean) As Image
         If isCaptureAssay = True AndAlso needsCapturesolution = True Then
-            Return New Icon(Assembly.GetExecutingAssembly.GetManifestResourceStream(GetType(ProjectManager).Namespace & ".Capture.ico")).ToBitmap
+            Using stream As System.IO.Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream(GetType(ProjectManager).Namespace & ".Capture.ico"), icon As New Icon(stream)
+                Return icon.ToBitmap
+            End Using
         Else
-            Return New Icon(Assembly.GetExecutingAssembly.GetManifestResourceStream(GetType(ProjectManager).Namespace & ".Direct.ico")).ToBitmap
+            Using stream As System.IO.Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream(GetType(ProjectManager).Namespace & ".Direct.ico"), icon As New Icon(stream)
+                Return icon.ToBitmap
+            End Using
         End If
     End Function
 
@@ -108,6 +112,7 @@ Public Class LigandAttachementOverviewControl
 
         'Set ligand
         _ligandLabel.Text = ligand
+        _ligandLabel.Visible = True
 
         'Set chip
         _chipLabel.Text = chip
