@@ -53,11 +53,11 @@ Public Class MainViewUserControl
     Public Sub EnableUserInterface(ByVal enable As Boolean)
         _runManualRunButton.Enabled = enable
         _runWizardButton.Enabled = enable
-        _advancedRunsButton.Enabled = Me.Enabled
+        _advancedRunsButton.Enabled = enable
         _hideAdvancedRunsButton.Enabled = enable
         _newKineticsWorkflowButton.Enabled = enable
         _newBindingWorkflowButton.Enabled = enable
-        _viewDataControl.Enabled = Me.Enabled
+        _viewDataControl.Enabled = enable
     End Sub
 
     Public Sub RefreshData()
