@@ -51,7 +51,7 @@ Public Class NewWorkflowDialogBox
 
 #Region "DoModal"
     Public Shared Function DoModal(ByVal parent As Form, ByVal purpose As WorkflowPurpose, ByRef workflow As Workflow) As DialogResult
-        Dim newWorkflowDialogBox As New NewWorkflowDialogBox
+        Using newWorkflowDialogBox As New NewWorkflowDialogBox
         newWorkflowDialogBox._currentPurpose = purpose
         ' Replaces the designer's placeholder title.
         newWorkflowDialogBox.Text = "Create Assay Workflow - " & Workflow.GetPurposeText(purpose)
@@ -65,10 +65,11 @@ Public Class NewWorkflowDialogBox
         End If
 
         Return newWorkflowDialogBox.DialogResult
+        End Using
     End Function
 
     Public Shared Function DoModal(ByVal parent As Form, ByRef workflowToEdit As Workflow) As DialogResult
-        Dim newWorkflowDialogBox As New NewWorkflowDialogBox
+        Using newWorkflowDialogBox As New NewWorkflowDialogBox
 
         Dim projectItemMapService As New ProjectItemMapService
         newWorkflowDialogBox._currentPurpose = workflowToEdit.Purpose
@@ -94,6 +95,7 @@ Public Class NewWorkflowDialogBox
         End If
 
         Return newWorkflowDialogBox.DialogResult
+        End Using
     End Function
 #End Region
 
@@ -351,6 +353,9 @@ Public Class NewWorkflowDialogBox
         'Set the answers
         For Each questionAndAnswer As KeyValuePair(Of String, String) In workflow.SelectedSetupAnswers.QuestionAndAnswers
             'get SetupQuestionUserControl
+            If questionLevelCounter > _questionControls.Count Then
+                Return
+            End If
             Dim setupQuestionUserControl As SetupQuestionUserControl = _
             GetCurrentQuestionLevel(questionLevelCounter)
 
