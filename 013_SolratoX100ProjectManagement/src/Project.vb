@@ -231,11 +231,14 @@ Public Class Project
       ' FileShare.ReadWrite lets the file be read while another process still holds it open for
       ' writing.
       sourceFileStream = New FileStream(sourceFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-      ' CInt throws OverflowException for files longer than Integer.MaxValue bytes. A
-      ' zero-length file gives an empty array.
-      itemData = New Byte(CInt(sourceFileStream.Length) - 1) {}
-      sourceFileStream.Read(itemData, 0, CInt(sourceFileStream.Length))
-      sourceFileStream.Close()
+      Try
+        ' CInt throws OverflowException for files longer than Integer.MaxValue bytes. A
+        ' zero-length file gives an empty array.
+        itemData = New Byte(CInt(sourceFileStream.Length) - 1) {}
+        sourceFileStream.Read(itemData, 0, CInt(sourceFileStream.Length))
+      Finally
+        sourceFileStream.Close()
+      End Try
     End If
 
     ' The metadata list is always empty here, and the wizard result is an empty string.
