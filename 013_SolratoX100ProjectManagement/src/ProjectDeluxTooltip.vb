@@ -21,7 +21,11 @@ Public Class ProjectDeluxTooltip
 
             ' A new image is built on every popup and replaces the one kept for drawing. Any error
             ' here is swallowed, so the popup still appears.
-            _image = Me.GenerateImage(e.AssociatedControl.FindForm)
+            Dim newImage As Image = Me.GenerateImage(e.AssociatedControl.FindForm)
+            If Me._image Is Nothing = False Then
+                Me._image.Dispose()
+            End If
+            _image = newImage
 
             ' The tooltip takes the bitmap's size, 300 by 100 pixels.
             e.ToolTipSize = New Size(_image.Width, _image.Height)
@@ -67,12 +71,17 @@ Public Class ProjectDeluxTooltip
         Dim image As New Bitmap(300, 100, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
 
         ' Drawing on the bitmap with the graphics-classes.
-        Dim g As Graphics = Graphics.FromImage(image)
+        Using g As Graphics = Graphics.FromImage(image)
 
-        g.DrawIcon(New System.Drawing.Icon("c:\test.ico"), 5, 5)
-        g.DrawString("Contains 13 result files", form.Font, Brushes.Black, 40, 10)
-        g.DrawIcon(New System.Drawing.Icon("c:\test2.ico"), 5, 40)
-        g.DrawString("Contains 12 workflows", form.Font, Brushes.Black, 40, 45)
+            Using icon1 As New System.Drawing.Icon("c:\test.ico")
+                g.DrawIcon(icon1, 5, 5)
+            End Using
+            g.DrawString("Contains 13 result files", form.Font, Brushes.Black, 40, 10)
+            Using icon2 As New System.Drawing.Icon("c:\test2.ico")
+                g.DrawIcon(icon2, 5, 40)
+            End Using
+            g.DrawString("Contains 12 workflows", form.Font, Brushes.Black, 40, 45)
+        End Using
 
         Return image
     End Function
