@@ -487,14 +487,16 @@ Public Class ProjectItem
     sourceFileStream = New FileStream(fileName, FileMode.Open, _
                                       FileAccess.Read, FileShare.ReadWrite)
 
-    ' Read Data from the input temp file
-    Dim data As Byte() = New Byte(CInt(sourceFileStream.Length) - 1) {}
-    ' CInt throws OverflowException above Integer.MaxValue bytes; an empty file gives an empty
-    ' array.
-    sourceFileStream.Read(data, 0, CInt(sourceFileStream.Length))
-    sourceFileStream.Close()
-
-    Return data
+    Try
+      ' Read Data from the input temp file
+      Dim data As Byte() = New Byte(CInt(sourceFileStream.Length) - 1) {}
+      ' CInt throws OverflowException above Integer.MaxValue bytes; an empty file gives an empty
+      ' array.
+      sourceFileStream.Read(data, 0, CInt(sourceFileStream.Length))
+      Return data
+    Finally
+      sourceFileStream.Close()
+    End Try
 
   End Function
 
@@ -649,14 +651,16 @@ Public Class ProjectItem
     ' existing file is overwritten.
     Dim destinationFileStream As FileStream = New FileStream(fileName, FileMode.Create, FileAccess.ReadWrite)
 
-    ' Handle the case when the data has not yet been uploaded to Projectitem
-    If _dataRow.IsDATABLOBNull Then
-      destinationFileStream.Write(New Byte() {}, 0, 0)
-    Else
-      destinationFileStream.Write(_dataRow.DATABLOB, 0, _dataRow.DATABLOB.Length)
-    End If
-
-    destinationFileStream.Close()
+    Try
+      ' Handle the case when the data has not yet been uploaded to Projectitem
+      If _dataRow.IsDATABLOBNull Then
+        destinationFileStream.Write(New Byte() {}, 0, 0)
+      Else
+        destinationFileStream.Write(_dataRow.DATABLOB, 0, _dataRow.DATABLOB.Length)
+      End If
+    Finally
+      destinationFileStream.Close()
+    End Try
 
   End Sub
   ''' <summary>
