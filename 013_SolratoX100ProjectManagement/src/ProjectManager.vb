@@ -119,6 +119,8 @@ Public Class ProjectManager
                 _lastUsedProjectId = Long.Parse(regKey.GetValue(SecurityManager.Instance.CurrentConnectionId, "").ToString())
             Catch ex As Exception
                 _lastUsedProjectId = -1
+            Finally
+                regKey.Close()
             End Try
         Else
             _lastUsedProjectId = -1
