@@ -53,7 +53,7 @@ Public Class SaveAsDialogBox
 
 
         ' Create instance of dialog box.
-        Dim dlg As New SaveAsDialogBox
+        Using dlg As New SaveAsDialogBox
 
         dlg._partOfWorkflow = partOfWorkflow
         dlg._dataType = dataType
@@ -77,9 +77,12 @@ Public Class SaveAsDialogBox
         project = selectedProject
 
         ' Remember the selected folder as the last used project.
-        ProjectManager.Instance.LastUsedProject = project
+        If dlg.DialogResult = System.Windows.Forms.DialogResult.OK Then
+            ProjectManager.Instance.LastUsedProject = project
+        End If
 
         Return dlg.DialogResult
+        End Using
 
 
     End Function
