@@ -7,7 +7,7 @@ Public Class SearchKey
 #Region "Members"
     ''' <summary>
     ''' The data set is kept beside the row because Save passes the whole set to the service. A
-    ''' key built from a row alone has no set.
+    ''' key built from a row alone gets a set of its own with a copy of the row when it is saved.
     ''' </summary>
     Private _dataSet As Solrato.X100.DatabaseInterface.KeywordsDataSet
     Private _dataRow As Solrato.X100.DatabaseInterface.KeywordsDataSet.KEYWORDSRow
@@ -127,6 +127,11 @@ Public Class SearchKey
     ''' <remarks>Raises a SearchKeyUpdated event when saving search key changes</remarks>
     Public Sub Save()
         Dim keywordsService As New DatabaseInterface.DataServiceLayer.KeywordsService
+        If _dataSet Is Nothing Then
+            _dataSet = New Solrato.X100.DatabaseInterface.KeywordsDataSet
+            _dataSet.KEYWORDS.ImportRow(_dataRow)
+            _dataRow = _dataSet.KEYWORDS(0)
+        End If
         keywordsService.UpdateKeyword(_dataSet, True)
         ' Raised only after the update returns. If the update throws, no Modify event is sent.
         ProjectManager.Instance.RaiseSearchKeyUpdated(New SearchKeyUpdatedEventArgs(UpdateType.Modify, Me))
