@@ -106,11 +106,11 @@ Public Class SearchKeyItemDialogBox
 
             If Me._searchKey Is Nothing Then
                 ' Creating the key writes it to the database and raises the Create event.
-                Me._searchKey = New SearchKey(Me._nameTextBox.Text, Me._descriptionTextBox.Text)
+                Me._searchKey = New SearchKey(Me._nameTextBox.Text.Trim(), Me._descriptionTextBox.Text)
             Else
                 ' The row is changed before Save. If Save throws, these values stay on the
                 ' in-memory key.
-                Me._searchKey.Name = Me._nameTextBox.Text
+                Me._searchKey.Name = Me._nameTextBox.Text.Trim()
                 Me._searchKey.Description = Me._descriptionTextBox.Text
 
                 Me._searchKey.Save()
