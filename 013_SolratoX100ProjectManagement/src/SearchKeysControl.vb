@@ -75,7 +75,7 @@ Public Class SearchKeysControl
 
             Dim isChecked As Boolean = False
             ' A key is ticked when it appears among the keys already mapped to the current target.
-            If Not keysTable.FindByKEYWORDID(key.KEYWORDID) Is Nothing Then isChecked = True
+            If Not keysTable Is Nothing AndAlso Not keysTable.FindByKEYWORDID(key.KEYWORDID) Is Nothing Then isChecked = True
             ' Items are built from the row only, without its data set.
             Me._keysCheckedListBox.Items.Add(New SearchKey(key), isChecked)
         Next
