@@ -19,22 +19,24 @@ Public Class SearchKeysDialogBox
     ''' Helper functions to build and display this dialog box.
     ''' </summary>
     Public Shared Overloads Function DoModal(ByVal parent As Form, ByVal projectItemNoLob As ProjectItemNoLob) As DialogResult
-        Dim dialogBox As New SearchKeysDialogBox
+        Using dialogBox As New SearchKeysDialogBox
 
-        ' A null argument throws here, before the dialog is shown.
-        dialogBox.Text = String.Format("Set Search Keys For '{0}'", projectItemNoLob.Name)
-        dialogBox._searchKeysControl.EditSearchKeysForObject(projectItemNoLob)
+            ' A null argument throws here, before the dialog is shown.
+            dialogBox.Text = String.Format("Set Search Keys For '{0}'", projectItemNoLob.Name)
+            dialogBox._searchKeysControl.EditSearchKeysForObject(projectItemNoLob)
 
-        Return dialogBox.ShowDialog(parent)
+            Return dialogBox.ShowDialog(parent)
+        End Using
     End Function
 
     Public Shared Overloads Function DoModal(ByVal parent As Form, ByVal workflow As WorkflowNoLob) As DialogResult
-        Dim dialogBox As New SearchKeysDialogBox
+        Using dialogBox As New SearchKeysDialogBox
 
-        dialogBox.Text = String.Format("Set Search Keys For Assay Workflow '{0}'", workflow.Name)
-        dialogBox._searchKeysControl.EditSearchKeysForObject(workflow)
+            dialogBox.Text = String.Format("Set Search Keys For Assay Workflow '{0}'", workflow.Name)
+            dialogBox._searchKeysControl.EditSearchKeysForObject(workflow)
 
-        Return dialogBox.ShowDialog(parent)
+            Return dialogBox.ShowDialog(parent)
+        End Using
     End Function
 
 
