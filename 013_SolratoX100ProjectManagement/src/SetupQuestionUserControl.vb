@@ -51,6 +51,7 @@ Partial Friend Class SetupQuestionUserControl
 
     Public Property Answer() As String
         Get
+            If _answersComboBox.SelectedItem Is Nothing Then Return String.Empty
             Return _answersComboBox.SelectedItem.ToString()
         End Get
         Set(ByVal value As String)
