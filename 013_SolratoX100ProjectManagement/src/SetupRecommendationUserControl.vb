@@ -86,6 +86,9 @@ Partial Friend Class SetupRecommendationUserControl
 
     Public ReadOnly Property SelectedRecommendation() As String
         Get
+            If _selectedChip Is Nothing Then
+                Return Nothing
+            End If
             Return _selectedChip.DisplayText
         End Get
     End Property
@@ -107,7 +110,12 @@ Partial Friend Class SetupRecommendationUserControl
         Try
             Me.SuspendLayout()
             ' First clear the controls
+            Dim oldControls(Me.Controls.Count - 1) As Control
+            Me.Controls.CopyTo(oldControls, 0)
             Me.Controls.Clear()
+            For Each oldControl As Control In oldControls
+                oldControl.Dispose()
+            Next
             ' Clear the selected chip
             _selectedChip = Nothing
 
