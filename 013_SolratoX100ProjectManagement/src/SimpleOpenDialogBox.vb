@@ -56,7 +56,9 @@ Public Class OpenDialogBox
             projectItem = dialogBox._selectedProjectItem
         End If
 
-        Return dialogBox.DialogResult
+        Dim result As DialogResult = dialogBox.DialogResult
+        dialogBox.Dispose()
+        Return result
     End Function
 
     ''' <summary>
@@ -89,7 +91,9 @@ Public Class OpenDialogBox
             openInEvaluation = dialogBox._openInEvaluation
         End If
 
-        Return dialogBox.DialogResult
+        Dim result As DialogResult = dialogBox.DialogResult
+        dialogBox.Dispose()
+        Return result
     End Function
 
     Public Shared Function DoModal(ByVal parent As Form, ByVal title As String, ByVal path As String, ByVal helpTopic As String, ByRef selectedFileName As String) As DialogResult
@@ -109,7 +113,9 @@ Public Class OpenDialogBox
             selectedFileName = dialogBox._selectedFileName
         End If
 
-        Return dialogBox.DialogResult
+        Dim result As DialogResult = dialogBox.DialogResult
+        dialogBox.Dispose()
+        Return result
     End Function
 
 
