@@ -6,6 +6,7 @@ Imports Solrato.XmlManagement
 Imports System.Xml
 Imports System.Text
 Imports System.Globalization
+Imports System.Security
 
 
 ''' <summary>
@@ -306,20 +307,22 @@ Imports System.Globalization
         sb.Append(_RESULT_NODE)
         sb.Append(" ")
         sb.Append(_NAME_ATTRIBUTE)
-        sb.Append("='" & _name & "' ")
+        sb.Append("='" & SecurityElement.Escape(_name) & "' ")
         sb.Append(_TYPE_ATTRIBUTE)
-        sb.Append("='" & CStr(_type) & "' ")
+        sb.Append("='" & GetTypeText(_type) & "' ")
         ' With the CDATA flag the value is written as a <value> element instead of an attribute,
         ' so a ' in the value cannot end the attribute.
         If _valueAsCDATA Then
             sb.Append(">")
             sb.Append("<").Append(_VALUE_NODE).Append(">")
             sb.Append("<![CDATA[")
-            sb.Append(_value.ToString())
+            If Not _value Is Nothing Then
+                sb.Append(_value.Replace("]]>", "]]]]><![CDATA[>"))
+            End If
             sb.Append("]]></").Append(_VALUE_NODE).Append(">")
         Else
             sb.Append(_VALUE_ATTRIBUTE)
-            sb.Append("='" & _value.ToString() & "' >")
+            sb.Append("='" & SecurityElement.Escape(_value) & "' >")
         End If
         ' Sub results are written in Hashtable order, which need not match the order they were
         ' added.
@@ -464,9 +467,9 @@ Imports System.Globalization
             Dim nameCommand As New WizardResult(mainCommand.Value, mainCommandName)
             Dim valueCommand As New WizardResult(name, mainCommandName)
             mainCommand.Value = Nothing
-            ' Once the node is in list form, its Value is Nothing, so no sub result is made from
-            ' it again.
-            If Not nameCommand.Name Is Nothing Then
+            ' Once the node is in list form, its Value is Nothing (empty once read back), so no
+            ' sub result is made from it again.
+            If Not String.IsNullOrEmpty(nameCommand.Name) Then
                 mainCommand.AddSubResult(nameCommand)
             End If
             ' Adding the same parameter name twice throws, because sub result names are Hashtable
@@ -488,9 +491,10 @@ Imports System.Globalization
         End If
         If Me._subResults.ContainsKey(mainCommandName) Then
             Dim mainCommand As WizardResult = CType(Me._subResults(mainCommandName), WizardResult)
-            ' A non-null Value means only one command was ever added. Otherwise the sub result
-            ' names are the commands, in Hashtable order rather than the order they were added.
-            If Not mainCommand.Value Is Nothing Then
+            ' A non-empty Value means only one command was ever added (a list written by ToXml
+            ' reads back with an empty Value). Otherwise the sub result names are the commands,
+            ' in Hashtable order rather than the order they were added.
+            If Not String.IsNullOrEmpty(mainCommand.Value) Then
                 commandList.Add(mainCommand.Value)
             Else
                 For Each subCommand As WizardResult In mainCommand.SubResults
@@ -511,6 +515,21 @@ Imports System.Globalization
             Return True
         End If
         Return False
+    End Function
+
+    Private Function GetTypeText(ByVal type As ResultType) As String
+        Select Case type
+            Case ResultType.IntegerResult
+                Return "integer"
+            Case ResultType.DoubleResult
+                Return "double"
+            Case ResultType.BooleanResult
+                Return "boolean"
+            Case ResultType.StringResult
+                Return "string"
+            Case Else
+                Return CStr(type)
+        End Select
     End Function
 
     ''' <summary>
