@@ -315,9 +315,12 @@ Friend Class WorkflowActionUserControl
         Try
             ' This runs for any updated project item in the project, not only this action's, so
             ' runtime parameters from any result are applied.
-            UpdateRuntimeParametersFromResult(e.ProjectItem.WizardResult)
+            If e.ProjectItem.WizardResult IsNot Nothing Then
+                UpdateRuntimeParametersFromResult(e.ProjectItem.WizardResult)
+            End If
             SetVisibleStateOnAllResultsLinkLabel()
         Catch ex As Exception
+            ExceptionManager.Instance.ShowDialog(FindForm(), ex)
         End Try
     End Sub
 
