@@ -171,7 +171,7 @@ Public Partial Class WorkflowControl
                     ' Only consecutive displayed actions with the same GroupName share a
                     ' container; hidden actions do not change currentgroup, and the same name
                     ' appearing again later starts a new container.
-                    If action.GroupName = currentgroup Then
+                    If actionControlGroupContainer IsNot Nothing AndAlso action.GroupName = currentgroup Then
                         isNewGroup = False
                     Else
                         isNewGroup = True
@@ -208,8 +208,10 @@ Public Partial Class WorkflowControl
     Private Sub ClearLayoutPanel()
         ' Every child here is the overview container or a group container, both FlowLayoutPanel;
         ' any other child type would make this loop throw.
+        Dim oldPanels As List(Of FlowLayoutPanel) = New List(Of FlowLayoutPanel)
         For Each child As FlowLayoutPanel In _flowLayoutPanel.Controls
             RemoveHandler child.Paint, AddressOf FlowLayoutPanelPaintHandler
+            oldPanels.Add(child)
         Next
         _flowLayoutPanel.Controls.Clear()
         ' Handlers are removed before Dispose so the disposed action controls no longer hold
@@ -224,6 +226,12 @@ Public Partial Class WorkflowControl
 
         Next
         _workflowActionControls.Clear()
+        For Each child As FlowLayoutPanel In oldPanels
+            child.Dispose()
+        Next
+        If _assayOverviewControl IsNot Nothing Then
+            _assayOverviewControl.Dispose()
+        End If
     End Sub
 
     ''' <summary>
