@@ -29,7 +29,7 @@ Namespace Designer
         Public Shared Function DoModal(ByVal parent As Form, ByVal showColumnVariables As Boolean, ByRef selectedSectionDefinition As rdReportSectionDefinitionItem) As DialogResult
             ' selectedSectionDefinition is assigned only on OK. On Cancel the caller's value stays
             ' as passed in.
-            Dim dialog As New CopyVariablesDialogBox
+            Using dialog As New CopyVariablesDialogBox
             Call dialog.Initialize(showColumnVariables)
             With dialog
                 .StartPosition = FormStartPosition.CenterParent
@@ -39,6 +39,7 @@ Namespace Designer
                 selectedSectionDefinition = CType(dialog._sectionComboBox.SelectedItem, rdReportSectionDefinitionItem)
             End If
             Return dialog.DialogResult
+            End Using
         End Function
 
         Private Sub Initialize(ByVal showColumnVariables As Boolean)
