@@ -30,7 +30,7 @@ Friend Class DataManagerDialog
             Initialize()
             Me.StartPosition = FormStartPosition.CenterParent
             Me.Icon = parent.Icon
-            ShowDialog(parent)
+            Return ShowDialog(parent)
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(parent, ex)
         End Try
