@@ -70,7 +70,7 @@ Namespace Designer
                 ' dialog was open, so Cancel does not undo them.
                 If Me.DialogResult = System.Windows.Forms.DialogResult.OK Then
                     '
-                    Me._reportSectionDefinition.SetName(Me._reportSectionNameTextBox.Text)
+                    Me._reportSectionDefinition.SetName(Me._reportSectionNameTextBox.Text.Trim)
                     Me._reportSectionDefinition.SetReportStorageFileName(Me._fileNameTextBox.Text)
                 End If
 
@@ -156,14 +156,15 @@ Namespace Designer
                 ' The new item starts with an empty name and Text type for VariableDialog to fill
                 ' in.
                 Dim variableItem As New VariableItem("", combit.ListLabel14.LlFieldType.Text)
-                Dim variableDialog As New VariableDialog
+                Using variableDialog As New VariableDialog
 
-                ' Both lists are passed, whether the new item goes to variables or column
-                ' variables.
-                If variableDialog.DoModal(Me, variableItem, Me._reportSectionDefinition.Parameters.Variables, Me._reportSectionDefinition.Parameters.ColumnVariables) = DialogResult.OK Then
-                    Me._reportSectionDefinition.Parameters.Variables.Add(variableItem)
-                    UpdateVariables()
-                End If
+                    ' Both lists are passed, whether the new item goes to variables or column
+                    ' variables.
+                    If variableDialog.DoModal(Me, variableItem, Me._reportSectionDefinition.Parameters.Variables, Me._reportSectionDefinition.Parameters.ColumnVariables) = DialogResult.OK Then
+                        Me._reportSectionDefinition.Parameters.Variables.Add(variableItem)
+                        UpdateVariables()
+                    End If
+                End Using
 
             Catch exc As Exception
                 ExceptionManager.Instance.ShowDialog(Me, exc)
@@ -276,14 +277,15 @@ Namespace Designer
         Private Sub _addColumnVariablesButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _addColumnVariablesButton.Click
             Try
                 Dim variableItem As New VariableItem("", combit.ListLabel14.LlFieldType.Text)
-                Dim variableDialog As New VariableDialog
+                Using variableDialog As New VariableDialog
 
-                ' As with variables, both lists are passed, whether the new item goes to variables
-                ' or column variables.
-                If variableDialog.DoModal(Me, variableItem, Me._reportSectionDefinition.Parameters.Variables, Me._reportSectionDefinition.Parameters.ColumnVariables) = DialogResult.OK Then
-                    Me._reportSectionDefinition.Parameters.ColumnVariables.Add(variableItem)
-                    UpdateColumnVariables()
-                End If
+                    ' As with variables, both lists are passed, whether the new item goes to variables
+                    ' or column variables.
+                    If variableDialog.DoModal(Me, variableItem, Me._reportSectionDefinition.Parameters.Variables, Me._reportSectionDefinition.Parameters.ColumnVariables) = DialogResult.OK Then
+                        Me._reportSectionDefinition.Parameters.ColumnVariables.Add(variableItem)
+                        UpdateColumnVariables()
+                    End If
+                End Using
 
             Catch exc As Exception
                 ExceptionManager.Instance.ShowDialog(Me, exc)
