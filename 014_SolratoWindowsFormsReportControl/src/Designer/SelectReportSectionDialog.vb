@@ -2,6 +2,7 @@ Imports Solrato.Windows.Forms.ReportControl.ReportData
 Imports System.ComponentModel
 Imports System.Drawing.Printing
 Imports System.IO
+Imports System.Runtime.InteropServices
 
 Namespace Designer
     Friend Class SelectReportSectionDialog
@@ -67,6 +68,9 @@ Namespace Designer
                 End If
 
                 Dim reportSectionLayout As rdReportSectionLayoutItem = CType(Me._reportSectionsListBox.SelectedItem, rdReportSectionLayoutItem)
+                If reportSectionLayout Is Nothing Then
+                    Exit Sub
+                End If
                 If reportSectionLayout.Layout.Length = 0 Or reset Then
                     Dim defaultTemplateFileName As String = ""
                     Dim pasteTemplate As New EmptyTemplateDialogBox
@@ -98,20 +102,33 @@ Namespace Designer
 
                 ' Use A4 when the printer offers it; otherwise the printer's default paper size
                 ' stays.
+                Dim pageSetup As PageSettings = settings.DefaultPageSettings
                 For Each size As PaperSize In settings.PaperSizes
                     If size.Kind = PaperKind.A4 Then
-                        settings.DefaultPageSettings.PaperSize = size
+                        pageSetup.PaperSize = size
                         Exit For
                     End If
                 Next size
                 ' Orientation comes from the layout file itself, so the stored printer settings
                 ' match the layout.
-                settings.DefaultPageSettings.Landscape = ([Global].GetPageOrientationFromLstFile(tempFileName) = combit.ListLabel14.LlOrientation.Landscape)
+                pageSetup.Landscape = ([Global].GetPageOrientationFromLstFile(tempFileName) = combit.ListLabel14.LlOrientation.Landscape)
 
-                settings.DefaultPageSettings.Margins.Bottom = 0
-                settings.DefaultPageSettings.Margins.Top = 0
-                settings.DefaultPageSettings.Margins.Left = 0
-                settings.DefaultPageSettings.Margins.Right = 0
+                pageSetup.Margins.Bottom = 0
+                pageSetup.Margins.Top = 0
+                pageSetup.Margins.Left = 0
+                pageSetup.Margins.Right = 0
+
+                ' Mono has no GetHdevmode, but there DefaultPageSettings is one object that already
+                ' holds the settings above.
+                Try
+                    Dim hDevMode As IntPtr = settings.GetHdevmode(pageSetup)
+                    Try
+                        settings.SetHdevmode(hDevMode)
+                    Finally
+                        Marshal.FreeHGlobal(hDevMode)
+                    End Try
+                Catch ex As NotImplementedException
+                End Try
 
                 ' Must run after WriteLayoutToFile and before Design, so the designer opens with
                 ' A4 and no margins.
