@@ -27,7 +27,7 @@ Namespace Designer
             Me.Icon = parent.Icon
             Me.ShowDialog(parent)
             If Me.DialogResult = DialogResult.OK Then
-                variable.SetName(Me._nameTextBox.Text)
+                variable.SetName(Me._nameTextBox.Text.Trim())
                 ' The indexes must match the order of the items added in Initialize. An index of
                 ' -1 matches no case, so the content type stays unchanged.
                 Select Case Me._contentTypeComboBox.SelectedIndex
