@@ -21,14 +21,14 @@ Module [Global]
     Friend abort As Boolean = False
 
     Friend Sub DeleteLLFiles(ByVal fileName As String)
-        Dim fn As String = Path.GetFileNameWithoutExtension(fileName)
+        Dim fn As String = Path.Combine(Path.GetDirectoryName(fileName), Path.GetFileNameWithoutExtension(fileName))
         ' Each file is checked before deleting, so a missing file is skipped instead of
         ' throwing.
         If File.Exists(fileName) Then
             File.Delete(fileName)
         End If
-        If File.Exists(fn & ".~" & Path.GetExtension(fileName)) Then
-            File.Delete(fn & ".~" & Path.GetExtension(fileName))
+        If File.Exists(fn & ".~" & Path.GetExtension(fileName).TrimStart("."c)) Then
+            File.Delete(fn & ".~" & Path.GetExtension(fileName).TrimStart("."c))
         End If
         If File.Exists(fn & ".lsp") Then
             File.Delete(fn & ".lsp")
