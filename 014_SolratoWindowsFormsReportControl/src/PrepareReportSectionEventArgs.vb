@@ -113,7 +113,7 @@ Public Class PrepareReportSectionEventArgs
 
         ' Plain variables are looked up by "Variablename=" in an [Object] section and use the
         ' "Position/" keys. Otherwise the name is looked up by "Text=" in a [Column] section.
-        idx = layout.IndexOf("Variablename=" & variableName)
+        idx = layout.IndexOf("Variablename=" & variableName & vbCr)
         If idx >= 0 Then
             objStart = layout.LastIndexOf("[Object]", idx, idx)
             If objStart = -1 Then
@@ -132,6 +132,9 @@ Public Class PrepareReportSectionEventArgs
                 Throw New PrepareReportException(PrepareReportExceptionType.VariableIsNotUsedInLayout)
             End If
             objStart = layout.LastIndexOf("[Column]", idx, idx)
+            If objStart = -1 Then
+                Throw New PrepareReportException(PrepareReportExceptionType.UnknownFileFormat)
+            End If
             If variableProperty = VariableProperties.ObjectHeigth Then
                 property_Name = "Height="
             Else
