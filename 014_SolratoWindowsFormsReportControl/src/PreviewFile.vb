@@ -75,9 +75,11 @@ Public Class PreviewFile
   End Property
 
   Friend Sub ReloadPreviewFile()
-    ' Opens a new instance on the same file name. The old instance is replaced, not disposed,
-    ' and the file stays on disk.
-    _preview = New combit.ListLabel14.PreviewFile(_preview.Filename)
+    ' Opens a new instance on the same file name. The old instance is disposed after the new
+    ' one opens, and the file stays on disk.
+    Dim oldPreview As combit.ListLabel14.PreviewFile = _preview
+    _preview = New combit.ListLabel14.PreviewFile(oldPreview.Filename)
+    oldPreview.Dispose()
   End Sub
 
   Friend Sub AppendPreviewFile(ByVal llPreviewFileName As String)
@@ -170,6 +172,7 @@ Public Class PreviewPrinter
     Dim rkey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Solrato\ReportControl")
     If Not rkey Is Nothing Then
       _printPageBorders = CBool(rkey.GetValue("PrintPageBorders", False))
+      rkey.Close()
     End If
   End Sub
 
@@ -248,7 +251,9 @@ Public Class PreviewPrinter
         e.Graphics.DrawRectangle(pen, pageScaleArea)
       End If
 
-      e.Graphics.DrawImage(page.GetMetafile(), pageScaleArea)
+      Using pageImage As Image = page.GetMetafile()
+        e.Graphics.DrawImage(pageImage, pageScaleArea)
+      End Using
 
       ' This is computed before the increment. With 3 pages, index 2 gives 3 < 3, which is False
       ' and ends the job.
@@ -260,9 +265,10 @@ Public Class PreviewPrinter
         pen.Dispose()
       End If
     Catch ex As Exception
-      ' The exception is swallowed, and HasMorePages keeps its per-page default of False, so the
-      ' job ends after the failing page.
+      ' The exception is logged and rethrown, so the job ends and Print reports the failure to
+      ' its caller.
       ExceptionManagement.ExceptionManager.Instance.LogException(ex)
+      Throw
     End Try
   End Sub
 
