@@ -59,7 +59,7 @@ Partial Friend Class PrintAbortDialog
 
       ShowDialog(parent)
 
-      If abort Then
+      If abort OrElse Me.DialogResult <> DialogResult.OK Then
         Return DialogResult.Abort
       End If
 
@@ -122,6 +122,9 @@ Partial Friend Class PrintAbortDialog
     Try
       For repeat As Integer = 1 To 2
         If repeat = 2 Then
+          If _previewFile Is Nothing Then
+            Return
+          End If
           totalNumberOfPages = _previewFile.PageCount
           _previewFile.Dispose()
           _previewFile = Nothing
@@ -202,9 +205,13 @@ Partial Friend Class PrintAbortDialog
     Do
       tempLstFileName = GetTempFileName("lst")
       tempLlFileName = tempLstFileName.Substring(0, tempLstFileName.LastIndexOf(".lst")) & ".ll"
+      If File.Exists(tempLlFileName) Then
+        File.Delete(tempLstFileName)
+      End If
     Loop While File.Exists(tempLlFileName)
 
     reportSection.ReportSectionLayout.WriteLayoutToFile(tempLstFileName)
+    Dim printStarted As Boolean = False
 
     Try
       _ll.MultipleTableLines = True
@@ -223,17 +230,26 @@ Partial Friend Class PrintAbortDialog
       End If
 
       ' Find the first A4 paper size
+      Dim pageSettings As Printing.PageSettings = printerSettings.DefaultPageSettings
       For Each paperSize As Printing.PaperSize In printerSettings.PaperSizes
         ' A4 is used if the printer offers it; otherwise the printer default stays.
         If paperSize.Kind = Printing.PaperKind.A4 Then
-          printerSettings.DefaultPageSettings.PaperSize = paperSize
+          pageSettings.PaperSize = paperSize
           Exit For
         End If
       Next
 
       ' Get page settings from LL project file so we can have the correct 
       ' page to print out, this to set the correct size of the ReportSection
-      printerSettings.DefaultPageSettings.Landscape = [Global].GetPageOrientationFromLstFile(tempLstFileName) = combit.ListLabel14.LlOrientation.ll_Orientation_Landscape
+      pageSettings.Landscape = [Global].GetPageOrientationFromLstFile(tempLstFileName) = combit.ListLabel14.LlOrientation.ll_Orientation_Landscape
+      ' Mono has no GetHdevmode, but there DefaultPageSettings is one object that already holds
+      ' the settings above.
+      Try
+        Dim hDevMode As IntPtr = printerSettings.GetHdevmode(pageSettings)
+        printerSettings.SetHdevmode(hDevMode)
+        Runtime.InteropServices.Marshal.FreeHGlobal(hDevMode)
+      Catch ex As NotImplementedException
+      End Try
 
       _ll.Core.LlSetPrinterInPrinterFile(combit.ListLabel14.LlProject.ll_Project_List, tempLstFileName, printerSettings)
 
@@ -266,13 +282,14 @@ Partial Friend Class PrintAbortDialog
       End If
 
       _ll.Core.LlPrintStart(combit.ListLabel14.LlProject.ll_Project_List, tempLstFileName, combit.ListLabel14.LlPrintMode.ll_Mode_Preview)
+      printStarted = True
       _ll.IncrementalPreview = False
 
       reportSection.DefineVariables(_ll, False)
       _ll.Variables.Add("PageNumberOffset", pageNumberOffset.ToString())
       _ll.Variables.Add("TotalNumberOfPages", totalNumberOfPages.ToString())
 
-      While _ll.Core.LlPrint = False
+      While _ll.Core.LlPrint = -998
       End While
 
       ' See if we got a reportSection, to avoid empty sections...
@@ -299,6 +316,7 @@ Partial Friend Class PrintAbortDialog
       End If
 
       _ll.Core.LlPrintEnd(0)
+      printStarted = False
 
       ' Merge preview file
       If _previewFile Is Nothing Then
@@ -317,6 +335,14 @@ Partial Friend Class PrintAbortDialog
       ' in a nice way
       abort = True
       Throw
+    Finally
+      If printStarted Then
+        _ll.Core.LlPrintEnd(0)
+      End If
+      If abort Then
+        [Global].DeleteLLFiles(tempLstFileName)
+        File.Delete(tempLlFileName)
+      End If
     End Try
   End Sub
 
