@@ -124,7 +124,7 @@ Namespace ReportData
 		
 		Friend Sub New(ByVal reportStorageFileName As String)
 
-			_name = Name
+			_name = ""
 			_reportSectionParameters = New rdReportSectionParameters(_name)
 			_reportStorageFileName = reportStorageFileName
 
@@ -218,7 +218,7 @@ Namespace ReportData
 			_reportSectionParameters = New rdReportSectionParameters(_name)
     
 			' Load the report section parameters
-			_reportSectionParameters.LoadParameters(storageHandle)
+			result = _reportSectionParameters.LoadParameters(storageHandle)
 
 			If (result) Then
 				Return result
