@@ -320,6 +320,7 @@ Public Class ReportManager
 	Public Sub Design(ByVal parent As Form, ByVal isSolratoDeveloper As Boolean)
    
 		Dim dataManagerDlg As New DataManagerDialog
+		Try
 		dataManagerDlg.DoModal(parent, isSolratoDeveloper)
 
 		' The save prompt appears whenever the designer closes, whatever the dialog returned.
@@ -328,7 +329,9 @@ Public Class ReportManager
 			DataManager.Instance.StoreReportFile()
 		End If
 
+		Finally
 		dataManagerDlg.Dispose()
+		End Try
 
 	End Sub 'Design
 	
