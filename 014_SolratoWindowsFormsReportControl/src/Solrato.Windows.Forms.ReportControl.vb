@@ -441,7 +441,9 @@ Namespace ReportData
                 currentTemplateStorage = dStgOpen(templatesStorage, "Tmpl" + sectionIndex.ToString, 0)
                 If currentTemplateStorage > 0 Then
                   layoutDefinition = New rdReportLayoutItem
-                  layoutDefinition.LoadLayouts(currentTemplateStorage, indexAndSectionNameMap)
+                  rc = layoutDefinition.LoadLayouts(currentTemplateStorage, indexAndSectionNameMap)
+                  dStgClose(currentTemplateStorage)
+                  If rc <> 0 Then Throw New ReportManagementException(ReportManagementExceptionType.LoadError_CouldNotOpenStorage, New String() {file, rc.ToString})
                   ' A layout name already seen in an earlier file gets its section layouts merged
                   ' into the existing item instead of being added again. This matches how
                   ' StoreReportFile spreads one layout over several files.
@@ -449,7 +451,6 @@ Namespace ReportData
                     _reportLayouts.Item(layoutDefinition.Name).AddLayouts(layoutDefinition)
                   Else
                     _reportLayouts.Add(layoutDefinition)
-                    dStgClose(currentTemplateStorage)
                   End If
                 Else
                   rc = dGetLastErr()
@@ -566,7 +567,8 @@ Namespace ReportData
 
               currentTemplateStorage = dStgOpen(countLayouts, "Tmpl" + definitionIndex.ToString(), 3)
               If currentTemplateStorage = 0 Then Throw New ReportManagementException(ReportManagementExceptionType.SaveError_CouldNotWriteStorage, New String() {dGetLastErr.ToString})
-              layoutDefinition.Store(currentTemplateStorage, sectionIndexMap)
+              returnCode = layoutDefinition.Store(currentTemplateStorage, sectionIndexMap)
+              If returnCode <> 0 Then Throw New ReportManagementException(ReportManagementExceptionType.SaveError_CouldNotWriteStorage, New String() {returnCode.ToString})
 
             Finally
               If currentTemplateStorage <> 0 Then dStgClose(currentTemplateStorage)
