@@ -38,12 +38,12 @@ Public Class ItemPreviousNext
         _nextButton.Visible = Not hideState
 
         If hideState Then
-            _textBoxPanel.Left = MyBase.Left
+            _textBoxPanel.Left = 0
             _textBoxPanel.Width = MyBase.Width
         Else
-            _textBoxPanel.Left = MyBase.Left + _previousButton.Right
+            _textBoxPanel.Left = _previousButton.Right
             _textBoxPanel.Width = _
-             MyBase.Width - _previousButton.Right - _dropDownButton.Width - _nextButton.Right
+             MyBase.Width - _previousButton.Right - _dropDownButton.Width - _nextButton.Width
         End If
 
         PositionTextBox()
