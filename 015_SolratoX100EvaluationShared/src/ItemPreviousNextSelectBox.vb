@@ -336,9 +336,11 @@ Public Class ItemPreviousNextSelectBox
         Dim intTopRowSelection As Integer
 
         Try
-            ' SelectFirst and any other value leave 0, which the wrap below turns into the
-            ' last row.
+            ' SelectFirst gives row 1. Any other value leaves 0, which the wrap below turns
+            ' into the last row.
             Select Case spinSelection
+                Case ItemPreviousNextSelectType.SelectFirst
+                    intTopRowSelection = 1
                 Case ItemPreviousNextSelectType.SelectNext
                     ' Next starts after the bottom of the last selected range, and previous
                     ' starts before the top of the first. For example, rows 3-4 selected and
@@ -481,7 +483,7 @@ Public Class ItemPreviousNextSelectBox
                         ' Two-column keys only match when the item equals the String
                         ' "first-second", the same format GetSelection and StoreSelections
                         ' build.
-                        If uniqueColItem.Equals(uniqueColForCompare & "-" & secondUniqueColForCompare) Then
+                        If uniqueColItem.Equals(CType(_grid.Item(selectedItem, _uniqueColumn).CellValue, String) & "-" & CType(_grid.Item(selectedItem, _secondUniqueColumn).CellValue, String)) Then
                             'keep array of index values
                             selectedIndexes.Add(selectedItem)
                             ' Only the first grid row with a matching key is taken for each
