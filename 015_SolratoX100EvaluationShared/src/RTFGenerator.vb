@@ -151,9 +151,9 @@ Public Class RTFGenerator
 
             'Calculate the Indentation width of Item Value 
             stringSize = g.MeasureString("  ", normalFont)
-            ' Values start past the widest label plus two spaces. For example, a widest label
-            ' of 60 px and two spaces of 6 px put values at 66 px.
-            labelIndentWidth = CInt(maxWidthOfRecordLabel + stringSize.Width)
+            ' Values start past the first tab stop, the widest label and two spaces. For example,
+            ' a 6 px indent, a widest label of 60 px and two spaces of 6 px put values at 72 px.
+            labelIndentWidth = CInt(treeIndentWidth + maxWidthOfRecordLabel + stringSize.Width)
             g.Dispose()
             g = Nothing
 
@@ -198,7 +198,12 @@ Public Class RTFGenerator
 
             Next
             ' Returns the markup of the shared box as filled by this call.
-            Return .Rtf
+            Dim rtf As String = .Rtf
+            ' The box keeps drawing with the fonts it was given, so it lets go of them first.
+            .Clear()
+            normalFont.Dispose()
+            boldFont.Dispose()
+            Return rtf
         End With
     End Function
 End Class
