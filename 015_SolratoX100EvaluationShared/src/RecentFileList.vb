@@ -292,6 +292,7 @@ Public Class RecentFileList
                 Me._recentFileList.Add(fileListItem)
                 fileCounter = fileCounter + 1
             End While
+            regKey.Close()
         End If
     End Sub
 
