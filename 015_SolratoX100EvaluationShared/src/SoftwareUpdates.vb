@@ -122,6 +122,7 @@ Public Class SoftwareUpdates
                     i += 1
                     key = idAndDescription(0) & "#" & i.ToString
                 End While
+                keys.Add(key, Nothing)
 
                 ' LoadUpdates kept only lines with an "=", so index 1 always exists here.
                 updateItems.Add(New UpdateItem(key, idAndDescription(1)))
