@@ -489,7 +489,7 @@ Public Class SortedCollection
     ''' <returns>True if present, false otherwise.</returns>
     ''' <remarks></remarks>
     Public Function Contains(ByVal item As IComparable) As Boolean
-        Return Me._keyList.Contains(item)
+        Return Me._keyList.ContainsValue(item)
     End Function
 
     Public Overrides Function ToString() As String
