@@ -85,7 +85,15 @@ Public Class TransactedFileReader
 
         ' The initial copy. The temp stream is closed afterwards, leaving the temp file free
         ' to open by name.
-        UpdateTempFile()
+        Try
+            UpdateTempFile()
+        Catch
+            Try
+                Close()
+            Catch
+            End Try
+            Throw
+        End Try
     End Sub
 
     ''' <summary>
@@ -108,6 +116,12 @@ Public Class TransactedFileReader
 
     Public Sub UpdateTempFile()
         Dim buffer(_BUFFER_SIZE) As Byte
+
+        If Not _tempStream.CanWrite Then
+            _tempStream = _
+              New FileStream( _
+                _tempFile.TempFileName, FileMode.Create, FileAccess.Write, FileShare.Read, _BUFFER_SIZE)
+        End If
 
         _sourceStream.Seek(0, SeekOrigin.Begin)
         _tempStream.Seek(0, SeekOrigin.Begin)
