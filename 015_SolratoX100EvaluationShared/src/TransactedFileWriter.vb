@@ -154,6 +154,9 @@ Public Class TransactedFileWriter
         If Not _tempStream Is Nothing Then
             _tempStream.Close()
             _tempStream = Nothing
+        End If
+
+        If Not _tempFile Is Nothing Then
             _tempFile.Dispose()
             _tempFile = Nothing
         End If
