@@ -2,6 +2,7 @@
 ''' Shared module Util with common String manipulation code for Evaluation
 ''' </summary>
 Public Module Util
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
     ''' <summary>
     ''' display standard explanations of error messages
     ''' </summary>
@@ -103,8 +104,11 @@ Public Module Util
         ' The overlay is drawn at the top-left corner at its own size, so any part larger than
         ' the base bitmap is clipped.
         iconGraphics.DrawIcon(overlayIcon, 0, 0)
-        Dim returnIcon As Icon = Icon.FromHandle(baseIconBitmap.GetHicon())
-        returnIcon.Dispose()
+        Dim iconHandle As IntPtr = baseIconBitmap.GetHicon()
+        Dim handleIcon As Icon = Icon.FromHandle(iconHandle)
+        Dim returnIcon As Icon = CType(handleIcon.Clone(), Icon)
+        handleIcon.Dispose()
+        DestroyIcon(iconHandle)
         iconGraphics.Dispose()
         baseIconBitmap.Dispose()
         Return returnIcon

@@ -1,4 +1,4 @@
-/* Stand-in for user32.dll MessageBeep/FlashWindow/MessageBoxA: no sound, no flashing, a message box only on stderr. */
+/* Stand-in for user32.dll MessageBeep/FlashWindow/MessageBoxA/DestroyIcon: no sound, no flashing, a message box only on stderr. */
 #include <stdio.h>
 
 int MessageBeep(int type)
@@ -16,5 +16,11 @@ int FlashWindow(int hwnd, int invert)
 int MessageBoxA(int hwnd, const char *text, const char *caption, int type)
 {
 	fprintf(stderr, "%s: %s\n", caption ? caption : "Error", text ? text : "");
+	return 1;
+}
+
+/* Mono's GetHicon handle is no Windows icon and is not ours to free: nothing to destroy. */
+int DestroyIcon(void *hicon)
+{
 	return 1;
 }
