@@ -58,13 +58,14 @@ Public Class ConnectionStringHandler
     ''' <summary>
     ''' The copy under CommonApplicationData\Solrato\Solrato X100 is preferred and is seeded from
     ''' the assembly folder. If neither file exists the path is still returned, and loading it fails
-    ''' later. File.Copy needs that folder to exist.
+    ''' later. A missing folder is created before the copy.
     ''' </summary>
     Public Shared Function GetFilePathFor(ByVal fileName As String) As String
         Dim connectionsFilePath As String = Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Solrato/Solrato X100/"), fileName)
         If (Not File.Exists(connectionsFilePath)) Then
             Dim sourceFilesPath As String = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly.Location()), fileName)
             If (File.Exists(sourceFilesPath)) Then
+                Directory.CreateDirectory(Path.GetDirectoryName(connectionsFilePath))
                 File.Copy(sourceFilesPath, connectionsFilePath)
             End If
         ElseIf (File.ReadAllLines(connectionsFilePath).Length < 3) Then
