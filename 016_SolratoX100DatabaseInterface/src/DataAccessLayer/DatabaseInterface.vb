@@ -240,11 +240,11 @@ Namespace DataAccessLayer
             comm.Connection = _connection
             dataAdapter.SelectCommand = comm
 
-            For Each param In parameters
-                comm.Parameters.Add(param)
-            Next
-
             Try
+                For Each param In parameters
+                    comm.Parameters.Add(param)
+                Next
+
                 dataAdapter.Fill(data, tablename)
             Catch ex As SqlException
                 Throw
