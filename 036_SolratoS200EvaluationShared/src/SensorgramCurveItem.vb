@@ -187,6 +187,7 @@ Public Class SensorgramCurveItem
         If currentMinimumX > fromX And _
            currentMaximumX < toX Then
             _bDataCurve.Clear()
+            CalculateReportPoints()
             Return
         End If
 
