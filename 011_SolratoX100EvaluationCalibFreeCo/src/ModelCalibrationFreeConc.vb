@@ -733,7 +733,7 @@ Public MustInherit Class ModelCalibrationFreeConc
 
 		RIODEexpression = New StringBuilder(leftExpression)
 
-		For Each tempPar As TemplateParameterItem In Me._expParametersTemplate
+		For Each tempPar As TemplateParameterItem In Me._expParametersTemplate.Cast(Of TemplateParameterItem)().OrderByDescending(Function(p) p.Name.Length)
 			param = GetParameter(sampleSeries.IncludedIndex, cycle, tempPar.Name)
 			' G4 with invariant culture, so the substituted values carry four significant
 			' digits.
