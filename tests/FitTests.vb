@@ -149,4 +149,21 @@ Public Class FitTests
         Assert.Contains("position 5", message)
     End Sub
 
+    ' x symmetric around zero (sum of x is 0): the least-squares line is well defined.
+    <Fact>
+    Public Sub LinearRegressionFitsXSymmetricAroundZero()
+        Dim line As New Expression.LinearRegressionExpression()
+        line.Fit(New Double() {-2, -1, 0, 1, 2}, New Double() {-1, 1, 3, 5, 7})
+        Assert.Equal(2.0, line.Slope, 10)
+        Assert.Equal(3.0, line.Intercept, 10)
+    End Sub
+
+    ' Parameter "k" listed before "kd": each "=name" gets its own value, not a piece of the shorter name's.
+    <Fact>
+    Public Sub RIODEModelWithValuesKeepsNamesThatStartWithAnotherName()
+        Dim model As New ModelFit.RIODE("AB;AB=k*(1-AB) - kd*AB|0;@t;k;kd@k=k;kd=kd;@k=k;")
+        Dim parameters As New List(Of ModelFit.FitCurveParameter) From {New ModelFit.FitCurveParameter("k", 1000), New ModelFit.FitCurveParameter("kd", 0.002)}
+        Assert.Equal("AB;AB=k*(1-AB) - kd*AB|0;@t;k;kd@k=1000;kd=0.002;@60;k=1000;", model.ModelWithValues(parameters, New List(Of Double) From {60}))
+    End Sub
+
 End Class

@@ -176,6 +176,24 @@ Public Class X100SensorgramTests
         Assert.Empty(dialogs)
     End Sub
 
+    ' Cut on a selection from -1 s to 31 s takes every point of the curves: their report points are no longer valid.
+    <Fact>
+    Public Sub CutOfTheWholeCurveLeavesNoValidReportPoint()
+        Dim dialogs = X100ItemTestRunner.Run(MakeResultFile(),
+            Sub(manager, main)
+                manager.CreateEvaluationItem(main, "Sensorgram")
+                Dim window As Form = Assert.Single(main.MdiChildren)
+                Dim chart = DirectCast(window.Controls.Find("_bChart", True).Single(), AxBchartLib.AxBchart)
+                Dim field = Function(name As String) window.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static)
+                field("_selectionId").SetValue(window, BChart5.cSelACreate(chart.lChart, -1, 200, 31, 0, 1, 4, 1, 4))
+                window.GetType().GetMethod("_bChart_CustomMenu", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(window, {chart, New AxBchartLib._DBchartEvents_CustomMenuEvent(CInt(field("MENU_CUT_INDEX").GetValue(Nothing)))})
+                Dim shown = DirectCast(field("_displayedCurves").GetValue(window), IEnumerable).Cast(Of CurveItemBase)().ToList()
+                Assert.NotEmpty(shown)
+                Assert.All(shown, Sub(c) Assert.DoesNotContain(c.ReportPoints.Cast(Of ReportPointItemBase)(), Function(r) r.IsValid))
+            End Sub)
+        Assert.Empty(dialogs)
+    End Sub
+
     Private Class RoundedComparer
         Implements IEqualityComparer(Of Double)
         Public Overloads Function Equals(a As Double, b As Double) As Boolean Implements IEqualityComparer(Of Double).Equals
