@@ -79,6 +79,14 @@ Public Class SharedModulesTests
             Thread.CurrentThread.CurrentCulture = culture
             Dim ex = Assert.Throws(Of NumberConversionException)(Function() NumberConverter.VerifyRegionalSettings())
             Assert.Equal(NumberConversionExceptionType.InvalidNumericDigitGroupingCharacter, ex.Type)
+            ' The start-up message asks for the same decimal symbol in numbers and currency.
+            culture = New CultureInfo("en-US")
+            culture.NumberFormat.CurrencyDecimalSeparator = ","
+            culture.NumberFormat.NumberGroupSeparator = " "
+            culture.NumberFormat.CurrencyGroupSeparator = " "
+            Thread.CurrentThread.CurrentCulture = culture
+            ex = Assert.Throws(Of NumberConversionException)(Function() NumberConverter.VerifyRegionalSettings())
+            Assert.Equal(NumberConversionExceptionType.DecimalSeparatorCharacterConflict, ex.Type)
         Finally
             Thread.CurrentThread.CurrentCulture = saved
         End Try
@@ -161,6 +169,33 @@ Public Class SharedModulesTests
             wrapper.ClipboardCopy(False)
             Assert.Equal("C3" & vbTab & "9" & Environment.NewLine & "A1" & vbTab & "12.5" & Environment.NewLine, Clipboard.GetText())
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub GridWrapperFillsOneCopiedCellDownTheSelection()
+        Using form As New Form(), grid As New GridControl()
+            form.Controls.Add(grid)
+            form.Show()
+            grid.RowCount = 3
+            grid.ColCount = 2
+            Dim wrapper As New GridWrapper(grid)
+            wrapper.CutPasteEnableFillDown = True
+            Clipboard.SetText("7.5" & Environment.NewLine)
+            grid.Selections.Add(GridRangeInfo.Cells(1, 2, 3, 2))
+            grid.Model.CutPaste.Paste()
+            Assert.Equal({"7.5", "7.5", "7.5"}, {grid(1, 2).Text, grid(2, 2).Text, grid(3, 2).Text})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CycleEventShowsItsInjectId()
+        Dim saved As Boolean = CycleEventFormatter.Settings.EvaluationSoftware
+        Try
+            CycleEventFormatter.Settings.EvaluationSoftware = True
+            Assert.Equal("Fractionation mode (inject id ID42)", CycleEventFormatter.FormatEvent(CycleEventIds.FractionationMode, "xRack1;iID42"))
+        Finally
+            CycleEventFormatter.Settings.EvaluationSoftware = saved
+        End Try
     End Sub
 
 End Class
