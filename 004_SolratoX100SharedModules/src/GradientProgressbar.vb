@@ -167,8 +167,10 @@ Public Class GradientProgressbar
 
                     ' Both brush colours are ForeColor, so the fill is solid whatever the gradient
                     ' mode.
-                    lgb = New LinearGradientBrush(rect, clrFirst, clrSecond, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
-                    grphx.FillRectangle(lgb, rect)
+                    If rect.Width > 0 AndAlso rect.Height > 0 Then
+                        lgb = New LinearGradientBrush(rect, clrFirst, clrSecond, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
+                        grphx.FillRectangle(lgb, rect)
+                    End If
                 End If
 
                 If (_text IsNot Nothing AndAlso _text.Length > 0) Then
@@ -198,8 +200,10 @@ Public Class GradientProgressbar
                     ' from the top.
                     rect = New Rectangle(0, (panel.ClientSize.Height - CInt(panel.ClientSize.Height * ((100 - percentValue) / 100))), panel.ClientSize.Width, CInt(panel.ClientSize.Height * ((100 - percentValue) / 100)))
 
-                    lgb = New LinearGradientBrush(rect, clrFirst, clrSecond, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
-                    grphx.FillRectangle(lgb, rect)
+                    If rect.Width > 0 AndAlso rect.Height > 0 Then
+                        lgb = New LinearGradientBrush(rect, clrFirst, clrSecond, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
+                        grphx.FillRectangle(lgb, rect)
+                    End If
 
                 End If
 
@@ -258,9 +262,11 @@ Public Class GradientProgressbar
                     ' Left: the unfilled band is on the left, so progress grows from the right.
                     rect = New Rectangle(0, 0, CInt(panel.ClientSize.Width * ((100 - percentValue) / 100)), panel.ClientSize.Height)
 
-                    lgb = New LinearGradientBrush(rect, clrFirst, clrSecond, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
+                    If rect.Width > 0 AndAlso rect.Height > 0 Then
+                        lgb = New LinearGradientBrush(rect, clrFirst, clrSecond, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
 
-                    grphx.FillRectangle(lgb, rect)
+                        grphx.FillRectangle(lgb, rect)
+                    End If
                 End If
 
                 If (_text IsNot Nothing AndAlso _text.Length > 0) Then
