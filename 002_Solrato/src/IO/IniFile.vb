@@ -379,10 +379,10 @@ Namespace IO
 					'Always close the file before we exit.
 					sr.Close()
 				End Try
+			Catch ex As IniFileException
+				' A read error from the inner block reaches the caller as ReadSectionReadFailure.
+				Throw
 			Catch ex As Exception
-				' This also catches the ReadSectionReadFailure thrown by the inner block, so a
-				' read error reaches the caller as ReadSectionOpenFileFailure with
-				' ReadSectionReadFailure as its inner exception.
 				Throw New IniFileException(IniFileExceptionTypes.ReadSectionOpenFileFailure, ex)
 			End Try
 		End Function
