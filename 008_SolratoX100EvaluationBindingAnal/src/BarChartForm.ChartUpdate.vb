@@ -500,7 +500,7 @@ Partial Class BarChartForm
             Dim pos As Double = newYMin
             While pos <= newYMax
 
-                _barChart.PrimaryYAxis.Labels.Add(New ChartAxisLabel(pos.ToString(), System.Drawing.Color.Black, New Font("Arial", 8, FontStyle.Regular), pos, "", ChartValueType.Custom))
+                _barChart.PrimaryYAxis.Labels.Add(New ChartAxisLabel(pos.ToString(), System.Drawing.Color.Black, _yAxisLabelFont, pos, "", ChartValueType.Custom))
                 pos = pos + majorUnit
 
             End While
@@ -544,7 +544,7 @@ Partial Class BarChartForm
                 pos = newYMin
                 While pos <= newYMax
 
-                    _barChart.PrimaryYAxis.Labels.Add(New ChartAxisLabel(pos.ToString(), System.Drawing.Color.Black, New Font("Arial", 8, FontStyle.Regular), pos, "", ChartValueType.Custom))
+                    _barChart.PrimaryYAxis.Labels.Add(New ChartAxisLabel(pos.ToString(), System.Drawing.Color.Black, _yAxisLabelFont, pos, "", ChartValueType.Custom))
                     pos = pos + majorUnit
                 End While
 
@@ -564,7 +564,7 @@ Partial Class BarChartForm
             Dim pos As Double = newYMin
             For i As Integer = 0 To nbrMajors
 
-                _barChart.PrimaryYAxis.Labels.Add(New ChartAxisLabel(pos.ToString(), System.Drawing.Color.Black, New Font("Arial", 8, FontStyle.Regular), pos, "", ChartValueType.Custom))
+                _barChart.PrimaryYAxis.Labels.Add(New ChartAxisLabel(pos.ToString(), System.Drawing.Color.Black, _yAxisLabelFont, pos, "", ChartValueType.Custom))
                 ' CDec rounds the Double to 15 significant digits, trimming accumulated binary
                 ' error so labels read 0.3 rather than 0.30000000000000004.
                 pos = CDec(pos + majorUnit)
