@@ -84,4 +84,44 @@ Public Class X100BindingAnalysisTests
         Assert.Equal({"Analyte A", "Analyte B"}, groups)
     End Sub
 
+    ' Column labels switched on stay on in a method saved and applied again; the menu entry shows them checked.
+    <Fact>
+    Public Sub SavedMethodKeepsColumnLabels()
+        Dim blr = MakeResultFile(("Sample", "Analyte B", 12), ("Sample", "Analyte A", 20))
+        Dim method = Path.Combine(_folder, "labels.evalmethod")
+        Dim shown As Boolean, checkedAgain As Boolean
+        Dim dialogs = X100ItemTestRunner.Run(blr,
+            Sub(manager, main)
+                manager.CreateEvaluationItem(main, "BindingAnalysis")
+                Dim field = Function(f As Form, name As String) f.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                DirectCast(field(Assert.Single(main.MdiChildren), "_showColumnLabelsMenuItem"), MenuItem).PerformClick()
+                manager.SaveMethod(method)
+                manager.OpenMethod(main, method, True)
+                manager.ShowEvaluationItem(main, "Bar Chart")
+                Dim window = Assert.Single(main.MdiChildren)
+                shown = DirectCast(window.Controls.Find("_barChart", True).Single(), ChartControl).Series(0).Style.DisplayText
+                GetType(ContextMenu).GetMethod("OnPopup", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(field(window, "_toolsMenu"), {EventArgs.Empty})
+                checkedAgain = DirectCast(field(window, "_showColumnLabelsMenuItem"), MenuItem).Checked
+            End Sub)
+        Assert.Empty(dialogs)
+        Assert.True(shown)
+        Assert.True(checkedAgain)
+    End Sub
+
+    ' The y axis is labelled up to its maximum, one label per major unit from the minimum.
+    <Fact>
+    Public Sub YAxisIsLabelledUpToItsMaximum()
+        Dim blr = MakeResultFile(("Sample", "Analyte A", 20), ("Sample", "Analyte B", 37))
+        Dim axis As ChartAxis = Nothing
+        X100ItemTestRunner.Run(blr,
+            Sub(manager, main)
+                manager.CreateEvaluationItem(main, "BindingAnalysis")
+                axis = DirectCast(Assert.Single(main.MdiChildren).Controls.Find("_barChart", True).Single(), ChartControl).PrimaryYAxis
+            End Sub)
+        Dim values = axis.Labels.Select(Function(l) l.DoubleValue).ToArray()
+        Assert.Equal(axis.Range.Min, values.First())
+        Assert.Equal(axis.Range.Max, values.Last())
+        Assert.Equal(CInt((axis.Range.Max - axis.Range.Min) / axis.Range.Interval) + 1, values.Length)
+    End Sub
+
 End Class
