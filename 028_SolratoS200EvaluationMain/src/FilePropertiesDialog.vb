@@ -33,8 +33,9 @@ Partial Friend Class FilePropertiesDialog
         If result = System.Windows.Forms.DialogResult.OK Then
             evaluationManager.EvaluationFileNotebook = dialog._notebookTextBox.Text
         End If
+        dialog.Dispose()
 
-        Return dialog.DialogResult
+        Return result
     End Function
 
     ''' <summary>
