@@ -39,7 +39,9 @@ Partial Friend Class FilePropertiesDialog
                 kinData.Notebook = Nothing
             End If
         End If
-        Return dlg.DialogResult
+        Dim result As DialogResult = dlg.DialogResult
+        dlg.Dispose()
+        Return result
     End Function
 
     ''' <summary>
