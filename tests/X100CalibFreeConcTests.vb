@@ -15,7 +15,7 @@ Public Class X100CalibFreeConcTests
     ' A sample at conc injected at 5 and 100 ul/min on flow cell 2-1 and buffer blanks at both flows: 1:1 binding
     ' (ka 1e6, kd 1e-3, Rmax 2000) under partial mass transport, kt = tc flow^(1/3), tc from MW 50000, D 6e-11 m2/s at 25 C
     ' and the flow cell and constants of the item's .dll.config.
-    Private Function MakeResultFile(conc As Double) As String
+    Private Function MakeResultFile(conc As Double, Optional extraCycles As String = "") As String
         Dim d = 1.002 * 298 * 0.00000000006 / (0.89 * 293)
         Dim tc = 0.81 * 0.98 * 50000 * 1000000000.0 * d ^ (2 / 3) / (0.00004 ^ (2 / 3) * (0.3 * 0.0005 * 0.0024) ^ (1 / 3))
         Dim text As New StringBuilder("desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoX100" & vbLf &
@@ -40,15 +40,15 @@ Public Class X100CalibFreeConcTests
                 text.Append("end" & vbLf)
             Next
         Next
-        Return X100ItemTestRunner.MakeResultFile(_folder, text.ToString())
+        Return X100ItemTestRunner.MakeResultFile(_folder, text.ToString() & extraCycles)
     End Function
 
     ' Applies an evaluation method with the Calibration-free Concentration item (its predefined model with the parameters
     ' of the model file, results in nM) to a result file with the sample at 5 nM, runs andThen and returns the closed dialogs.
-    Private Function ApplyMethod(andThen As Action(Of EvaluationManager, System.Windows.Forms.Form)) As List(Of String)
+    Private Function ApplyMethod(andThen As Action(Of EvaluationManager, System.Windows.Forms.Form), Optional extraCycles As String = "") As List(Of String)
         Dim models = Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(GetType(X100CalibFreeConcTests).Assembly.Location), "Solrato.X100.Evaluation.CalibFreeConcAnalysis.Models.dll"))
         Dim model = XElement.Load(models.GetManifestResourceStream("Solrato.X100.Evaluation.CalibFreeConcAnalysis.Models.CalibFreeConcOneToOne.xml"))
-        Dim blr = MakeResultFile(0.000000005), method = Path.Combine(_folder, "cfca.evalmethod")
+        Dim blr = MakeResultFile(0.000000005, extraCycles), method = Path.Combine(_folder, "cfca.evalmethod")
         File.WriteAllText(method, New XElement("EvaluationMethod", New XElement("EvaluationItems", New XElement("EvaluationItem0", New XAttribute("ClassName", "CalibrationFreeConc"),
             New XElement("Version", 1), New XElement("ReferenceSubtractedData", True), New XElement("ConcentrationUnit", "nM"),
             New XElement("Model", New XAttribute("Name", model.Attribute("Name").Value), New XAttribute("Definition", "PreDefined"), model.Element("Parameters"))))).ToString())
@@ -100,6 +100,24 @@ Public Class X100CalibFreeConcTests
                 End Sub)
             Assert.Empty(dialogs)
         End Using
+    End Sub
+
+    ' Reloading the data as active curves when the file has only reference-subtracted ones falls back to those, still
+    ' from sample cycles only: a conditioning cycle of another sample makes no series.
+    <Fact>
+    Public Sub ReloadFallingBackToOtherCurveTypeReadsSampleCyclesOnly()
+        Dim conditioning = "cycle 5" & vbLf & "event 60 33 iSample 1;F5" & vbLf & "event 150 34 F5" & vbLf & "run 1 Cycle: 5" & vbLf & "curve Sensorgram Fc=2-1" & vbLf &
+            "keyword Fc = 2-1" & vbLf & "keyword AssayStepPurpose = Conditioning" & vbLf & "keyword Temp = 25" & vbLf & "keyword Sample_1_Sample = Protein Y" & vbLf &
+            "keyword Sample_1_Ligand = Antibody A" & vbLf & "keyword Sample_1_MW# = 50000" & vbLf & "keyword Sample_1_D# = 6e-11" & vbLf & "data" & vbLf & String.Concat(Enumerable.Range(0, 251).Select(Function(t) t & " 0" & vbLf)) & "end" & vbLf
+        ApplyMethod(
+            Sub(manager, main)
+                Dim item = manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single()
+                Dim args As Object() = {False}
+                Assert.True(CBool(item.GetType().GetMethod("DisposeAndReInitData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, args)))
+                Assert.True(CBool(args(0)))
+                Dim curveSet = item.GetType().GetProperty("CurveSet", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(item)
+                Assert.Equal(1, CInt(curveSet.GetType().GetProperty("NumberOfSeries").GetValue(curveSet)))
+            End Sub, conditioning)
     End Sub
 
 End Class
