@@ -60,7 +60,7 @@ Public Class ModelCreatorCollection : Implements IEnumerable
                         Dim baseType As Type = t
                         ' Walks up to the type just below Object. Only classes whose topmost
                         ' base is ModelBase are taken.
-                        While baseType.BaseType IsNot GetType(Object)
+                        While baseType.BaseType IsNot Nothing AndAlso baseType.BaseType IsNot GetType(Object)
                             baseType = baseType.BaseType
                         End While
                         ' Compared by full name, so a ModelBase type object from a different
