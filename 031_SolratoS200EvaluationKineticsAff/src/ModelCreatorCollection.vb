@@ -59,7 +59,7 @@ Public Class ModelCreatorCollection
                     Try
                         For Each typeObj As Type In [Assembly].LoadFrom(file.FullName).GetTypes()
                             Dim t As Type = typeObj
-                            While t.BaseType IsNot GetType(Object)
+                            While t.BaseType IsNot Nothing AndAlso t.BaseType IsNot GetType(Object)
                                 t = t.BaseType
                             End While
 
