@@ -439,8 +439,8 @@ Public MustInherit Class ModelBase
                               "|" & parameter.StandardError.ToString(NumberFormatInfo.InvariantInfo) & _
                               ";")
         Next
-        ' Drops the trailing ";" separator. This assumes at least one parameter was appended.
-        str.Remove(str.Length - 1, 1)
+        ' Drops the trailing ";" separator; with no parameters the text stays empty.
+        If str.Length > 0 Then str.Remove(str.Length - 1, 1)
         modelSection.AddChildNode(_SECTION_PARAMETERS, str.ToString, XmlSectionValueNodeType.CDataSection)
 
         Dim token As ReportParameterItem
