@@ -123,6 +123,27 @@ Public Class X100EvaluationManagementTests
         End Using
     End Sub
 
+    ' A method naming an item type that this install lacks (a plus-package item on a basic install) applies the rest,
+    ' and the opened file stays open.
+    <Fact>
+    Public Sub MethodWithUnavailableItemTypeKeepsFileOpen()
+        Dim method = Path.Combine(_folder, "table.evalmethod")
+        X100ItemTestRunner.Run(X100ItemTestRunner.MakeResultFile(_folder),
+            Sub(manager, main)
+                manager.CreateEvaluationItem(main, "ReportPointTable")
+                manager.SaveMethod(method)
+                Dim doc As New Xml.XmlDocument()
+                doc.Load(method)
+                Dim item = DirectCast(doc.SelectSingleNode("EvaluationMethod/EvaluationItems").FirstChild, Xml.XmlElement)
+                doc.SelectSingleNode("EvaluationMethod/EvaluationItems").AppendChild(item.CloneNode(True))
+                item.SetAttribute("ClassName", "Solrato.X100.Evaluation.NotInstalled.Item")
+                doc.Save(method)
+                manager.OpenMethod(main, method, True)
+                Assert.True(manager.IsFileOpen)
+                Assert.Equal({"Report Point Table"}, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Select(Function(i) i.Name).ToArray())
+            End Sub)
+    End Sub
+
     ' A rename to an empty name is refused with the exception type the explorer (009) cancels its edit on.
     <Fact>
     Public Sub RenameToEmptyNameIsRefusedAsEmptyItemName()
