@@ -9,6 +9,7 @@ Public Class X100PlotTests
     Implements IDisposable
 
     Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+    Private _cancelSettings As Boolean
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
@@ -38,7 +39,7 @@ Public Class X100PlotTests
                 action(manager, main)
             End Sub,
             Function(dialog)
-                If dialog.GetType().Name <> "PlotSettingsForm" Then Return False
+                If dialog.GetType().Name <> "PlotSettingsForm" OrElse _cancelSettings Then Return False
                 DirectCast(dialog.Controls.Find("_xAxisVariableComboBox", True).Single(), ComboBox).SelectedItem = "Conc"
                 DirectCast(dialog.Controls.Find("_finishButton", True).Single(), Button).PerformClick()
                 Return True
@@ -75,6 +76,29 @@ Public Class X100PlotTests
                 rows = FitRows(main)
             End Sub)
         Assert.Empty(dialogs)
+        Assert.Equal({"Fc=2", "Linear", "2.5", "10"}, Assert.Single(rows))
+    End Sub
+
+    ' Cancelling an edit of the plot's settings keeps its ranking boundary and its fit.
+    <Fact>
+    Public Sub CancelledSettingsEditKeepsRankingAndFit()
+        Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim ranking As Double
+        Dim rows As String()() = Nothing
+        Dim dialogs = RunLinearPlot(
+            Sub(manager, main)
+                Dim plot = manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single()
+                Dim settings = Function() plot.GetType().GetProperty("PlotSettings", flags).GetValue(plot)
+                settings().GetType().GetProperty("FirstRankingValue", flags).SetValue(settings(), 50.0)
+                _cancelSettings = True
+                Assert.False(manager.EditEvaluationItem(main, "Plot"))
+                ranking = CDbl(settings().GetType().GetProperty("FirstRankingValue", flags).GetValue(settings()))
+                Dim window = main.MdiChildren.Single(Function(f) f.Text = "Plot")
+                window.GetType().GetMethod("UpdateGridsAndChart", flags).Invoke(window, Nothing)
+                rows = FitRows(main)
+            End Sub)
+        Assert.Equal({"Plot"}, dialogs)
+        Assert.Equal(50.0, ranking)
         Assert.Equal({"Fc=2", "Linear", "2.5", "10"}, Assert.Single(rows))
     End Sub
 
