@@ -157,9 +157,13 @@ Public Class VariableItems
     firstsamplepartofkeyword = firstsamplepartofkeyword.Replace(" ", "_")
     If keywordRealName.StartsWith(_SAMPLE) Then
       If firstsamplepartofkeyword.Contains("#") Then
-        ' The length IndexOf - 1 drops the "#" and the character just before it, e.g. "Abc_#2"
-        ' becomes "Abc". The ":" cut below works the same way.
-        firstsamplepartofkeyword = firstsamplepartofkeyword.Substring(0, firstsamplepartofkeyword.IndexOf("#") - 1)
+        ' The name is cut at the "#", together with one underscore just before it, e.g. "Abc_#2"
+        ' and "Abc#2" become "Abc". The ":" cut below drops the character before the ":".
+        Dim hashIndex As Integer = firstsamplepartofkeyword.IndexOf("#")
+        If hashIndex > 0 AndAlso firstsamplepartofkeyword(hashIndex - 1) = "_"c Then
+          hashIndex -= 1
+        End If
+        firstsamplepartofkeyword = firstsamplepartofkeyword.Substring(0, hashIndex)
       End If
       If firstsamplepartofkeyword.Contains(":") Then
         firstsamplepartofkeyword = firstsamplepartofkeyword.Substring(0, firstsamplepartofkeyword.IndexOf(":") - 1)
