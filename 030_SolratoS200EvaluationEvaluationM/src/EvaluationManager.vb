@@ -2432,7 +2432,9 @@ Public Class EvaluationManager
         End If
 
         If (name.IndexOfAny(invalidchars.ToCharArray()) >= 0) Then
-            Util.DisplayInvalidCharactersErrorMessage("Name", invalidchars)
+            If Not silent Then
+                Util.DisplayInvalidCharactersErrorMessage("Name", invalidchars)
+            End If
             Return False
         End If
         Return True
