@@ -117,6 +117,33 @@ Public Class ProjectManagementTests
         Assert.Single(New ProjectService().GetAllProjects(taken.Name, -1, Date.MinValue, #12/31/9999 11:59:59 PM#).PROJECT)
     End Sub
 
+    ' Save As opens in the folder last saved into; browsing to another folder and cancelling does not change it.
+    <Fact>
+    Public Sub SaveAsCancelledInAnotherFolderKeepsTheFolderLastSavedInto()
+        Dim used As New Project("Used " & Guid.NewGuid().ToString("N").Substring(0, 12), "")
+        Dim other As New Project("Other " & Guid.NewGuid().ToString("N").Substring(0, 12), "")
+        Dim name = "Evaluation 3"
+        Dim project As Project = used
+        Assert.Equal(DialogResult.OK, Drive(Function(owner) SaveAsDialogBox.DoModal(owner, ViewDataTypes.Evaluations, name, project, Nothing),
+            [Step]("Save As", Sub(form) Click(form, "_saveButton"))))
+        project = Nothing
+        Drive(Function(owner) SaveAsDialogBox.DoModal(owner, ViewDataTypes.Evaluations, name, project, Nothing),
+            [Step]("Save As", Sub(form)
+                                  Dim tree = Find(Of TreeView)(form, "_quickFilterTreeView")
+                                  tree.SelectedNode = tree.Nodes.Find(other.Name, True).Single()
+                                  Click(form, "_cancelButton")
+                              End Sub))
+
+        Dim opened As String = Nothing
+        project = Nothing
+        Drive(Function(owner) SaveAsDialogBox.DoModal(owner, ViewDataTypes.Evaluations, name, project, Nothing),
+            [Step]("Save As", Sub(form)
+                                  opened = Find(Of TreeView)(form, "_quickFilterTreeView").SelectedNode.Name
+                                  Click(form, "_cancelButton")
+                              End Sub))
+        Assert.Equal(used.Name, opened)
+    End Sub
+
     ' The text a message dialog box (002 MessageDialogBox) paints.
     Private Shared Function MessageText(form As Form) As String
         Return CStr(form.GetType().GetField("_messageText", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form))
@@ -210,6 +237,23 @@ Public Class ProjectManagementTests
         Assert.DoesNotContain(key.Name, listedAfter)
         Assert.Empty(New KeywordsService().GetAllKeywords(key.Name).KEYWORDS)
         Assert.Empty(itemKeywords.GetAllKeywordsProjectItemBelongsTo(run.ProjectItemId).KEYWORDS)
+    End Sub
+
+    ' A run's wizard result is stored as XML text and read back when the run is opened in its workflow.
+    <Fact>
+    Public Sub WizardResultOfARunIsReadBackWithItsValuesTypesAndRuntimeParameters()
+        Dim folder As New Project("Results " & Guid.NewGuid().ToString("N"), "")
+        Dim result As New WizardResult("Wizard", "Ligand 'A' & <B>")
+        result.AddSubResult(New WizardResult("Flow rate", 30))
+        result.AddRuntimeParameterCommand(True, "Capture")
+        result.AddRuntimeParameterCommand(True, "Regeneration")
+        Dim file = Path.GetTempFileName()
+        Dim run As New ProjectItem("Run", file, folder, Nothing, New List(Of KeyValuePair(Of String, String)), result.ToString(), ProjectItemType.Result)
+
+        Dim read = New ProjectItem(run.ProjectItemId).WizardResult
+        Assert.Equal("Ligand 'A' & <B>", read.Value)
+        Assert.Equal(ResultType.IntegerResult, read.GetResult("Flow rate").Type)
+        Assert.Equal({"Capture", "Regeneration"}, read.GetRuntimeParameterCommands(True).OrderBy(Function(c) c).ToArray())
     End Sub
 
     <Fact>
