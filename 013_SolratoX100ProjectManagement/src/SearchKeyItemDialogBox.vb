@@ -37,7 +37,7 @@ Public Class SearchKeyItemDialogBox
     ''' <returns>Dialogue box result.</returns>
     Public Shared Function DoModal(ByVal parent As Form, ByRef searchKey As SearchKey) As DialogResult
 
-        Dim projectForm As New SearchKeyItemDialogBox
+        Using projectForm As New SearchKeyItemDialogBox
         ' A non-null key switches the dialog to edit mode and fills the fields from it.
         If Not searchKey Is Nothing Then
             projectForm.Text = "Edit Search Key"
@@ -55,6 +55,7 @@ Public Class SearchKeyItemDialogBox
 
         End If
         Return projectForm.DialogResult
+        End Using
     End Function
 
     ''' <summary>
