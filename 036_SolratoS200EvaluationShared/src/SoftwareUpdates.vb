@@ -162,6 +162,7 @@ Public Class SoftwareUpdates
 				index += 1
 				updateId = updateLine(0) + "#" + index.ToString()
 			End While
+			updatedIds.Add(updateId, Nothing)
 			items.Add(New UpdateItem(updateId, updateLine(1)))
 		Next
 		' With no lines the array is left as it was, which is Nothing on first load.
