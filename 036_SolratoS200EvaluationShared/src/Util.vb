@@ -7,6 +7,7 @@ Imports Solrato.Data.DataManagementBase
 Imports System.Drawing
 
 Public Module Util
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
     Public Function EvalMessageBox(ByVal prompt As String, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon) As DialogResult
         Return EvalMessageBox(Nothing, prompt, buttons, icon)
     End Function
@@ -97,9 +98,12 @@ Public Module Util
 		' The overlay is drawn at its own size, anchored at the top-left corner of the base image.
 		surface.DrawIcon(overlayIcon, 0, 0)
 
-		Dim newIcon As Icon = Drawing.Icon.FromHandle(bitmap.GetHicon())
+		Dim iconHandle As IntPtr = bitmap.GetHicon()
+		Dim handleIcon As Icon = Drawing.Icon.FromHandle(iconHandle)
+		Dim newIcon As Icon = CType(handleIcon.Clone(), Icon)
 
-		newIcon.Dispose()
+		handleIcon.Dispose()
+		DestroyIcon(iconHandle)
 		surface.Dispose()
 		bitmap.Dispose()
 
