@@ -25,7 +25,7 @@ Public Class ReportTests
         Dim parameters As Integer = dStgOpen(root, "Parameters", 3)
         Dim templates As Integer = dStgOpen(dStgOpen(root, "Templates", 3), "Tmpl1", 3)
         Save(templates, "LayoutInformation", "Name=Default")
-        Dim layouts As String() = {"[Layout]" & vbCrLf & "PaperFormat.Orientation=1" & vbCrLf & "[Object]" & vbCrLf & "Variablename=Chart" & vbCrLf & "Position/Width=12345" & vbCrLf & "Position/Height=6789" & vbCrLf, "", "[Layout]" & vbCrLf}
+        Dim layouts As String() = {"[Layout]" & vbCrLf & "PaperFormat.Orientation=1" & vbCrLf & "[Object]" & vbCrLf & "Variablename=ChartLegend" & vbCrLf & "Position/Width=500" & vbCrLf & "Position/Height=300" & vbCrLf & "[Object]" & vbCrLf & "Variablename=Chart" & vbCrLf & "Position/Width=12345" & vbCrLf & "Position/Height=6789" & vbCrLf, "", "[Layout]" & vbCrLf}
         For i As Integer = 1 To 3
             Dim section As Integer = dStgOpen(parameters, "Sect" & i, 3)
             Save(section, "ParamSectInfo", {"Results", "Unlaid", "Summary"}(i - 1))
@@ -114,6 +114,7 @@ Public Class ReportTests
     End Sub
 
     ' Callers ask for Height/Width; the layout keeps hundredths, so 6789 reads as 68 and 12345 as 123.
+    ' The object ChartLegend, listed before Chart, is another object.
     <Fact>
     Public Sub VariablePropertyReadsTheObjectSizeFromTheLayout()
         Dim sizes As New List(Of Integer)
