@@ -101,7 +101,7 @@ Public Class ReportManager
 	Public Sub PrintReportWithPrinterDialog(ByVal parent As Form, ByVal report As ReportConfiguration)
 
 		Dim printerName As String = ""
-		Dim SelectPrinterDialogVar As New SelectPrinterDialog
+		Using SelectPrinterDialogVar As New SelectPrinterDialog
  
 		If (report Is Nothing) Then
 			Throw New ReportConfigurationException(ReportConfigurationExceptionType.InvalidReportConfiguration_ObjectIsNothing)
@@ -113,6 +113,7 @@ Public Class ReportManager
 		If (SelectPrinterDialogVar.DoModal(parent, Me, printerName, report) <> DialogResult.OK) Then
 			Exit Sub
 		End If
+		End Using
 
 		If ([Global].abort = True) Then
 			Exit Sub
@@ -202,7 +203,7 @@ Public Class ReportManager
 	Public Function PrintReportToPreviewFileWithPrinterDialog(ByVal parent As Form, ByVal report As ReportConfiguration) As PreviewFile
 
 		Dim printerName As String = ""
-		Dim SelectPrinterDialogVar As New SelectPrinterDialog
+		Using SelectPrinterDialogVar As New SelectPrinterDialog
  
 		If (report Is Nothing) Then
 			Throw New ReportConfigurationException(ReportConfigurationExceptionType.InvalidReportConfiguration_ObjectIsNothing)
@@ -214,6 +215,7 @@ Public Class ReportManager
 			' aborted during it.
 			Return Nothing
 		End If
+		End Using
 
 		If ([Global].abort = True) Then
 			Return Nothing

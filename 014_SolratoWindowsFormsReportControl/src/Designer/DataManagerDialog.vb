@@ -74,8 +74,8 @@ Friend Class DataManagerDialog
     End Sub
 
     Private Sub _addDefinitionButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _addReportSectionButton.Click
+        Dim sdd As New ReportSectionDefinitionDialog
         Try
-            Dim sdd As New ReportSectionDefinitionDialog
             Dim d As New rdReportSectionDefinitionItem
             If sdd.DoModal(Me, d) = DialogResult.OK Then
                 DataManager.Instance.ReportDefinitions.Add(d)
@@ -96,11 +96,13 @@ Friend Class DataManagerDialog
             End If
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
+        Finally
+            sdd.Dispose()
         End Try
     End Sub
     Private Sub _editReportSectionButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _editReportSectionButton.Click
+        Dim sdd As New ReportSectionDefinitionDialog
         Try
-            Dim sdd As New ReportSectionDefinitionDialog
             Dim originalName As String
             Try
                 ' Nodes are only added at the root, so FullPath is the node text; only the part
@@ -138,6 +140,8 @@ Friend Class DataManagerDialog
             UpdateReportSectionsTreeview()
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
+        Finally
+            sdd.Dispose()
         End Try
     End Sub
 
@@ -186,6 +190,8 @@ Friend Class DataManagerDialog
             d.DoModal(Me, DataManager.Instance.ReportLayouts.Item(name))
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
+        Finally
+            d.Dispose()
         End Try
     End Sub
 
@@ -195,14 +201,16 @@ Friend Class DataManagerDialog
     End Sub
 
     Private Sub _newLayoutButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _newLayoutButton.Click
+        Dim d As New NewReportLayoutDialog
         Try
-            Dim d As New NewReportLayoutDialog
             ' The layout tree is only refreshed when the new-layout dialog returns OK.
             If d.DoModal(Me) = DialogResult.OK Then
                 UpdateLayoutsTreeView()
             End If
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
+        Finally
+            d.Dispose()
         End Try
     End Sub
 

@@ -73,12 +73,12 @@ Namespace Designer
                 End If
                 If reportSectionLayout.Layout.Length = 0 Or reset Then
                     Dim defaultTemplateFileName As String = ""
-                    Dim pasteTemplate As New EmptyTemplateDialogBox
-
-                    ' Cancelling the template choice leaves the section's layout unchanged.
-                    If pasteTemplate.DoModal(Me, defaultTemplateFileName) <> DialogResult.OK Then
-                        Exit Sub
-                    End If
+                    Using pasteTemplate As New EmptyTemplateDialogBox
+                        ' Cancelling the template choice leaves the section's layout unchanged.
+                        If pasteTemplate.DoModal(Me, defaultTemplateFileName) <> DialogResult.OK Then
+                            Exit Sub
+                        End If
+                    End Using
 
                     reportSectionLayout.SetLayout(defaultTemplateFileName)
                 End If
