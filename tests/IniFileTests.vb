@@ -34,4 +34,18 @@ Public Class IniFileTests
         End Try
     End Sub
 
+    ' A key written with no value, or with digits beyond Integer, reads as the default.
+    <Fact>
+    Public Sub EmptyAndOversizedValuesGiveTheDefault()
+        Dim fileName = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".ini")
+        File.WriteAllText(fileName, "[Main]" & vbCrLf & "Show=" & vbCrLf & "Count=99999999999" & vbCrLf)
+        Try
+            Dim reader As New IniFile(fileName, False)
+            Assert.True(reader.GetBoolean("Main", "Show", True))
+            Assert.Equal(7, reader.GetInteger("Main", "Count", 7))
+        Finally
+            File.Delete(fileName)
+        End Try
+    End Sub
+
 End Class

@@ -110,4 +110,22 @@ Public Class SolratoTests
         End Try
     End Sub
 
+    ' Refresh reloads every cached configuration; its sections are built again on the next read.
+    <Fact>
+    Public Sub RefreshRereadsTheCachedConfigurations()
+        Assert.Equal("Response (RU)", CType(ConfigurationManager.Instance.GetSection("Solrato.Tests/plot"), XmlSection).GetString("axisTitle"))
+        ConfigurationManager.Instance.Refresh()
+        Assert.Equal("Response (RU)", CType(ConfigurationManager.Instance.GetSection("Solrato.Tests/plot"), XmlSection).GetString("axisTitle"))
+    End Sub
+
+    ' A setting holding quotes and markup is written as XML that reads back the same.
+    <Fact>
+    Public Sub XmlHashTableWritesQuotesAndMarkup()
+        Dim table As New XmlHashTable("appSettings")
+        table.Add("Title ""A""", "Response ""RU"" <a&b>")
+        Dim doc As New System.Xml.XmlDocument()
+        doc.LoadXml(table.ToXml())
+        Assert.Equal("Response ""RU"" <a&b>", New XmlHashTable(doc.DocumentElement).Item("Title ""A"""))
+    End Sub
+
 End Class
