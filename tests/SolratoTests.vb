@@ -128,4 +128,20 @@ Public Class SolratoTests
         Assert.Equal("Response ""RU"" <a&b>", New XmlHashTable(doc.DocumentElement).Item("Title ""A"""))
     End Sub
 
+    ' A writable configuration refreshed from its file keeps its sections when it is saved again.
+    <Fact>
+    Public Sub RefreshedWritableConfigurationSavesItsSections()
+        Dim fileName = Path.Combine(Path.GetTempPath(), "config-" & Guid.NewGuid().ToString("N") & ".config")
+        File.WriteAllText(fileName, "<configuration><configSections><section name=""plot"" type=""Solrato.XmlManagement.SectionHandlers.XmlSectionHandler, Solrato"" /></configSections>" &
+                                    "<plot><axisTitle>Response (RU)</axisTitle></plot></configuration>")
+        Try
+            Dim config As New XmlConfiguration("test", fileName, False)
+            config.Refresh()
+            config.SaveConfiguration()
+            Assert.Contains("<axisTitle>Response (RU)</axisTitle>", File.ReadAllText(fileName))
+        Finally
+            File.Delete(fileName)
+        End Try
+    End Sub
+
 End Class
