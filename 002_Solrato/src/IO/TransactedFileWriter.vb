@@ -289,6 +289,11 @@ Namespace IO
 			Dim chunk(_BUFFER_SIZE) As Byte
 			Dim size As Integer
 
+			'Reopen the temp file if a previous update closed it
+			If Not myTempStream.CanWrite Then
+				myTempStream = New FileStream(myTempFile.TempFileName, FileMode.Create, FileAccess.Write, FileShare.Read, _BUFFER_SIZE)
+			End If
+
 			'Move to the starting point of both files
 			myDestinationStream.Seek(0, SeekOrigin.Begin)
 			myTempStream.Seek(0, SeekOrigin.Begin)
