@@ -50,13 +50,21 @@ Namespace DataAccessLayer
                                ByVal dbInterface As IDatabaseInterface) As Long
             Dim result As Long
 
+            ' GAID is drawn from the SGAID sequence before the insert, so the value returned
+            ' is the one this call stored.
+            Dim ds As New System.Data.DataSet
+            dbInterface.GetDataNoTransaction(ds, "SGAID", "SELECT NEXT VALUE FOR X100.SGAID")
+            result = CType(ds.Tables("SGAID").Rows.Item(0).Item(0), Int64)
+
             Dim sqlBuilder As New StringBuilder
             sqlBuilder.Append("INSERT INTO X100.GA ")
             sqlBuilder.Append("(GAID,PROJECTID,NAME,DESCRIPTION,PURPOSE,CREATEDBY,CREATEDDATE,MODIFIEDBY,MODIFIEDDATE,PROPERTIES,RESULTS)")
 
-            ' GAID is drawn from the SGAID sequence inside the insert rather than passed in.
-            sqlBuilder.Append(" VALUES(NEXT VALUE FOR X100.SGAID,@ProjectID,@Name,@Description,@Purpose,@CreatedBy,@CreatedDate,@ModifiedBy,@ModifiedDate,@Properties,@Results)")
+            ' GAID is the value drawn from the SGAID sequence above, passed in as a parameter.
+            sqlBuilder.Append(" VALUES(@GAID,@ProjectID,@Name,@Description,@Purpose,@CreatedBy,@CreatedDate,@ModifiedBy,@ModifiedDate,@Properties,@Results)")
             Dim pBuilder As New ParameterBuilder
+
+            pBuilder.AddParameter("@GAID", SqlDbType.Int, result)
 
             pBuilder.AddParameter(True, "@ProjectID", SqlDbType.Int, projectId)
             pBuilder.AddParameter("@Name", SqlDbType.NVarChar, Name)
