@@ -45,6 +45,7 @@ Namespace DataAccessLayer
             keywordsParameterBuilder.AddParameter("@ModifiedBy", SqlDbType.Int, createdBy)
             keywordsParameterBuilder.AddParameter("@ModifiedDate", SqlDbType.DateTime2, createdDate)
             dbInterface.ExecuteNonQueryWithParametersNoTransaction(sql.ToString, keywordsParameterBuilder.Build, -1)
+            newKeywordId = GetLatestKeywordID(dbInterface)
             Return newKeywordId
         End Function
 
@@ -282,7 +283,7 @@ Namespace DataAccessLayer
             sql.Append("NAME = @keywordName")
             ' Add the keywordName sql parameter
             Dim keywordsParameterBuilder As New ParameterBuilder
-            keywordsParameterBuilder.AddParameter(True, "@keywordName", SqlDbType.VarChar, keywordName)
+            keywordsParameterBuilder.AddParameter(True, "@keywordName", SqlDbType.NVarChar, keywordName)
             _dbInterface.GetDataWithParameters(CType(ds, DataSet), ds.KEYWORDS.TableName, sql.ToString, keywordsParameterBuilder.Build)
             ' Return the keyword
             Return ds
