@@ -12,6 +12,7 @@ Namespace DataAccessLayer
 #Region " Member Variables "
 
         Private _dbInterface As IDatabaseInterface
+        Private _lastProjectId As Long
 #End Region
 
 
@@ -45,17 +46,22 @@ Namespace DataAccessLayer
             Dim sqlText As New Text.StringBuilder
             Dim parameters As ParameterBuilder
             Dim list As ArrayList
+            Dim idData As New DataSet
+            Dim projectId As Long
+            dbInterface.GetDataNoTransaction(idData, "SPROJECTID", "SELECT NEXT VALUE FOR X100.SPROJECTID")
+            projectId = CLng(idData.Tables("SPROJECTID").Rows(0).Item(0))
             'Build Insert Query
             sqlText.Append("INSERT INTO X100.PROJECT ")
             ' MODIFIEDBY and MODIFIEDDATE start equal to the creator and the creation date, so the
             ' modified-date filters find a new project from the moment it is created.
             sqlText.Append("(PROJECTID,NAME,DESCRIPTION,CREATEDBY,CREATEDDATE,MODIFIEDBY,MODIFIEDDATE)")
-            ' The database draws the id from sequence X100.SPROJECTID. Nothing is read back here;
-            ' GetLatestProjectID fetches it afterwards.
-            sqlText.Append(" VALUES(NEXT VALUE FOR X100.SPROJECTID,@Name,@Description,@CreatedBy,@CreatedDate,@ModifiedBy,@ModifiedDate)")
+            ' The id is drawn from sequence X100.SPROJECTID before the insert and kept for
+            ' GetLatestProjectID.
+            sqlText.Append(" VALUES(@ProjectId,@Name,@Description,@CreatedBy,@CreatedDate,@ModifiedBy,@ModifiedDate)")
 
             'Create Parameters
             parameters = New ParameterBuilder
+            parameters.AddParameter("@ProjectId", SqlDbType.Int, projectId)
             parameters.AddParameter("@Name", SqlDbType.NVarChar, Name)
             parameters.AddParameter("@Description", SqlDbType.NVarChar, description)
             parameters.AddParameter("@CreatedBy", SqlDbType.Int, createdBy)
@@ -65,6 +71,8 @@ Namespace DataAccessLayer
 
             'Execute Insert Query
             dbInterface.ExecuteNonQueryWithParametersNoTransaction(sqlText.ToString(), parameters.Build(), -1)
+            _lastProjectId = projectId
+            Return projectId
 
         End Function
 
@@ -78,6 +86,9 @@ Namespace DataAccessLayer
             Dim data As New DataSet
             Dim sqlString As String
 
+            If _lastProjectId <> 0 Then
+                Return _lastProjectId
+            End If
 
             'Build Query 
             sqlString = "SELECT Current_Value from sys.sequences Where name= 'SPROJECTID'"
