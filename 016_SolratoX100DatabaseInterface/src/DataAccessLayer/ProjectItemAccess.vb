@@ -331,7 +331,7 @@ Namespace DataAccessLayer
         ' Case-insensitive substring match; the value gets % on both sides below.
         sqlWhereClause.Append("LOWER(u.NAME) LIKE LOWER(@Name)")
         sqlWhereClause.Append(" AND ")
-        pb.AddParameter("@Name", SqlDbType.NVarChar, "%" & name & "%")
+        pb.AddParameter("@Name", SqlDbType.NVarChar, "%" & EscapeLikeValue(name) & "%")
       End If
 
       ' -1 means any creator.
@@ -364,6 +364,11 @@ Namespace DataAccessLayer
       _dbInterface.GetDataWithParameters(projectItemDS, projectItemDS.PROJECTITEM.TableName, sql.ToString(), pb.Build())
 
       Return projectItemDS
+    End Function
+
+    ' Makes [, % and _ in a LIKE value match literally.
+    Private Function EscapeLikeValue(ByVal value As String) As String
+      Return value.Replace("[", "[[]").Replace("%", "[%]").Replace("_", "[_]")
     End Function
 
     Private Function BuildOrderBySql(ByVal selectedSortOrder As Enumerations.SortOrder, _
@@ -521,7 +526,7 @@ Namespace DataAccessLayer
       If Not name = Nothing Or Not name = "" Then
         sqlWhereClause.Append("LOWER(u.NAME) LIKE LOWER(@Name)")
         sqlWhereClause.Append(" AND ")
-        pb.AddParameter("@Name", SqlDbType.NVarChar, "%" & name & "%")
+        pb.AddParameter("@Name", SqlDbType.NVarChar, "%" & EscapeLikeValue(name) & "%")
       End If
 
       If createdBy <> -1 Then
