@@ -301,10 +301,12 @@ Namespace DataAccessLayer
             querystring.Append("JOIN X100.SOLRATOUSER b ON u.CREATEDBY=b.USERID ")
             querystring.Append("JOIN X100.PROJECTITEMMAP g ON g.PROJECTITEMID=u.PROJECTITEMID ")
             querystring.Append("WHERE g.GAID=@gaId")
-            ' The flag is always part of the filter, so only links whose stored value equals
-            ' BoolToLong(onlyForCurrentResult) come back. False selects the links stored with the
-            ' False value, not every link.
-            querystring.Append(" AND g.GENERATEDCURRENTRESULT=@currentResult")
+            ' The flag is part of the filter only when onlyForCurrentResult is True, so only links
+            ' whose stored value equals BoolToLong(onlyForCurrentResult) come back. False returns
+            ' every link.
+            If onlyForCurrentResult Then
+                querystring.Append(" AND g.GENERATEDCURRENTRESULT=@currentResult")
+            End If
 
             'Build parameters for query
             Dim paramBuilder As New ParameterBuilder()
