@@ -137,7 +137,7 @@ Namespace DataAccessLayer
             Dim sqlString As String = "SELECT VALUE FROM X100.PROJECTITEMMETADATA WHERE [KEY]=@key And VALUE is not null GROUP BY VALUE"
 
             Dim paramBuilder As New ParameterBuilder
-            paramBuilder.AddParameter(False, "@key", SqlDbType.VarChar, key)
+            paramBuilder.AddParameter(False, "@key", SqlDbType.NVarChar, key)
 
             Return _dbInterface.GetDataDistinctArrayListWithParameters(sqlString, paramBuilder.Build)
 
