@@ -101,7 +101,7 @@ Friend Class SystemEventLogAccess
             .Append("b.FULLNAME AS USERFULLNAME,b.NAME AS USERNAME ")
             .Append("FROM X100.SYSTEMEVENTLOG s ")
             .Append("JOIN X100.SOLRATOUSER b ON s.USERID=b.USERID ")
-            .Append("WHERE LOWER(SYSTEMEVENT) LIKE LOWER(@SystemEvent)")
+            .Append("WHERE LOWER(SYSTEMEVENT) LIKE LOWER(@SystemEvent) AND s.INSTRUMENTID=@instrumentId ")
             ' Every row whose EVENTTIME equals the newest matching time is returned, so ties give
             ' more than one row.
             .Append("AND EVENTTIME=(SELECT max(EVENTTIME) FROM X100.SYSTEMEVENTLOG WHERE LOWER(SYSTEMEVENT) LIKE LOWER(@SystemEvent) ")
