@@ -15,18 +15,25 @@ Friend Class UserAccess
     Friend Function CreateUser(ByVal name As String, ByVal fullName As String, ByVal dbInterface As IDatabaseInterface) As Int64
         Dim userId As Int64
 
+        Dim userIDDS As New DataSet
+        dbInterface.GetDataNoTransaction(userIDDS, "SUSERID", "SELECT NEXT VALUE FOR X100.SUSERID")
+        userId = Convert.ToInt64(userIDDS.Tables("SUSERID").Rows(0)(0))
+
         Dim aSQLString As New StringBuilder
         With aSQLString
             .Append("INSERT INTO X100.SOLRATOUSER ")
             .Append("(USERID,NAME,FULLNAME) ")
-            .Append("VALUES(NEXT VALUE FOR X100.SUSERID,@Name,@FullName)")
+            .Append("VALUES(@userId,@Name,@FullName)")
         End With
 
         Dim aParameterBuilder As New ParameterBuilder
+        aParameterBuilder.AddParameter(False, "@userId", SqlDbType.Int, userId)
         aParameterBuilder.AddParameter("@Name", SqlDbType.NVarChar, name)
         aParameterBuilder.AddParameter("@FullName", SqlDbType.NVarChar, fullName)
 
         dbInterface.ExecuteNonQueryWithParametersNoTransaction(aSQLString.ToString(), aParameterBuilder.Build())
+
+        Return userId
     End Function
 
     ''' <summary>
