@@ -178,14 +178,14 @@ Namespace DataServiceLayer
 
             Try
 
-                ' Pass False to keep the modified dates already in the rows. Each row gets
+                ' Pass False to keep the modified dates already in the rows. Each undeleted row gets
                 ' DateTime.Now read at its own loop step. Setting the column also marks an
                 ' unchanged row as Modified in the DataSet.
                 If updateModifiedDate Then
 
                     For Each keyword As KeywordsDataSet.KEYWORDSRow In data.KEYWORDS
 
-                        keyword.MODIFIEDDATE = DateTime.Now
+                        If keyword.RowState <> DataRowState.Deleted Then keyword.MODIFIEDDATE = DateTime.Now
 
                     Next
 
