@@ -135,11 +135,11 @@ Public Class ProjectItemService
         Dim db As IDatabaseInterface = DataAccessLayer.DatabaseInterface.Create
         Try
             Dim formatter As BinaryFormatter = New BinaryFormatter()
-            Dim stream As Stream = New FileStream(fileName, FileMode.Open)
             Dim tempProjectItemDs As ProjectItemDataSet = New ProjectItemDataSet()
             tempProjectItemDs.RemotingFormat = SerializationFormat.Binary
-            tempProjectItemDs = CType(formatter.Deserialize(stream), ProjectItemDataSet)
-            stream.Close()
+            Using stream As Stream = New FileStream(fileName, FileMode.Open)
+                tempProjectItemDs = CType(formatter.Deserialize(stream), ProjectItemDataSet)
+            End Using
 
             If tempProjectItemDs.PROJECTITEM.Rows.Count > 0 Then
                 db.BeginTransaction()
@@ -181,11 +181,11 @@ Public Class ProjectItemService
         Dim db As IDatabaseInterface = DataAccessLayer.DatabaseInterface.Create
         Try
             Dim formatter As BinaryFormatter = New BinaryFormatter()
-            Dim stream As Stream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
             Dim tempProjectItemDS As ProjectItemWithMetaDataDataSet = New ProjectItemWithMetaDataDataSet()
             tempProjectItemDS.RemotingFormat = SerializationFormat.Binary
-            tempProjectItemDS = CType(formatter.Deserialize(stream), ProjectItemWithMetaDataDataSet)
-            stream.Close()
+            Using stream As Stream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
+                tempProjectItemDS = CType(formatter.Deserialize(stream), ProjectItemWithMetaDataDataSet)
+            End Using
 
             If tempProjectItemDS.PROJECTITEM.Rows.Count > 0 Then
                 db.BeginTransaction()
