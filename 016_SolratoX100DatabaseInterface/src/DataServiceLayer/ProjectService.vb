@@ -133,9 +133,11 @@ Namespace DataServiceLayer
       Try
         If (updateModifiedDate = True) Then
           ' Assigning MODIFIEDDATE changes Unchanged rows to Modified, so every row in the table
-          ' is stamped. DateTime.Now is read once per row, so rows can differ by a few ticks.
+          ' that is not deleted is stamped. DateTime.Now is read once per row, so rows can differ by a few ticks.
           For Each r As ProjectDataSet.PROJECTRow In data.PROJECT
-            r.MODIFIEDDATE = DateTime.Now
+            If r.RowState <> System.Data.DataRowState.Deleted Then
+              r.MODIFIEDDATE = DateTime.Now
+            End If
           Next
         End If
 
