@@ -700,7 +700,7 @@ Public Class ReportPointTable
         ' The grid is bound to a copy, not to the table in _theDataSet.
         updatedDataTable = _theDataSet.Tables(REPORT_POINT_TABLE).Copy
 
-        If _gridWrapperForm Is Nothing Then
+        If _gridWrapperForm Is Nothing OrElse _gridWrapperForm.Grid IsNot _reportPointTableForm._reportPointGridUserControl._reportPointGrid Then
             _gridWrapperForm = New GridDataBoundWrapper(_reportPointTableForm._reportPointGridUserControl._reportPointGrid)
         End If
         ' Updates are batched between BeginUpdate and EndUpdate. The data source is cleared
@@ -901,6 +901,9 @@ Public Class ReportPointTable
     End Sub
 
     Protected Overrides Sub OpenItemSpecific(ByVal section As Solrato.XmlManagement.XmlSection)
+        If _dataReader.NumberOfResultFiles > 1 Then
+            _onlyOneFileIsOpened = False
+        End If
         LoadSettings(section)
         UpdateReportPointTable(section)
     End Sub
