@@ -92,6 +92,7 @@ Public Class ReportPointTableForm
     Private Sub _tableColumnsBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _tableColumnsBtn.Click
         Dim ColumnString As String
         Dim ColumnList As New ArrayList
+        Dim KeywordByDisplayName As New Hashtable
         Try
             ' Value Grid columns ( user chosen)
             'Display is using the configured keywords to rename
@@ -99,8 +100,10 @@ Public Class ReportPointTableForm
                 ' The dialog gets display names, not raw keywords, in the same order as
                 ' ValueGridColumnListFull.
                 ColumnList.Add(ReportPointTableConfigSettings.GetDisplayName(ColumnString))
+                KeywordByDisplayName(ReportPointTableConfigSettings.GetDisplayName(ColumnString)) = ColumnString
             Next
 
+            If _tableColumnsDialog IsNot Nothing Then _tableColumnsDialog.Dispose()
             _tableColumnsDialog = New TableColumnsDialog
             _tableColumnsDialog.ColumnListFull = ColumnList
             _tableColumnsDialog.ColumnListChecked = _reportPointTableInstance.ValueGridColumnListChecked
@@ -123,10 +126,14 @@ Public Class ReportPointTableForm
 
             ' Clear empties the existing list object, so any other holder of that list sees it
             ' empty, before the property is pointed at the dialog's list.
+            Dim KeywordList As New ArrayList
+            For Each ColumnString In _tableColumnsDialog.ColumnListFull
+                KeywordList.Add(KeywordByDisplayName(ColumnString))
+            Next
             _reportPointTableInstance.ValueGridColumnListFull.Clear()
             ' After the list is replaced, the grid is rebuilt in full and then refilled with
             ' data.
-            _reportPointTableInstance.ValueGridColumnListFull = _tableColumnsDialog.ColumnListFull
+            _reportPointTableInstance.ValueGridColumnListFull = KeywordList
 
             'Call _reportPointTableInstance function InitiateReportPointGrid (forceFullRefresh = true)
             _reportPointTableInstance.InitiateReportPointGrid(True)
