@@ -113,6 +113,7 @@ Public Class HelpNavigator
         Else
             key.SetValue("ShowNavigator", "false")
         End If
+        key.Close()
     End Sub
 
     Public Shared Function GetShowHelpNavigatorStatus(ByVal productName As String) As Boolean
@@ -125,7 +126,9 @@ Public Class HelpNavigator
             Return True
         Else
             ' The comparison ignores case, and any value other than "true" reads as False.
-            Return key.GetValue("ShowNavigator", "true").ToString.ToLower.Equals("true")
+            Dim result As Boolean = key.GetValue("ShowNavigator", "true").ToString.ToLower.Equals("true")
+            key.Close()
+            Return result
         End If
     End Function
 
@@ -138,6 +141,7 @@ Public Class HelpNavigator
             key = Registry.CurrentUser.CreateSubKey("Software\Solrato\" + productName + "\HelpNavigator")
         End If
         key.SetValue("SeenTutorial", "true")
+        key.Close()
     End Sub
     Public Shared Function GetUserHasSeenTutorialStatus(ByVal productName As String) As Boolean
         Dim key As Microsoft.Win32.RegistryKey
@@ -149,7 +153,9 @@ Public Class HelpNavigator
             Return True
         Else
             ' A missing SeenTutorial value also reads as True.
-            Return key.GetValue("SeenTutorial", "true").ToString.ToLower.Equals("true")
+            Dim result As Boolean = key.GetValue("SeenTutorial", "true").ToString.ToLower.Equals("true")
+            key.Close()
+            Return result
         End If
 
     End Function
@@ -187,10 +193,11 @@ Public Class HelpNavigator
 
             ' Waits for the same connect message, so a command issued right after construction is
             ' not sent before the navigator is listening.
-            While Not _connected
+            While Not _connected AndAlso _navigatorProcess IsNot Nothing
                 Application.DoEvents()
                 Thread.Sleep(100)
             End While
+            If Not _connected Then Exit Sub
 
             ' Escape keeps apostrophes and other XML characters in page names from breaking the
             ' single-quoted attributes. VB turns forceShowTopic into "True" or "False".
@@ -287,15 +294,16 @@ Public Class HelpNavigator
 
             _navigatorProcess.Start()
 
-            ' Blocks until the navigator's <connect /> message sets _connected. DoEvents keeps the
-            ' owner's window pumping meanwhile.
-            While Not _connected
+            ' Blocks until the navigator's <connect /> message sets _connected or the navigator
+            ' exits. DoEvents keeps the owner's window pumping meanwhile.
+            While Not _connected AndAlso _navigatorProcess IsNot Nothing
                 Application.DoEvents()
                 Thread.Sleep(100)
             End While
 
         Catch ex As Exception
             ExceptionManager.Instance.LogException(ex)
+            _navigatorProcess = Nothing
         End Try
     End Sub
 
