@@ -295,10 +295,11 @@ Public Class MainForm
 
             _clientConnection.ReadBytes()
 
-            _clientConnection.Close()
         Catch ex As Exception
             ExceptionManager.Instance.LogException(ex)
             Throw
+        Finally
+            _clientConnection.Close()
         End Try
     End Sub
 
@@ -424,6 +425,7 @@ Public Class MainForm
                 ' The tutorial page is used only while _tutorialMode is True.
                 _contentFile = xmlMessage.GetString("@contentPage")
                 _tutorialFile = xmlMessage.GetString("@tutorialPage")
+                _documentCompleted = False
                 If _tutorialMode Then
                     If _tutorialFile Is Nothing OrElse _tutorialFile.Length = 0 Then
                         ShowPage("about:blank", "bsscright")
@@ -438,6 +440,7 @@ Public Class MainForm
                     End If
                 End If
                 While (Not _documentCompleted)
+                    Thread.Sleep(100)
                     Application.DoEvents()
                 End While
             ElseIf xmlMessage.Root.Name.Equals("resize") AndAlso Not _disconnected Then
