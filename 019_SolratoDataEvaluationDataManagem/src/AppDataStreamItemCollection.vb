@@ -104,8 +104,10 @@ Public Class AppDataStreamItemCollection
                     End If
                 End If
             Loop
-            Result = dStgEnumDelete(Enumeration)
         Finally
+            If Enumeration <> 0 Then
+                Result = dStgEnumDelete(Enumeration)
+            End If
             dStgClose(AppDataHandle)
         End Try
     End Sub
