@@ -50,6 +50,9 @@ Public Class ChipInformation
         ' Info 10 acts as the chip-present flag. When it is zero, no field is assigned and the
         ' chip is marked empty.
         RC = dRFGetInfo(resultBlockHandle, 10, Value)
+        If RC < 0 AndAlso RC <> -74 Then
+            Throw New BDataException(RC, "dRFGetInfo")
+        End If
         If Value = 0 Then
             _empty = True
         Else
