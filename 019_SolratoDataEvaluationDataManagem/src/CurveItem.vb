@@ -464,7 +464,7 @@ Public Class CurveItem
 
   <Obsolete("Don't use this method, since it uses handles. Use GetArrays instead.")> _
   Public Sub GetDoubleArrays(ByVal removeBadData As Boolean, ByRef xHandle As Handle, ByRef yHandle As Handle)
-    _bDataCurve.GetArrays(BDataCurveDataType.[Double], False, 0, 0, xHandle, yHandle)
+    _bDataCurve.GetArrays(BDataCurveDataType.[Double], removeBadData, 0, 0, xHandle, yHandle)
   End Sub
 
   <Obsolete("Don't use this method, since it uses handles. Use GetArrays instead.")> _
