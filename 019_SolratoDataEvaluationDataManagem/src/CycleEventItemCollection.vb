@@ -105,12 +105,14 @@ Public Class CycleEventItemCollection
     'Gets each single cycleEvent
     cycleEvents = allCyclesEvents.Split(Microsoft.VisualBasic.ControlChars.Lf)
 
-    ' Unlike the old-file reader, empty lines are not skipped; every line is passed to
+    ' As in the old-file reader, empty lines are skipped; every other line is passed to
     ' ParseSaveStream.
     For Each cycleEvent As String In cycleEvents
-      Dim cycleEventItem As New CycleEventItem()
-      cycleEventItem.ParseSaveStream(cycleEvent)
-      Me.Add(cycleEventItem)
+      If Not cycleEvent.Equals("") Then
+        Dim cycleEventItem As New CycleEventItem()
+        cycleEventItem.ParseSaveStream(cycleEvent)
+        Me.Add(cycleEventItem)
+      End If
     Next
   End Sub
 
