@@ -700,7 +700,7 @@ Public Class DataReader
                     If kw IsNot Nothing Then
                         If _
                         (Me.NumericalKeywordNames().IndexOf(kw.Key) >= 0) And _
-                        (numberFormat Is NumberFormatInfo.CurrentInfo) Then
+                        (numberFormat IsNot NumberFormatInfo.InvariantInfo) Then
                             If Double.TryParse(kw.Value, _
                             System.Globalization.NumberStyles.Float, _
                             NumberFormatInfo.InvariantInfo, _
