@@ -44,6 +44,7 @@ Public Class EvaluationDataManager : Implements IDisposable
     ''' them cannot be used afterwards.
     ''' </summary>
     Public Sub Close()
+        If _dataManagers IsNot Nothing Then _dataManagers.Dispose()
         _dataManagers = Nothing
         _textKeywordNames = Nothing
         _numericalKeywordNames = Nothing
@@ -87,8 +88,8 @@ Public Class EvaluationDataManager : Implements IDisposable
     End Sub
 
     ''' <summary>
-    ''' Opens FileInfo_1, FileInfo_2 and so on in turn, and returns the cycle count parsed from
-    ''' the first one that holds a FileInfo stream. The loop ends at the first number whose open
+    ''' Opens FileInfo_1, FileInfo_2 and so on in turn, and returns the sum of the cycle counts
+    ''' parsed from their FileInfo streams. The loop ends at the first number whose open
     ''' fails with -42. Any other failure raises BDataException. If no storage holds the stream,
     ''' the result is 0.
     ''' </summary>
@@ -112,15 +113,13 @@ Public Class EvaluationDataManager : Implements IDisposable
                 sBuffer = ""
                 If Util.LoadStream(eventLogStorageHandle, FileHandlingsConstants.STREAM_FILEINFO, sBuffer) Then
                     ParseFileInfoStream(lengthEventLog, sBuffer)
-                    GetNumberOfCyclesForAllFiles = lengthEventLog
-                    Exit Do
                 End If
             Finally
-                ' This also runs on the path that leaves the loop with a result.
                 Bdata2.dStgClose(eventLogStorageHandle)
             End Try
             fileNumber = fileNumber + 1
         Loop
+        Return lengthEventLog
     End Function
 
     ''' <summary>
@@ -199,14 +198,13 @@ Public Class EvaluationDataManager : Implements IDisposable
                 End If
             End If
             Try
-                ' Each item takes its FileInfo_n index as its number. It is added, and its
-                ' cycle count added to the total, only if its open returns without throwing.
+                ' Each item takes its FileInfo_n index as its number. It is added only if its
+                ' open returns without throwing.
                 newDataManager = New DataManagerItem(fileNumber)
                 AddHandler newDataManager.FileProgressCycleReady, AddressOf FileProgressCycleReadyHandler
                 Try
                     newDataManager.OpenEvaluationOldT100File(rootStorageHandle, fileStorageHandle)
                     _dataManagers.Add(newDataManager)
-                    _totalNumberOfCycles += newDataManager.NumberOfCycles
                 Finally
                     RemoveHandler newDataManager.FileProgressCycleReady, AddressOf FileProgressCycleReadyHandler
                 End Try
@@ -647,7 +645,7 @@ Public Class EvaluationDataManager : Implements IDisposable
 
 #Region "IDisposable Support"
     Public Sub Dispose() Implements IDisposable.Dispose
-        _dataManagers.Dispose()
+        If _dataManagers IsNot Nothing Then _dataManagers.Dispose()
     End Sub
 #End Region
 
