@@ -106,13 +106,14 @@ Public Class InjectionItemCollection
         Dim stream As String = ""
         Util.LoadStream(storageHandle, "Injections", stream)
         stream = stream.Substring(stream.IndexOf(ControlChars.Lf) + 1)
+        If (stream.Length = 0) Then Exit Sub
 
         ' parse stream
         For Each entry As String In stream.Split(ControlChars.Lf)
             ' add injection
             Dim injection As New InjectionItem(cycle)
             ' Empty entries are not skipped here. A stream holding only the version line
-            ' yields one injection with the placeholder values of the loading constructor.
+            ' loads as an empty list.
             injection.ParseSaveStream(entry)
 
             _injections.Add(injection)
