@@ -132,7 +132,7 @@ Public Class ReportPointItem
         'Make sure we do not crash if first flags were not saved
         'Note, this is in case we end up saving file in future with more or less information
         rptPointInfo = stream.Split(ControlChars.Tab)
-        If rptPointInfo.Length <= 7 Then
+        If rptPointInfo.Length >= 6 Then
             'Relative response calculated using other report point
             _relativeReponseCalculatedUsingOtherReportPoint = Not (rptPointInfo(rptPointInfo.Length - 2) = "0")
             'Report point name used for the calculation of the relative response
