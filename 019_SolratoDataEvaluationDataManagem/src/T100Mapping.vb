@@ -225,6 +225,10 @@ Public Class T100Mapping
             Return CycleASP.StartUp
         End If
 
+        If String.Compare(cycleASPKeywordValue, _ASP_OTHER, True, System.Globalization.CultureInfo.InvariantCulture) = 0 Then
+            Return CycleASP.Other
+        End If
+
         'Should not occur
         Return CycleASP.Undefined
 
