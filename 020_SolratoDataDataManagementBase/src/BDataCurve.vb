@@ -129,6 +129,9 @@ Public Class BDataCurve
         If result = 0 Then
             Throw New BDataException(dGetLastErr, "dCrvLoad")
         End If
+        If _bdataCurveHandle <> 0 Then
+            dCrvDelete(_bdataCurveHandle)
+        End If
         _bdataCurveHandle = result
 
         ' Load the attributes
@@ -174,6 +177,8 @@ Public Class BDataCurve
                         ' Only the exact text "-1" reads as True. "0", "1" or "True" all give
                         ' False.
                         _displayOverlay = (value = _ATTRIBUTE_TRUE)
+                    Case _CURVE_HIDDEN
+                        _hidden = (value = _ATTRIBUTE_TRUE)
                 End Select
             End If
         Next
