@@ -204,6 +204,7 @@ Public MustInherit Class CurveItemBase
 
         Dim hXSourceHandle As Handle = Nothing
         Dim hYSourceHandle As Handle = Nothing
+        Try
 
         ' Get the size of the actual curve
         Dim bce As Integer = Bdata2.dCrvGetMinMax(_bDataCurve.BDataCurveHandle, _
@@ -334,6 +335,7 @@ Public MustInherit Class CurveItemBase
 
                 Dim hXDestinationHandle As New Handle(dx)
                 Dim hYDestinationHandle As New Handle(dy)
+                Try
                 ' Segmented curves are wrapped around a cloned handle first. The new arrays
                 ' are then written to that clone.
                 If _bDataCurve.CurveType = BDataCurveType.Segmented Then
@@ -347,6 +349,10 @@ Public MustInherit Class CurveItemBase
                 If bce <> BDataCurve.BDATA_OK Then
                     Throw New BDataException(bce, "dCrvXYSetArrays")
                 End If
+                Finally
+                    hXDestinationHandle.Dispose()
+                    hYDestinationHandle.Dispose()
+                End Try
 
                 'in case of packed/segmented curves update report points
                 CalculateReportPoints()
@@ -354,12 +360,14 @@ Public MustInherit Class CurveItemBase
             End If
         End If
 
+        Finally
         If hXSourceHandle IsNot Nothing Then
             hXSourceHandle.Dispose()
         End If
         If hYSourceHandle IsNot Nothing Then
             hYSourceHandle.Dispose()
         End If
+        End Try
     End Sub
 
 
