@@ -317,9 +317,10 @@ Public MustInherit Class ReportPointItemBase
 
         Dim other As ReportPointItemBase = DirectCast(obj, ReportPointItemBase)
 
-        ' At equal times a baseline point sorts before a non-baseline one. This branch never
-        ' returns 0.
+        ' At equal times a baseline point sorts before a non-baseline one. Points alike in
+        ' both time and baseline flag compare as equal.
         If Me.Time = other.Time Then
+            If Me.IsBaseline = other.IsBaseline Then Return 0
             If Me.IsBaseline Then Return -1 Else Return 1
         Else
             Return Me.Time.CompareTo(other.Time)
