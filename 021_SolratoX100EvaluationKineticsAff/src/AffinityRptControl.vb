@@ -149,13 +149,14 @@ Partial Friend Class AffinityRptControl
 
     Private Sub _settingsButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _settingsButton.Click
         Try
-            Dim dlg As New AffinityRptSettingsDialog
-            Dim res As DialogResult = dlg.DoModal(ParentForm, _position, _relative, _window)
-            If res = DialogResult.OK Then
-                ' Recalculation and redraw happen only on OK.
-                _curveSet.UpdateReportPoint(_window, _position, _relative)
-                UpdateWizStep()
-            End If
+            Using dlg As New AffinityRptSettingsDialog
+                Dim res As DialogResult = dlg.DoModal(ParentForm, _position, _relative, _window)
+                If res = DialogResult.OK Then
+                    ' Recalculation and redraw happen only on OK.
+                    _curveSet.UpdateReportPoint(_window, _position, _relative)
+                    UpdateWizStep()
+                End If
+            End Using
         Catch ex As System.Exception
             ExceptionManager.Instance.ShowDialog(FindForm, ex)
         Finally
