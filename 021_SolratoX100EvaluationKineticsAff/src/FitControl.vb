@@ -204,7 +204,7 @@ Partial Public Class FitControl
             ' changes.
             Me.SuspendLayout()
             Me._tabControl.Visible = value
-            Me._splitter.Visible = Me._tabControl.Visible
+            Me._splitter.Visible = value
             Me.ResumeLayout()
         End Set
     End Property
@@ -314,7 +314,7 @@ Partial Public Class FitControl
         Try
             ' if the residuals tab page is invisible, the residuals chart is not initialized => ignore zooming
 
-            If _tabControl.TabPages.Count < 3 Then
+            If Not _tabControl.TabPages.Contains(_residualsTabPage) Then
                 Return
             End If
 
