@@ -112,7 +112,9 @@ Public Class FitModelControl
     End Sub
 
     Private Sub UpdateCurrentFitsListBox()
+        _ignoreEvents = True
         _currentFitsListBox.Items.Clear()
+        _ignoreEvents = False
         ' UpdateControls may later override this group box state, so the list and description box
         ' are also set individually.
         _currentFitsGroupBox.Enabled = _fits.Count > 0
@@ -268,10 +270,11 @@ Public Class FitModelControl
             _componentsButton.Visible = TypeOf _selectedFit Is ModelKinetics
             _descriptionTextBox.Text = _selectedFit.FitDescription
             _selectedFit.DisplayResults(_fitControl)
-            ' The cursor is restored only on success; an exception skips this line.
-            Me.Cursor = Cursors.Default
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.FindForm(), ex)
+        Finally
+            ' The cursor is restored whether or not displaying the results succeeds.
+            Me.Cursor = Cursors.Default
         End Try
     End Sub
 
@@ -557,6 +560,9 @@ Public Class FitModelControl
                 ' automatic refit starts after loading has finished rather than inside this call.
                 _autoFitTimer.Interval = 1
                 _autoFitTimer.Enabled = True
+            Else
+                Util.EvalMessageBox(msg, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                _newFitCb_SelectedIndexChanged(_newFitCb, Nothing)
             End If
         End If
     End Sub
