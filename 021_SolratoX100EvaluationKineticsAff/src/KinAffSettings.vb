@@ -86,7 +86,7 @@ Friend Module KinAffSettings
     ''' </summary>
     Friend ReadOnly Property OnlyOneConcentrationUnit() As Boolean
         Get
-            If _concentrationUnits.Count = 1 Then Return True
+            If _concentrationUnits.Count <= 1 Then Return True
             Dim unit As String = _concentrationUnits(0)
             For f As Integer = 2 To _concentrationUnits.Count
                 If unit <> _concentrationUnits(f - 1) Then Return False
