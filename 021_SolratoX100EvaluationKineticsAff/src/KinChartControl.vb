@@ -294,9 +294,9 @@ Partial Public Class KinChartControl
         End If
         ' RIODE curves are always temporary and are removed by ClearTemporary.
         Me.AddTemporaryCurve(chartCurveId)
-        cCrvShowInLegend(Me._chart.lChart, chartCurveId, showInLegend)
-        If chartCurveId < 0 Then
-            Throw New BChartException("cCrvShowInLegend", chartCurveId)
+        Dim err As Integer = cCrvShowInLegend(Me._chart.lChart, chartCurveId, showInLegend)
+        If err <> 0 Then
+            Throw New BChartException("cCrvShowInLegend", err)
         End If
         Return chartCurveId
     End Function
@@ -394,8 +394,8 @@ Partial Public Class KinChartControl
         Me._horizMirrorCursorId2 = cCursorCreate(Me._chart.lChart, _
                                                 2, RGB(color.R, color.G, color.B))
 
-        If Me._horizMirrorCursorId1 < 0 Then
-            Throw New BChartException("cCursorCreate", Me._horizMirrorCursorId1)
+        If Me._horizMirrorCursorId2 < 0 Then
+            Throw New BChartException("cCursorCreate", Me._horizMirrorCursorId2)
         Else
             ' The second cursor starts at -y, mirroring the first.
             Dim err As Integer = cCursorMove(Me._chart.lChart, Me._horizMirrorCursorId2, 0.0R, -y)
@@ -578,6 +578,10 @@ Partial Public Class KinChartControl
                     i = cSelDelete(Me._chart.lChart, Me._trackSelectionId)
                     If i <> 0 Then
                         MsgBox("Failed to Del Main ch Sel BCE=" & i)
+                    End If
+                    If Me._selectionId > 0 AndAlso Me._selectionId <> Me._trackSelectionId Then
+                        'Show the current selection again.
+                        cSelShow(Me._chart.lChart, Me._selectionId, CType(True, Integer)) '-1
                     End If
                     Me._trackSelectionId = 0
                     Me._chart.AutoZoom = True
