@@ -117,7 +117,7 @@ Public Class KineticsAffinity
 				End Select
 		End Select
 
-		model.OpenFromMethod(modelSection)
+		If model IsNot Nothing Then model.OpenFromMethod(modelSection)
 		Return model
 	End Function
 #End Region
@@ -413,6 +413,7 @@ Public Class KineticsAffinity
 
 		epg.AddEmptyRow()
 		Dim model As ModelBase = DirectCast(_fits(0), ModelBase)
+		epg.AddRow("Model:", model.ModelName)
 
 		epg.AddEmptyRow()
 		evalItemPreview = epg.ToString
@@ -605,6 +606,12 @@ Public Class KineticsAffinity
 				'Version 2.0
 				configSection = section.GetSection(_NODE_MODEL)
 				fit = CreateModelFromModelSection(configSection)
+				If fit Is Nothing Then
+					message = ("Failed to create <VAR> evaluation." & vbCrLf & "Model '<VAR1>' not found").Replace("<VAR>", _mode.ToString)
+					message = message.Replace("<VAR1>", configSection.GetAttribute(_SECTION_NAME).Value)
+					cancel = True
+					Exit Sub
+				End If
 		End Select
 		_wizardSettings.SetModel(configSection)
 
@@ -626,21 +633,24 @@ Public Class KineticsAffinity
 		If Not fit.AddCurveSet(_curveSet, fitMessage) Then
 			message = ("Failed to create <VAR> evaluation." & vbCrLf & "Fitting failed: ").Replace("<VAR>", _mode.ToString) & fitMessage
 			cancel = True
+			tempForm.Close()
 			Exit Sub
 		End If
 
 		If Not fit.Prepare(False, Nothing, fitMessage) Then
 			message = ("Failed to create <VAR> evaluation." & vbCrLf & "Fitting failed: ").Replace("<VAR>", _mode.ToString) & fitMessage
 			cancel = True
+			tempForm.Close()
 			Exit Sub
 		End If
 		If Not fit.Fit(fitModelControl, fitMessage) Then
 			message = ("Failed to create <VAR> evaluation." & vbCrLf & "Fitting failed: ").Replace("<VAR>", _mode.ToString) & fitMessage
 			cancel = True
+			tempForm.Close()
 			Exit Sub
 		End If
-		' The form is closed only after a successful fit. The failure paths return without
-		' closing it.
+		' The form is closed here after a successful fit. Each failure path above closes it
+		' before returning.
 		tempForm.Close()
 
 		' Init fits and wizardsettings for result form
