@@ -556,7 +556,10 @@ Public MustInherit Class ModelAffinityPreDefined
         ' The resource name is resolved relative to the namespace of the given type. If no such
         ' resource exists, the stream is Nothing and StreamReader throws.
         Dim stream As Stream = model.Assembly.GetManifestResourceStream(model, embeddedResourceXMLName)
-        Dim xml As String = New StreamReader(stream).ReadToEnd()
+        Dim xml As String
+        Using reader As New StreamReader(stream)
+            xml = reader.ReadToEnd()
+        End Using
 
         Dim xmlSection As XmlSection = New XmlSection(xml)
         MyBase.ReadModelFromXML(xmlSection)
@@ -598,6 +601,7 @@ Public MustInherit Class ModelAffinityPreDefined
 
         For Each subset As SampleSubSetItem In _curveSet
             subset.GetResponseVsMolarConcentration(arrChannel1, arrChannel2)
+            uniqueValues.Clear()
 
             ' Concentrations are compared by exact equality, so values that differ only by
             ' rounding count as distinct. With one subset at 10, 10 and 20 only two values are
