@@ -310,7 +310,7 @@ Friend Class ModelEditingDialog
             _reactantsListBox.SelectedIndex = 0     ' select first reactant
 
             If _bulk1 Is Nothing Then
-                _refractiveIndex2CheckBox.Checked = False
+                _refractiveIndex1CheckBox.Checked = False
             Else
                 _refractiveIndex1CheckBox.Checked = True
                 _response1TextBox.Text = _bulk1.Artefact
@@ -523,7 +523,7 @@ Friend Class ModelEditingDialog
             control.R2 = ""
             control.R3 = ""
             control.ka = ""
-            control.ka = ""
+            control.kd = ""
             i += 1
         End While
     End Sub
@@ -1983,7 +1983,7 @@ Friend Class ModelEditingDialog
                     If eq.Substring(0, 1) = "0" Then
                         eq = eq.Substring(1).Trim
                     End If
-                    If eq.Substring(0, 1) = "+" Then
+                    If eq <> "" AndAlso eq.Substring(0, 1) = "+" Then
                         eq = eq.Substring(1).Trim
                     End If
                     expr = _eq.Substring(_eq.IndexOf("|") + 1)
