@@ -31,8 +31,12 @@ Public MustInherit Class ModelKineticsPreDefined
     Protected Sub ReadFromXML(ByVal model As Type, ByVal embeddedResourceXMLName As String)
         ' The resource name is resolved relative to the namespace of model. A missing resource
         ' gives Nothing, and the StreamReader constructor then throws.
-        Dim xmlStream As Stream = model.Assembly.GetManifestResourceStream(model, embeddedResourceXMLName)
-        Dim xmlString As String = New StreamReader(xmlStream).ReadToEnd()
+        Dim xmlString As String
+        Using xmlStream As Stream = model.Assembly.GetManifestResourceStream(model, embeddedResourceXMLName)
+            Using reader As New StreamReader(xmlStream)
+                xmlString = reader.ReadToEnd()
+            End Using
+        End Using
         Dim section As XmlSection = New XmlSection(xmlString)
         Me.ReadModelFromXML(section)
     End Sub
@@ -251,6 +255,12 @@ Public MustInherit Class ModelKineticsPreDefined
                             squaredResidualsSum_ = CalculateSquaredResidualSum()
                         Catch ex As SolratoMathException
                             If ex.Type = SolratoMathExceptionType.OperationYieldsImaginaryResults Then
+                                For Each prm As FittedParameterItem In parameters1
+                                    prm.Value /= 1 + factor1 * uValue_
+                                Next
+                                For Each prm As FittedParameterItem In parameters2
+                                    prm.Value /= 1 + factor2 * uValue_
+                                Next
                                 Return False
                             Else
                                 Throw
@@ -334,6 +344,9 @@ Public MustInherit Class ModelKineticsPreDefined
                         squaredResidualsSum_ = CalculateSquaredResidualSum()
                     Catch ex As SolratoMathException
                         If ex.Type = SolratoMathExceptionType.OperationYieldsImaginaryResults Then
+                            For Each prm As FittedParameterItem In parameters
+                                prm.Value /= 1 + factor * uValue_
+                            Next
                             Return False
                         Else
                             Throw
