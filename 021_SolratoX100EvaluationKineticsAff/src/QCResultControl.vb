@@ -24,6 +24,7 @@ Public Class QCResultControl
             _blueIcon = New Icon(Me.GetType.Assembly.GetManifestResourceStream(Me.GetType, _BLUE_ICON))
         End If
         _resultColor = resultColor
+        Dim oldImage As Image = _pictureLabel.Image
         Select Case _resultColor
             Case QCResultColor.Green
                 _pictureLabel.Image = _greenIcon.ToBitmap
@@ -37,6 +38,9 @@ Public Class QCResultControl
                 ' None clears the icon. A colour not listed here leaves the previous image.
                 _pictureLabel.Image = Nothing
         End Select
+        If oldImage IsNot Nothing AndAlso oldImage IsNot _pictureLabel.Image Then
+            oldImage.Dispose()
+        End If
         ' Any line break selects the two-row height of 42, even for three or more lines. The text
         ' must not be Nothing.
         If text.IndexOf(System.Environment.NewLine) >= 0 Then
@@ -100,5 +104,6 @@ Public Class QCResultControl
             e.Graphics.DrawLine(pen, 0, _
                Height - 1, Width - 1, Height - 1)
         End If
+        pen.Dispose()
     End Sub
 End Class
