@@ -37,7 +37,7 @@ Friend Class SampleInjectionItem
         ' without " #digit" use parallel number 0.
         If System.Text.RegularExpressions.Regex.IsMatch(name, " #\d") Then
             parallelNo = Integer.Parse(name.Substring(name.LastIndexOf("#") + 1))
-            name = System.Text.RegularExpressions.Regex.Replace(name, " #\d", "")
+            name = System.Text.RegularExpressions.Regex.Replace(name, " #\d+", "")
         Else
             parallelNo = 0
         End If
