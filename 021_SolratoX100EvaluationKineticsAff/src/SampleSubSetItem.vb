@@ -293,11 +293,14 @@ Public Class SampleSubSetItem
 
         ' tmp holds the newest cut first, so walking it backwards replays the cuts oldest
         ' first. They are pushed back in their original order, and each entry is replaced by
-        ' the result of Cut, which lists only the cycles that were found.
+        ' the result of Cut, which lists only the cycles that were found. A cut that found no
+        ' cycle is dropped.
         For i As Integer = tmp.Count - 1 To 0 Step -1
             cutString = CStr(tmp.Item(i))
             cutResult = Cut(cutString)
-            _cuts.Push(cutResult)
+            If (cutResult IsNot Nothing) Then
+                _cuts.Push(cutResult)
+            End If
         Next
     End Sub
 
