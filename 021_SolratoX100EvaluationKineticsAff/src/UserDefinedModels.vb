@@ -114,6 +114,7 @@ Friend Class UserDefinedModels
         w = System.IO.File.CreateText(fileName)
         w.Write(doc.ToXml())
         w.Close()
+        Return True
     End Function
 
     ''' -----------------------------------------------------------------------------
