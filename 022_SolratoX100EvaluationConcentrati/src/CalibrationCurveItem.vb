@@ -179,9 +179,9 @@ Public Class CalibrationCurveItem
             ' while the collections above are cloned.
             newCalibrationCurveItem._expression = _expression
             newCalibrationCurveItem._minValue = _minValue
-            ' _fittingSuccessful is not copied, so the clone reports False until it is fitted
-            ' again.
+            ' _fittingSuccessful is copied as well, so the clone reports the same fit result.
             newCalibrationCurveItem._maxValue = _maxValue
+            newCalibrationCurveItem._fittingSuccessful = _fittingSuccessful
         Catch ex As Exception
             ' After the dialog the partly filled clone is still returned, with every field not
             ' yet set at its default.
