@@ -135,7 +135,7 @@ Public Class CalibrationData
   Private _selectedCurveType As CurveType
 
   ''' <summary>
-  ''' Has no property. It is set only when LoadSettings reads a template, and VerifySettings uses
+  ''' Has no property. It is set when LoadSettings reads a template or Clone copies it, and VerifySettings uses
   ''' it to find the flow cell.
   ''' </summary>
   Private _selectedCurveIndex As Integer
@@ -653,9 +653,9 @@ Public Class CalibrationData
           ' Look for "FileAndCycleNumber" node and add them 
           For Each xNode In pointsSection.GetChildNodes("")
             subSection = New XmlSection(xNode)
-            ' Key and value are both the file and cycle number text. Hashtable.Add throws when
-            ' that text is already a key, which ends the load.
-            points.Add(subSection.GetString(), subSection.GetString())
+            ' Key and value are both the file and cycle number text. A key already present,
+            ' written once per group that holds it, is stored once.
+            points(subSection.GetString()) = subSection.GetString()
           Next
 
           ' Update the CalibrationData object.
@@ -760,6 +760,8 @@ Public Class CalibrationData
         Next
 
         ._fittingFunction = _fittingFunction
+        ._selectedCurveType = _selectedCurveType
+        ._selectedCurveIndex = _selectedCurveIndex
         ' Strings are immutable, so sharing these with the copy is enough.
         ._flowCell = _flowCell
         ._reportPoint = _reportPoint
