@@ -33,6 +33,7 @@ Partial Public Class ConcentrationAnalysis
                 ' The previous group is vetted before the new one is created, because a
                 ' dropped group hands its id back through the ByRef groupId used below.
                 TestCalibrationCurve(theCollection, theCycleType, groupId, tempGroupId, failedToFit)
+                theCalibrationItem.ToolTipText = "#" & theCalibrationItem.FileNumber & "-" & theCalibrationItem.CycleNumber & " Calibration curve: " & groupId
                 theCalibrationItemCollection = New CalibrationCurveItem(theCycleType, True)
                 theCalibrationItemCollection.AddCalibrationItem(key, theCalibrationItem)
                 Select Case theCycleType
@@ -527,6 +528,7 @@ Partial Public Class ConcentrationAnalysis
         Dim NoSampleMess As String
         If theCollection.Count > 0 Then
             Dim sampleIdList As New ArrayList
+            Dim sampleColorIndex As New Hashtable()
             For Each theKey As String In theCollection.Keys
                 ' Keys are enumerated in Hashtable order, not sorted.
                 theItemCollection = DirectCast(theCollection(CInt(theKey)), CalibrationCurveItem).CalibrationItemSet.Items
@@ -541,6 +543,7 @@ Partial Public Class ConcentrationAnalysis
                 ' The first item's sample id names the group, so each group needs at least one
                 ' item.
                 sampleIdList.Add(DirectCast(theItemCollection(0), CalibrationItem).SampleId)
+                sampleColorIndex(DirectCast(theItemCollection(0), CalibrationItem).SampleId) = count
 
                 For Each theCalibrationItem As CalibrationItem In theItemCollection
                     If theCalibrationItem.Included Then
@@ -587,10 +590,10 @@ Partial Public Class ConcentrationAnalysis
             count = 0
             sampleIdList.Sort()
             For Each sampleid As String In sampleIdList
-                ' Sample ids are sorted before colours are assigned, and the index wraps
-                ' through the same 1 to 10 range.
+                ' Sample ids are sorted for the legend, and each takes the colour index its
+                ' points were drawn with.
                 count = count Mod MENU_EXCLUDECURVE_INDEX + 1
-                CreateFakeCurveForControlSamplePoint(sampleid, _chartColorArray(count))
+                CreateFakeCurveForControlSamplePoint(sampleid, _chartColorArray(CInt(sampleColorIndex(sampleid))))
             Next
         Else
             ' An empty group collection gives an empty label when control samples exist in the
