@@ -281,6 +281,8 @@ Partial Public Class ConcentrationAnalysis
                         response = item.RelativeResponse
                     ElseIf item.Slope <> 0 Then
                         response = item.Slope
+                    Else
+                        response = 0
                     End If
 
                     ' A curve that is not included gets line style 2 and square markers on all
@@ -336,6 +338,7 @@ Partial Public Class ConcentrationAnalysis
 
                 XArray = New Double(1000) {}
                 YArray = New Double(1000) {}
+                j = 0
                 minimum = Double.MaxValue
                 maximum = Double.MinValue
 
