@@ -282,9 +282,9 @@ Partial Public Class ConcentrationAnalysis
 
             grid.RowStyles.Item(FillIncrementer).BackColor = _gridColorArray(BodyFillColorIncrementer)
 
-            ' group and tempCalibItem here refer to the last item read, so the final averages are
-            ' written only when that item and its curve are included.
-            If group.Included And tempCalibItem.Included Then
+            ' The final averages are written only when the last block collected included
+            ' values, as in the close inside the loop.
+            If (relativeArList.Count <> Nothing And calcConcCollector.Count <> Nothing) Then
 
                 calcConcStats = ArrayListToDouble(calcConcCollector)
                 Try
@@ -701,7 +701,7 @@ Partial Public Class ConcentrationAnalysis
         ElseIf grid Is _concAnalysisUserContol.SampleGrid Then
             ROW_INDEX = 8
         Else
-            ROW_INDEX = 8
+            ROW_INDEX = CALIBCURVE_COL
         End If
         ' Uses the top row of the first selected range, so a selection must exist when this is
         ' called.
