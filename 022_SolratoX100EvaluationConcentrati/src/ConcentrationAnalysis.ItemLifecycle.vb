@@ -751,9 +751,9 @@ Partial Public Class ConcentrationAnalysis
 
                     If _currentCalibrationData.CalibrationGroupCollection.Contains(_selectedCurve) Then
                         calibGroupItem = CType(_currentCalibrationData.CalibrationGroupCollection(_selectedCurve), CalibrationCurveItem)
-                    End If
 
-                    ok_to_include_curve = calibGroupItem.Included
+                        ok_to_include_curve = calibGroupItem.Included
+                    End If
                 Else
                     _selectedCurve = 0
                 End If
