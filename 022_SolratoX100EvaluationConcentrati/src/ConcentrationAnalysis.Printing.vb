@@ -257,6 +257,8 @@ Partial Public Class ConcentrationAnalysis
                 response = calibration.RelativeResponse
             ElseIf calibration.Slope <> 0 Then
                 response = calibration.Slope
+            Else
+                response = 0
             End If
 
             ' Every point of an excluded curve is drawn gray with a vertical-line marker,
@@ -765,7 +767,7 @@ Partial Public Class ConcentrationAnalysis
                 ' must hold at least one color.
                 grid.RowStyles(calibrationCounter).BackColor = _gridColorArray(colorIndex) ' Same color as the chart title
 
-                If calibCurveItem.Included And calibItem.Included Then
+                If relativeResponses.Count <> 0 And calibItemCollection.Count <> 0 Then
                     concentrations = ArrayListToDouble(calibItemCollection)
                     Try
                         cv = Statistics.CV(concentrations)
