@@ -76,6 +76,13 @@ Public Class User
         If _userId < 0 Then
             Load()
         Else
+            If _userDataSet Is Nothing Then
+                Dim editedName As String = _name
+                Dim editedFullName As String = _fullName
+                Load()
+                Name = editedName
+                FullName = editedFullName
+            End If
             userService.UpdateUser(_userDataSet)
         End If
     End Sub
