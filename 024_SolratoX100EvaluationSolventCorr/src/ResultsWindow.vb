@@ -172,7 +172,7 @@ Friend Class ResultsWindow
             For row As Integer = 1 To .RowCount
                 tableRowItem = e.TableRows.AddTableRow()
                 tableRowItem.SetColumnVariable("CurvesGrid.TableName", "SolventCorrectionCurves")
-                If .Item(row, 1).CellValue Is "1" Then
+                If Convert.ToString(.Item(row, 1).CellValue) = "1" Then
                     tableRowItem.SetColumnVariable("CurvesGrid.Included", "Yes")
                 Else
                     tableRowItem.SetColumnVariable("CurvesGrid.Included", "No")
