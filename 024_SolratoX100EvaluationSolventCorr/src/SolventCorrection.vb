@@ -233,7 +233,7 @@ Public Class SolventCorrection
                                                      ByRef message As String)
 
     Dim errorMessage As String = ""
-    ' Any exception leaves cancel True, and message keeps the value it had.
+    ' Any exception leaves cancel True, and message is set to the exception text.
     Try
       cancel = True
 
@@ -256,6 +256,7 @@ Public Class SolventCorrection
       cancel = False
     Catch ex As Exception
       cancel = True
+      message = ex.Message
     End Try
   End Sub
 
@@ -832,6 +833,7 @@ Public Class SolventCorrection
         injectionWithValidSyringeStop = CType(injectionsWithValidSyringeStart(i), InjectionItem)
         ' Keeps the latest baseline report point strictly before the injection start.
         rptTime = Double.MinValue
+        rpBL = Nothing
         For Each rp As ReportPointItem In curve.ReportPoints
           If rp.IsBaseline Then
             If rp.Time < injectionWithValidSyringeStop.StartTime And rp.Time > rptTime Then
