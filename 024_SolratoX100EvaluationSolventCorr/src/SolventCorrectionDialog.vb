@@ -426,13 +426,14 @@ Friend Class SolventCorrectionDialog
 
     Private Sub _extrapolateButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _extrapolateButton.Click
         Try
-            Dim extrapolationRangeDlg As ExtrapolationRangeDialog = New ExtrapolationRangeDialog
-            Dim er As Integer = SolventCorrection.ExtrapolationRange
-            ' er starts at the current range and is stored only when the user confirms with OK.
-            If (extrapolationRangeDlg.DoModal(Me, er) = DialogResult.OK) Then
-                _solventCorrection.SetExtrapolationRange = er
-                UpdateForm()
-            End If
+            Using extrapolationRangeDlg As ExtrapolationRangeDialog = New ExtrapolationRangeDialog
+                Dim er As Integer = SolventCorrection.ExtrapolationRange
+                ' er starts at the current range and is stored only when the user confirms with OK.
+                If (extrapolationRangeDlg.DoModal(Me, er) = DialogResult.OK) Then
+                    _solventCorrection.SetExtrapolationRange = er
+                    UpdateForm()
+                End If
+            End Using
             ' Opening the extrapolation dialog changes the F1 help target, so F1 is re-armed for
             ' this dialog.
             SolventCorrection.ShowHelpTopic(Me, HelpTopic.Settings, False) 'Enable F1 key for general help once dialog is closed.
