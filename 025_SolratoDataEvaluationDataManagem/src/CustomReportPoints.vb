@@ -58,6 +58,7 @@ Public Class CustomReportPoints
         ' Cleared after the loop, because changing the list inside For Each would break the
         ' enumeration.
         _customRptSettings.Clear()
+        Return True
 
     End Function
 
