@@ -119,7 +119,7 @@ Public Class ImmobilizedLigandsTableDialog
         Dim contextMenu As New ContextMenu()
         Me.GridWrapper.AddCopyPasteMenu(contextMenu, True, True, False, False, True)
         ' Setting current cell, so that when invoking Edit Flowcell info, selection in Grid Legend is activated.
-        If (Me.LigandDataSet.Tables(DATASET_TABLE).Rows.Count > 1) Then
+        If (Me.LigandDataSet.Tables(DATASET_TABLE).Rows.Count > 0) Then
             Me.GridWrapper.SetCurrentCell(1, COL_LIGAND)
         End If
         Me.GridWrapper.EndUpdate()
@@ -192,8 +192,7 @@ Public Class ImmobilizedLigandsTableDialog
             .Columns.Add(DATASET_COLUMN_LIGAND)
             .Columns(DATASET_COLUMN_LIGAND).DataType = System.Type.GetType("System.String")
             .Columns(DATASET_COLUMN_LIGAND).ReadOnly = False
-            ' Limits the stored name as well as the cell input.
-            .Columns(DATASET_COLUMN_LIGAND).MaxLength = LIGAND_MAXLENGTH
+            ' The stored name is not limited; only the cell input is (see GridModel_QueryCellInfo).
             .Columns.Add(DATASET_COLUMN_MW)
             ' Unsigned type, so the table cannot hold a negative weight.
             .Columns(DATASET_COLUMN_MW).DataType = System.Type.GetType("System.UInt32")
@@ -314,11 +313,13 @@ Public Class ImmobilizedLigandsTableDialog
         Try
             ' The caller's list is rebuilt in place from the table, so the same object passed
             ' to Init holds the edits. Nothing is written back on Cancel.
-            Me.LigandList.Clear()
+            Dim newList As New List(Of ImmobilizedLigand)
             For Each row As DataRow In Me.LigandDataSet.Tables(DATASET_TABLE).Rows
                 ' A blank weight becomes 0, the same value that shows as blank on load.
-                Me.LigandList.Add(New ImmobilizedLigand(CInt(row(DATASET_COLUMN_FILE)), CInt(row(DATASET_COLUMN_FLOWCELL)), CStr(row(DATASET_COLUMN_LIGAND)), If(Not IsDBNull(row(DATASET_COLUMN_MW)), CInt(row(DATASET_COLUMN_MW)), 0)))
+                newList.Add(New ImmobilizedLigand(CInt(row(DATASET_COLUMN_FILE)), CInt(row(DATASET_COLUMN_FLOWCELL)), CStr(row(DATASET_COLUMN_LIGAND)), If(Not IsDBNull(row(DATASET_COLUMN_MW)), CInt(row(DATASET_COLUMN_MW)), 0)))
             Next
+            Me.LigandList.Clear()
+            Me.LigandList.AddRange(newList)
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         Catch ex As Exception
