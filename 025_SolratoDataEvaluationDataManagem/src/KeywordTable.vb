@@ -653,7 +653,7 @@ Public Class KeywordTable
                 'if predefiend keyword, add the new one - but do not remove the old one due to relation to T100
                 keywordsArrayList.Add(newKeyword)
                 Exit Sub
-            ElseIf typeOfArrayList = UpdateArrayList.EditKeywords And keywordsArrayList.Contains(newKeyword) Then
+            ElseIf currentChangingStatus = ChangingStatus.Edit And keywordsArrayList.Contains(newKeyword) And keywordsArrayList.Contains(oldKeyword) Then
                 keywordsArrayList.Remove(newKeyword)
             End If
         End If
@@ -1560,7 +1560,7 @@ Public Class KeywordTable
 
                         'Only set value in table if value is not empty string now when we have the possibility to display 
                         'the word "Null" for numerical keywords that have not been assigned a value 
-                        If theKeywordItem.Value.Trim <> "" Then theCurrentRow(theKeywordItem.Key) = Val(theKeywordItem.Value)
+                        If theKeywordItem.Value.Trim <> "" AndAlso theKeywordItem.Value <> "Null" Then theCurrentRow(theKeywordItem.Key) = Val(theKeywordItem.Value)
                     Else
                         theCurrentRow(theKeywordItem.Key) = theKeywordItem.Value
                     End If
@@ -1877,6 +1877,7 @@ Public Class KeywordTable
                 ' Inserting a column shifts every later column, so the disabled-cell keys are
                 ' recomputed after all columns are added.
                 SetCellEnableState()
+                RemoveHandler _keywordTableForm._keywordGrid.Model.QueryCellInfo, AddressOf gridModel_QueryCellInfo
                 AddHandler _keywordTableForm._keywordGrid.Model.QueryCellInfo, AddressOf gridModel_QueryCellInfo
                 .EndUpdate()
                 .RefreshGrid()
@@ -2052,6 +2053,7 @@ Public Class KeywordTable
                 ' The disabled-cell keys hold column positions, and these shift when columns
                 ' are removed. The list is therefore rebuilt after the last removal.
                 SetCellEnableState()
+                RemoveHandler _keywordTableForm._keywordGrid.Model.QueryCellInfo, AddressOf gridModel_QueryCellInfo
                 AddHandler _keywordTableForm._keywordGrid.Model.QueryCellInfo, AddressOf gridModel_QueryCellInfo
                 .EndUpdate()
 
