@@ -30,7 +30,8 @@ Friend Module KeywordTableConfigSettings
 
         section = CType(ConfigurationManager.Instance.GetSection("KeywordsToHide"), XmlSection)
 
-        Dim subSection1 As XmlSection = section.GetSection("Keyword")
+        Dim subSection1 As XmlSection = Nothing
+        If section IsNot Nothing Then subSection1 = section.GetSection("Keyword")
 
         If (Not subSection1 Is Nothing) Then
             For Each node As XmlNode In subSection1.GetChildNodes("")
@@ -44,12 +45,14 @@ Friend Module KeywordTableConfigSettings
         section = CType(ConfigurationManager.Instance.GetSection("AvailableASPs"), XmlSection)
         Dim aspType As String
 
+        If section IsNot Nothing Then
         For Each node As XmlNode In section.GetChildNodes("")
             aspType = node("Type").InnerText
             ' The Type text must match a CycleASP member exactly, or Enum.Parse throws and the
             ' remaining ASPs are not read.
             _availableASP.Add(T100Mapping.GetASPKeywordValue(CType([Enum].Parse(GetType(CycleASP), aspType), CycleASP)))
         Next
+        End If
 
 
         section = CType(ConfigurationManager.Instance.GetSection("PreDefinedKeywords"), XmlSection)
