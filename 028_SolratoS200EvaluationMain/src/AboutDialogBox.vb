@@ -51,12 +51,12 @@ Public Class AboutDialogBox
                 .Owner = parentForm
                 ._closeButton.Visible = False
 
+                .Label1.Text = ._appName
                 ' Refresh paints the form at once, before startup continues on this thread.
                 .Show()
                 .Refresh()
                 ._splashTimer.Interval = 5000
                 ._splashTimer.Enabled = True
-                .Label1.Text = ._appName
             End With
         End If
     End Sub
@@ -104,7 +104,12 @@ Public Class AboutDialogBox
         ' The cast is needed because this class declares a Shared ShowDialog(Form), which
         ' hides the base instance overload. Without it this call would recurse into itself
         ' instead of showing the form modally.
-        DirectCast(_instance_st, Solrato.Windows.Forms.CloseableBaseForm).ShowDialog(parentForm)
+        Dim dlg As AboutDialogBox = _instance_st
+        DirectCast(dlg, Solrato.Windows.Forms.CloseableBaseForm).ShowDialog(parentForm)
+        If _instance_st Is dlg Then
+            _instance_st = Nothing
+        End If
+        dlg.Dispose()
     End Sub
 
     Private Sub New(ByVal parentForm As Form, ByVal appName As String, ByVal appVersion As String, ByVal registration As SoftwareRegistration, ByVal updatesLog As String(), ByVal showPackages As Boolean, ByVal img As AboutImage, ByVal buildVersion As Short)
@@ -139,6 +144,9 @@ Public Class AboutDialogBox
         ' The timer is stopped first so that Tick cannot fire again on a closing form.
         _splashTimer.Enabled = False
         Close()
+        If _instance_st Is Me Then
+            _instance_st = Nothing
+        End If
     End Sub
 
     Private Sub _closeButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _closeButton.Click
@@ -188,9 +196,13 @@ Public Class AboutDialogBox
     End Sub
 
     Protected Overloads Overrides Sub OnLostFocus(ByVal e As EventArgs)
+        MyBase.OnLostFocus(e)
         Try
             If _closeIfLosingFocus Then
                 Close()
+                If _instance_st Is Me Then
+                    _instance_st = Nothing
+                End If
             End If
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
