@@ -72,12 +72,13 @@ Public NotInheritable Class KineticsSummaryLoader
         Get
             If _kineticsSummaryEXE Is Nothing Then
                 Try
-                    Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Solrato\Solrato S200 Evaluation Software\", False)
+                    Using key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Solrato\Solrato S200 Evaluation Software\", False)
                     If key Is Nothing Then    'No registry entries 
                         _kineticsSummaryEXE = ""
                     Else
                         _kineticsSummaryEXE = key.GetValue("Path").ToString() + KINETICS_SUMMARY_FILE_NAME
                     End If
+                    End Using
                 Catch e As Exception
                     _kineticsSummaryEXE = ""
                 End Try
