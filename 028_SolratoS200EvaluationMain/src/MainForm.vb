@@ -511,6 +511,7 @@ getSaveFileName:
 
         Catch ex As Exception
             Solrato.ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
+            Return False
         Finally
             EnableUI()
             UpdateUI()
@@ -1082,7 +1083,9 @@ getSaveFileName:
             End If
 
             _navigationPanel.UpdatePopUpMenu(eic.className, enable)
-            EvaluationMenuEnableState(eic.className, enable)
+            If eic.Permissible Then
+                EvaluationMenuEnableState(eic.className, enable)
+            End If
             _navigationPanel.ButtonEnableState(eic.className, enable)
             ' The disabled icon replaces the normal one when creation is not allowed.
             _navigationPanel.ButtonImage(eic.className, (If(enable, eic.Icon, eic.DisabledIcon)).ToBitmap)
@@ -1322,7 +1325,7 @@ getSaveFileName:
             For Each evn As EvaluationItemBase In Me._evaluationManager.EvaluationItems
                 ' A folder starts whenever group or display index differs from the previous
                 ' item's, so items must arrive sorted by these indexes to share a folder.
-                If currentGroupIndex <> evn.DisplayGroupIndex Or _
+                If parentNode Is Nothing OrElse currentGroupIndex <> evn.DisplayGroupIndex Or _
                 currentItemIndex <> evn.DisplayIndex Then
 
                     parentNode = Me._navigationPanel.AddFolder(evn.ClassDisplayName)
@@ -2237,10 +2240,10 @@ getSaveFileName:
             If sbPanel.StatusIndicator.Type = StatusIndicatorType.Progress Then
                 ' The text should be drawn in left aligned style
                 Dim progressRect As New System.Drawing.Rectangle(e.Bounds.Location, New Size(CInt(e.Bounds.Size.Width * sbPanel.StatusIndicator.Progress / 100), e.Bounds.Size.Height))
-                e.Graphics.FillRectangle(New SolidBrush(SystemColors.ActiveCaption), progressRect)
+                e.Graphics.FillRectangle(SystemBrushes.ActiveCaption, progressRect)
             ElseIf sbPanel.StatusIndicator.Type = StatusIndicatorType.OnOff Then
                 ' The text should be drawn in centered style
-                Dim clonedFont As Font = CType(Me.Font.Clone, Font)
+                Using clonedFont As Font = CType(Me.Font.Clone, Font)
                 ' An activated protocol indicator is drawn in dark grey, otherwise in black.
                 If sbPanel.StatusIndicator.Activated Then
                     e.Graphics.DrawString(sbPanel.StatusIndicator.Text, Me.Font, Brushes.DarkGray, e.Bounds.Left, e.Bounds.Top)
@@ -2248,6 +2251,7 @@ getSaveFileName:
                 Else
                     e.Graphics.DrawString(sbPanel.StatusIndicator.Text, Me.Font, Brushes.Black, e.Bounds.Left, e.Bounds.Top)
                 End If
+                End Using
             End If
 
         Catch ex As Exception
