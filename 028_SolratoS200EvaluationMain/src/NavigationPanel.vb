@@ -37,6 +37,7 @@ Partial Friend Class NavigationPanel
     Private _initializing As Boolean
     Private _rightMouseButtonDown As Boolean = False
     Private _classNameToButtonMap As Dictionary(Of String, ToolsButton)
+    Private _baseImageCount As Int32
 
     ''' <summary>
     ''' Indices into _treeviewImageList, in the order of the designer's image list.
@@ -57,6 +58,7 @@ Partial Friend Class NavigationPanel
         ' A blank image is appended after the designer's folder images, so item icons added
         ' later get the indices after it.
         Me._treeviewImageList.Images.Add(New Bitmap(16, 16))
+        _baseImageCount = Me._treeviewImageList.Images.Count
         Me._treeview.HideSelection = False
         Me._removeToolStripButton.Visible = False
         Me._editToolStripButton.Visible = False
@@ -445,9 +447,10 @@ Partial Friend Class NavigationPanel
             Me.ActivateEditButton(uiProperties)
             Me.ActivateRemoveButton(uiProperties)
 
-            _initializing = False
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.FindForm, ex)
+        Finally
+            _initializing = False
         End Try
     End Sub
 
@@ -518,6 +521,9 @@ Partial Friend Class NavigationPanel
             End If
         Next
         Me._treeview.Nodes.Clear()
+        While Me._treeviewImageList.Images.Count > _baseImageCount
+            Me._treeviewImageList.Images.RemoveAt(Me._treeviewImageList.Images.Count - 1)
+        End While
 
         ' activate only the add buttons
         Me._removeToolStripButton.Visible = False
@@ -613,6 +619,9 @@ Partial Friend Class NavigationPanel
             If ex.Type = EvaluationManagementExceptionType.InvalidEvaluationItemName _
             Or ex.Type = EvaluationManagementExceptionType.EvaluationItemNameAllreadyExists Then
                 ' Cancelling the edit makes the node show its previous text again.
+                e.CancelEdit = True
+            Else
+                ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.FindForm, ex)
                 e.CancelEdit = True
             End If
         Catch ex As Exception
