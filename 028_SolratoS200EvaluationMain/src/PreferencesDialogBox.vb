@@ -17,7 +17,7 @@ Partial Friend Class PreferencesDialogBox
 	''' with OK.
 	''' </summary>
 	Public Shared Function DoModal(parent As System.Windows.Forms.Form) As System.Windows.Forms.DialogResult
-		Dim dialogBox As New PreferencesDialogBox
+		Using dialogBox As New PreferencesDialogBox
 		dialogBox.InitializeDialog()
 		dialogBox.Icon = parent.Icon
 		dialogBox.StartPosition = FormStartPosition.CenterParent
@@ -27,6 +27,7 @@ Partial Friend Class PreferencesDialogBox
 		End If
 		' When OK is returned, the settings have already been saved.
 		Return dialogBox.DialogResult
+		End Using
 	End Function
 
 #End Region
@@ -134,6 +135,7 @@ Partial Friend Class PreferencesDialogBox
 	''' </summary>
 	Private Function BrowseForFolder(description As String, ByRef path As String) As DialogResult
 		Dim folderBrowser As New FolderBrowserDialog()
+		Using folderBrowser
 		folderBrowser.Description = description
 		folderBrowser.SelectedPath = path
 		If folderBrowser.ShowDialog(Me) = DialogResult.OK Then
@@ -142,6 +144,7 @@ Partial Friend Class PreferencesDialogBox
 		End If
 		folderBrowser = Nothing
 		Return DialogResult.Cancel
+		End Using
 	End Function
 
 	''' <summary>
@@ -164,9 +167,9 @@ Partial Friend Class PreferencesDialogBox
 			Return False
 		End If
 
-		' The published procedures folder is validated whenever the GxP package is installed,
-		' with no checkbox to turn it off.
-		If S200EvalSettings.GxpPackageInstalled AndAlso Not VerifyDirectory(_publishedProceduresFolderTextBox.Text, "Published Procedures directory") Then
+		' The published procedures folder is validated whenever the GxP package is installed
+		' and the user has exactly the expert access level, with no checkbox to turn it off.
+		If S200EvalSettings.GxpPackageInstalled And CurrentUserAccessLevel.HaveExacltyRequiredAccessLevel(SolratoUserAccessLevels.SolratoExpert) AndAlso Not VerifyDirectory(_publishedProceduresFolderTextBox.Text, "Published Procedures directory") Then
 			_tabControl.SelectedTab = _foldersTabPage
 			_publishedProceduresFolderTextBox.Focus()
 			_publishedProceduresFolderTextBox.SelectAll()
@@ -386,7 +389,7 @@ Partial Friend Class PreferencesDialogBox
 
 	Private Sub _browseForExportProgramButton_Click(sender As Object, e As EventArgs) Handles _browseForExportProgramButton.Click
 		Try
-			Dim openFileDialog As New OpenFileDialog()
+			Using openFileDialog As New OpenFileDialog()
 			openFileDialog.CheckFileExists = True
 			openFileDialog.CheckPathExists = True
 			openFileDialog.InitialDirectory = Me._exportProgramTextBox.Text
@@ -395,6 +398,7 @@ Partial Friend Class PreferencesDialogBox
 			If openFileDialog.ShowDialog() = DialogResult.OK Then
 				Me._exportProgramTextBox.Text = openFileDialog.FileName
 			End If
+			End Using
 		Catch ex As Exception
 			ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
 		End Try
