@@ -218,6 +218,7 @@ Friend Class PrinterDialog
                             sectionNode.Tag = section
                             If section.Inclusion = PrintInclusionStatus.Printed Then
                                 If _evaluationItemsTreeView.CheckBoxes Then
+                                    sectionNode.Checked = True
                                     evalNode.Checked = True
                                 Else
                                     evalNode.ImageIndex = _IMG_IDX_CHECKED
