@@ -289,6 +289,7 @@ Friend Module S200EvalSettings
             _configuration = New IniFile(path, True)
 
         Catch ex As Exception
+            ExceptionManagement.ExceptionManager.Instance.ShowDialog(S200EvalGlobal.MainForm, ex)
         End Try
 
         LoadSettings()
