@@ -180,6 +180,9 @@ Friend Class CalibrationCurveItem
         TryCast(copyobject,CalibrationCurveItem)._calibrationItemSet = DirectCast(_calibrationItemSet.Clone(), [Shared].SortedCollection)
         TryCast(copyobject,CalibrationCurveItem)._fileConcentrationUnit = _fileConcentrationUnit
         TryCast(copyobject,CalibrationCurveItem)._included = _included
+        TryCast(copyobject,CalibrationCurveItem)._containToFewDataPoints = _containToFewDataPoints
+        TryCast(copyobject,CalibrationCurveItem)._minValue = _minValue
+        TryCast(copyobject,CalibrationCurveItem)._maxValue = _maxValue
         Return copyobject
     End Function
 
@@ -337,6 +340,7 @@ Friend Class CalibrationData
         copy._selectedCalibrationCurveNo = _selectedCalibrationCurveNo
         copy._sampleCurve = _sampleCurve
         copy._numberOfCyclesInTheFile = _numberOfCyclesInTheFile
+        copy._selectedCurveType = _selectedCurveType
         copy._sampleCurve = _sampleCurve.Clone ()
         copy._concUnit = _concUnit
         _dataReader = _dataReader
