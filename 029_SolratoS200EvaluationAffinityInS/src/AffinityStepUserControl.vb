@@ -495,6 +495,7 @@ Friend Class AffinityStepUserControl
             ' Ctrl+I, Ctrl+E and Ctrl+S match the grid menu shortcuts; the point is resolved
             ' from the current grid row.
             If Not e.Control Then Exit Sub
+            If _evaluationMode = EvaluationMode.Result And e.KeyCode <> Keys.S Then Exit Sub
 
             _selectedPoint = _sampleCurve.GetSamplePoint(_grid)
 
@@ -586,7 +587,7 @@ Friend Class AffinityStepUserControl
                 ' two quantities named by the chart axis labels set in Init.
                 state = cCursorMove(_chart.lChart, cursorID, _selectedPoint.ConcAVariable, _selectedPoint.ConcBCalculated)
                 If state <> 0 Then
-                    Throw New BChartException("cCursorMove", cursorID)
+                    Throw New BChartException("cCursorMove", state)
                 End If
             Finally
                 _chart.AutoRedraw = True
