@@ -624,7 +624,9 @@ Friend Class SampleCurveItem
             ._validState = Me._validState
             ._minConcA = Me._minConcA
             ._maxConcA = Me._maxConcA
-            ._expression = DirectCast(Me._expression.Clone, Expression)
+            If Not (Me._expression Is Nothing) Then
+                ._expression = DirectCast(Me._expression.Clone, Expression)
+            End If
             ._curveName = Me._curveName
             ._sampleName = Me._sampleName
             ._reportPointName = Me._reportPointName
