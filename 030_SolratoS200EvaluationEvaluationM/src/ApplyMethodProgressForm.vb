@@ -101,8 +101,10 @@ Public Class ApplyMethodProgressForm : Inherits Form
   Protected Overrides Sub OnClosed(ByVal e As EventArgs)
 
     ' Detaches from the owner so the owner no longer lists this dialog among its owned forms.
-    Owner.RemoveOwnedForm(Me)
-    Owner = Nothing
+    If Owner IsNot Nothing Then
+      Owner.RemoveOwnedForm(Me)
+      Owner = Nothing
+    End If
 
     ' Stop the animation
     _animationTimer.Stop()
