@@ -428,7 +428,7 @@ Friend Class AuditTrailForm
             For rowIndex As Integer = 1 To _unSavedAuditTrailGridControl.RowCount
                 ' The last column is the Comment column. One comment with non-blank text is
                 ' enough to pass, and whitespace-only text does not count.
-                If CType(_unSavedAuditTrailGridControl(rowIndex, _unSavedAuditTrailGridControl.ColCount).CellValue, String).Trim.Length > 0 Then
+                If (CType(_unSavedAuditTrailGridControl(rowIndex, _unSavedAuditTrailGridControl.ColCount).CellValue, String) & String.Empty).Trim.Length > 0 Then
                     Return True
                 End If
             Next
