@@ -49,7 +49,7 @@ Public Module Constants
 		"body{font-size: 10pt;}" & _
 		"table{font-size: 10pt}" & _
 		"table.section{width:400} " & _
-		"table.subtable{width=300} " & _
+		"table.subtable{width:300} " & _
 		"table.information{width:100%}" & _
 		"text{white-space: pre;} " & _
 		"th{font-size:10pt;color:black;background:white;text-align:left}" & _
