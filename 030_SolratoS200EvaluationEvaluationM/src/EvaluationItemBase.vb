@@ -455,13 +455,17 @@ Public MustInherit Class EvaluationItemBase
         _description = itemCreator.Description
         ' New 16x16 icons are made from the creator's clones, so this item owns them
         ' independently of the creator.
-        _icon = New Icon(itemCreator.Icon, 16, 16)
+        Using creatorIcon As Icon = itemCreator.Icon
+            _icon = New Icon(creatorIcon, 16, 16)
+        End Using
 
-        If (itemCreator.LockedIcon IsNot Nothing) Then
-            _lockedIcon = New Icon(itemCreator.LockedIcon, 16, 16)
-        Else
-            _lockedIcon = Nothing
-        End If
+        Using creatorLockedIcon As Icon = itemCreator.LockedIcon
+            If (creatorLockedIcon IsNot Nothing) Then
+                _lockedIcon = New Icon(creatorLockedIcon, 16, 16)
+            Else
+                _lockedIcon = Nothing
+            End If
+        End Using
 
         _displayGroupIndex = itemCreator.DisplayGroupIndex
 
@@ -867,7 +871,7 @@ Public MustInherit Class EvaluationItemBase
     Private _disposedValue As Boolean
 
     ''' <summary>
-    ''' Settings are disposed only on an explicit Dispose, while references are cleared in both
+    ''' Settings and icons are disposed only on an explicit Dispose, while references are cleared in both
     ''' cases. _disposedValue makes repeated calls do nothing.
     ''' </summary>
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
@@ -876,9 +880,17 @@ Public MustInherit Class EvaluationItemBase
                 If _itemSettings IsNot Nothing Then
                     _itemSettings.Dispose()
                 End If
+                If _icon IsNot Nothing Then
+                    _icon.Dispose()
+                End If
+                If _lockedIcon IsNot Nothing Then
+                    _lockedIcon.Dispose()
+                End If
             End If
 
             _itemSettings = Nothing
+            _icon = Nothing
+            _lockedIcon = Nothing
             _dataReader = Nothing
             _dataModifier = Nothing
         End If
