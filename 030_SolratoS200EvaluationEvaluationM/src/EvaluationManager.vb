@@ -402,6 +402,9 @@ Public Class EvaluationManager
 
             CloseFile()
 
+        Finally
+            _statusIndicators.Remove(_STATUS_FILE_IO_TEXT)
+            _statusIndicators.Remove(_STATUS_FILE_IO_PROGRESS)
         End Try
 
     End Sub
@@ -891,6 +894,7 @@ Public Class EvaluationManager
         If evalRoot = Bdata.GLE_NONE Then
             Return Bdata2.dGetLastErr()
         End If
+        Try
 
         Dim evalItemsCount As Integer = 0
         evalId = 0
@@ -1090,6 +1094,9 @@ Public Class EvaluationManager
             Throw New EvaluationManagementException(EvaluationManagementExceptionType.BiaUserHasInsufficientRights)
         End If
         Return Bdata.RES_SUCCESS
+        Finally
+            Bdata2.dStgClose(evalRoot)
+        End Try
     End Function
 
     Public Function CheckEvaluationMethodCompatibility(ByVal templateFileName As String) As Boolean
