@@ -198,12 +198,14 @@ Friend Class FileItem
 
             ' The class name is compared case-insensitively.
             If compclassString.ToUpper <> _BLRCOMPATIBILITY_CLASS.ToUpper Then
+                Bdata2.dRFClose(RFHandle)
                 Throw New DataManagementException(DataManagementExceptionType.IncompatibleResultFile)
             End If
 
             ' Files that declare a compatibility version above _BLRCOMPATIBILITY_VERSION are
             ' rejected.
             If maxCompVersion > _BLRCOMPATIBILITY_VERSION Then
+                Bdata2.dRFClose(RFHandle)
                 Throw New DataManagementException(DataManagementExceptionType.ResultfileUpdateNeeded)
             End If
 
@@ -280,6 +282,7 @@ Friend Class FileItem
         ' The storage is read from the temp file of whichever of writer or reader was created,
         ' with the writer checked first.
         OpenEvaluationFile(fileName, statusIndicatorText, statusIndicatorProgress, isKineticSummary)
+        Return True
 
     End Function
 
@@ -382,7 +385,7 @@ Friend Class FileItem
 #End Region
 
 #Region "Save"
-    Friend Function SaveEvaluationFileAs(ByVal fileName As String, ByVal statusIndicatorText As StatusIndicatorItem, ByVal statusIndicatorProgress As StatusIndicatorItem, ByVal errorMessage As String) As Boolean
+    Friend Function SaveEvaluationFileAs(ByVal fileName As String, ByVal statusIndicatorText As StatusIndicatorItem, ByVal statusIndicatorProgress As StatusIndicatorItem, ByRef errorMessage As String) As Boolean
         Dim writer As TransactedFileWriter
         Try
             If _transactionWriter Is Nothing Then
@@ -478,6 +481,7 @@ Friend Class FileItem
         Try
             Dim iReturnValue As Integer
             Dim iStorageHandle As Integer = 0
+            Dim storageSaved As Boolean = False
 
             ' A writer must exist. It is set by a read-write open or by SaveEvaluationFileAs;
             ' a read-only snapshot has none.
@@ -486,11 +490,12 @@ Friend Class FileItem
             iStorageHandle = Bdata2.dStgFileCreate(_transactionWriter.TempFileName, -1)
             If iStorageHandle = 0 Then
                 errorMessage = "BDE = " & Bdata2.dGetLastErr
+                _transactionWriter.EndTransaction(TransactionEndTypes.Rollback)
                 Return False
             Else
                 iHandle = iStorageHandle
                 Try
-                    SaveEvaluationFileInStorage(iHandle, errorMessage)
+                    storageSaved = SaveEvaluationFileInStorage(iHandle, errorMessage)
                 Finally
                     ' The storage is closed before the transaction is committed, and closed
                     ' even when saving throws.
@@ -499,6 +504,10 @@ Friend Class FileItem
                         errorMessage = "BDE = " & Bdata2.dGetLastErr
                     End If
                 End Try
+            End If
+            If Not storageSaved Then
+                _transactionWriter.EndTransaction(TransactionEndTypes.Rollback)
+                Return False
             End If
             _transactionWriter.EndTransaction(TransactionEndTypes.Commit)
         Catch ex As Exception
