@@ -77,9 +77,20 @@ Friend Class MergeMethodForm
                 g.FillRectangle(Brushes.Blue, 6, 6, 4, 4)
             End Using
 
-            CreateSubItemIcon = Drawing.Icon.FromHandle(iconImage.GetHicon)
+            ' An icon made from a handle does not own it, so an owned copy is returned and the
+            ' handle is destroyed here.
+            Dim hIcon As IntPtr = iconImage.GetHicon
+            Try
+                Using handleIcon As Icon = Drawing.Icon.FromHandle(hIcon)
+                    CreateSubItemIcon = CType(handleIcon.Clone, Icon)
+                End Using
+            Finally
+                DestroyIcon(hIcon)
+            End Try
         End Using
     End Function
+
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
     Private Sub _treeView_BeforeSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles _treeView.BeforeSelect
         Try
