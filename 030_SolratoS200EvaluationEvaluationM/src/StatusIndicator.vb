@@ -89,7 +89,9 @@ Public Class StatusIndicatorCollection
 
 	Public Sub Remove(ByVal index As Integer)
 		Try
+			Dim indicator As StatusIndicatorItem = CType(Me._statusIndicators(index), StatusIndicatorItem)
 			Me._statusIndicators.RemoveAt(index)
+			RemoveHandler indicator.IndicatorUpdated, AddressOf OnItemUpdateEventHandler
 			' Raised with Nothing, so handlers cannot tell which indicator was removed. An
 			' out-of-range index changes nothing and raises no event.
 			RaiseEvent RemoveIndicator(Nothing)
@@ -101,13 +103,18 @@ Public Class StatusIndicatorCollection
 		Try
 			' An unknown key yields Nothing, which ArrayList.Remove ignores, but the event is
 			' still raised.
-			Me._statusIndicators.Remove(Me.Item(key))
+			Dim indicator As StatusIndicatorItem = Me.Item(key)
+			Me._statusIndicators.Remove(indicator)
+			If indicator IsNot Nothing Then RemoveHandler indicator.IndicatorUpdated, AddressOf OnItemUpdateEventHandler
 			RaiseEvent RemoveIndicator(Nothing)
 		Catch ex As Exception
 		End Try
 	End Sub
 
 	Public Sub Clear()
+		For Each indicator As StatusIndicatorItem In _statusIndicators
+			RemoveHandler indicator.IndicatorUpdated, AddressOf OnItemUpdateEventHandler
+		Next
 		_statusIndicators.Clear()
 		RaiseEvent RemoveIndicator(Nothing)
 	End Sub
