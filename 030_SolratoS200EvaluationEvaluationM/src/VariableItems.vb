@@ -69,10 +69,13 @@ Public Class VariableItems
   ''' </summary>
   ''' <remarks>This function will remove both the specific index as the name using only the name</remarks>
   Public Sub RemoveVariable(ByVal displayName As String)
-    ' Only the display-name entries are removed; the keyword type stored under the real name
-    ' stays.
+    ' The display-name entries and the keyword type stored under the real name are removed.
+    Dim realName As String = CType(_variables(displayName), String)
     _variables.Remove(displayName)
     _variablesAsArrayList.Remove(displayName)
+    If realName IsNot Nothing Then
+      _variablesKeyWordTypes.Remove(realName)
+    End If
   End Sub
 
   ''' <summary>
