@@ -136,6 +136,9 @@ Friend Class AdjustInjectionStartDialog
             Next
 
             BringChartToFront(_subsetLb.SelectedIndex)
+            If Not Double.IsNaN(_adjustSettingsList(_subsetLb.SelectedIndex).OriginalStop) Then
+                UpdateLengthDisplay(_chartList(_subsetLb.SelectedIndex))
+            End If
         Finally
             _chartGroupBox.ResumeLayout()
         End Try
@@ -208,6 +211,9 @@ Friend Class AdjustInjectionStartDialog
                 Return
             End If
             BringChartToFront(_subsetLb.SelectedIndex)
+            If Not Double.IsNaN(_adjustSettingsList(_subsetLb.SelectedIndex).OriginalStop) Then
+                UpdateLengthDisplay(_chartList(_subsetLb.SelectedIndex))
+            End If
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
