@@ -11,7 +11,7 @@ Public NotInheritable Class BDataCurveThreadSafe
 	''' </summary>
 	Private Shared ReadOnly _lock As New Object()
 
-	Private _bDataCurve As New BDataCurve
+	Private _bDataCurve As BDataCurve
 
 
 	Public Sub New()
