@@ -64,10 +64,10 @@ Public Class ColumnDefinitionList
       If bottom >= Count OrElse Not Me(bottom).Selected Then
 
         'List of selected lines not yet empty
-        If bottom > topNonSelectedIndex Then
+        If bottom > topNonSelectedIndex AndAlso topNonSelectedIndex > 0 Then
           'Current list
           For i As Integer = topNonSelectedIndex To bottom - 1
-            MoveItemUp(topNonSelectedIndex)
+            MoveItemUp(i)
           Next i
         End If
 
@@ -92,10 +92,10 @@ Public Class ColumnDefinitionList
       If top <= -1 OrElse Not Me(top).Selected Then
 
         'List of selected lines not yet empty
-        If top < bottomNonSelectedIndex Then
+        If top < bottomNonSelectedIndex AndAlso bottomNonSelectedIndex < Count - 1 Then
           'Current list
           For i As Integer = bottomNonSelectedIndex To top + 1 Step -1
-            MoveItemDown(bottomNonSelectedIndex)
+            MoveItemDown(i)
           Next i
         End If
 
@@ -217,10 +217,9 @@ Public Class ColumnDefinitionList
       ' Make sure that the columns and the order in this collection and in other are the same.
       Dim equal As Boolean = True
 
-      Dim shownColumns = From p In Me Where p.Visible
-
-      For column As Integer = 0 To shownColumns.Count - 1
-        If Not String.Equals(shownColumns(column).NameAndUnit, other.Item(column).NameAndUnit) Then
+      For column As Integer = 0 To Count - 1
+        If Not String.Equals(Me(column).NameAndUnit, other.Item(column).NameAndUnit) OrElse
+          Me(column).Visible <> other.Item(column).Visible Then
           equal = False
 
           Exit For
