@@ -493,6 +493,7 @@ Public Class ColumnDefinitionList
         'Get non-special report parameters.
         Dim reportParameters As List(Of ColumnDefinition) =
                 (From rp As String In (From f As ModelBase In (From f As ModelFit In modelsList
+                                        Where f.ModelBase IsNot Nothing
                                         Select f.ModelBase)
                                        From r As ReportParameterItem In f.NonSpecialReportParameters
                                        Select r.Name
@@ -1126,6 +1127,7 @@ Public Class ColumnDefinitionList
         For i As Integer = Me.Count - 1 To 0 Step -1
             If Me.Item(i).Name.StartsWith("Rmax") Then
                 Me.RemoveAt(i)
+                If i < pos Then pos -= 1
             End If
         Next
 
@@ -1147,6 +1149,7 @@ Public Class ColumnDefinitionList
         If rmaxList.Contains("Rmax") Then
             Dim hasUniqueParameter As Boolean = False
             For Each m As ModelFit In modelFits
+                If m.ModelBase Is Nothing Then Continue For
                 Dim templateParameters As TemplateParameterListItem = m.ModelBase.ParametersTemplate
                 Dim rmaxParam As TemplateParameterItem = templateParameters.FirstOrDefault(Function(p As TemplateParameterItem) p.Name = "Rmax")
                 If rmaxParam IsNot Nothing Then
