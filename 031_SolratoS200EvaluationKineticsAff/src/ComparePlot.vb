@@ -477,7 +477,7 @@ Public Class ComparePlot
         If labels Is Nothing OrElse labels.Count <> plotItems.Count Then
             Throw New Exception("The number of labels doesn't match the number of items in the plot.")
         End If
-        ' Select is lazy, so the labels are built only when Plot enumerates them.
+        ' Select is lazy, so the labels are built only when the caller enumerates them.
         ' ElementAtOrDefault walks plotItems again for each label, which is quadratic when
         ' plotItems is not an indexed collection.
         Return labels.Select(Function(p, itr) CreateLabelAtPoint(p, piLabelPlacement.piLabelCenter, plotItems.ElementAtOrDefault(itr).X, plotItems.ElementAtOrDefault(itr).Y, piLabelOrientation.piLabelCounterClockwise))
@@ -491,7 +491,8 @@ Public Class ComparePlot
         ' Every Tag must be a ModelFit or Nothing, or DirectCast throws InvalidCastException.
         Dim modelFits = PlotItems.Select(Function(p) DirectCast(p.Tag, ModelFit))
         Dim labels = PlotColumnSettings.GetValues(modelFits)
-        Plot(CreateDataPointLabels(PlotItems, labels), _chart)
+        _DataPointLabels.AddRange(CreateDataPointLabels(PlotItems, labels))
+        Plot(_DataPointLabels, _chart)
     End Sub
 
     Protected Shared Sub RemoveAllLabels(ByVal labelPoints As List(Of BchartLib.bcPointItem), ByVal chart As AxBchartLib.AxBchart)
