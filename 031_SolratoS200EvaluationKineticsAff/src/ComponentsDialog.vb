@@ -120,7 +120,7 @@ Friend Class ComponentsDialog
         ' above.
         If sel.Count > 1 Then
             item = "(Overlay)"
-        Else
+        ElseIf sel.Count = 1 Then
             If _fit.CurveSet.NoSubsets > 1 Then
                 ' The subset in the key is zero-based; adding one matches the Rmax column, e.g.
                 ' index 0 shows as Rmax_1.
