@@ -113,7 +113,7 @@ Public Class CustomizeDataForExportProvider
                     dataItem.Index = colI
 
                     'index for next column - currently for dat, SE and T :(
-                    reportDataColumnIndex = reportDataColumnIndex + 1
+                    reportDataColumnIndex = colI + 1
 
                     ' The link to a definition is made against the list held at this
                     ' moment and is what ApplyColumnDefinitions later matches on.
@@ -170,8 +170,8 @@ Public Class CustomizeDataForExportProvider
                     userdefinedParamColumn.Index = reportDataColumnIndex
                     'export data column
                     userdefinedParamColumn.AssoicatedExportDataColumn = GetExportDataColumn(cParamName)
-                    ' User-defined columns are numbered on from the count of report
-                    ' columns that have a header, so they follow the report columns.
+                    ' User-defined columns are numbered on from the last report
+                    ' column that has a header, so they follow the report columns.
                     reportDataColumnIndex = reportDataColumnIndex + 1
 
                     'add the rows
@@ -300,7 +300,7 @@ Public Class CustomizeDataForExportProvider
                 exportDataGridControlBase(0, colNr).Text = dataColumn.NameAndUnit
                 Dim dataRowsList As IList(Of ReportDataRow) = _reportData.Item(dataColumn)
 
-                exportDataGridControlBase.RowCount = dataRowsList.Count
+                exportDataGridControlBase.RowCount = System.Math.Max(exportDataGridControlBase.RowCount, dataRowsList.Count)
                 Dim rowNr As Integer = 1
                 For Each rowEntry In dataRowsList
                     ' A row with an empty StrValue leaves its cell blank and untagged, so
@@ -470,13 +470,16 @@ Public Class CustomizeDataForExportProvider
                                                                                                                                                                  Or (dataItem.Key.NameAndUnit = _FLOWPARAMWITHUNIT))
 
         'set the name of the flow parameter to f and flag it as duplicate
+        Dim keepFirstFlow As Boolean = Not exportFlowCandidates.Any(Function(c) c.Key.Name = _DISPLAYFLOWPARAMETER_NAME)
         For Each item As KeyValuePair(Of ReportDataComlumn, IList(Of ReportDataRow)) In exportFlowCandidates
             ' A column already named f is left alone and stays visible. Every other flow
-            ' form is renamed to f and flagged, so GetVisibleColumns drops it and only one
+            ' form is renamed to f and flagged, except the first one when no column is
+            ' named f, so GetVisibleColumns drops the rest and only one
             ' flow column reaches the export grid.
             If item.Key.Name <> _DISPLAYFLOWPARAMETER_NAME Then
                 item.Key.Name = _DISPLAYFLOWPARAMETER_NAME
-                item.Key.IsDuplicate = True
+                item.Key.IsDuplicate = Not keepFirstFlow
+                keepFirstFlow = False
             End If
         Next
     End Sub
