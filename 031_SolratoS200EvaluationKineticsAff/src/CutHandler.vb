@@ -17,7 +17,7 @@ Public Class CutHandler
         _curves = curves
         ' Copies the entries into a separate stack, so later pushes or pops here leave the
         ' source handler unchanged.
-        _cuts = New Stack(Of String)(copyCutsFrom._cuts.ToArray)
+        _cuts = New Stack(Of String)(copyCutsFrom._cuts.Reverse)
     End Sub
 
 
@@ -46,11 +46,11 @@ Public Class CutHandler
         Dim cutString As String
         Dim cutNewString As String
         ' Walking the popped list backwards reapplies the cuts oldest first and rebuilds the
-        ' stack in its original order.
+        ' stack in its original order, leaving out entries that match no curve.
         For i = strings.Count - 1 To 0 Step -1
             cutString = strings.Item(i)
             cutNewString = Cut(cutString)
-            _cuts.Push(cutNewString)
+            If cutNewString IsNot Nothing Then _cuts.Push(cutNewString)
         Next
         Return True
     End Function
