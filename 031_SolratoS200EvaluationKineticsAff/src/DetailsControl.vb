@@ -603,12 +603,12 @@ Friend Class DetailsControl
     End Sub
 
     Private Sub SetCheckedStatus()
-        ' Checked is derived from Enabled, so this must run after all Enabled values are
-        ' final.
-        ExcludedToolStripMenuItem.Checked = Not ExcludedToolStripMenuItem.Enabled
-        ClearedToolStripMenuItem.Checked = Not ClearedToolStripMenuItem.Enabled
-        FlaggedToolStripMenuItem.Checked = Not FlaggedToolStripMenuItem.Enabled
-        AcceptedToolStripMenuItem.Checked = Not AcceptedToolStripMenuItem.Enabled
+        ' Checked is derived from the model's status, with the same priority as the caller
+        ' uses.
+        ExcludedToolStripMenuItem.Checked = Not Model.Included
+        ClearedToolStripMenuItem.Checked = Model.Included AndAlso Not Model.IsAccepted AndAlso Not Model.IsFlagged
+        FlaggedToolStripMenuItem.Checked = Model.Included AndAlso Not Model.IsAccepted AndAlso Model.IsFlagged
+        AcceptedToolStripMenuItem.Checked = Model.Included AndAlso Model.IsAccepted
     End Sub
 
     ''' <summary>
