@@ -100,6 +100,7 @@ Public Class ExportDataColumnDefinitionList
 			Throw New ArgumentNullException("section")
 		End If
 
+		_predefinedType = predefinedType
 		_currentModelbase = modelFit
 		Dim sortedItems = From n In section.GetSection(_COLUMNS_SECTION).GetChildNodes().OfType(Of XmlNode)() _
 				Select s = Util.CreateSection(n) _
@@ -203,13 +204,14 @@ Public Class ExportDataColumnDefinitionList
 			Dim modelSection As XmlSection
 			Dim modelNode As XmlNode = Nothing
 			Dim doc As XmlDocument = section.Document
+			Dim subSets As Integer = If(_currentModelbase.CurveSet IsNot Nothing, _currentModelbase.CurveSet.NoSubsets, 1)
 			If section.HasChildNodes Then
 				Dim c As XmlNodeList = section.GetChildNodes()
 				For Each x As XmlNode In c
 					' An existing Model entry with the same model name, subset count and fit
 					' statistics is reused, so each combination is stored once.
 					If x.Attributes(_MODELNAME).Value = _currentModelbase.ModelName _
-							AndAlso CInt(x.Attributes(_NO_SUBSETS).Value) = _currentModelbase.CurveSet.NoSubsets _
+							AndAlso CInt(x.Attributes(_NO_SUBSETS).Value) = subSets _
 							AndAlso CInt(x.Attributes(_FITSTATISTICS).Value) = CInt(EvaluationManager.FitStatistics) Then
 						modelNode = x
 						Exit For
@@ -226,7 +228,7 @@ Public Class ExportDataColumnDefinitionList
 			modelSection.RemoveAll("")
 
 			modelSection.AddAttribute(_MODELNAME, _currentModelbase.ModelName)
-			modelSection.AddAttribute(_NO_SUBSETS, _currentModelbase.CurveSet.NoSubsets)
+			modelSection.AddAttribute(_NO_SUBSETS, subSets)
 			modelSection.AddAttribute(_FITSTATISTICS, CInt(EvaluationManager.FitStatistics))
 
 			Dim columnsSection As XmlSection = Util.CreateSection(_COLUMNS_SECTION, doc)
