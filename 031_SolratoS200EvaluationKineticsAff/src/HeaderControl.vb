@@ -63,6 +63,11 @@ Public Class HeaderControl
 
     End Sub
 
+    Private Sub HeaderControl_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
+        _selectedBrush.Dispose()
+        _pressedBrush.Dispose()
+    End Sub
+
     Private Sub UpdateRendererBrush()
         Dim renderer As ScreeningToolStripRenderer = CType(_toolStrip.Renderer, ScreeningToolStripRenderer)
         ' The pressed brush is shown only while the pointer is also over the strip. After leaving,
