@@ -127,7 +127,7 @@ Partial Public Class KDRankingPlotControl
                 ChartUtils.SetChartCustomMenuVisibilityAfterMouseDown(_chart, _
                     selectedPointExists AndAlso showContextMenuForIncludedFits, _
                     selectedPointExists, _
-                    KinData.HasExcludedOrUncheckedFits AndAlso showContextMenuForIncludedFits)
+                    KinData IsNot Nothing AndAlso KinData.HasExcludedOrUncheckedFits AndAlso showContextMenuForIncludedFits)
             End If
 
         Catch ex As Exception
