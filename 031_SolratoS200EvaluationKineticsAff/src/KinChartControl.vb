@@ -246,6 +246,7 @@ Partial Public Class KinChartControl
            _appearanceList.Clear()
            _tempCurves.Clear()
            BChart5Util.BChartClear(_chart)
+           _eventMarkerCurveId = 0
            TitleForCopy = String.Empty
        End Sub
 
@@ -446,6 +447,7 @@ Partial Public Class KinChartControl
 		If chartCurveId < 0 Then
 			Return 0
 		ElseIf BChart5.cCrvUseXValuesFromCrv(_chart.lChart, chartCurveId, templateCurveId) < 0 Then
+			BChart5.cCrvDelete(_chart.lChart, chartCurveId)
 			Return 0
 		Else
 			AddCurveToolTip(curveName, chartCurveId, color)
@@ -553,7 +555,7 @@ Partial Public Class KinChartControl
            ' CInt on a Boolean gives -1 for True and 0 for False.
            retVal = BChart5.cCrvShowInLegend(_chart.lChart, chartCurveId, CInt(showInLegend))
 		If retVal < 0 Then
-			Throw New BChartException("cCrvShowInLegend", chartCurveId)
+			Throw New BChartException("cCrvShowInLegend", retVal)
 		End If
 		Return chartCurveId
 
@@ -673,8 +675,8 @@ Partial Public Class KinChartControl
 
            _horizMirrorCursorId2 = BChart5.cCursorCreate(_chart.lChart, 2, RGB(color.R, color.G, color.B))
 
-           If _horizMirrorCursorId1 < 0 Then
-               Throw New BChartException("cCursorCreate", _horizMirrorCursorId1)
+           If _horizMirrorCursorId2 < 0 Then
+               Throw New BChartException("cCursorCreate", _horizMirrorCursorId2)
            End If
 
            ' The second cursor sits at -y, so a positive y gives one line above zero and one
@@ -742,7 +744,7 @@ Partial Public Class KinChartControl
 		' The marker curve is hidden from the legend and is not registered for tooltips or as
 		' temporary, so ClearTemporary keeps it.
 		_eventMarkerCurveId = BChart5.cCrvCreate(_chart.lChart, "Event", -1, 0, 5, 0, ColorTranslator.ToWin32(Color.Black))
-           If _eventMarkerCurveId < 0 Then Throw New BChartException("cCrvCreate", retVal)
+           If _eventMarkerCurveId < 0 Then Throw New BChartException("cCrvCreate", _eventMarkerCurveId)
 
            retVal = BChart5.cCrvMapToAxis(_chart.lChart, _eventMarkerCurveId, 0, axisId)
            If retVal < 0 Then Throw New BChartException("cCrvMapToAxis", retVal)
@@ -1313,26 +1315,35 @@ Partial Public Class KinChartControl
                    ' reverse order. labelFont and labelText carry the original title between
                    ' SetCopyTitle and RestoreCopyTitle.
                    SetCopyTitle(labelFont, labelText)
-                   SetCopyThickCurves(True)
-                   Util.CopyGraphHelper.Copy(Handle, _chart.lChart, 350, 200, 1.05)
-                   SetCopyThickCurves(False)
-                   RestoreCopyTitle(labelFont, labelText)
+                   Try
+                       SetCopyThickCurves(True)
+                       Util.CopyGraphHelper.Copy(Handle, _chart.lChart, 350, 200, 1.05)
+                   Finally
+                       SetCopyThickCurves(False)
+                       RestoreCopyTitle(labelFont, labelText)
+                   End Try
                    Return
 
                Case _COPY_MEDIUM_MENU_ITEM
                    SetCopyTitle(labelFont, labelText)
-                   SetCopyThickCurves(True)
-                   Util.CopyGraphHelper.Copy(Handle, _chart.lChart, 550, 350, 1.25)
-                   SetCopyThickCurves(False)
-                   RestoreCopyTitle(labelFont, labelText)
+                   Try
+                       SetCopyThickCurves(True)
+                       Util.CopyGraphHelper.Copy(Handle, _chart.lChart, 550, 350, 1.25)
+                   Finally
+                       SetCopyThickCurves(False)
+                       RestoreCopyTitle(labelFont, labelText)
+                   End Try
                    Return
 
                Case _COPY_LARGE_MENU_ITEM
                    SetCopyTitle(labelFont, labelText)
-                   SetCopyThickCurves(True)
-                   Util.CopyGraphHelper.Copy(Handle, _chart.lChart, 900, 600, 1.6)
-                   SetCopyThickCurves(False)
-                   RestoreCopyTitle(labelFont, labelText)
+                   Try
+                       SetCopyThickCurves(True)
+                       Util.CopyGraphHelper.Copy(Handle, _chart.lChart, 900, 600, 1.6)
+                   Finally
+                       SetCopyThickCurves(False)
+                       RestoreCopyTitle(labelFont, labelText)
+                   End Try
                    Return
 
                ' Any id not handled here, including items added through AddChartCustomMenuItem,
