@@ -325,10 +325,11 @@ Public Class KineticsAffinityResultsForm
                 ' needs QC results on the model.
                 _componentsMenuItem.Enabled = (model.SolratoMathModelType = MathModelType.kinetics)
                 _checkKineticDataMenuItem.Enabled = DirectCast(model, ModelKinetics).HasQC()
+                _componentsMenuItem.Visible = True
+                _checkKineticDataMenuItem.Visible = True
             End If
             If TypeOf model Is ModelAffinity Then
-                ' Nothing in this form sets these items visible again, so they stay hidden
-                ' even if a kinetics fit is selected later.
+                ' These items are shown again when a kinetics fit is selected later.
                 _componentsMenuItem.Visible = False
                 _checkKineticDataMenuItem.Visible = False
             End If
