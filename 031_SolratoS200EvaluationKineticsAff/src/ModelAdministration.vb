@@ -69,6 +69,8 @@ Public Class ModelAdministration
         ' The name is resolved within ModelAdministration's namespace. If the resource is missing,
         ' the stream is Nothing and creating the icon throws.
         stream = resourceType.Assembly.GetManifestResourceStream(resourceType, manifestResourceName)
-        Return New Icon(stream)
+        Using stream
+            Return New Icon(stream)
+        End Using
     End Function
 End Class
