@@ -21,8 +21,12 @@ Public MustInherit Class ModelAffinityPreDefined
     Protected Sub ReadFromXML(ByVal model As System.Type, ByVal embeddedResourceXMLName As String)
         ' The resource name is resolved within the namespace of the model type, so the XML
         ' file must be embedded alongside that type.
-        Dim StreamReader As System.IO.Stream = model.Assembly.GetManifestResourceStream(model, embeddedResourceXMLName)
-        Dim XMLString As String = New System.IO.StreamReader(StreamReader).ReadToEnd()
+        Dim XMLString As String
+        Using StreamReader As System.IO.Stream = model.Assembly.GetManifestResourceStream(model, embeddedResourceXMLName)
+            Using reader As New System.IO.StreamReader(StreamReader)
+                XMLString = reader.ReadToEnd()
+            End Using
+        End Using
         Dim XMLSection As XmlSection = New XmlSection(XMLString, New XmlDocument())
 
         MyBase.ReadModelFromXML(XMLSection)
@@ -73,6 +77,7 @@ Public MustInherit Class ModelAffinityPreDefined
         Dim c2 As Double() = Nothing
         Dim unique_concentrations As New List(Of Double)
         For Each sample As SampleSubSetItem In Me._curveSet
+            unique_concentrations.Clear()
             ' Only the concentrations are used here; the response values go unused.
             sample.GetResponseVsMolarConcentration(dummy1, c2)
             ' Filtering out identical concentrations 
