@@ -140,9 +140,12 @@ Public Class ModelCreatorItem
         End If
 
         Dim xmlResourceName As String = Me.ClassName + ".xml"
-        Dim s As Stream = _classType.Assembly.GetManifestResourceStream(_classType, xmlResourceName)
-        Dim xml As String = (New StreamReader(s)).ReadToEnd()
-        Return New XmlSection(xml, New XmlDocument())
+        Using s As Stream = _classType.Assembly.GetManifestResourceStream(_classType, xmlResourceName)
+            Using reader As New StreamReader(s)
+                Dim xml As String = reader.ReadToEnd()
+                Return New XmlSection(xml, New XmlDocument())
+            End Using
+        End Using
 
     End Function
 
