@@ -168,13 +168,22 @@ Partial Friend Class ModelEditingDialog
   End Sub
 
   ''' <summary>
-  ''' Copies the trimmed text of the fields back into the analyte. The injection times are shown
+  ''' Copies the trimmed text of the fields back into the analyte, leaving an unchecked optional
+  ''' field empty. The injection times are shown
   ''' by DisplayAnalyte but are not written back here.
   ''' </summary>
   Private Sub StoreAnalyte(ByVal analyte As AnalyteItem)
     analyte.Conc = _concentrationTextBox.Text.Trim
-    analyte.MassTransfer = _massTransferTextBox.Text.Trim
-    analyte.MW = _analyteMolecularWeightTextBox.Text.Trim
+    If _massTransferCheckBox.Checked Then
+      analyte.MassTransfer = _massTransferTextBox.Text.Trim
+    Else
+      analyte.MassTransfer = ""
+    End If
+    If _analyteMolecularWeightCheckBox.Checked Then
+      analyte.MW = _analyteMolecularWeightTextBox.Text.Trim
+    Else
+      analyte.MW = ""
+    End If
   End Sub
 
   Private Sub DisplayLigand(ByVal ligand As LigandItem)
@@ -189,7 +198,11 @@ Partial Friend Class ModelEditingDialog
 
   Private Sub StoreLigand(ByVal ligand As LigandItem)
     ligand.RMax = _bindingCapacityTextBox.Text.Trim
-    ligand.MW = _ligandMolecularWeightTextBox.Text.Trim
+    If _ligandMolecularWeightCheckBox.Checked Then
+      ligand.MW = _ligandMolecularWeightTextBox.Text.Trim
+    Else
+      ligand.MW = ""
+    End If
   End Sub
 
   Private Sub DisplayComplex(ByVal complex As ComplexItem)
@@ -204,7 +217,11 @@ Partial Friend Class ModelEditingDialog
 
   Private Sub StoreComplex(ByVal complex As ComplexItem)
     complex.GeneratesResponse = _generatesResponseCheckBox.Checked
-    complex.MW = _complexMolecularWeightTextBox.Text.Trim
+    If _complexMolecularWeightCheckBox.Checked Then
+      complex.MW = _complexMolecularWeightTextBox.Text.Trim
+    Else
+      complex.MW = ""
+    End If
   End Sub
 
   ''' <summary>
