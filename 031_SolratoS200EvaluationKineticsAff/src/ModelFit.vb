@@ -179,9 +179,9 @@ Public Class ModelFit
         ' The parameter type follows from which parameters the model has. "KD" gives
         ' KD_AFFINITY, otherwise "kd1" gives MULTIPLE_KAKD, otherwise SINGLE_KAKD. Case
         ' matters: KD_AFFINITY maps to "KD", while KD1 maps to "kd1".
-        If model.GetAnyParameter(ParamNameToString(ParamName.KD_AFFINITY)) IsNot Nothing Then
+        If model IsNot Nothing AndAlso model.GetAnyParameter(ParamNameToString(ParamName.KD_AFFINITY)) IsNot Nothing Then
             _type = ModelType.KD_AFFINITY
-        ElseIf model.GetAnyParameter(ParamNameToString(ParamName.KD1)) IsNot Nothing Then
+        ElseIf model IsNot Nothing AndAlso model.GetAnyParameter(ParamNameToString(ParamName.KD1)) IsNot Nothing Then
             _type = ModelType.MULTIPLE_KAKD
         Else
             _type = ModelType.SINGLE_KAKD
@@ -190,7 +190,7 @@ Public Class ModelFit
         ' _mode is Undefined for this constructor, so the plot type comes from the model's own
         ' mode. Both affinity modes get response versus concentration; every other mode gets
         ' the sensorgram.
-        Select Case model.ModelType()
+        Select Case If(model IsNot Nothing, model.ModelType(), _mode)
             Case KineticsAffinityMode.Affinity, KineticsAffinityMode.AffinityScreen
                 _thumbnailPlotType = ThumbnailPlotType.RespVsConc
             Case Else
@@ -1166,7 +1166,7 @@ Public Class ModelFit
             ' _currentModelIndex survive a save and reopen.
             modelExtSection.AddAttribute(_INDEX_ATTRIBUTE, modelCounter)
             helpSection = Util.CreateSection(_MODEL_SECTION, doc)
-            If extendedModel IsNot Nothing Then
+            If extendedModel.ModelBase IsNot Nothing Then
                 helpSection.AddAttribute("ModelName", extendedModel.ModelBase.ModelName)
                 helpSection.AddAttribute("ClassName", extendedModel.ModelBase.[GetType]().Name)
                 extendedModel.ModelBase.Save(helpSection)
@@ -1284,7 +1284,7 @@ Public Class ModelFit
     Protected Friend Sub AddNewModel()
         ' Appends an empty slot and selects it. SetThumbnailType treats that slot as
         ' SINGLE_KAKD until a model is put there.
-        _models.Add(Nothing)
+        _models.Add(New ModelBaseExtended(Nothing))
         SetCurrentModel(_models.Count - 1)
     End Sub
 
@@ -1758,7 +1758,7 @@ Public Class ModelFit
             Return
         End If
 
-        If _models(_currentModelIndex) IsNot Nothing AndAlso _
+        If _models(_currentModelIndex).ModelBase IsNot Nothing AndAlso _
             Me.ModelBase.GetTemplateParameter(ParamNameToString(ParamName.KD1), False) IsNot Nothing Then
             _type = ModelType.MULTIPLE_KAKD
         Else
