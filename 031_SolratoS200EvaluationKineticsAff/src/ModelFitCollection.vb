@@ -333,11 +333,11 @@ Friend Class ModelFitCollection
 
         Dim query As IEnumerable(Of ModelFit) = Me.ModelFits
         If isSelected IsNot Nothing AndAlso CBool(isSelected) Then
-            query = Me.Selection
+            query = If(Me.Selection, Enumerable.Empty(Of ModelFit)())
         End If
 
         If isSelected IsNot Nothing AndAlso Not CBool(isSelected) Then
-            query = Me.ModelFits.Except(Me.Selection)
+            query = Me.ModelFits.Except(If(Me.Selection, Enumerable.Empty(Of ModelFit)()))
         End If
 
         If isIncluded IsNot Nothing Then
