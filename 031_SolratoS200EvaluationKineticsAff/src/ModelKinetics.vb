@@ -308,9 +308,9 @@ Public MustInherit Class ModelKinetics
                     If p.Injection <> PrmInjection.Always Then
                         'The index is inte Model name - e.g. Km#3 --> 2
                         Dim indexPos As Integer = par.Name.LastIndexOf("#")
-                        ' Only the one character after the last "#" is read and turned into a
+                        ' All characters after the last "#" are read and turned into a
                         ' zero-based index, e.g. km#3 gives 2.
-                        injection = Integer.Parse(par.Name.Substring(indexPos + 1, 1)) - 1
+                        injection = Integer.Parse(par.Name.Substring(indexPos + 1)) - 1
                     Else
                         ' Parameters that do not depend on the injection take their start
                         ' value from the first injection.
@@ -952,10 +952,10 @@ Public MustInherit Class ModelKinetics
         Dim par As FittedParameterItem
         For Each tp As TemplateParameterItem In _expParametersTemplate
             par = GetParameter(subsetIndex, cycleName, tp.Name)
-            ' Each "=name" on a right-hand side is replaced with the fitted value in G4
+            ' Each "=name;" on a right-hand side is replaced with the fitted value in round-trip
             ' invariant format, e.g. "km=km#1" becomes "km=0.0025". Drawn and residual curves
-            ' therefore use values rounded to 4 significant digits.
-            expression = expression.Replace("=" + par.Name, "=" + par.Value.ToString("G4", Globalization.NumberFormatInfo.InvariantInfo))
+            ' therefore use the full fitted values.
+            expression = expression.Replace("=" + par.Name + ";", "=" + par.Value.ToString("R", Globalization.NumberFormatInfo.InvariantInfo) + ";")
         Next
 
         ' There is one restart time per segment after the initialisation segment.
