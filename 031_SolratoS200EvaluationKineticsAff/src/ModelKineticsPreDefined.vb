@@ -31,7 +31,10 @@ Public MustInherit Class ModelKineticsPreDefined
 	Protected Sub ReadFromXML(ByVal model As Type, ByVal embeddedResourceXMLName As String)
 		' The resource name is resolved within the namespace of the given type.
 		Dim stream As Stream = model.Assembly.GetManifestResourceStream(model, embeddedResourceXMLName)
-		Dim modelData As String = New StreamReader(stream).ReadToEnd
+		Dim modelData As String
+		Using reader As New StreamReader(stream)
+			modelData = reader.ReadToEnd
+		End Using
 		Dim modelSection As New XmlSection(modelData, New System.Xml.XmlDocument)
 		ReadModelFromXML(modelSection)
 	End Sub
