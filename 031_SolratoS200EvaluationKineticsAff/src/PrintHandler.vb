@@ -202,14 +202,18 @@ Friend Module PrintHandler
             sp = fits(fitindex)
 
             'Singlepoint
-            Dim fit As ModelFit = modelFits(fitindex)
-            ' This finds the position of this model base within its own fit by reference. It
-            ' is used for the 1-based number in the fit name.
-            Dim modelindex As Integer = Array.FindIndex(fit.AllModelBase.ToArray(), Function(m As ModelBase) m Is sp)
-            ' The fit counts as an end point when it is accepted (only one model base is
-            ' printed then) or when this is its last model base. This makes the
-            ' included-curves table print once per fit.
-            endPoint = fit.FitStatus = FitStatus.Accepted OrElse modelindex = fit.AllModelBase.Count - 1
+            Dim fit As ModelFit = Nothing
+            Dim modelindex As Integer = fitindex
+            If modelFits IsNot Nothing Then
+                fit = modelFits(fitindex)
+                ' This finds the position of this model base within its own fit by reference. It
+                ' is used for the 1-based number in the fit name.
+                modelindex = Array.FindIndex(fit.AllModelBase.ToArray(), Function(m As ModelBase) m Is sp)
+                ' The fit counts as an end point when it is accepted (only one model base is
+                ' printed then) or when this is its last model base. This makes the
+                ' included-curves table print once per fit.
+                endPoint = fit.FitStatus = FitStatus.Accepted OrElse modelindex = fit.AllModelBase.Count - 1
+            End If
 
             ' All three charts are emptied before the fit is drawn, so curves from the
             ' previously printed fit do not carry over.
@@ -324,7 +328,7 @@ Friend Module PrintHandler
             ByVal name As String, _
             ByVal settings As ScreeningSettings, ByVal evaluationManager As EvaluationManager)
         Dim screeningPrintingsettingModel As New ScreeningPrintingSettingsModel
-        Dim scdialog As New ScreeningPrintingDialog
+        Using scdialog As New ScreeningPrintingDialog
         scdialog.Icon = parentForm.Icon
         Dim printing As New ScreeningPrintingSettingsPresenter(mode = EnumsAndHelp.KineticsAffinityMode.AffinityScreen) With {.Model = screeningPrintingsettingModel, _
                                                  .View = scdialog}
@@ -480,7 +484,12 @@ Friend Module PrintHandler
                 print.PrintReport(parentForm, screeningPrintingsettingModel.SelectedPrinter, rc)
                 RemoveHandler print.PrepareReportSection, prepareHandler
             End Using
+            Dim disposableCtrl As IDisposable = TryCast(fitCtrl, IDisposable)
+            If disposableCtrl IsNot Nothing Then
+                disposableCtrl.Dispose()
+            End If
         End If
+        End Using
 
     End Sub
 
