@@ -51,6 +51,7 @@ Public Class QCResultControl
 #Region " Public methods "
  Public Sub QCResult(ByVal resultColor As QCResultColor, ByVal text As String)
    _resultColor = resultColor
+   Dim oldImage As Image = _pictureLabel.Image
    Select Case _resultColor
      Case QCResultColor.Green
        _pictureLabel.Image = _greenIcon.ToBitmap
@@ -63,6 +64,9 @@ Public Class QCResultControl
      Case QCResultColor.None
        _pictureLabel.Image = Nothing
    End Select
+   If (oldImage IsNot Nothing) AndAlso (oldImage IsNot _pictureLabel.Image) Then
+     oldImage.Dispose()
+   End If
    ' Only CR+LF counts as a line break. A lone LF keeps the one-row height. Text must not be
    ' Nothing.
    If (text.IndexOf(vbCrLf) >= 0) Then
