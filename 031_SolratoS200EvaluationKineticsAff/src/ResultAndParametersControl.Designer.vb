@@ -271,7 +271,7 @@ Partial Class ResultAndParametersControl
         Me._exportDataGrid.ColWidthEntries.AddRange(New Syncfusion.Windows.Forms.Grid.GridColWidth() {New Syncfusion.Windows.Forms.Grid.GridColWidth(0, 35)})
         Me._exportDataGrid.Dock = System.Windows.Forms.DockStyle.Fill
         Me._exportDataGrid.Location = New System.Drawing.Point(0, 0)
-        Me._exportDataGrid.Name = "_parametersGrid"
+        Me._exportDataGrid.Name = "_exportDataGrid"
         Me._exportDataGrid.RowHeightEntries.AddRange(New Syncfusion.Windows.Forms.Grid.GridRowHeight() {New Syncfusion.Windows.Forms.Grid.GridRowHeight(0, 21)})
         Me._exportDataGrid.SerializeCellsBehavior = Syncfusion.Windows.Forms.Grid.GridSerializeCellsBehavior.SerializeAsRangeStylesIntoCode
         Me._exportDataGrid.Size = New System.Drawing.Size(574, 155)
