@@ -51,7 +51,7 @@ Friend Class SampleInjectionItem
         ' is no suffix and selects the injection-keyword lookup below.
         If Regex.IsMatch(injectionName, " #\d") Then
             index = Integer.Parse(injectionName.Substring(injectionName.LastIndexOf("#") + 1))
-            injectionName = Regex.Replace(injectionName, " #\d", "")
+            injectionName = Regex.Replace(injectionName, " #\d+", "")
         Else
             index = 0
         End If
