@@ -78,6 +78,8 @@ Public Class SampleSubSetItem : Inherits SubSetItem
     newSubsetItem._injectionStartAdjustment = _injectionStartAdjustment
     newSubsetItem._injectionStopAdjustment = _injectionStopAdjustment
     newSubsetItem._curveName = _curveName
+    newSubsetItem._ligandName = _ligandName
+    newSubsetItem._sampleName = _sampleName
     For Each curve As KinCurveItem In _curves
       ' A curve is kept unless removeExcluded is set and the curve is excluded.
       If Not (removeExcluded And Not curve.Included) Then
