@@ -30,7 +30,7 @@ Class ScreeningDataProviderFacade
     Public Function GetCurveTypes() As String()
         ' Sorts on the curve type values before converting, so the order follows their natural
         ' ordering, not the alphabetical order of the names.
-        Return SampleDictionaryInfo.GetCurveTypes().OrderByDescending(Function(q) q).Select(Function(p) p.ToString()).ToArray()
+        Return SampleDictionaryInfo.GetCurveTypes().OrderBy(Function(q) q).Select(Function(p) p.ToString()).ToArray()
     End Function
 
     Public Function GetSampleNames(ByVal multipleRmax As Boolean, _
