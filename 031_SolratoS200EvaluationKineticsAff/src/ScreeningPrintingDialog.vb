@@ -98,30 +98,30 @@ Public Class ScreeningPrintingDialog
 
     ''' <summary>
     ''' Folds the one changed box into the presenter's current CurvesToPrint and leaves the
-    ''' other flags untouched. Checking ORs the flag in. Unchecking toggles it with Xor, which
-    ''' clears it only if the presenter value already holds that flag.
+    ''' other flags untouched. Checking ORs the flag in. Unchecking clears it with And Not,
+    ''' whether or not the presenter value already holds that flag.
     ''' </summary>
     Private Sub RadioButton_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _clearedRadioButton.CheckedChanged, _acceptedRadioButton.CheckedChanged, _flaggedRadioButton.CheckedChanged, _rejectedRadioButton.CheckedChanged, _selectedRadioButton.CheckedChanged
         Dim newStatus As CurveSelection = Presenter.CurvesToPrint
 
         If sender Is _clearedRadioButton Then
-            If _clearedRadioButton.Checked Then newStatus = newStatus Or CurveSelection.Cleared Else newStatus = newStatus Xor CurveSelection.Cleared
+            If _clearedRadioButton.Checked Then newStatus = newStatus Or CurveSelection.Cleared Else newStatus = newStatus And Not CurveSelection.Cleared
         End If
 
         If sender Is _acceptedRadioButton Then
-            If _acceptedRadioButton.Checked Then newStatus = newStatus Or CurveSelection.Accepted Else newStatus = newStatus Xor CurveSelection.Accepted
+            If _acceptedRadioButton.Checked Then newStatus = newStatus Or CurveSelection.Accepted Else newStatus = newStatus And Not CurveSelection.Accepted
         End If
 
         If sender Is _flaggedRadioButton Then
-            If _flaggedRadioButton.Checked Then newStatus = newStatus Or CurveSelection.Flagged Else newStatus = newStatus Xor CurveSelection.Flagged
+            If _flaggedRadioButton.Checked Then newStatus = newStatus Or CurveSelection.Flagged Else newStatus = newStatus And Not CurveSelection.Flagged
         End If
 
         If sender Is _rejectedRadioButton Then
-            If _rejectedRadioButton.Checked Then newStatus = newStatus Or CurveSelection.Rejected Else newStatus = newStatus Xor CurveSelection.Rejected
+            If _rejectedRadioButton.Checked Then newStatus = newStatus Or CurveSelection.Rejected Else newStatus = newStatus And Not CurveSelection.Rejected
         End If
 
         If sender Is _selectedRadioButton Then
-            If _selectedRadioButton.Checked Then newStatus = newStatus Or CurveSelection.OnlySelected Else newStatus = newStatus Xor CurveSelection.OnlySelected
+            If _selectedRadioButton.Checked Then newStatus = newStatus Or CurveSelection.OnlySelected Else newStatus = newStatus And Not CurveSelection.OnlySelected
         End If
         ' When Sync checks a box whose flag is already set, OR gives back the same value, so
         ' the presenter is not written again.
