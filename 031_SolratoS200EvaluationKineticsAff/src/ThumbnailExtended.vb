@@ -115,7 +115,7 @@ Public Class ThumbnailExtended
       'Draw border
       Dim borderBounds As New Rectangle(3, 3, Me.Width - 6 - 1, Me.Height - 6 - 1)
       If fillBackground Then
-        g.FillRectangle(New SolidBrush(SystemColors.Control), borderBounds)
+        g.FillRectangle(SystemBrushes.Control, borderBounds)
       End If
       g.DrawRectangle(borderPen, borderBounds)
       'Sub draw file description
@@ -194,9 +194,13 @@ Public Class ThumbnailExtended
       ' model with a QC warning.
       If Fit.HasResults AndAlso Fit.ModelBase IsNot Nothing AndAlso Fit.ModelBase.HasQCWarning() AndAlso Not Fit.IsAccepted Then
         'Draw yellow dot
-        Dim warningIcon As New Icon(Me.GetType.Assembly.GetManifestResourceStream(Me.GetType, "Yellow.ico"))
-        g.DrawImage(warningIcon.ToBitmap, 253, 333, 16, 16)
+        Using iconStream As Stream = Me.GetType.Assembly.GetManifestResourceStream(Me.GetType, "Yellow.ico"), warningIcon As New Icon(iconStream), warningBitmap As Bitmap = warningIcon.ToBitmap
+          g.DrawImage(warningBitmap, 253, 333, 16, 16)
+        End Using
       End If
+      borderPen.Dispose()
+      boldFont.Dispose()
+      normalFont.Dispose()
     End If
 
   End Sub
