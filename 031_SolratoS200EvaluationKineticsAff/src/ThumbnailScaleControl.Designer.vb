@@ -42,7 +42,7 @@ Partial Class ThumbnailScaleControl
         Me._autoRadioButton.Size = New System.Drawing.Size(110, 17)
         Me._autoRadioButton.TabIndex = 2
         Me._autoRadioButton.TabStop = True
-        Me._autoRadioButton.Text = "&Same for all (&auto)"
+        Me._autoRadioButton.Text = "Same for all (&auto)"
         Me._autoRadioButton.UseVisualStyleBackColor = True
         '
         '_scaleLabel
