@@ -103,7 +103,7 @@ Public Class ThumbnailViewUserControl
         Set(ByVal value As IEnumerable(Of ModelFit))
             With _summaryFlowLayoutPanel
                 Dim currentFits = (From t As IThumbnail In .Controls.Cast(Of IThumbnail)() Select t.Fit).ToList()
-                .SelectedIndexes = New ObjectModel.ReadOnlyCollection(Of Integer)((From m As ModelFit In value Select currentFits.IndexOf(m)).ToList)
+                .SelectedIndexes = New ObjectModel.ReadOnlyCollection(Of Integer)((From m As ModelFit In value Select currentFits.IndexOf(m)).Where(Function(idx) idx >= 0).ToList)
             End With
         End Set
 
@@ -282,8 +282,9 @@ Public Class ThumbnailViewUserControl
                     imgtmp = New Metafile(hdc, New Rectangle(0, 0, w, h), MetafileFrameUnit.Pixel)
                     imgtmpg = Graphics.FromImage(imgtmp)
                 End If
-                Dim img = DrawThumbnailToMetafile(fit, hdc, refChart)
-                imgtmpg.DrawImage(img, New RectangleF((i * w) / 4, 0, w / 4, h))
+                Using img = DrawThumbnailToMetafile(fit, hdc, refChart)
+                    imgtmpg.DrawImage(img, New RectangleF((i * w) / 4, 0, w / 4, h))
+                End Using
                 i += 1
                 If i = 4 Then
                     imgtmpg.Dispose()
@@ -499,6 +500,8 @@ Public Class ThumbnailViewUserControl
             End If
         Next
         If thumbCount = 0 Then
+            g.ReleaseHdc(hdc)
+            g.Dispose()
             Exit Sub
         End If
 
@@ -582,6 +585,7 @@ Public Class ThumbnailViewUserControl
         Dim grp As System.Drawing.Graphics = Graphics.FromImage(bmp)
         Dim brush As SolidBrush = New System.Drawing.SolidBrush(Drawing.Color.White)
         grp.FillRectangle(brush, 0, 0, columnCount * (thumbWidth + CurveThumbnailsCreator.ThumbnailXOffset) - CurveThumbnailsCreator.ThumbnailXOffset, rowCount * (thumbHeight + CurveThumbnailsCreator.ThumbnailYOffset) - CurveThumbnailsCreator.ThumbnailYOffset)
+        brush.Dispose()
 
         Dim i = 0
         For Each ctrl As Control In From c As Control In controls Where c.Visible
@@ -823,15 +827,16 @@ Public Class ThumbnailViewUserControl
                 Dim thumbnail As IThumbnail = CType(Me._menuThumbnail, IThumbnail)
                 Dim fit As ModelFit = thumbnail.Fit
 
-                Dim dialog As New SaveFileDialog()
-                dialog.Filter = "Text file (*.txt)|*.txt|All files (*.*)|*.*"
-                dialog.DefaultExt = "txt"
-                If dialog.ShowDialog() = DialogResult.OK Then
-                    Dim chartWithData = New EmptyChart()
-                    Dim refChart As AxBchart = chartWithData.Chart
-                    fit.DisplayInGraph(refChart, Settings)
-                    cChartSaveCrvs(refChart.lChart, dialog.FileName)
-                End If
+                Using dialog As New SaveFileDialog()
+                    dialog.Filter = "Text file (*.txt)|*.txt|All files (*.*)|*.*"
+                    dialog.DefaultExt = "txt"
+                    If dialog.ShowDialog() = DialogResult.OK Then
+                        Dim chartWithData = New EmptyChart()
+                        Dim refChart As AxBchart = chartWithData.Chart
+                        fit.DisplayInGraph(refChart, Settings)
+                        cChartSaveCrvs(refChart.lChart, dialog.FileName)
+                    End If
+                End Using
 
             End If
         Catch ex As Exception
