@@ -64,6 +64,7 @@ Friend Class UserDefinedModels
         Dim sw As StreamWriter = File.CreateText(fileName)
         sw.Write(_section.ToXml())
         sw.Close()
+        Return True
     End Function
 
     ''' <summary>
