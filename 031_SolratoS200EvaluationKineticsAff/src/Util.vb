@@ -539,6 +539,9 @@ Public Module Util
                             CloseClipboard()
                         End If
                     End If
+                    If Not bResult Then
+                        DeleteEnhMetaFile(hEMF2)
+                    End If
                 End If
                 DeleteEnhMetaFile(hEMF)
             End If
@@ -553,7 +556,9 @@ Public Module Util
             ' scale 2 draws 401 by 300 (rounded up) and stretches that to 801 by 600. scale must
             ' be positive: zero makes the sizes infinite and the conversion to Integer throws.
             Using mf = CreateMetafile(chartId, System.Math.Ceiling(width / scale), System.Math.Ceiling(height / scale))
-                ClipboardMetafileHelper.PutEnhMetafileOnClipboard(hWnd, ScaleImage(mf, width, height))
+                Using scaled = ScaleImage(mf, width, height)
+                    ClipboardMetafileHelper.PutEnhMetafileOnClipboard(hWnd, scaled)
+                End Using
             End Using
         End Sub
 
