@@ -34,7 +34,6 @@ Partial Public Class CleanScreenSettingsForm
         Me.Text = plotInstance.Name
         Me.Icon = _plotInstance.Icon
         InitializePlotSettingsForm()
-        UpdatePlotSettings()
         Me.DialogResult = Me.ShowDialog(parent)
         Return Me.DialogResult
     End Function
