@@ -33,6 +33,7 @@ Public Class CutOff
         ' level is recomputed from the series and the copied offset. Events raised here reach
         ' no handler, since none can be attached before construction ends.
         ControlSampleSeries = myCutOff.ControlSampleSeries
+        _controlSampleName = myCutOff.ControlSampleName
         CursorId = myCutOff.CursorId
         Level = myCutOff.Level
         NrOfStDev = myCutOff.NrOfStDev
@@ -80,7 +81,7 @@ Public Class CutOff
             _controlSampleSeries = value
             ' The name is kept apart from the series so Save can write it and Open can restore
             ' it while no series is attached.
-            _controlSampleName = _controlSampleSeries.SampleName
+            If _controlSampleSeries IsNot Nothing Then _controlSampleName = _controlSampleSeries.SampleName
         End Set
     End Property
 
