@@ -89,12 +89,13 @@ Public Class CutOffSettingsDialog
                         ' In Automatic mode the Level setter recalculated the offset, so the
                         ' new one is shown.
                         _noStDevTextBox.Text = _cutOff.NrOfStDev.ToString(_numericalFormat, CultureInfo.CurrentCulture)
+                        _noStDev = _noStDevTextBox.Text
                     End If
                 End If
             Else
                 ' only indicate user input error if we can not indicate the corresponding error
                 ' using _noSTDevTextBox, ie if _noSTDevTextBox is disabled
-                If _cutOff.CutOffMode <> CutOffMode.Automatic OrElse Not _cutOff.NrOfStDev.Equals(Double.NaN) Then
+                If _cutOff.CutOffMode <> CutOffMode.Automatic OrElse _cutOff.NrOfStDev.Equals(Double.NaN) Then
                     ' A box still showing "NA" fails to parse and also ends up here.
                     Util.EvalMessageBox("Please enter Cut-off level as a numeric value.", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     _levelTextBox.Select()
