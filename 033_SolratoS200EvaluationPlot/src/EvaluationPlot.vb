@@ -225,7 +225,7 @@ Public Class [Export]
                     If curveCutOff.CutOffMode = CutOffMode.Automatic Then
                         ' The control-sample name, average, SD and number-of-SD rows come
                         ' before the response row.
-                        .RowCount += 3
+                        .RowCount += 4
                         AddColumn(newGrid, rowIndex, columnIndex, "Control sample name")
                         AddRow(newGrid, rowIndex, columnIndex, curveCutOff.ControlSampleName)
                         ' AddColumn advanced columnIndex, so reset it to 1 after every AddRow.
