@@ -378,6 +378,12 @@ Public Class [Plot]
                         End If
                     Next
                 End If
+                Dim defaultIndex As Integer = combo.Items.IndexOf(defaultReportPoint)
+                If defaultIndex < 0 Then
+                    combo.SelectedIndex = 0
+                Else
+                    combo.SelectedIndex = defaultIndex
+                End If
             Else
                 Dim index As Integer = -1
                 For Each iName As String In combo.Items
@@ -900,7 +906,7 @@ Public Class [Plot]
         If xReportPoint IsNot Nothing Then 'Report point found
             If Me.PlotSettings.ReportPointXAxisAdjustment.AxisHasValidAdjustment Then
                 'adjustment tested on active
-                pointValid = Me.GetAxisAdjustedValueFromReportPoint(xReportPoint, myPoint, False)
+                pointValid = Me.GetAxisAdjustedValueFromReportPoint(xReportPoint, myPoint, False) AndAlso pointValid
             Else
                 Select Case _plotSettings.XAxisResponseType.ToUpper
                     Case "Absolute Response".ToUpper
