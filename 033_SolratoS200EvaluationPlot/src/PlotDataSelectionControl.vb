@@ -138,9 +138,12 @@ Public Class PlotDataSelectionControl
         _curveNameSelectBox.AllowMultiSelect = True
         _curveNameSelectBox.AddColumn("Curve Name", False)
         For Each curveName In _plotInstance.PlotSettings.AvailableCurveNames
-            aDictionary = New Dictionary(Of String, Object)
-            aDictionary.Add("Curve Name", curveName)
-            _curveNameSelectBox.AddItem(aDictionary)
+            If _plotInstance.PlotSettings.FilteredCurveTypes.Count = 0 OrElse _
+            _plotInstance.PlotSettings.FilteredCurveTypes.Contains(_plotInstance.DataReader.GetCurveTypeFromCurveName(CStr(curveName)).ToString) Then
+                aDictionary = New Dictionary(Of String, Object)
+                aDictionary.Add("Curve Name", curveName)
+                _curveNameSelectBox.AddItem(aDictionary)
+            End If
         Next
         _curveNameSelectBox.SortCol(1, False)
         ' if is nothing selected, select the first report point 
@@ -161,7 +164,7 @@ Public Class PlotDataSelectionControl
                 End If
             End If
 
-            If _plotInstance.PlotSettings.SelectedCurveNames.Count <= 0 Then
+            If _plotInstance.PlotSettings.SelectedCurveNames.Count > 0 Then
                 _curveNameSelectBox.SetSelection(_plotInstance.PlotSettings.SelectedCurveNames)
             Else
                 _curveNameSelectBox.SetSelection(ItemPreviousNextSelectType.SelectFirst)
@@ -395,8 +398,6 @@ Public Class PlotDataSelectionControl
                             UpdateGridsAndChart()
                             RaiseEvent ControlUpdateTriggered(Me, Nothing)
                         End If
-                        UpdateGridsAndChart()
-                        RaiseEvent ControlUpdateTriggered(Me, Nothing)
                     ElseIf caller Is _cycleTypesItemPreviousNext Then
                         Dim theCycleTypes As ArrayList
                         theCycleTypes = Nothing
