@@ -2192,7 +2192,7 @@ Friend Class PlotSettings
         Dim rpSelection As New DataSelection()
         Dim cycleAspName As String
         For Each cycleAspName In AvailableCycleASPs
-            rpSelection.AddCurve(cycleAspName)
+            rpSelection.AddCycleASP(CType(System.Enum.Parse(GetType(CycleASP), cycleAspName), CycleASP))
         Next
 
         If EvaluationPlotType() <> EvaluationPlotType.QcPlot Then
