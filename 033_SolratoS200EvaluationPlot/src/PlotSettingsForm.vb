@@ -17,6 +17,7 @@ Partial Friend Class PlotSettingsForm
     Private _IsInitializing As Boolean = True
     Private _PlotDataSelectionControlHasBeenUpdated As Boolean = False
     Private _IsReadOnly As Boolean = False
+    Private _initializationFailed As Boolean = False
 
 #End Region
 
@@ -97,7 +98,9 @@ Partial Friend Class PlotSettingsForm
 
         ' On this path the dialog is never shown and IsInitializing stays True.
         If Not validReportPointExist Then
-            Util.EvalMessageBox("File does not contain any report points.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            If Not _initializationFailed Then
+                Util.EvalMessageBox("File does not contain any report points.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            End If
             Return DialogResult.Cancel
         End If
 
@@ -262,6 +265,7 @@ Partial Friend Class PlotSettingsForm
 
             Return validReportPointExist
         Catch ex As Exception
+            _initializationFailed = True
             ExceptionManager.Instance.ShowDialog(_parent, ex)
         End Try
 
@@ -501,6 +505,7 @@ Partial Friend Class PlotSettingsForm
             End With
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me, ex)
+            Return False
         Finally
             _parent.Cursor = Cursors.Default
         End Try
@@ -580,7 +585,7 @@ Partial Friend Class PlotSettingsForm
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub TriggerPlotDataSelectionControlUpdate(ByVal sender As Object, ByVal e As System.EventArgs) Handles _leftYAxisResponseComboBox.SelectedIndexChanged, _leftYAxisRpComboBox.SelectedValueChanged, _xAxisVariableComboBox.SelectedIndexChanged, _xAxisRespTypeComboBox.SelectedIndexChanged
+    Private Sub TriggerPlotDataSelectionControlUpdate(ByVal sender As Object, ByVal e As System.EventArgs) Handles _leftYAxisResponseComboBox.SelectedIndexChanged, _leftYAxisRpComboBox.SelectedValueChanged, _xAxisRptComboBox.SelectedValueChanged, _xAxisVariableComboBox.SelectedIndexChanged, _xAxisRespTypeComboBox.SelectedIndexChanged
         Try
             ' Nothing runs here while initializing, and nothing runs for manual plots.
             If Not (IsInitializing OrElse _plotInstance.EvaluationPlotType = EvaluationPlotType.ManualPlot) Then
