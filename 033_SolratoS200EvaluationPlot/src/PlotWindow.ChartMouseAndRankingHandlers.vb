@@ -656,6 +656,8 @@ Partial Friend Class PlotWindow
   ''' </remarks>
   Private Sub OnEditRankingButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles _editRankingButton.Click
     Dim activeRow As Integer = _rankingGridControl.Model.SelectedRanges.ActiveRange.Top
+    ' A row without a Tag holds no ranking, so there is nothing to edit.
+    If _rankingGridControl(activeRow, 1).Tag Is Nothing Then Exit Sub
     Dim rankingID As Integer = Integer.Parse(_rankingGridControl(activeRow, 1).Tag.ToString)
 
     Dim newRankingDialog As RankingSettingsDialog = New RankingSettingsDialog
