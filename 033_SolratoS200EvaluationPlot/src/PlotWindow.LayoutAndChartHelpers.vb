@@ -352,7 +352,7 @@ Partial Friend Class PlotWindow
     End Sub
 
     Private Sub SetChartCustomMenuEnabled(ByVal menuItemId As Integer, ByVal enabled As Boolean, ByVal chart As AxBchart)
-        chart.CustomMenuVisible(menuItemId) = enabled
+        chart.CustomMenuEnabled(menuItemId) = enabled
     End Sub
 
     Private Shared Sub SetChartCustomMenuChecked(ByVal menuItemId As Integer, ByVal checked As Boolean, ByVal chart As AxBchart)
@@ -442,8 +442,8 @@ Partial Friend Class PlotWindow
                 Try
                     EnableControls(False)
                     _plotInstance.SetCurvesIncludeState(_selectedRowsTag, False)
-                    ' Statistics are refreshed only in Ranking mode.
-                    If Me.RankingCutOff.RankingMode = RankingMode.Ranking Then
+                    ' Statistics are refreshed for any mode except None.
+                    If Me.RankingCutOff.RankingMode <> RankingMode.None Then
                         Me.RankingCutOff.UpdateStatistics()
                     End If
                     If _plotInstance.PlotSettings.IsFragmentScreen Then
