@@ -165,9 +165,9 @@ Partial Friend Class PlotWindow
   End Sub
 
   Private Function RemoveFileExtension(ByVal fileName As String) As String
-    ' InStr is 1-based and cuts at the first dot, so "run.2.blr" becomes "run". A name without a
+    ' InStrRev is 1-based and cuts at the last dot, so "run.2.blr" becomes "run.2". A name without a
     ' dot is returned unchanged.
-    Dim pos As Integer = InStr(fileName, ".")
+    Dim pos As Integer = InStrRev(fileName, ".")
     If pos > 0 Then
       Return fileName.Substring(0, pos - 1)
     Else
