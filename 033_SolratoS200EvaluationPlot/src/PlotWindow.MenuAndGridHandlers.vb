@@ -357,9 +357,10 @@ Partial Friend Class PlotWindow
         Try
             ' UpdateValueGrid rebuilds the grid, so the current cell is captured first and the
             ' cursor is moved back afterwards.
-            Dim currentCell As GridCurrentCell = Me._valueGridControl.CurrentCell
+            Dim currentRowIndex As Integer = Me._valueGridControl.CurrentCell.RowIndex
+            Dim currentColIndex As Integer = Me._valueGridControl.CurrentCell.ColIndex
             Me.UpdateValueGrid()
-            Me._valueGridControl.CurrentCell.MoveTo(currentCell.RowIndex, currentCell.ColIndex)
+            Me._valueGridControl.CurrentCell.MoveTo(currentRowIndex, currentColIndex)
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me.ParentForm, ex)
         End Try
