@@ -319,7 +319,7 @@ Public Class RankingCutOff
             Dim index As Integer = 0
             Dim secRankingName As String
 
-            For Each rankingItem As Ranking In _rankingList
+            For Each rankingItem As Ranking In RankingList
                 ' Indexes must be contiguous from 0, because Open stops at the first missing
                 ' one. Invariant culture keeps the names the same in every locale.
                 secRankingName = _RANKING_SECTION & index.ToString(Globalization.CultureInfo.InvariantCulture)
