@@ -403,7 +403,7 @@ Public Class ReportPointTable
        ''' </summary>
        Private Sub FormatHeaders(ByVal gridWrapper As GridDataBoundWrapper, ByVal currentGrid As Syncfusion.Windows.Forms.Grid.GridDataBoundGrid)
            Dim myDataTable As DataTable = _theDataSet.Tables(REPORT_POINT_TABLE).Copy()
-           Dim firstInjectionColumn As Integer
+           Dim firstInjectionColumn As Integer = myDataTable.Columns.Count
            Dim firstInjectionColumnPosition As Integer, currentColumn As Integer, lastInjectionColumnPostion As Integer
            Dim currentInjection As String = ""
            Dim currentHeader As String
@@ -416,9 +416,8 @@ Public Class ReportPointTable
            'Check whether it is the first, second etc. injection
            For currentColumn = 0 To myDataTable.Columns.Count - 1
                ' The first column starting with an injection prefix ends this loop. When none
-               ' exists, firstInjectionColumn stays 0 and the second loop walks every column;
-               ' names with fewer than two underscores then all map to the same empty injection
-               ' name.
+               ' exists, firstInjectionColumn stays at the column count and the second loop does
+               ' not run.
                If InStr(myDataTable.Columns(currentColumn).ColumnName, SAMPLE_INJECT) = 1 Or _
                InStr(myDataTable.Columns(currentColumn).ColumnName, GENERAL_INJECT) = 1 Or _
                InStr(myDataTable.Columns(currentColumn).ColumnName, CAPTURE_INJECT) = 1 Or _
