@@ -90,6 +90,7 @@ Friend NotInheritable Class ReportPointTableConfigSettings
             Dim section As XmlManagement.XmlSection = New XmlManagement.XmlSection("<Keyword" & CStr(keywordCounter) & "></Keyword" & CStr(keywordCounter) & ">")
             section.AddChildNode(KEYWORD_NAME, key, XmlManagement.XmlSectionValueNodeType.String)
             section.AddChildNode(KEYWORD_DISPLAY_NAME, m_keywordDisplayNameList.Item(key), XmlManagement.XmlSectionValueNodeType.String)
+            settingSection.AddChildSection(section)
             keywordCounter = keywordCounter + 1
         Next
         setting.AddChildSection(settingSection)
