@@ -58,6 +58,8 @@ Private Sub _tableColumnsBtn_Click(ByVal sender As Object, ByVal e As EventArgs)
 
 Dim columnDisplayName As String
 Dim fullDisplayColumns As New ArrayList()
+Dim fullKeyColumns As New ArrayList()
+Dim selectedKeyColumns As New ArrayList()
 ' Saved before Try so Finally restores it on every path, including the Cancel return.
 Dim cursorBak As Cursor = Parent.Cursor
 
@@ -66,6 +68,7 @@ Try
 For Each key As String In _reportPointTableInstance.ValueGridColumnListFull
 	columnDisplayName = ReportPointTableConfigSettings.GetDisplayName(key)
 	fullDisplayColumns.Add(columnDisplayName)
+	fullKeyColumns.Add(key)
 Next
 
 _tableColumnsDialog = New TableColumnsDialog(False)
@@ -80,8 +83,12 @@ End If
 Parent.Cursor = Cursors.WaitCursor
 ' Clear empties the old list object itself, so any other holder of that reference
 ' sees it empty.
+' The dialog returns display names; map them back to the keys in the returned order.
+For Each displayName As String In _tableColumnsDialog.ColumnListFull
+	selectedKeyColumns.Add(fullKeyColumns(fullDisplayColumns.IndexOf(displayName)))
+Next
 _reportPointTableInstance.ValueGridColumnListFull.Clear()
-_reportPointTableInstance.ValueGridColumnListFull = _tableColumnsDialog.ColumnListFull
+_reportPointTableInstance.ValueGridColumnListFull = selectedKeyColumns
 ' Initiate grid
 _reportPointTableInstance.InitiateReportPointGrid(True)
 _reportPointTableInstance.UpdateResultForm("", Nothing, Nothing)
