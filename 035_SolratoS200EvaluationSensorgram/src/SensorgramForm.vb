@@ -787,7 +787,7 @@ RetryUpdate:
 				_eventMarkerCurveId = BChart5.cCrvCreate(_bChart.lChart, "Event", -1, 0, 5, 0, ColorTranslator.ToWin32(Color.Black))
 				' A negative id means the event marker curve could not be created.
 				If _eventMarkerCurveId < 0 Then
-                       Throw New BChartException("cCrvCreate", bChartErr)
+                       Throw New BChartException("cCrvCreate", _eventMarkerCurveId)
 				End If
 
                    bChartErr = BChart5.cCrvMapToAxis(_bChart.lChart, _eventMarkerCurveId, 0, _eventMarkerVirtualScaleId)
@@ -843,10 +843,11 @@ RetryUpdate:
                            If Not mixedAxesMessageHasBeenShown And Not _sensorgramInstance.DoNotShowAdjustSensorgramMessage And _sensorgramInstance.CurvesHaveBeenChanged Then
                                _bChart.AutoRedraw = True
                                If System.Windows.Forms.DialogResult.No = [Shared].Util.EvalMessageBox("You have selected a reference point for adjustment that is not present in all selected sensorgrams. Do you want to continue with the adjustment?" & vbCrLf & "Sensorgrams that cannot be adjusted will not be shown. ", MessageBoxButtons.YesNo, MessageBoxIcon.Question) Then
-                                   ' Declining switches off X, Y and blank adjustment and starts
+                                   ' Declining switches off X, Y, Y2 and blank adjustment and starts
                                    ' the whole update again from the label at the top.
                                    _sensorgramInstance.SensorgramSetting.XAdjustmentType = SensorgramAdjustmentType.None
                                    _sensorgramInstance.SensorgramSetting.YAdjustmentType = SensorgramAdjustmentType.None
+                                   _sensorgramInstance.SensorgramSetting.Y2AdjustmentType = SensorgramAdjustmentType.None
                                    _sensorgramInstance.SensorgramSetting.BlankSubtractionEnabled = False
                                    adjusted = False
                                    GoTo RetryUpdate
@@ -1336,12 +1337,11 @@ RetryUpdate:
                                With debugPointData
                                    .Data.Style = aPointStyle
                                    .Data.Label = CycleEventFormatter.FormatEvent(ce.EventId, ce.Parameters)
+                                   .YAxisId = _eventMarkerVirtualScaleId
                                    markerHandle = BChart5.cPointAdd(_bChart.lChart, debugPointData)
                                    If markerHandle < 0 Then
                                        Throw New BChartException("cPointAdd", markerHandle)
                                    End If
-
-                                   .YAxisId = _eventMarkerVirtualScaleId
                                End With
                            End If
                        End If
@@ -1647,13 +1647,13 @@ RetryUpdate:
            Dim tempHashTable As New Hashtable
            Dim index As Integer
            Dim sensorgramCurve As SensorgramCurveItem
-           Dim xOffset As Integer
+           Dim xOffset As Double
            If Selection(fromX, toX) Then
                Dim cutProperty As CurveProperty
 
                For index = 0 To _displayedCurves.Count - 1
                    sensorgramCurve = _displayedCurves.Item(index)
-                   xOffset = CInt(_XOffsetsList.Item(index))
+                   xOffset = CDbl(_XOffsetsList.Item(index))
                    cutProperty = New CurveProperty
                    cutProperty.CurveName = sensorgramCurve.OriginalName
                    cutProperty.FileNumber = sensorgramCurve.FileNumber
