@@ -665,7 +665,7 @@ Friend Class SensorgramSettings
     ''' Checks the loaded settings against the opened data and may rewrite the selected curve
     ''' names. Returns True when a check stops verification; message is set in every such case
     ''' except one: a default template that finds neither fallback curve. Returns False when all
-    ''' checks pass, and also when the name is missing, with message set.
+    ''' checks pass.
     ''' </summary>
     Friend Function VerifySettings(ByVal defaultTemplate As Boolean, ByVal reader As DataReader, ByVal sensorgramInstance As Sensorgram, ByRef message As String) As Boolean
 
@@ -680,7 +680,7 @@ Friend Class SensorgramSettings
         ' VB string comparison treats Nothing as "", so an unset name is caught here too.
         If _sensorgramName = "" Then
             message = _ERROR_MESSAGE_SENSORGRAM_NAME_MISSING
-            Return False
+            Return True
         End If
 
         Dim assayStepPurposeMissingString As String
