@@ -126,7 +126,7 @@ Public Class AFCAdjustment
             For Each affectingCycleItem As CycleItem In affectingCycleItems
                 Dim affectingSampleNameKeyword As KeywordItem = affectingCycleItem.Curves.AnyCurve.GetKeyword(KeywordType.SampleName)
                 If Not affectingSampleNameKeyword Is Nothing Then
-                    If (affectingSampleNameKeyword.Value = Me.PositiveControlName) Or (affectingSampleNameKeyword.Value = Me.NegativeControlName) Then
+                    If (affectingSampleNameKeyword.Value = Me.PositiveControlName) Or (Not String.IsNullOrEmpty(Me.NegativeControlName) AndAlso affectingSampleNameKeyword.Value = Me.NegativeControlName) Then
                         Return True
                     End If
                 End If
@@ -270,9 +270,9 @@ Public Class AFCCurveAdjustment
                 If Not sampleNameKeyword Is Nothing Then
                     afcc.SampleName = sampleNameKeyword.Value
                 Else
-                    ' This stops the whole loop at the first valid point whose curve has no
-                    ' sample-name keyword. Points after it are not added to the table.
-                    Exit For
+                    ' A valid point whose curve has no sample-name keyword is skipped. Points
+                    ' after it are still added to the table.
+                    Continue For
                 End If
                 ' The key joins the file, the cycle and the key of the first point's curve.
                 ' For example, file 1, cycle 12 and a curve from file 1 named Fc2 give
