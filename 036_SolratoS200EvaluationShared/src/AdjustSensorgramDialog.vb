@@ -373,7 +373,7 @@ Partial Public Class AdjustSensorgramDialog
             _blankNameComboBox.Enabled = False
             _blankSubtractionModeComboBox.Enabled = False
             _blankCurveComboBox.Enabled = False
-            _adjustmentSettings.BlankSubtractionEnabled = True
+            _adjustmentSettings.BlankSubtractionEnabled = False
             _adjustmentSettings.BlankSubCycleName = ""
             _adjustmentSettings.BlankSubCurveName = ""
             _blankSampleNameRadioButton.Checked = False
