@@ -164,7 +164,7 @@ Friend Class AdjustmentSettingsForm
                 ' Moves the message box left by the distance between the two charts (434 - 9 = 425
                 ' with the designer layout), under the single remaining chart.
                 _messageTextBox.Left -= _adjustedChart.Left - _originalChart.Left
-                _messageTextBox.Width = (2 * _messageTextBox.Width) \ 2
+                _messageTextBox.Width = (3 * _messageTextBox.Width) \ 2
                 _messageTextBox.Top -= _RESPONSE_0_SCALE_FACTOR
         End Select
 
