@@ -62,7 +62,7 @@ Public NotInheritable Class AnnotationHandler
     ''' </summary>
     Public Shared Sub SaveAnnotationsToIniFile(ByVal annotations As List(Of Annotation), ByVal configuration As IniFile)
         If (annotations IsNot Nothing AndAlso configuration IsNot Nothing) Then
-            configuration.SetInteger(_ANNOTATIONS_INIFILE_SECTION, _ANNOTATIONS_INIFILE_NUMBEROF, GlobalAnnotations.Count)
+            configuration.SetInteger(_ANNOTATIONS_INIFILE_SECTION, _ANNOTATIONS_INIFILE_NUMBEROF, annotations.Count)
 
             Dim counterAnnotation As Integer = 0
             Dim counterComment As Integer = 0
@@ -259,7 +259,7 @@ Public NotInheritable Class AnnotationHandler
         Dim editedAnnotations As List(Of Annotation) = CloneAnnotaionList(originalAnnotations)
 
         ' The dialog works on the clone, so Cancel leaves originalAnnotations untouched.
-        Dim annotationsForm As New EditAnnotationsForm(ownerForm, editedAnnotations)
+        Using annotationsForm As New EditAnnotationsForm(ownerForm, editedAnnotations)
         annotationsForm.Init(readOnlyMode)
 
         If (annotationsForm.ShowDialog() = DialogResult.OK) Then
@@ -374,6 +374,7 @@ Public NotInheritable Class AnnotationHandler
         Else
             Return False
         End If
+        End Using
 
     End Function
 
