@@ -40,7 +40,9 @@ Public Class AnnotationHandlerContextMenuStrip
     Public Sub AddAnnotationMenu()
         ' Removing the previous menu keeps repeated calls from adding a second Annotations entry.
         If (MenuToAddTo.Items.ContainsKey(AnnotationHandler.ANNOTATION_MENU)) Then
+            Dim previousMenu As ToolStripItem = MenuToAddTo.Items(AnnotationHandler.ANNOTATION_MENU)
             MenuToAddTo.Items.RemoveByKey(AnnotationHandler.ANNOTATION_MENU)
+            previousMenu.Dispose()
         End If
 
         AnnotationMenu = New ToolStripMenuItem(AnnotationHandler.ANNOTATION_MENU)
