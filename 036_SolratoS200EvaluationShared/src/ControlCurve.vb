@@ -64,6 +64,7 @@ Public Class ControlCurve
     Friend Function Fit(ByVal model As Model, ByRef message As MessageItem) As Boolean
         Initialize()
         _expression = Nothing
+        _fittingStatus = FittingStatus.FittingFail
         Select Case model
             Case Model.Linear
                 Return FitLinear(message)
@@ -235,6 +236,7 @@ Public Class ControlCurve
                 AddPointToChart(chart, point)
             End If
         Next
+        Return curveId
 
     End Function
 
