@@ -238,9 +238,14 @@ Partial Public Class FlowLayoutSelectionPanel
     ElseIf CurrentIndex > index Then
       CurrentIndex -= 1
     End If
-    ' The selection shrinks to zero length. The Selection setter rejects any other length, so
-    ' Initialize must run again before clicks or keys can select.
-    _selection = New BitArray(0)
+    ' The selection drops the bit of the removed item and keeps the bits of the remaining items,
+    ' so its length matches the remaining children.
+    Dim remaining As New BitArray(Controls.Count)
+    For i As Integer = 0 To Controls.Count - 1
+      Dim j As Integer = If(i < index, i, i + 1)
+      remaining(i) = j < _selection.Count AndAlso _selection(j)
+    Next i
+    _selection = remaining
     _shiftSelectionStartIndex = -1
     _beforeShiftSelection = Nothing
   End Sub
