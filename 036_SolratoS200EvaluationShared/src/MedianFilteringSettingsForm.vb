@@ -88,6 +88,7 @@ Friend Class MedianFilteringSettingsForm
 
     Private Const _TURNED_OFF_MESSAGE As String = "Median filtering is turned off"
     Private Const _CALCULATING_MESSAGE As String = "Calculating"
+    Private Shared ReadOnly _messageFont As New Font("Tahoma", 10.0!)
 
 #End Region
 
@@ -111,12 +112,12 @@ Friend Class MedianFilteringSettingsForm
         ' PerformMedianFiltering both rescale through RescaleChart, which reads it.
         _chartsUpdatedAtLeastOnce = New List(Of String)
 
+        _readOnlyMode = readonlyMode
+
         ' On any failure during setup the dialog is never shown and Cancel is returned.
         If Not Initialize(reportPointName, responseType, yAxisLabel, yAxisUnit) Then
             Return DialogResult.Cancel
         End If
-
-        _readOnlyMode = readonlyMode
 
         _visibleCurves = visibleCurves
         ' Setting Checked raises CheckedChanged when the value changes, which already runs
@@ -258,7 +259,7 @@ Friend Class MedianFilteringSettingsForm
                 .LabelId = LabelPosition.LeftTop
                 .LabelVisible = False
                 .LabelId = LabelPosition.MiddleOfChart 'for removing statement in middle of a chart
-                Dim font As New Font("Tahoma", 10.0!)
+                Dim font As Font = _messageFont
                 .LabelFont = font
                 .LabelOrientation = LabelOrientation.Horizontal
                 .LabelVisible = True
@@ -308,7 +309,7 @@ Friend Class MedianFilteringSettingsForm
                     _messageTextBox.Text = message
                 Else
                     .LabelId = LabelPosition.MiddleOfChart 'for removing statement in middle of a chart
-                    Dim font As New Font("Tahoma", 10.0!)
+                    Dim font As Font = _messageFont
                     .LabelFont = font
                     .LabelOrientation = LabelOrientation.Horizontal
                     .LabelVisible = True
@@ -942,8 +943,8 @@ Friend Class MedianFilteringSettingsForm
                 ' The upper limit is set before the lower one.
                 _upperLimit.Level = upperLimit
                 _lowerLimit.Level = lowerLimit
-                _highRangeLabel.Text = upperLimit.ToString(CultureInfo.CurrentCulture)
-                _lowRangeLabel.Text = lowerLimit.ToString(CultureInfo.CurrentCulture)
+                _highRangeLabel.Text = upperLimit.ToString(_medianFiltering.NumericalFormat, CultureInfo.CurrentCulture)
+                _lowRangeLabel.Text = lowerLimit.ToString(_medianFiltering.NumericalFormat, CultureInfo.CurrentCulture)
                 _windowWidthLabel.Text = windowWidth.ToString(CultureInfo.CurrentCulture)
                 PerformMedianFiltering()
             End If
