@@ -108,7 +108,12 @@ Public Class RTFGenerator
             End Select
         Next
 
-        Return box.Rtf
+        Dim rtf As String = box.Rtf
+        ' The box keeps drawing with the fonts it was given, so it lets go of them first.
+        box.Clear()
+        boldFont.Dispose()
+        regularFont.Dispose()
+        Return rtf
     End Function
 
     Private Class RTFLine
