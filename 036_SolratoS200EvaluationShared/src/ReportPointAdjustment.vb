@@ -215,6 +215,7 @@ Public Class ReportPointAdjustment
 
             'Then inactivate the adjustments
             InactivateAdjustmentsFrom(firstAffectedAdjustmentType)
+            UpdateResponseUnit()
             returnMessage = message
             Return ExcludeIncludeResponse.Invalidated
         End If
@@ -414,7 +415,6 @@ Public Class ReportPointAdjustment
                                        ByVal xAxisVariable As String, ByVal yAxisLabel As String, _
                                        ByVal yAxisUnit As String, ByVal yAxisNumberFormat As String, ByVal rankingMessage As String, ByVal openReadOnly As Boolean) As DialogResult
 
-        openReadOnly = False
         Dim afc As AFCAdjustment = GetSpecificAdjustment(AdjustmentType.AFCAdjustment)
         If afc.IsActive = False Then
             InitializeAdjustment(afc)
@@ -460,6 +460,8 @@ Public Class ReportPointAdjustment
             Else
                 AxisAdjustments.Add(AdjustmentType.MedianFiltering, mdefiltering)
             End If
+            'Important that invalidate of adjustments is after the adjustment is set
+            InactivateAdjustmentsAfter(AdjustmentType.MedianFiltering)
         End If
         UpdateResponseUnit()
         Return dr
