@@ -128,6 +128,8 @@ Public Class SelectPrinterControl
             Else
                 _status = New PrinterStatus(_printerComboBox.SelectedItem.ToString)
             End If
+            ' A status read that failed stopped the timer; a new choice starts it again.
+            If Not _timer Is Nothing Then _timer.Start()
         Catch ex As Exception
             ExceptionManager.Instance.ShowDialog(Me.FindForm, ex)
         End Try
@@ -142,6 +144,9 @@ Public Class SelectPrinterControl
                 _commentLabel.Text = _status.Comment
             End If
         Catch ex As Exception
+            ' Stopped until another printer is chosen, so a status that keeps failing shows one
+            ' dialog, not one every tick.
+            _timer.Stop()
             ExceptionManager.Instance.ShowDialog(Me.FindForm, ex)
         End Try
     End Sub
