@@ -308,7 +308,7 @@ Public Module SensorgramShared
                     ' A " #n" suffix selects an indexed keyword: "Analyte #2" looks up CONC,
                     ' then CONC1, then CONC2 for "Analyte" with index 2.
                     num = Int32.Parse(name.Substring(name.LastIndexOf("#") + 1))
-                    name = System.Text.RegularExpressions.Regex.Replace(name, " #\d", "")
+                    name = System.Text.RegularExpressions.Regex.Replace(name, " #\d+", "")
                 End If
                 Dim keyword As KeywordItem
                 If num = 0 Then
@@ -406,11 +406,14 @@ Public Module SensorgramShared
         End If
         If Not nearestPrecedingBlankCurveItem Is Nothing AndAlso Not nearestFollowingBlankCurveItem Is Nothing Then
             If adjustmentSettings.XAdjustmentType <> SensorgramAdjustmentType.None Then
-                nearestPrecedingBlankCurve.Transform(-1 * nearestPrecedingBlankCurve.XOffset, 0)
-                If CalculateXOffset(adjustmentSettings, nearestFollowingBlankCurveItem, nearestFollowingBlankCurve) = False Then
+                If CalculateXOffset(adjustmentSettings, nearestPrecedingBlankCurveItem, nearestPrecedingBlankCurve) = False OrElse CalculateXOffset(adjustmentSettings, nearestFollowingBlankCurveItem, nearestFollowingBlankCurve) = False Then
+                    nearestPrecedingBlankCurve.Dispose()
+                    nearestFollowingBlankCurve.Dispose()
                     Return Nothing
                 End If
-                nearestFollowingBlankCurve.Transform(-1 * nearestFollowingBlankCurve.XOffset, 0)
+                ' The following blank is moved onto the preceding blank's time frame; the
+                ' averaged blank is shifted once by the preceding offset in AlignAndSubtract.
+                nearestFollowingBlankCurve.Transform(-1 * (nearestFollowingBlankCurve.XOffset - nearestPrecedingBlankCurve.XOffset), 0)
             End If
             ' The average is written into the preceding blank, which is returned and must be
             ' disposed by the caller. curve is set to the preceding item, so x offsets for the
