@@ -458,7 +458,7 @@ class Session:
             if bad:
                 raise self.fk_error(kind, bad[0])
             if kind == 'SELECT':
-                self.write_rows(cur, None, out)
+                count = self.write_rows(cur, None, out)
         except sqlite3.IntegrityError as e:
             self.db.execute('ROLLBACK TO stmt')
             self.db.execute('RELEASE stmt')
