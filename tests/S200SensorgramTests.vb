@@ -88,4 +88,19 @@ Public Class S200SensorgramTests
         Assert.Empty(dialogs)
     End Sub
 
+    <Fact>
+    Public Sub CancelledAdjustmentDialogKeepsTheCurvesShown()
+        Dim dialogs = Run(MakeResultFile(_folder), Sub(manager, main)
+                                                       manager.CreateEvaluationItem(main, "Sensorgram")
+                                                       Dim window As Form = main.MdiChildren.Single()
+                                                       ' Tools > Sensorgram Adjustment..., which the runner closes (Cancel); then the chart is drawn again.
+                                                       DirectCast(window.GetType().GetField("_adjustSensorgramToolsMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(window), MenuItem).PerformClick()
+                                                       window.GetType().GetMethod("UpdateChart", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(window, Nothing)
+                                                       Dim chart = DirectCast(window.Controls.Find("_bChart", True).Single(), AxBchartLib.AxBchart)
+                                                       ' Both cycles' sensorgrams are drawn again, under new curve ids.
+                                                       Assert.Equal({9, 2}, Enumerable.Range(1, 10).Select(Function(id) Solrato.Data.DataManagementBase.BChart5.cCrvGetNoPts(chart.lChart, id)).Where(Function(n) n > 0))
+                                                   End Sub)
+        Assert.Single(dialogs)
+    End Sub
+
 End Class
