@@ -274,8 +274,8 @@ Public Class CurveItem
       If sampleInjectionName.StartsWith("Sample ") Then
         ' For example, "Sample 1 #2" loses " #2" and is matched by the key prefix "Sample_1".
         If Regex.IsMatch(sampleInjectionName, " #\d") Then
-          'Remove #1-9
-          sampleInjectionName = Regex.Replace(sampleInjectionName, " #\d", "")
+          'Remove #n
+          sampleInjectionName = Regex.Replace(sampleInjectionName, " #\d+", "")
         End If
         Dim partialSampleKey As String = sampleInjectionName.Replace(" ", "_")
         ' For example, "Sample 2: Buffer" is cut to its first eight characters, "Sample_2".
