@@ -1234,6 +1234,9 @@ Public Class ReportPointTable
        ''' or adding new keywords.
        ''' </summary>
        Protected Overrides Sub OpenItemSpecific(ByVal section As XmlSection)
+           If _dataReader.NumberOfResultFiles > 1 Then
+               _onlyOneFileIsOpened = False
+           End If
            LoadSettings(section, False)
            UpdateReportPointTable(section)
        End Sub
