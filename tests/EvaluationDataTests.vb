@@ -1,3 +1,4 @@
+Imports Solrato.Data.DataManagementBase
 Imports Solrato.Data.EvaluationDataManagement
 
 Public Class EvaluationDataTests
@@ -75,6 +76,46 @@ Public Class EvaluationDataTests
         modifier.DeleteCurve(created)
         Assert.Null(data.GetDataReader().GetCurve(1, 1, "Fc=2-1"))
         Assert.NotNull(data.GetDataReader().GetCurve(1, 1, "Fc=2"))
+    End Sub
+
+    ' The run time that the result file information of an evaluation file needs.
+    Private Shared ReadOnly Timed As String = Description.Replace("env EnvironmentType=SolratoS200", "env EnvironmentType=SolratoS200" & vbLf & "env ResulfFileTime=46005.25")
+
+    ' Saves the data in an evaluation file and opens that in a new manager, as Save and Open of the programs do.
+    Private Shared Function SaveAndReopen(data As EvaluationDataManager) As EvaluationDataManager
+        Dim evaluation = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".x100Eval")
+        Dim storage = Bdata2.dStgFileCreate(evaluation, -1)
+        data.SaveEvaluationFile(storage)
+        Assert.Equal(0, Bdata2.dStgFileSave(storage, 0, ""))
+        Bdata2.dStgFileClose(storage)
+        Dim reopened As New EvaluationDataManager()
+        storage = Bdata2.dStgFileOpen(evaluation, -1, 0)
+        Try
+            reopened.OpenEvaluationFile(storage)
+        Finally
+            Bdata2.dStgFileClose(storage)
+            File.Delete(evaluation)
+        End Try
+        Return reopened
+    End Function
+
+    ' A cycle without events (no injection) is saved with an empty event log and injection list, and opens again.
+    <Fact>
+    Public Sub CycleWithoutEventsOpensAgainFromTheEvaluationFile()
+        Dim cycle = SaveAndReopen(OpenMadeResultFile(Timed.Replace("event 10 33 iSample 1;F30" & vbLf & "event 20 34 F30" & vbLf & "run 1 Cycle: 2", "run 1 Cycle: 2"))).GetDataReader().GetCycle(1, 2)
+        Assert.Equal(0, cycle.CycleEvents.Count)
+        Assert.Empty(cycle.Injections.Cast(Of InjectionItem)())
+    End Sub
+
+    ' A custom report point whose relative response is taken from another report point keeps that link in the file.
+    <Fact>
+    Public Sub CustomReportPointKeepsItsReferencePointInTheEvaluationFile()
+        Dim data = OpenMadeResultFile(X100ItemTestRunner.Description)
+        data.GetCustomRptDataModifier().AddReportPoint(data.GetDataReader().GetCurve(1, 1, "Fc=2"), "Late", 0, 20, "Binding")
+        Dim curve As CurveItem = SaveAndReopen(data).GetDataReader().GetCurve(1, 1, "Fc=2")
+        Dim late As ReportPointItem = curve.ReportPoints("Late")
+        Assert.True(late.IsRelativeResponseValid)
+        Assert.Equal(late.AbsoluteResponse - curve.ReportPoints("Binding").AbsoluteResponse, late.RelativeResponse, 6)
     End Sub
 
     <Fact>
