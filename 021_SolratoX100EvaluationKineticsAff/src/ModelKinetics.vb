@@ -200,12 +200,12 @@ Public MustInherit Class ModelKinetics
                     If p.Injection <> EnumsAndHelp.PrmInjection.Always Then
                         ' Only names of the form name#k reach here, because the #0 entries are
                         ' marked Always. Example: "kd#2" gives injNumber 1, a zero-based index
-                        ' into the curve's injection times. Only the single character after the
-                        ' last "#" is read.
+                        ' into the curve's injection times. All characters after the last "#"
+                        ' are read.
                         Dim prmName As String = rParameter.Name
                         Dim idx As Integer = prmName.LastIndexOf("#")
                         injNumber = CType( _
-                            prmName.Substring(idx + 1, 1), Integer) - 1
+                            prmName.Substring(idx + 1), Integer) - 1
                     Else
                         injNumber = 0
                     End If
@@ -575,9 +575,8 @@ Public MustInherit Class ModelKinetics
                             fYValues = CurveMathUtil.CurveCalculateExpression( _
                                 _model, parameters, xValues)
                         Case Solrato.Math.ModelType.Riode
-                            ' The expression carries values rounded to four significant digits, so
-                            ' the fitted curve and the residuals are computed from those rounded
-                            ' values.
+                            ' The expression carries the full fitted values, so the fitted curve
+                            ' and the residuals are computed from the fit itself.
                             expression = _
                                 GetRIODEExpression(sampleSubset.SubsetIndex, cName)
                             .Chart.CreateRIODECurve(curveNumber, _
@@ -658,11 +657,11 @@ Public MustInherit Class ModelKinetics
             Dim rParameter As FittedParameterItem = _
                 GetParameter(subsetIndex, cycleName, tp.Name)
             tail = tail.Replace( _
-                "=" & rParameter.Name, _
+                "=" & rParameter.Name & ";", _
                 "=" & rParameter.Value.ToString( _
-                    "G4", _
+                    "R", _
                     System.Globalization.NumberFormatInfo.InvariantInfo _
-                ) _
+                ) & ";" _
             )
         Next tp
 
