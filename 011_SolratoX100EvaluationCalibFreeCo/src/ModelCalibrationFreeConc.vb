@@ -656,10 +656,9 @@ Public MustInherit Class ModelCalibrationFreeConc
 							param = Me.GetParameter(sampleSeries.IncludedIndex, curveItem.CycleNumber.ToString(), templPar.Name)
 							If templPar.Injection <> PrmInjection.Always Then
 								Dim pos As Integer = param.Name.LastIndexOf("#")
-								' Only the single character after the last "#" is read, and it
-								' is made zero-based. For example, "Conc#2" gives injection
-								' index 1.
-								injectionNumber = Integer.Parse(param.Name.Substring(pos + 1, 1)) - 1
+								' All characters after the last "#" are read, and made
+								' zero-based. For example, "Conc#2" gives injection index 1.
+								injectionNumber = Integer.Parse(param.Name.Substring(pos + 1)) - 1
 							Else
 								' Includes the "#0" copies, which carry Injection Always.
 								injectionNumber = 0
@@ -735,9 +734,9 @@ Public MustInherit Class ModelCalibrationFreeConc
 
 		For Each tempPar As TemplateParameterItem In Me._expParametersTemplate.Cast(Of TemplateParameterItem)().OrderByDescending(Function(p) p.Name.Length)
 			param = GetParameter(sampleSeries.IncludedIndex, cycle, tempPar.Name)
-			' G4 with invariant culture, so the substituted values carry four significant
-			' digits.
-			rightExpression = rightExpression.Replace("=" & param.Name, "=" & param.Value.ToString("G4", Globalization.NumberFormatInfo.InvariantInfo))
+			' Round-trip format with invariant culture, so the substituted values are the full
+			' fitted values.
+			rightExpression = rightExpression.Replace("=" & param.Name, "=" & param.Value.ToString("R", Globalization.NumberFormatInfo.InvariantInfo))
 		Next
 		listTimes = sampleSeries.GetCurveRestartTimes(cycle)
 		currentIndex = -1
