@@ -411,7 +411,7 @@ Friend Class KineticData
 	Public Function FitsQuery(Optional isIncluded As Boolean? = Nothing, Optional isFlagged As Boolean? = Nothing, Optional isAccepted As Boolean? = Nothing, Optional isSelected As Boolean? = Nothing) As IEnumerable(Of ModelFit) Implements IKineticData.FitsQuery
 		Dim fitsCollection As IEnumerable(Of ModelFit) = ModelFits
 		If isSelected.HasValue AndAlso isSelected.Value Then
-			fitsCollection = Selection
+			fitsCollection = If(Selection, Enumerable.Empty(Of ModelFit)())
 		End If
 
 		If isIncluded IsNot Nothing Then
