@@ -91,7 +91,9 @@ Friend Class ModelAdministrationDialog
         Dim formType As System.Type = Me.GetType()
         ' The icon is an embedded resource looked up in the namespace of this form's type.
         stream = formType.Assembly.GetManifestResourceStream(formType, "KineticsAffinity.ico")
-        Me.Icon = New Icon(stream)
+        Using stream
+            Me.Icon = New Icon(stream)
+        End Using
     End Sub
 
     Private Sub UpdateGrid()
