@@ -256,8 +256,9 @@ Public Class ModelCreatorItem : Implements IComparable
         If Not IsPreDefined() Then Return Nothing
         Dim resource As String = ClassName & ".xml"
         Dim str As Stream = _classType.Assembly.GetManifestResourceStream(_classType, resource)
-        Dim reader As New System.IO.StreamReader(str)
-        Return New XmlSection(reader.ReadToEnd())
+        Using reader As New System.IO.StreamReader(str)
+            Return New XmlSection(reader.ReadToEnd())
+        End Using
     End Function
 
     Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
