@@ -125,7 +125,9 @@ Public Class EvaluationManager
         _evaluationItems = New EvaluationItemCollection
         ' The icon comes from the embedded resource PadLock.ico, scoped by this type's
         ' namespace.
-        _padLockIcon = New Icon(Me.GetType().Assembly.GetManifestResourceStream(Me.GetType(), "PadLock.ico"))
+        Using stream As System.IO.Stream = Me.GetType().Assembly.GetManifestResourceStream(Me.GetType(), "PadLock.ico")
+            _padLockIcon = New Icon(stream)
+        End Using
         EvaluationItemBase.SetEvaluationManager(Me)
     End Sub
 
