@@ -95,9 +95,13 @@ Public Class EvaluationItemCreator
         Dim iconName As String = DirectCast(settingsHash(SettingsType.Icon.ToString), String)
         ' A missing icon resource gives a Nothing stream, and the Icon constructor then
         ' throws.
-        _icon = New Icon(_dll.GetManifestResourceStream(iconPath & iconName))
+        Using stream As System.IO.Stream = _dll.GetManifestResourceStream(iconPath & iconName)
+            _icon = New Icon(stream)
+        End Using
         iconName = DirectCast(settingsHash(SettingsType.IconDisabled.ToString), String)
-        _disabledIcon = New Icon(_dll.GetManifestResourceStream(iconPath & iconName))
+        Using stream As System.IO.Stream = _dll.GetManifestResourceStream(iconPath & iconName)
+            _disabledIcon = New Icon(stream)
+        End Using
     End Sub
 
 #End Region 'Constructor
