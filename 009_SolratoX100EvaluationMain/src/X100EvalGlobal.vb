@@ -34,12 +34,12 @@ Friend Module X100EvalGlobal
         applicationVersion_gb = [Shared].SoftwareUpdates.MergeVersionNumberAndEdition(ApplicationVersion)
 
         softwareRegistration = New SoftwareRegistration
-        _productIcon = New Icon( _
-            _mainForm.GetType().Assembly.GetManifestResourceStream( _
+        Using stream As System.IO.Stream = _mainForm.GetType().Assembly.GetManifestResourceStream( _
                 _mainForm.GetType(), _
                 "Product.ico" _
-            ) _
-        )
+            )
+            _productIcon = New Icon(stream)
+        End Using
         _productImage = New Bitmap( _
             _mainForm.GetType().Assembly.GetManifestResourceStream( _
                 _mainForm.GetType(), _
