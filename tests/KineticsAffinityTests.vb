@@ -95,6 +95,36 @@ Public Class KineticsAffinityTests
         Next
     End Sub
 
+    ' A screen's subset with a master cut (0 to +2 s from injection start) on each of its two curves, cycle 1's first.
+    Private Function CutSubset() As SampleSubSetItem
+        Dim data As New EvaluationDataManager()
+        data.OpenResultFile(MakeResultFile(100000.0, 0.001, {25, 100}, 180))
+        KinAffSettings.Initialize(data.GetDataReader(), False, False)
+        Dim fits As New ModelFitCollection(data.GetDataReader(), EnumsAndHelp.KineticsAffinityMode.KineticScreen, New ItemAndEvaluationName(Function() "Screen", Function() "screen"), Nothing,
+                                           ThumbnailPlotType.Sensorgram, {New SampleMultipleRmaxKey(1, "A", 0, "L", New CurveNameCombination({"Fc=2-1"}))})
+        Dim subset As SampleSubSetItem = Assert.Single(Assert.Single(fits).CurveSet)
+        MasterCutSettings.CutMasterAndDetail(subset, New MasterCutSettings() With {.StartEnd = 2}, Nothing)
+        Return subset
+    End Function
+
+    ' Details > Select Data works on a copy of the curve set: the copy keeps the cuts oldest first.
+    <Fact>
+    Public Sub CopyOfASubsetKeepsTheOrderOfItsCuts()
+        Dim subset = CutSubset()
+        Assert.Equal({"1-1:0.00:2.00", "1-2:0.00:2.00"}, subset.Copy(False).GetCutHandler(EnumsAndHelp.CutType.Master).GetCutsAsArray())
+    End Sub
+
+    ' Details > Select Data with cycle 1 excluded: the copy without excluded curves replays the cuts again and again.
+    <Fact>
+    Public Sub CopyWithoutAnExcludedCurveReplaysItsCuts()
+        Dim subset = CutSubset()
+        subset.Cast(Of KinCurveItem)().First(Function(c) c.CycleName = "1-1").Included = False
+        Dim cuts As CutHandler = subset.Copy(True).GetCutHandler(EnumsAndHelp.CutType.Master)
+        cuts.Cut()
+        cuts.Cut()
+        Assert.Equal({"1-2:0.00:2.00"}, cuts.GetCutsAsArray())
+    End Sub
+
     <Fact>
     Public Sub AffinityScreenGivesKDFromSteadyStateResponses()
         Dim fit = Screen(EnumsAndHelp.KineticsAffinityMode.AffinityScreen, 1000000.0, 0.01, {2.5, 5, 10, 20, 40, 80}, 360)
