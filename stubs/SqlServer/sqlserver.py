@@ -373,6 +373,38 @@ def split_outside(sql, sep):
     return parts
 
 
+def like_regex(pattern, escape=None):
+    """A T-SQL LIKE pattern as a regular expression: % and _, [set], [^set] and [a-z] classes, an ESCAPE
+    character; case-insensitive, as the default collation compares."""
+    out, i = [], 0
+    while i < len(pattern):
+        ch = pattern[i]
+        end = pattern.find(']', i + 2) if ch == '[' else -1
+        if escape and ch == escape and i + 1 < len(pattern):
+            i += 1
+            out.append(re.escape(pattern[i]))
+        elif ch == '%':
+            out.append('.*')
+        elif ch == '_':
+            out.append('.')
+        elif end > 0:
+            body = pattern[i + 1:end]
+            neg = body.startswith('^')
+            body = re.sub(r'[\\\]\[^]', lambda m: '\\' + m.group(0), body[1:] if neg else body)
+            out.append('[' + ('^' if neg else '') + body + ']')
+            i = end
+        else:
+            out.append(re.escape(ch))
+        i += 1
+    return re.compile(''.join(out), re.I | re.S)
+
+
+def tsql_like(pattern, value, escape=None):
+    if pattern is None or value is None:
+        return None
+    return 1 if like_regex(str(pattern), escape).fullmatch(str(value)) else 0
+
+
 def sqlite_error(e, sql):
     m = re.match(r'no such (table|column): (\S+)', str(e))
     if m and m.group(1) == 'table':
@@ -404,6 +436,8 @@ class Session:
         self.db.create_function('suser_sname', 0, lambda: login)
         self.db.create_function('lower', 1, lambda s: None if s is None else str(s).lower())
         self.db.create_function('upper', 1, lambda s: None if s is None else str(s).upper())
+        self.db.create_function('like', 2, tsql_like)
+        self.db.create_function('like', 3, tsql_like)
         self.in_tran = False
         self.fmtonly = False
         self.browse = False
