@@ -28,16 +28,20 @@ Namespace DataAccessLayer
                                                 As Long
             Dim newKeywordId As Long
             Dim sql As New Text.StringBuilder
+            Dim idData As New DataSet
 
+            ' KEYWORDID is drawn from the X100.SKEYWORDID sequence before the insert and returned,
+            ' so it is this keyword's even while other sessions insert.
+            dbInterface.GetDataNoTransaction(idData, "SKEYWORDID", "SELECT NEXT VALUE FOR X100.SKEYWORDID")
+            newKeywordId = CLng(idData.Tables("SKEYWORDID").Rows(0)(0))
             sql.Append("INSERT INTO X100.KEYWORDS ")
             sql.Append("(KEYWORDID,NAME,DESCRIPTION,CREATEDBY,CREATEDDATE,MODIFIEDBY,MODIFIEDDATE)")
-            ' KEYWORDID comes from the X100.SKEYWORDID sequence; GetLatestKeywordID reads that
-            ' sequence's current value.
-            sql.Append(" VALUES(NEXT VALUE FOR X100.SKEYWORDID,@Name,@Description,@CreatedBy,@CreatedDate,@ModifiedBy,@ModifiedDate)")
+            sql.Append(" VALUES(@KeywordId,@Name,@Description,@CreatedBy,@CreatedDate,@ModifiedBy,@ModifiedDate)")
 
             Dim keywordsParameterBuilder As New ParameterBuilder
 
             ' Always need to add these parameters
+            keywordsParameterBuilder.AddParameter("@KeywordId", SqlDbType.Int, newKeywordId)
             keywordsParameterBuilder.AddParameter("@Name", SqlDbType.NVarChar, Name)
             keywordsParameterBuilder.AddParameter("@Description", SqlDbType.NVarChar, description)
             keywordsParameterBuilder.AddParameter("@CreatedBy", SqlDbType.Int, createdBy)
@@ -45,7 +49,6 @@ Namespace DataAccessLayer
             keywordsParameterBuilder.AddParameter("@ModifiedBy", SqlDbType.Int, createdBy)
             keywordsParameterBuilder.AddParameter("@ModifiedDate", SqlDbType.DateTime2, createdDate)
             dbInterface.ExecuteNonQueryWithParametersNoTransaction(sql.ToString, keywordsParameterBuilder.Build, -1)
-            newKeywordId = GetLatestKeywordID(dbInterface)
             Return newKeywordId
         End Function
 

@@ -48,21 +48,28 @@ Namespace DataAccessLayer
 
     'create Project Item
     '-------------------
-    Friend Sub CreateProjectItem(ByVal projectID As Long, _
+    Friend Function CreateProjectItem(ByVal projectID As Long, _
                 ByVal name As String, _
                 ByVal dataBlob() As Byte, _
                 ByVal type As Enumerations.ProjectItemType, _
                 ByVal createdBy As Long, _
                 ByVal createdDate As Date, _
                 ByVal results As String, _
-                ByVal dbInterface As IDatabaseInterface)
+                ByVal dbInterface As IDatabaseInterface) As Long
+
+      ' The id is drawn from the sequence before the insert and returned, so it is this item's
+      ' even while other sessions insert.
+      Dim idData As New DataSet
+      dbInterface.GetDataNoTransaction(idData, "SPROJECTITEMID", "SELECT NEXT VALUE FOR X100.SPROJECTITEMID")
+      Dim projectItemId As Long = CLng(idData.Tables("SPROJECTITEMID").Rows(0).Item(0))
 
       ' get paramater builder and call stored procedure or sql ststement
       'BIADEV-6500 new field results added
       Dim sql As String = "INSERT INTO X100.PROJECTITEM " & _
           "(PROJECTITEMID,PROJECTID,NAME,DATABLOB,TYPE,CREATEDBY,CREATEDDATE,MODIFIEDBY,MODIFIEDDATE,RESULTS) " & _
-          "VALUES(NEXT VALUE FOR X100.SPROJECTITEMID,@ProjectId,@Name,@Datablob,@Type,@CreatedBy,@CreatedDate,@ModifiedBy,@ModifiedDate,@Results)"
+          "VALUES(@ProjectItemId,@ProjectId,@Name,@Datablob,@Type,@CreatedBy,@CreatedDate,@ModifiedBy,@ModifiedDate,@Results)"
       Dim pb As New ParameterBuilder
+      pb.AddParameter("@ProjectItemId", SqlDbType.Int, projectItemId)
       pb.AddParameter("@Name", SqlDbType.NVarChar, name)
       ' -1 means "no project" and is stored as NULL, the same value the searches treat as "no
       ' filter".
@@ -96,7 +103,8 @@ Namespace DataAccessLayer
       ' Runs on the interface the caller passes in, not on this instance's own, so the caller
       ' controls which connection is used.
       dbInterface.ExecuteNonQueryWithParametersNoTransaction(sql, pb.Build(), -1)
-    End Sub
+      Return projectItemId
+    End Function
 
     ''' <summary>
     ''' Reads the sequence's current value, which is the last value issued by any session, not only

@@ -147,8 +147,7 @@ Namespace DataServiceLayer
 
             Try
                 dbInterface.BeginTransaction()
-                _access.CreateGuidedAssay(projectId, Name, description, purpose, createdBy, latestModifiedDate, properties, results, dbInterface)
-                newGaid = _access.GetLatestGuidedAssayID(dbInterface)
+                newGaid = _access.CreateGuidedAssay(projectId, Name, description, purpose, createdBy, latestModifiedDate, properties, results, dbInterface)
 
                 If Not metaDataList Is Nothing Then
                     For Each meta In metaDataList
@@ -398,8 +397,7 @@ Namespace DataServiceLayer
                         End If
                         newGaName = _access.GetUniqueGuidedAssayName(projectId, newGaName, userId)
 
-                        _access.CreateGuidedAssay(projectId, newGaName, newGaDescription, ga.PURPOSE, userId, Date.Now, newGAproperties, newResults, dbInterface)
-                        newGAID = _access.GetLatestGuidedAssayID(dbInterface)
+                        newGAID = _access.CreateGuidedAssay(projectId, newGaName, newGaDescription, ga.PURPOSE, userId, Date.Now, newGAproperties, newResults, dbInterface)
 
                         For Each gameta As GaWithProjectItems.GUIDEDASSAYMETADATARow In ga.GetGUIDEDASSAYMETADATARows
                             Dim value As String = Nothing
@@ -432,8 +430,7 @@ Namespace DataServiceLayer
                                 newPIResults = projectitem.RESULTS
                             End If
                             newPiName = projectItemAccess.GetUniqeProjectItemName(projectId, newPiName, projectitem.TYPE, userId)
-                            projectItemAccess.CreateProjectItem(newPIProjectId, newPiName, newPiData, projectitem.TYPE, userId, Date.Now, newPIResults, dbInterface)
-                            newPIID = projectItemAccess.GetLatestProjectItemID(dbInterface)
+                            newPIID = projectItemAccess.CreateProjectItem(newPIProjectId, newPiName, newPiData, projectitem.TYPE, userId, Date.Now, newPIResults, dbInterface)
                             For Each piMeta As GaWithProjectItems.PROJECTITEMMETADATARow In projectitem.GetPROJECTITEMMETADATARows
                                 Dim value As String = Nothing
                                 If Not piMeta.IsVALUENull Then

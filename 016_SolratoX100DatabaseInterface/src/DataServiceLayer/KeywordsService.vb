@@ -28,10 +28,9 @@ Namespace DataServiceLayer
             Try
 
                 databaseAccess.BeginTransaction()
-                _access.CreateKeyword(name, description, createdBy, creationTime, databaseAccess)
-                ' Read on the same databaseAccess before commit, so the ID lookup runs inside the
-                ' insert's transaction.
-                Dim ID As Long = _access.GetLatestKeywordID(databaseAccess)
+                ' The id drawn for the new row, not the sequence's current value, which another
+                ' session's insert can move.
+                Dim ID As Long = _access.CreateKeyword(name, description, createdBy, creationTime, databaseAccess)
                 databaseAccess.CommitTransaction()
 
                 Return ID

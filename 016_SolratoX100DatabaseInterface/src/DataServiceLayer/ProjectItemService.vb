@@ -58,8 +58,7 @@ Public Class ProjectItemService
         Try
             Dim dat As Date = Date.Now
             db.BeginTransaction()
-            _access.CreateProjectItem(projectID, name, dataBlob, type, createdBy, dat, results, db)
-            projectItemID = _access.GetLatestProjectItemID(db)
+            projectItemID = _access.CreateProjectItem(projectID, name, dataBlob, type, createdBy, dat, results, db)
 
             If Not metaDataList Is Nothing Then
                 For Each metaDataItem As KeyValuePair(Of String, String) In metaDataList
@@ -157,8 +156,7 @@ Public Class ProjectItemService
                     End If
 
                     name = _access.GetUniqeProjectItemName(projectId, name, CType(row.TYPE, ProjectItemType), userId)
-                    _access.CreateProjectItem(projectId, name, databloc, CType(row.TYPE, ProjectItemType), userId, Date.Now, results, db)
-                    projectItemID = _access.GetLatestProjectItemID(db)
+                    projectItemID = _access.CreateProjectItem(projectId, name, databloc, CType(row.TYPE, ProjectItemType), userId, Date.Now, results, db)
                 Next
                 db.CommitTransaction()
             End If
@@ -203,8 +201,7 @@ Public Class ProjectItemService
                     End If
 
                     name = _access.GetUniqeProjectItemName(projectId, name, CType(row.TYPE, ProjectItemType), userId)
-                    _access.CreateProjectItem(projectId, name, databloc, CType(row.TYPE, ProjectItemType), userId, Date.Now, results, db)
-                    projectItemID = _access.GetLatestProjectItemID(db)
+                    projectItemID = _access.CreateProjectItem(projectId, name, databloc, CType(row.TYPE, ProjectItemType), userId, Date.Now, results, db)
                     For Each metaDataRow As ProjectItemWithMetaDataDataSet.PROJECTITEMMETADATARow In row.GetPROJECTITEMMETADATARows
                         Dim value As String = Nothing
                         If Not metaDataRow.IsVALUENull Then

@@ -30,10 +30,9 @@ Namespace DataServiceLayer
                 dbInterface.BeginTransaction()
                 ' Names are stored upper-cased, so "smith" and "Smith" become the same stored
                 ' name.
-                _access.CreateUser(UCase(name), fullName, dbInterface)
-                ' Read before the commit and through the same interface, inside the transaction
-                ' that made the insert.
-                latestUserID = _access.GetLatestUserID(dbInterface)
+                ' The id drawn for the new row, not the sequence's current value, which another
+                ' session's insert can move.
+                latestUserID = _access.CreateUser(UCase(name), fullName, dbInterface)
                 dbInterface.CommitTransaction()
 
                 Return latestUserID
