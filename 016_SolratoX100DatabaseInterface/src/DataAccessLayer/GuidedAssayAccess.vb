@@ -313,7 +313,7 @@ Namespace DataAccessLayer
             If Not name = Nothing Or Not name = String.Empty Then
                 whereClauseBuilder.Append("LOWER(u.NAME) LIKE LOWER(@Name)")
                 whereClauseBuilder.Append(" AND ")
-                pBuilder.AddParameter("@Name", SqlDbType.NVarChar, "%" & name & "%")
+                pBuilder.AddParameter("@Name", SqlDbType.NVarChar, "%" & name.Replace("[", "[[]").Replace("%", "[%]").Replace("_", "[_]") & "%")
             End If
 
             If Not purpose = Nothing Or Not purpose = String.Empty Then
@@ -442,7 +442,7 @@ Namespace DataAccessLayer
             If Not name = Nothing Or Not name = String.Empty Then
                 whereClauseBuilder.Append("LOWER(u.NAME) LIKE LOWER(@Name)")
                 whereClauseBuilder.Append(" AND ")
-                pBuilder.AddParameter("@Name", SqlDbType.NVarChar, "%" & name & "%")
+                pBuilder.AddParameter("@Name", SqlDbType.NVarChar, "%" & name.Replace("[", "[[]").Replace("%", "[%]").Replace("_", "[_]") & "%")
             End If
 
             If Not purpose = Nothing Or Not purpose = String.Empty Then
