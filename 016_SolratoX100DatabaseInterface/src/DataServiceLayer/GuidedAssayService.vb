@@ -361,8 +361,6 @@ Namespace DataServiceLayer
 
             Try
                 Dim binaryFormatter As BinaryFormatter = New BinaryFormatter()
-                Dim serializationStream As Stream = New FileStream _
-                    (fileName, FileMode.Open, FileAccess.Read)
                 guidedAssay = New GaWithProjectItems()
                 Dim projectItemAccess As ProjectItemAccess = New ProjectItemAccess
                 Dim projectItemMapAccess As ProjectItemMapAccess = New ProjectItemMapAccess
@@ -371,8 +369,10 @@ Namespace DataServiceLayer
                 Dim totalRows As Integer
 
                 guidedAssay.RemotingFormat = SerializationFormat.Binary
-                guidedAssay = CType(binaryFormatter.Deserialize(serializationStream), GaWithProjectItems)
-                serializationStream.Close()
+                Using serializationStream As Stream = New FileStream _
+                    (fileName, FileMode.Open, FileAccess.Read)
+                    guidedAssay = CType(binaryFormatter.Deserialize(serializationStream), GaWithProjectItems)
+                End Using
 
                 If guidedAssay.GA.Rows.Count > 0 Then
                     currentRow = 0
