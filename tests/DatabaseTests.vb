@@ -187,6 +187,21 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Public Sub ProjectItemWithBracketsInItsNameImportedIntoItsOwnFolderGetsANumberedName()
+        Dim userId = CurrentUserId()
+        Dim items As New ProjectItemService()
+        Dim projectId = New ProjectService().CreateProject("Import back", Nothing, userId)
+        Dim itemId = items.CreateProjectItem(projectId, "Run [pH 7.4]", Nothing, New Byte() {1}, ProjectItemType.Result, userId, Nothing)
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".X100FObject")
+
+        items.ExportProjectItemWithMetaDataToFile(items.GetProjectItemWithMetaData(itemId), file)
+        Dim importedId = items.ImportProjectItemWithMetaDataFromFile(file, projectId, userId)
+        System.IO.File.Delete(file)
+
+        Assert.Equal("Run [pH 7.4] (1)", items.GetProjectItem(importedId).PROJECTITEM(0).NAME)
+    End Sub
+
+    <Fact>
     Public Sub AssayWorkflowExportedWithItsProjectItemIsImportedIntoAnotherFolderUnchanged()
         Dim userId = CurrentUserId()
         Dim projects As New ProjectService()
