@@ -71,7 +71,7 @@ Namespace DataAccessLayer
             sql = "SELECT VALUE FROM X100.GUIDEDASSAYMETADATA WHERE [KEY]=@key And VALUE is not null GROUP BY VALUE"
 
             Dim parameterBuilder As New ParameterBuilder
-            parameterBuilder.AddParameter(True, "@key", SqlDbType.VarChar, key)
+            parameterBuilder.AddParameter(True, "@key", SqlDbType.NVarChar, key)
 
             Return _dbInterface.GetDataDistinctArrayListWithParameters(sql, parameterBuilder.Build)
         End Function

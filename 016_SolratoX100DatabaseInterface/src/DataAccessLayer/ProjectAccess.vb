@@ -359,7 +359,7 @@ Namespace DataAccessLayer
 
             'STEP2: Set Parameters and Execute the query
             parameters = New ParameterBuilder
-            parameters.AddParameter(False, "@projectName", SqlDbType.VarChar, projectName)
+            parameters.AddParameter(False, "@projectName", SqlDbType.NVarChar, projectName)
 
             _dbInterface.GetDataWithParameters(data, data.PROJECT.TableName, sqlText.ToString, _
                                                 parameters.Build())
