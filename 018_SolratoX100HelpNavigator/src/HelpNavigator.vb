@@ -248,10 +248,11 @@ Public Class HelpNavigator
             _clientConnection.Connect()
             _clientConnection.WriteBytes(Encoding.UTF8.GetBytes(message))
             _clientConnection.ReadBytes()
-            _clientConnection.Close()
 
         Catch ex As Exception
             ExceptionManager.Instance.LogException(ex)
+        Finally
+            _clientConnection.Close()
         End Try
     End Sub
 
