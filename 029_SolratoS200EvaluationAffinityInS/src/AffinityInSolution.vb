@@ -3439,6 +3439,8 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
     ''' Keyboard exclude, include and show-sensorgram for the current grid row.
     ''' </summary>
     Private Sub ShortCutCombinationSelected(ByVal sender As Object, ByVal currentKeyCodeCombination As Integer, ByVal currentCycleASP As Integer) Handles _concStepUserControl.ShortCutCombinationSelected
+        ' The result view offers no include or exclude, only the sensorgram.
+        If _evaluationMode = EvaluationMode.Result And currentKeyCodeCombination <> ShortCutCombination.Sensorgram Then Exit Sub
         Dim grid As GridControl = CType(sender, GridControl)
 
         Dim currentCell As GridCurrentCell = grid.CurrentCell
