@@ -106,6 +106,8 @@ Partial Public Class ConcentrationAnalysis
                         theConcentration = theCalibrationItem.RelativeResponse
                     ElseIf theCalibrationItem.Slope <> 0 Then
                         theConcentration = theCalibrationItem.Slope
+                    Else
+                        theConcentration = 0
                     End If
 
                     If theCalibrationItem.Included Then
@@ -193,6 +195,8 @@ Partial Public Class ConcentrationAnalysis
                         theConcentration = theCalibrationItem.RelativeResponse
                     ElseIf theCalibrationItem.Slope <> 0 Then
                         theConcentration = theCalibrationItem.Slope
+                    Else
+                        theConcentration = 0
                     End If
 
                     ' If curve type is 'Bulk', select the current selected curve from 'drop down', 
