@@ -122,6 +122,8 @@ Partial Public Class ConcentrationAnalysis
                 ElseIf Not (tempCalibItem.Slope = Nothing) Then
                     value = tempCalibItem.Slope
                     strrelativeResponse = value.ToString(System.Globalization.NumberFormatInfo.InvariantInfo)
+                Else
+                    strrelativeResponse = "0"
                 End If
 #End Region
 
@@ -484,6 +486,8 @@ Partial Public Class ConcentrationAnalysis
                 ElseIf Not (tempCalibItem.Slope = Nothing) Then
                     gridWrapper.Grid.Item(0, RESPONSE_COL).Text = "Slope (RU/s)"
                     avgRelativeResponse = tempCalibItem.Slope
+                Else
+                    avgRelativeResponse = 0
                 End If
 
                 Dim j_index As Integer
