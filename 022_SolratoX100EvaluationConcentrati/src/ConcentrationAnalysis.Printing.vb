@@ -599,6 +599,8 @@ Partial Public Class ConcentrationAnalysis
                         responseStr = calibItem.RelativeResponse.ToString(CultureInfo.InvariantCulture)
                     ElseIf calibItem.Slope <> 0 Then
                         responseStr = calibItem.Slope.ToString(CultureInfo.InvariantCulture)
+                    Else
+                        responseStr = "0"
                     End If
 
                     ' Check if this is a new dilution (calibrationpoint is after the first)
