@@ -222,6 +222,8 @@ Partial Public Class ConcentrationAnalysis
                     ElseIf sampleItem.Slope <> 0 Then
                         grid(0, responseColumn).Text = "Slope (RU/s)"
                         t = sampleItem.Slope
+                    Else
+                        t = 0
                     End If
                     sampleControlIndex = i Mod CalibrationSetIndex
                     numberOfSamples = numberOfSamples + 1
