@@ -1,6 +1,7 @@
 Imports System.Globalization
 Imports System.Reflection
 Imports System.Windows.Forms
+Imports Solrato.S200.Evaluation.EvaluationManagement
 
 ' The Affinity in Solution item of part 029 as the S200 program runs it: Evaluation > Add Affinity in Solution on a
 ' result file with a calibration series of B and samples of B at a fixed concentration mixed with A.
@@ -43,10 +44,11 @@ Public Class AffinityInSolutionTests
     ' Creates the item as Evaluation > Add Affinity in Solution does: in the wizard's calibration step the linear fit
     ' is chosen and atCalibration runs, then Next and Finish (calculated affinity step). Returns the KD (M) the result
     ' window shows; messages shown on the way are noted in shown.
-    Private Function KDOfCreatedItem(blr As String, shown As List(Of String), Optional atCalibration As Action(Of Form) = Nothing) As Double
+    Private Function KDOfCreatedItem(blr As String, shown As List(Of String), Optional atCalibration As Action(Of Form) = Nothing, Optional inResult As Action(Of EvaluationManager, MdiParentBaseForm) = Nothing) As Double
         Dim text As String = Nothing
         S200ItemTestRunner.Run(blr, Sub(manager, main)
                                         If manager.CreateEvaluationItem(main, "AffinityInSolution") Is Nothing Then Return
+                                        If inResult IsNot Nothing Then inResult(manager, main)
                                         Dim window As Form = Assert.Single(main.MdiChildren)
                                         text = AllControls(AllControls(window).Single(Function(c) c.GetType().Name = "AffinityStepUserControl")).OfType(Of RichTextBox)().Single().Text
                                     End Sub,
@@ -93,6 +95,30 @@ Public Class AffinityInSolutionTests
                                      GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {New KeyEventArgs(Keys.Control Or Keys.E)})
                                  End Sub)
         Assert.InRange(kd, 0.0000000099, 0.0000000101)
+        Assert.Empty(shown)
+    End Sub
+
+    ' The result window only shows the item: Ctrl+E on the outlying calibration point and on the first sample point
+    ' excludes neither, and the item saved and opened again gives the KD it was made with.
+    <Fact>
+    Public Sub CtrlEInTheResultWindowExcludesNothing()
+        Dim shown As New List(Of String)
+        Dim blr = MakeResultFile(10, 20, {1, 2, 4, 8, 16, 32}, {2.5, 5, 10, 20, 40, 80}, {0, 0, 0, 0, 12, 0})
+        Dim made = KDOfCreatedItem(blr, shown)
+        Dim kd = KDOfCreatedItem(blr, shown, inResult:=Sub(manager, main)
+                                                           For Each grid In AllControls(Assert.Single(main.MdiChildren)).OfType(Of Syncfusion.Windows.Forms.Grid.GridControl)()
+                                                               Dim row = If(grid.Name = "_calibrationGrid", Enumerable.Range(1, grid.RowCount).Single(Function(r) grid(r, 2).Text = "5"), 1)
+                                                               grid.CurrentCell.MoveTo(row, 3)
+                                                               grid.Selections.Add(Syncfusion.Windows.Forms.Grid.GridRangeInfo.Row(row))
+                                                               GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid, {New KeyEventArgs(Keys.Control Or Keys.E)})
+                                                           Next
+                                                           Dim bme = Path.Combine(_folder, "run.bme")
+                                                           Assert.True(manager.SaveFileAs(bme))
+                                                           manager.CloseFile()
+                                                           manager.OpenFile(main, bme)
+                                                           manager.ShowEvaluationItem(main, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single().Name)
+                                                       End Sub)
+        Assert.Equal(made, kd)
         Assert.Empty(shown)
     End Sub
 
