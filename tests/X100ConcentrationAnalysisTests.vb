@@ -29,8 +29,8 @@ Public Class X100ConcentrationAnalysisTests
     End Function
 
     ' Calibration cycles 1-8 at 0.5 to 100 nM, then sample S1 measured at 4 nM after a 5-fold dilution and
-    ' sample S2 at 30 nM undiluted.
-    Private Function MakeResultFile() As String
+    ' sample S2 at 30 nM undiluted, then the cycles in more.
+    Private Function MakeResultFile(Optional more As String = "") As String
         Dim text As New StringBuilder("desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoX100" & vbLf & "env ProcessingUnit=SolratoX100" & vbLf & "filetag ConcUnit=nM" & vbLf)
         Dim calibration = {0.5, 1, 2, 5, 10, 20, 50, 100}
         For i = 0 To calibration.Length - 1
@@ -38,6 +38,7 @@ Public Class X100ConcentrationAnalysisTests
         Next
         text.Append(Cycle(9, "Sample", "S1", 0, 5, Response(4)))
         text.Append(Cycle(10, "Sample", "S2", 0, 1, Response(30)))
+        text.Append(more)
         Return X100ItemTestRunner.MakeResultFile(_folder, text.ToString())
     End Function
 
@@ -64,6 +65,26 @@ Public Class X100ConcentrationAnalysisTests
                 Assert.Equal(30.0, CDbl(rows(1)(3)), 2)
             End Sub, finish)
         Assert.Empty(dialogs)
+    End Sub
+
+    ' A sample with no response (a blank) is evaluated at its own response of 0 RU, below the calibration's lowest
+    ' response of 5 RU, so it has no calculated concentration; it does not take the 30 nM of the sample before it.
+    <Fact>
+    Public Sub SampleWithNoResponseHasNoCalculatedConcentration()
+        Dim finish = Function(dialog As Form)
+                         If dialog.GetType().Name <> "ConcentrationAnalysisForm" Then Return False
+                         DirectCast(dialog.Controls.Find("_finishButton", True).Single(), Button).PerformClick()
+                         Return True
+                     End Function
+        Dim calculated As String() = Nothing
+        Dim dialogs = X100ItemTestRunner.Run(MakeResultFile(Cycle(11, "Sample", "S3", 0, 1, 0)),
+            Sub(manager, main)
+                Assert.NotNull(manager.CreateEvaluationItem(main, "ConcentrationAnalysis"))
+                Dim grid = DirectCast(Assert.Single(main.MdiChildren).Controls.Find("_sampleGrid", True).Single(), Syncfusion.Windows.Forms.Grid.GridControl)
+                calculated = Enumerable.Range(1, grid.RowCount).Where(Function(r) grid(r, 3).Text = "S3").Select(Function(r) grid(r, 6).Text).ToArray()
+            End Sub, finish)
+        Assert.Empty(dialogs)
+        Assert.Equal({"N/A"}, calculated)
     End Sub
 
     ' Edit opens the setup dialog on the item's calibration: its table lists the eight calibration cycles again
