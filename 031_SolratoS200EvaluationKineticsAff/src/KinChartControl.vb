@@ -991,6 +991,7 @@ Partial Public Class KinChartControl
                        If retVal <> 0 Then
                            MsgBox("Failed to Del Main ch Sel BCE=" & retVal)
                        End If
+                       If _selectionId > 0 AndAlso _selectionId <> _trackSelectionId Then BChart5.cSelShow(_chart.lChart, _selectionId, -1)
                        _trackSelectionId = 0
                        _chart.AutoZoom = True
                        _chart.AllowPopupMenu = True
