@@ -686,6 +686,7 @@ Public Class ConcChartControl
                     eventId = cSelDelete(_chart.lChart, _trackSelectionId)
 
                     If eventId <> cResults.CR_OK Then MsgBox("Failed to Del Main ch Sel BCE=" & eventId)
+                    If _selectionId > cResults.CR_OK AndAlso _selectionId <> _trackSelectionId Then cSelShow(_chart.lChart, _selectionId, -1)
                     _trackSelectionId = 0
                     _chart.AutoZoom = True
                     _chart.AllowPopupMenu = True
