@@ -1774,6 +1774,7 @@ StartUpdate:
                     If (cId <> 0) Then
                         Util.EvalMessageBox("Failed to Del Main ch Sel BCE=" & cId, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     End If
+                    If Me._selectionId > 0 AndAlso Me._selectionId <> Me._trackSelectionId Then BChart5.cSelShow(Me._bChart.lChart, Me._selectionId, -1)
                     Me._trackSelectionId = 0
                     Me._bChart.AutoZoom = True
                     Me._bChart.AllowPopupMenu = True
