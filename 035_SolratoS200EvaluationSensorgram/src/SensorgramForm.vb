@@ -1878,6 +1878,7 @@ RetryUpdate:
                        If Not bchartErr = 0 Then
                            [Shared].Util.EvalMessageBox("Failed to Del Main ch Sel BCE=" & bchartErr, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                        End If
+                       If _selectionId > 0 AndAlso _selectionId <> _trackSelectionId Then BChart5.cSelShow(_bChart.lChart, _selectionId, -1)
                        _trackSelectionId = 0
                        _bChart.AutoZoom = True
                        _bChart.AllowPopupMenu = True
