@@ -189,6 +189,12 @@ Public MustInherit Class ModelKineticsPreDefined
 							' Only a singular matrix makes the result unavailable; other math
 							' errors propagate.
 							If ex.Type = SolratoMathExceptionType.FloatingPointException Then
+								For Each param As FittedParameterItem In parameters1
+									param.Value /= (1 + index1 * tmpU)
+								Next
+								For Each param As FittedParameterItem In parameters2
+									param.Value /= (1 + index2 * tmpU)
+								Next
 								Return False
 							Else
 								Throw
@@ -270,6 +276,9 @@ Finished:
 						squaredResidualSum = CalculateSquaredResidualSum()
 					Catch ex As SolratoMathException
 						If ex.Type = SolratoMathExceptionType.FloatingPointException Then
+							For Each param As FittedParameterItem In parameters
+								param.Value /= (1 + index * tmpU)
+							Next
 							Return False
 						Else
 							Throw
