@@ -126,7 +126,7 @@ Friend Module KinAffSettings
 	''' </summary>
 	Friend ReadOnly Property OnlyOneConcentrationUnit() As Boolean
 		Get
-			If _concentrationUnits.Count = 1 Then
+			If _concentrationUnits.Count <= 1 Then
 				Return True
 			Else
 				Dim firstUnit As String = _concentrationUnits(0)
