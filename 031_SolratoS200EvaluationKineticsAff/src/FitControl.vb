@@ -223,7 +223,7 @@ Public Class FitControl
             ' layout pass. The splitter always follows the tab control's visibility.
             Me.SuspendLayout()
             _resultAndParametersControl.Visible = Value
-            _splitter.Visible = _resultAndParametersControl.Visible
+            _splitter.Visible = Value
             Me.ResumeLayout()
         End Set
     End Property
@@ -268,8 +268,8 @@ Public Class FitControl
     ''' </summary>
     Private Sub chart_Zoom(ByVal sender As KinChartControl, ByVal zoom As Boolean) Handles _chart.Zoom, _resultAndParametersControl.Zoom
         Try
-            ' With fewer than three tab pages, the charts are not kept in step.
-            If TabControl.TabPages.Count < 3 Then Exit Sub
+            ' Without the residuals tab page, the charts are not kept in step.
+            If Not TabControl.TabPages.Contains(_resultAndParametersControl._residualsTabPage) Then Exit Sub
 
             'Other chart has a scale that is an independent variable, it must be determined whether the residuals chart or other kinchart is that control
             Dim otherChart As KinChartControl
