@@ -96,6 +96,27 @@ Public Class EvaluationDataUITests
         Assert.Equal("Sample", reader.GetCurve(1, 2, "Fc=1").KeyWords("AssayStepPurpose").Value)
     End Sub
 
+    ' A numerical keyword without a value ("Null") is not saved as 0 when the table is finished.
+    <Fact>
+    Public Sub KeywordTableDoesNotSaveAMissingNumberAsZero()
+        Dim data = EvaluationDataTests.OpenMadeResultFile(Description.Replace("Sample_1_Conc# = 50", "Sample_1_Conc# = Null"))
+        Dim table As New KeywordTable("", data.GetDataReader(), data.GetKeywordTableDataModifier(), False, New List(Of ImmobilizedLigand)())
+        Assert.Equal(DialogResult.OK, Drive(Function(owner) table.ShowKeywordTableForm(owner), [Step]("Keyword Table", Sub(form) Click(form, "_finishButton"))))
+        Assert.NotEqual("0", data.GetDataReader().GetCurve(1, 2, "Fc=1").GetKeyword(KeywordType.SampleConc, "Sample 1").Value)
+    End Sub
+
+    ' A chip's ligand name longer than the 30 characters a cell takes opens in Edit Chip Information and is kept on OK.
+    <Fact>
+    Public Sub ChipInformationOpensAndKeepsALongLigandName()
+        Dim name As New String("L"c, 40)
+        Dim ligands As New List(Of ImmobilizedLigand) From {New ImmobilizedLigand(1, 2, name, 5000)}
+        Using dialog As New ImmobilizedLigandsTableDialog()
+            dialog.Init(ligands, Nothing)
+            Assert.Equal(DialogResult.OK, Drive(Function(owner) dialog.ShowDialog(owner), [Step]("Edit Chip Information", Sub(form) Click(form, "_okButton"))))
+        End Using
+        Assert.Equal(name, ligands.Single().ImmobilizedLigand)
+    End Sub
+
     Private Shared Function LateTimes(reader As DataReader) As Double()
         Return reader.GetReportPoints(New DataSelection()).Where(Function(p) p.Name = "Late").Select(Function(p) p.Time).ToArray()
     End Function
