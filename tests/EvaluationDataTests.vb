@@ -50,6 +50,13 @@ Public Class EvaluationDataTests
         Assert.Equal("Sample 1", reader.GetSampleInjection(point))
     End Sub
 
+    ' The sample keywords of a titration's tenth and later injections ("Sample 1 #12") are those of Sample 1.
+    <Fact>
+    Public Sub TitrationInjectionFromTenOnFindsItsSampleKeywords()
+        Dim curve As CurveItem = OpenMadeResultFile().GetDataReader().GetCurve(1, 2, "Fc=1")
+        Assert.Equal("Analyte C", curve.GetKeyword(KeywordType.SampleName, "Sample 1 #12").Value)
+    End Sub
+
     <Fact>
     Public Sub ExcludedCycleIsReportedAndMakesDataDirty()
         Dim data = OpenMadeResultFile()
