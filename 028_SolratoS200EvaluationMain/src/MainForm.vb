@@ -1088,7 +1088,9 @@ getSaveFileName:
             End If
             _navigationPanel.ButtonEnableState(eic.className, enable)
             ' The disabled icon replaces the normal one when creation is not allowed.
-            _navigationPanel.ButtonImage(eic.className, (If(enable, eic.Icon, eic.DisabledIcon)).ToBitmap)
+            Using buttonIcon As System.Drawing.Icon = If(enable, eic.Icon, eic.DisabledIcon)
+                _navigationPanel.ButtonImage(eic.className, buttonIcon.ToBitmap)
+            End Using
             _navigationPanel.ButtonText(eic.className, eic.DisplayChildName)
 
         Next
