@@ -404,7 +404,9 @@ Partial Friend Class NavigationPanel
             ' are being added.
             _initializing = True
             ' create new node, supply defaulted text, tag obj and image references      
-            Me._treeviewImageList.Images.Add(evaluationItem.Icon)
+            Using itemIcon As System.Drawing.Icon = evaluationItem.Icon
+                Me._treeviewImageList.Images.Add(itemIcon)
+            End Using
             Dim lastImageIndex As Int32 = Me._treeviewImageList.Images.Count - 1
 
             Dim newNode As New TreeNode
