@@ -47,7 +47,9 @@ Friend Class MergeMethodForm
             Dim subItemNames As List(Of String)
             For Each i As EvaluationItemBase In _itemList
                 node = .Nodes.Add(i.Name)
-                _imageList.Images.Add(i.Icon)
+                Using itemIcon As Icon = i.Icon
+                    _imageList.Images.Add(itemIcon)
+                End Using
                 node.ImageIndex = _imageList.Images.Count - 1
                 node.SelectedImageIndex = node.ImageIndex
 
