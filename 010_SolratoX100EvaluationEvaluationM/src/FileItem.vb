@@ -172,6 +172,7 @@ Friend Class FileItem
             Throw New FileIOException(FileIOExceptionType.FileNotFound)
         End Try
         OpenEvaluationFile(fileName, statusIndicatorText, statusIndicatorProgress, projectItem)
+        Return True
     End Function
 
     Private Sub OpenEvaluationFile(ByVal fileName As String, _
@@ -273,7 +274,7 @@ Friend Class FileItem
         End Try
     End Sub
 
-    Friend Function SaveEvaluationFileAs(ByVal project As Project, ByVal fileName As String, ByVal statusIndicatorText As StatusIndicatorItem, ByVal statusIndicatorProgress As StatusIndicatorItem, ByVal errorMessage As String) As Boolean
+    Friend Function SaveEvaluationFileAs(ByVal project As Project, ByVal fileName As String, ByVal statusIndicatorText As StatusIndicatorItem, ByVal statusIndicatorProgress As StatusIndicatorItem, ByRef errorMessage As String) As Boolean
         Dim transactionWriter As TransactedFileWriter
         Try
             'First create a project item if this is a blr file transformation
@@ -430,6 +431,11 @@ Friend Class FileItem
             ' Any exception aborts the transaction and is rethrown to the caller.
             _transactionWriter.EndTransaction(TransactionEndTypes.AbortTransaction)
             Throw
+        Finally
+            ' A Return False above leaves the begun transaction open: it is rolled back here.
+            If _transactionWriter.TransactionActive Then
+                _transactionWriter.EndTransaction(TransactionEndTypes.AbortTransaction)
+            End If
         End Try
 
         ' This runs only after a committed save.
