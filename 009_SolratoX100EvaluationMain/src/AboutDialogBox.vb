@@ -82,7 +82,9 @@ Public Class AboutDialogBox : Inherits CloseableBaseForm
             ' Cast to the base form so the instance ShowDialog runs; the Shared ShowDialog here
             ' takes the same argument and would otherwise call itself.
             CType(_instance_st, CloseableBaseForm).ShowDialog(parentForm)
+            .Dispose()
         End With
+        _instance_st = Nothing
     End Sub
 
     Public Sub New()
@@ -154,6 +156,7 @@ Public Class AboutDialogBox : Inherits CloseableBaseForm
     End Sub
 
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
+        MyBase.OnLostFocus(e)
         Try
             If _closeIfLosingFocus Then
                 Close()
