@@ -534,6 +534,7 @@ Public Class MainForm
             _recentFileList.AddFileInEval(fileName)
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
+            Return False
         End Try
         Return True
     End Function
