@@ -71,7 +71,7 @@ Friend Module X100EvalSettings
 			' NoWeighting.
 			_configuration = New MyIniFile(strIniFilePath, True)
 		Catch ex As Exception
-			'delayed rise. Currently not in service. When ini file is edited frequently, this needs to go out.
+			ExceptionManagement.ExceptionManager.Instance.ShowDialog(X100EvalGlobal.MainForm, ex)
 		End Try
 
 		LoadSettings()
