@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports System.Xml
+Imports Solrato.Data.DataManagementBase
 Imports Solrato.S200.Evaluation.EvaluationManagement
 
 Public Class S200EvaluationManagementTests
@@ -168,6 +169,29 @@ Public Class S200EvaluationManagementTests
         Assert.Empty(dialogs)
         Assert.True(New FileInfo(xls).Length > 0)
         Assert.Contains(File.ReadAllLines(rpt), Function(line) line.StartsWith("1" & vbTab & "1" & vbTab) AndAlso line.EndsWith("Binding" & vbTab & "Sample"))
+    End Sub
+
+    ' An evaluation opened from a storage inside another file (as Kinetics Summary reads a .bks) leaves no file
+    ' status in the status bar.
+    <Fact>
+    Public Sub OpeningFromStorageRemovesFileStatus()
+        Dim blr = MakeResultFile("run"), bks = Path.Combine(_folder, "run.bks")
+        Run(Sub(manager, main)
+                manager.OpenFile(main, blr)
+                Dim storage = Bdata2.dStgFileCreate(bks, -1)
+                Dim evalStorage = Bdata2.dStgOpen(storage, "Eval0", 3)
+                Assert.True(manager.SaveFileInStorage(evalStorage))
+                Bdata2.dStgClose(evalStorage)
+                Assert.Equal(0, Bdata2.dStgFileSave(storage, 0, ""))
+                Bdata2.dStgFileClose(storage)
+                manager.CloseFile()
+
+                storage = Bdata2.dStgFileOpen(bks, -1, 0)
+                manager.OpenEvaluationFileFromStorage(Bdata2.dStgOpen(storage, "Eval0", 0))
+                Bdata2.dStgFileClose(storage)
+                Assert.True(manager.IsFileOpen)
+                Assert.Empty(manager.StatusIndicators.Cast(Of StatusIndicatorItem)())
+            End Sub)
     End Sub
 
     ' Appending files or applying a method closes the item windows while the main UI has disabled them.
