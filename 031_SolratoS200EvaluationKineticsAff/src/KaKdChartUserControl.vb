@@ -510,7 +510,7 @@ Public Class KaKdChartUserControl
                 ' Edit commands need the kinetics summary or Edit view mode. The last flag also
                 ' needs at least one excluded or unchecked fit.
                 Dim enableEditCommands As Boolean = IsKineticsSummary OrElse ViewMode = ScreeningViewMode.Edit
-                ChartUtils.SetChartCustomMenuVisibilityAfterMouseDown(_chart, pointSelected AndAlso enableEditCommands, pointSelected, KinData.HasExcludedOrUncheckedFits() AndAlso enableEditCommands)
+                ChartUtils.SetChartCustomMenuVisibilityAfterMouseDown(_chart, pointSelected AndAlso enableEditCommands, pointSelected, KinData IsNot Nothing AndAlso KinData.HasExcludedOrUncheckedFits() AndAlso enableEditCommands)
             End If
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me.FindForm(), ex)
