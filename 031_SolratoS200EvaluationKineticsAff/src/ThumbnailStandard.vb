@@ -361,12 +361,11 @@ Public Class ThumbnailStandard
     End Sub
 
     Private Sub SetCheckedStatus()
-        ' Checked mirrors Enabled for each item. Any disabled item shows checked, including
-        ' Accepted when it is disabled because the fit has no results.
-        ExcludedToolStripMenuItem.Checked = Not ExcludedToolStripMenuItem.Enabled
-        ClearedToolStripMenuItem.Checked = Not ClearedToolStripMenuItem.Enabled
-        FlaggedToolStripMenuItem.Checked = Not FlaggedToolStripMenuItem.Enabled
-        AcceptedToolStripMenuItem.Checked = Not AcceptedToolStripMenuItem.Enabled
+        ' Checked is derived from the fit's status, with the same priority as the caller uses.
+        ExcludedToolStripMenuItem.Checked = Not Fit.Included
+        ClearedToolStripMenuItem.Checked = Fit.Included AndAlso Not Fit.IsAccepted AndAlso Not Fit.IsFlagged
+        FlaggedToolStripMenuItem.Checked = Fit.Included AndAlso Not Fit.IsAccepted AndAlso Fit.IsFlagged
+        AcceptedToolStripMenuItem.Checked = Fit.Included AndAlso Fit.IsAccepted
     End Sub
 
     Public Sub UpdateDataHasChanged() Implements IThumbnail.UpdateDataHasChanged
