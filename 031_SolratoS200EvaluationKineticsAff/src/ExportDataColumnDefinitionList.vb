@@ -283,7 +283,7 @@ Public Class ExportDataColumnDefinitionList
 
 			Try
 				modelSection.AddAttribute(_MODELNAME, _currentModelbase.ModelName)
-				modelSection.AddAttribute(_NO_SUBSETS, _currentModelbase.CurveSet.NoSubsets)
+				modelSection.AddAttribute(_NO_SUBSETS, If(_currentModelbase.CurveSet IsNot Nothing, _currentModelbase.CurveSet.NoSubsets, 1))
 				modelSection.AddAttribute(_FITSTATISTICS, CInt(EvaluationManager.FitStatistics))
 
 				Dim columnsSection As XmlSection = Util.CreateSection(_COLUMNS_SECTION, section.Document)
