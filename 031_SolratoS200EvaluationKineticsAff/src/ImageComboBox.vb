@@ -37,7 +37,9 @@ Public Class ImageComboBox
         ' An index of -1 means there is no item to draw, only the edit area. The control's Text is
         ' drawn at the same offset as the item text.
         If e.Index < 0 Then
-            e.Graphics.DrawString(Text, e.Font, New SolidBrush(e.ForeColor), e.Bounds.Left + _imageList.ImageSize.Width, e.Bounds.Top)
+            Using brush As New SolidBrush(e.ForeColor)
+                e.Graphics.DrawString(Text, e.Font, brush, e.Bounds.Left + _imageList.ImageSize.Width, e.Bounds.Top)
+            End Using
             Exit Sub
         End If
         If TypeOf (Items(e.Index)) Is ImageComboBoxItem Then
@@ -57,16 +59,21 @@ Public Class ImageComboBox
             End If
             ' Text is offset by the image width even when there is no image, so all items line up.
             ' For example, with 16x16 images and left 0, text starts at x = 16.
-            If iitem.ImageIndex <> -1 Then
-                ImageList.Draw(e.Graphics, e.Bounds.Left, e.Bounds.Top, iitem.ImageIndex)
-                e.Graphics.DrawString(iitem.Text, f, New SolidBrush(ForeColor), e.Bounds.Left + _imageList.ImageSize.Width, e.Bounds.Top)
-            Else
-                e.Graphics.DrawString(iitem.Text, f, New SolidBrush(ForeColor), e.Bounds.Left + _imageList.ImageSize.Width, e.Bounds.Top)
-            End If
+            Using brush As New SolidBrush(ForeColor)
+                If iitem.ImageIndex <> -1 Then
+                    ImageList.Draw(e.Graphics, e.Bounds.Left, e.Bounds.Top, iitem.ImageIndex)
+                    e.Graphics.DrawString(iitem.Text, f, brush, e.Bounds.Left + _imageList.ImageSize.Width, e.Bounds.Top)
+                Else
+                    e.Graphics.DrawString(iitem.Text, f, brush, e.Bounds.Left + _imageList.ImageSize.Width, e.Bounds.Top)
+                End If
+            End Using
+            If iitem.Mark Then f.Dispose()
         Else
             ' Items of other types get no image, colour or bold. They show ToString in the default
             ' colour.
-            e.Graphics.DrawString(Items(e.Index).ToString(), e.Font, New SolidBrush(e.ForeColor), e.Bounds.Left + _imageList.ImageSize.Width, e.Bounds.Top)
+            Using brush As New SolidBrush(e.ForeColor)
+                e.Graphics.DrawString(Items(e.Index).ToString(), e.Font, brush, e.Bounds.Left + _imageList.ImageSize.Width, e.Bounds.Top)
+            End Using
         End If
         ' Raises DrawItem so handlers can draw on top of this.
         MyBase.OnDrawItem(e)
