@@ -67,6 +67,33 @@ Public Class KineticsAffinityResultsTests
         End Using
     End Sub
 
+    ' Details pane of the Results view: the status menu ticks the fit's status (Cleared) only, although the view disables all four items.
+    <Fact>
+    Public Sub ResultsViewDetailsTickOnlyTheFitsStatus()
+        Dim fit = _files.Screen(EnumsAndHelp.KineticsAffinityMode.KineticScreen, 100000.0, 0.001, {25, 100}, 120)
+        Using details As New DetailsControl() With {.Mode = EnumsAndHelp.KineticsAffinityMode.KineticScreen, .ViewMode = ScreeningViewMode.Results}
+            details.Model = fit
+            Assert.Equal({False, True, False, False}, {details.ExcludedToolStripMenuItem.Checked, details.ClearedToolStripMenuItem.Checked,
+                                                       details.FlaggedToolStripMenuItem.Checked, details.AcceptedToolStripMenuItem.Checked})
+        End Using
+    End Sub
+
+    ' Thumbnails of a screen not yet fitted: the thumbnail's status menu ticks Cleared, not Accepted (disabled, as there is nothing to accept).
+    <Fact>
+    Public Sub UnfittedThumbnailTicksCleared()
+        Dim data As New EvaluationDataManager()
+        data.OpenResultFile(_files.MakeResultFile(100000.0, 0.001, {25, 100}, 120))
+        KinAffSettings.Initialize(data.GetDataReader(), False, False)
+        Using fits As New ModelFitCollection(data.GetDataReader(), EnumsAndHelp.KineticsAffinityMode.KineticScreen, New ItemAndEvaluationName(Function() "Screen", Function() "screen"), Nothing,
+                                             ThumbnailPlotType.Sensorgram, {New SampleMultipleRmaxKey(1, "A", 0, "L", New CurveNameCombination({"Fc=2-1"}))}),
+              view As New ThumbnailViewUserControl() With {.KinData = fits, .ViewMode = ScreeningViewMode.Edit,
+                                                           .Settings = New ThumbnailSettings() With {.ThumbnailPlotType = ThumbnailPlotType.Sensorgram}}
+            view.UpdateView(Nothing, True)
+            Dim thumbnail = AllControls(view).OfType(Of ThumbnailStandard)().Single()
+            Assert.Equal({True, False}, {thumbnail.ClearedToolStripMenuItem.Checked, thumbnail.AcceptedToolStripMenuItem.Checked})
+        End Using
+    End Sub
+
     ' Details > Tools > Check Kinetic Data: at M = 5 the curves with ka and kd times 5 reach 70 RU by the end of the 100 nM
     ' injection (the fit itself gives 35 RU there).
     <Fact>
