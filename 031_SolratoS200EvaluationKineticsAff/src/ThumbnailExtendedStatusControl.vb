@@ -155,14 +155,13 @@ Public Class ThumbnailExtendedStatusControl
     End Sub
 
     ''' <summary>
-    ''' Checked mirrors Enabled, so every disabled item is shown checked. Call this only after all
-    ''' Enabled flags are set.
+    ''' Checked is derived from the fit's status, with the same priority as the caller uses.
     ''' </summary>
     Private Sub SetCheckedStatus()
-        Me.ExcludedToolStripMenuItem.Checked = Not Me.ExcludedToolStripMenuItem.Enabled
-        Me.ClearedToolStripMenuItem.Checked = Not Me.ClearedToolStripMenuItem.Enabled
-        Me.FlaggedToolStripMenuItem.Checked = Not Me.FlaggedToolStripMenuItem.Enabled
-        Me.AcceptedToolStripMenuItem.Checked = Not Me.AcceptedToolStripMenuItem.Enabled
+        Me.ExcludedToolStripMenuItem.Checked = Not Fit.Included
+        Me.ClearedToolStripMenuItem.Checked = Fit.Included AndAlso Not Fit.IsAccepted AndAlso Not Fit.IsFlagged
+        Me.FlaggedToolStripMenuItem.Checked = Fit.Included AndAlso Not Fit.IsAccepted AndAlso Fit.IsFlagged
+        Me.AcceptedToolStripMenuItem.Checked = Fit.Included AndAlso Fit.IsAccepted
     End Sub
 
     Private Sub _statusButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _statusButton.Click
