@@ -761,7 +761,7 @@ StartUpdate:
                 ' it. It is mapped to the virtual 0–100 axis and kept out of the legend.
                 Me._eventMarkerCurveId = BChart5.cCrvCreate(Me._bChart.lChart, "Event", -1, 0, 5, 0, ColorTranslator.ToWin32(Color.Black))
                 If Me._eventMarkerCurveId < 0 Then
-                    Throw New BChartException("cCrvCreate", returnValue)
+                    Throw New BChartException("cCrvCreate", Me._eventMarkerCurveId)
                 End If
                 returnValue = BChart5.cCrvMapToAxis(Me._bChart.lChart, Me._eventMarkerCurveId, 0, Me._eventMarkerVirtualScaleId)
                 If returnValue < 0 Then
@@ -816,7 +816,7 @@ StartUpdate:
 
                         If (Not failedToAdjustSensorgram) And (Not _sensorgramInstance.DoNotShowAdjustSensorgramMessage) Then
                             Me._bChart.AutoRedraw = True
-                            ' Declining resets X and Y adjustment and redraws from scratch.
+                            ' Declining resets X, Y and Y2 adjustment and redraws from scratch.
                             ' Accepting continues and leaves out the curves that cannot be
                             ' adjusted. AutoRedraw is on while the box is open and is switched
                             ' off again afterwards.
@@ -824,6 +824,7 @@ StartUpdate:
                                 'set settings to default.
                                 _sensorgramInstance.SensorgramSetting.XAdjustmentType = SensorgramAdjustmentType.None
                                 _sensorgramInstance.SensorgramSetting.YAdjustmentType = SensorgramAdjustmentType.None
+                                _sensorgramInstance.SensorgramSetting.Y2AdjustmentType = SensorgramAdjustmentType.None
                                 failedToAdjust = False
                                 'Start over to draw the original sensorgrams.
                                 GoTo StartUpdate
@@ -1293,11 +1294,11 @@ StartUpdate:
                             With pi
                                 .Data.Style = piStyle
                                 .Data.Label = CycleEventFormatter.FormatEvent(cycleEventLoopVar.EventId, cycleEventLoopVar.Parameters)
+                                .YAxisId = CType(Me._eventMarkerVirtualScaleId, BchartLib.piAxisId)
                                 returnValue = BChart5.cPointAdd(Me._bChart.lChart, pi)
                                 If returnValue < 0 Then
                                     Throw New BChartException("cPointAdd", returnValue)
                                 End If
-                                .YAxisId = CType(Me._eventMarkerVirtualScaleId, BchartLib.piAxisId)
                             End With
                         End If
                     End If
