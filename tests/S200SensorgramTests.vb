@@ -103,4 +103,37 @@ Public Class S200SensorgramTests
         Assert.Single(dialogs)
     End Sub
 
+    ' Tools > Sensorgram Adjustment, response 0 at the injection start and (normalize) 100 at the report point Binding,
+    ' which cycle 2 lacks: the program asks whether to go on, and after No (adjustment off) asks no more.
+    <Fact>
+    Public Sub DecliningANormalizingAdjustmentThatFitsNotAllSensorgramsIsAskedOnce()
+        Dim answered As New HashSet(Of Form), questions = 0
+        Dim click = Sub(dialog As Form, name As String) dialog.BeginInvoke(New Action(AddressOf AllControls(dialog).OfType(Of Button)().First(Function(b) b.Name = name OrElse b.Text.Replace("&", "") = name).PerformClick))
+        Dim dialogs = Run(MakeResultFile(_folder), Sub(manager, main)
+                                                       manager.CreateEvaluationItem(main, "Sensorgram")
+                                                       Dim window As Form = Assert.Single(main.MdiChildren)
+                                                       DirectCast(window.GetType().GetField("_adjustSensorgramToolsMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(window), MenuItem).PerformClick()
+                                                   End Sub,
+                          Function(dialog)
+                              If Not answered.Add(dialog) Then Return True
+                              If dialog.Name = "AdjustSensorgramDialog" Then
+                                  DirectCast(dialog.Controls.Find("_yAdjustInjectionEventRadioButton", True).Single(), RadioButton).Checked = True
+                                  DirectCast(dialog.Controls.Find("_yAdjustInjectionEventComboBox", True).Single(), ComboBox).SelectedIndex = 0
+                                  DirectCast(dialog.Controls.Find("_enableNormalizeCheckBox", True).Single(), CheckBox).Checked = True
+                                  DirectCast(dialog.Controls.Find("_y2AdjustReportPointRadioButton", True).Single(), RadioButton).Checked = True
+                                  DirectCast(dialog.Controls.Find("_y2AdjustReportPointComboBox", True).Single(), ComboBox).SelectedItem = "Binding"
+                                  click(dialog, "OK")
+                              ElseIf AllControls(dialog).Any(Function(c) c.Text.Replace("&", "") = "No") Then
+                                  ' The same question a second time is answered Yes, which leaves the loop.
+                                  questions += 1
+                                  click(dialog, If(questions = 1, "No", "Yes"))
+                              Else
+                                  Return False
+                              End If
+                              Return True
+                          End Function)
+        Assert.Empty(dialogs)
+        Assert.Equal(1, questions)
+    End Sub
+
 End Class
