@@ -320,7 +320,8 @@ Public Class ReportPointTable
     Private Sub FormatHeaders(ByVal gridWrapper As GridDataBoundWrapper, _
                               ByVal currentGrid As GridDataBoundGrid)
         Dim headerTable As DataTable = _theDataSet.Tables(REPORT_POINT_TABLE).Copy
-        Dim i, startOfMergiedRows, startMergeColumn, endColumn As Integer
+        Dim i, startMergeColumn, endColumn As Integer
+        Dim startOfMergiedRows As Integer = headerTable.Columns.Count
         Dim InjectName As String = ""
         Dim ColumnName As String
         Dim oldInjectName As String = ""
@@ -330,8 +331,8 @@ Public Class ReportPointTable
         gridWrapper.RemoveMergedColumns(COL_FIRST, COL_FIRST, headerTable.Columns.Count)
         ' Columns before the first one starting with Sample_ or General_ get their own header
         ' text. From that column on, every column is grouped by inject prefix. If no column
-        ' has either prefix, startOfMergiedRows stays 0, the second loop walks every column
-        ' again, and the top row is hidden.
+        ' has either prefix, startOfMergiedRows stays at the column count, the second loop does
+        ' not run, and the top row is hidden.
         For i = 0 To headerTable.Columns.Count - 1
             If InStr(headerTable.Columns(i).ColumnName, SAMPLE_INJECT) = 1 Or _
                InStr(headerTable.Columns(i).ColumnName, GENERAL_INJECT) = 1 Then
