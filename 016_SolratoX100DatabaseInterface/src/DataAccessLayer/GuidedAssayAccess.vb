@@ -21,24 +21,6 @@ Namespace DataAccessLayer
 
 #Region " Database access methods "
 
-        ''' <summary>
-        ''' Reads the last value handed out by the SGAID sequence, which CreateGuidedAssay draws
-        ''' GAID from. The value belongs to the sequence, not to this session, so an insert by
-        ''' another caller between the two calls changes it.
-        ''' </summary>
-        Friend Function GetLatestGuidedAssayID(ByVal dbInterface As IDatabaseInterface) As Long
-
-            Dim result As Long
-            Dim ds As New System.Data.DataSet
-            Dim command As String = "SELECT Current_Value from sys.sequences Where name= 'SGAID'"
-            dbInterface.GetDataNoTransaction(ds, "SGAID", command)
-            ' Current_Value is read from the first row and first column of the result.
-            result = CType(ds.Tables("SGAID").Rows.Item(0).Item(0), Int64)
-
-            Return result
-
-        End Function
-
         Friend Function CreateGuidedAssay(ByVal projectId As Long, _
                                ByVal Name As String, _
                                ByVal description As String, _

@@ -52,17 +52,6 @@ Namespace DataAccessLayer
             Return newKeywordId
         End Function
 
-        Friend Function GetLatestKeywordID(ByVal dbInterface As IDatabaseInterface) As Long
-            Dim ds As New DataSet
-            Dim sql As String
-
-            ' Current_Value is the last value handed out to any session, so concurrent inserts can
-            ' move it. Rows(0) throws if the sequence is not found.
-            sql = "SELECT Current_Value from sys.sequences Where name= 'SKEYWORDID'"
-            dbInterface.GetDataNoTransaction(ds, "SKEYWORDID", sql)
-            Return CInt(ds.Tables("SKEYWORDID").Rows(0)(0))
-        End Function
-
 #End Region
 
 #Region "Read"

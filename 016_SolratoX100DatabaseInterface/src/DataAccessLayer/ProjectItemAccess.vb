@@ -106,25 +106,6 @@ Namespace DataAccessLayer
       Return projectItemId
     End Function
 
-    ''' <summary>
-    ''' Reads the sequence's current value, which is the last value issued by any session, not only
-    ''' by this connection. CInt throws an OverflowException once it passes 2,147,483,647.
-    ''' </summary>
-    Friend Function GetLatestProjectItemID(ByVal dbInterface As IDatabaseInterface) As Long
-      ' sql statement definition
-
-      Dim sql As String
-
-      ' Create the dataset Project data now
-      Dim projectItemDS As New DataSet
-
-      ' sql statement definition
-      sql = "SELECT Current_Value from sys.sequences Where name= '" & "SPROJECTITEMID" & "'"
-
-      dbInterface.GetDataNoTransaction(projectItemDS, "SPROJECTITEMID", sql)
-      Return CInt(projectItemDS.Tables("SPROJECTITEMID").Rows(0).Item(0))
-    End Function
-
 
     'update ProjectItem with new data file
     '-------------------------------------------

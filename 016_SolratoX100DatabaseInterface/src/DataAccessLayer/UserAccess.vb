@@ -37,18 +37,6 @@ Friend Class UserAccess
     End Function
 
     ''' <summary>
-    ''' Current_Value is the last number the sequence handed out to any connection. Rows(0) throws
-    ''' when no sequence with this name exists.
-    ''' </summary>
-    Friend Function GetLatestUserID(ByVal dbInterface As IDatabaseInterface) As Int64
-
-        Dim userIDDS As New DataSet
-        Dim aSQLString As String = "SELECT Current_Value from sys.sequences Where name= 'SUSERID'"
-        dbInterface.GetDataNoTransaction(userIDDS, "SUSERID", aSQLString)
-        Return CType(userIDDS.Tables("SUSERID").Rows(0)(0), Int32) ' return current valid id value
-    End Function
-
-    ''' <summary>
     ''' Sorting by the lowered NAME makes the order ignore case.
     ''' </summary>
     Friend Function GetAllUsers() As UserDataSet
