@@ -295,7 +295,7 @@ Namespace DataAccessLayer
             If Not name = Nothing Or Not name = String.Empty Then
                 whereClauseBuilder.Append("LOWER(u.NAME) LIKE LOWER(@Name)")
                 whereClauseBuilder.Append(" AND ")
-                pBuilder.AddParameter("@Name", SqlDbType.NVarChar, "%" & name.Replace("[", "[[]").Replace("%", "[%]").Replace("_", "[_]") & "%")
+                pBuilder.AddParameter("@Name", SqlDbType.NVarChar, "%" & ProjectItemAccess.EscapeLikeValue(name) & "%")
             End If
 
             If Not purpose = Nothing Or Not purpose = String.Empty Then
@@ -424,7 +424,7 @@ Namespace DataAccessLayer
             If Not name = Nothing Or Not name = String.Empty Then
                 whereClauseBuilder.Append("LOWER(u.NAME) LIKE LOWER(@Name)")
                 whereClauseBuilder.Append(" AND ")
-                pBuilder.AddParameter("@Name", SqlDbType.NVarChar, "%" & name.Replace("[", "[[]").Replace("%", "[%]").Replace("_", "[_]") & "%")
+                pBuilder.AddParameter("@Name", SqlDbType.NVarChar, "%" & ProjectItemAccess.EscapeLikeValue(name) & "%")
             End If
 
             If Not purpose = Nothing Or Not purpose = String.Empty Then

@@ -356,7 +356,7 @@ Namespace DataAccessLayer
     End Function
 
     ' Makes [, % and _ in a LIKE value match literally.
-    Private Function EscapeLikeValue(ByVal value As String) As String
+    Friend Shared Function EscapeLikeValue(ByVal value As String) As String
       Return value.Replace("[", "[[]").Replace("%", "[%]").Replace("_", "[_]")
     End Function
 
