@@ -96,7 +96,7 @@ Public Class SortedCollection
 	''' <summary>
 	''' Hashtable key order is unspecified, so entries are added unsorted and sorted once at the
 	''' end. Double and Integer values are boxed copies. Any other item must implement ICloneable,
-	''' else the cast fails, a message is shown and Nothing is returned.
+	''' else the cast fails and the exception is passed to the caller.
 	''' </summary>
 	Public Function Clone() As Object Implements System.ICloneable.Clone
 		Dim sortedList As New SortedCollection
@@ -116,8 +116,7 @@ Public Class SortedCollection
 			End With
 			Return sortedList
 		Catch ex As Exception
-			MsgBox("SortedCollection: Clone(): " & ex.StackTrace, MsgBoxStyle.Exclamation)
-			Return Nothing
+			Throw
 		End Try
 	End Function
 
