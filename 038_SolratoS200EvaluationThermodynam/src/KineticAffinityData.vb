@@ -26,7 +26,7 @@ Friend Class KineticAffinityData
 
     ''' <summary>
     ''' Replacing the dictionary changes what AddKineticAffinityGroup and Clone work on. Keys
-    ''' compare by their joined ligand and sample text.
+    ''' compare by their ligand and sample names.
     ''' </summary>
     Friend Property KineticAffinityGroupCollection() As Dictionary(Of LigandSampleKey, KineticAffinityItemCollection)
         Get

@@ -22,8 +22,8 @@ Friend Class LigandSampleKey
         MyBase.New()
         _ligandName = ligandName
         _sampleName = sampleName
-        ' Equality and hashing use only this joined text, so ("a, b", "c") and ("a", "b, c")
-        ' give the same key "a, b, c".
+        ' Hashing uses only this joined text, so ("a, b", "c") and ("a", "b, c") share the
+        ' text "a, b, c"; equality also compares the ligand name length to tell them apart.
         _key = _ligandName & _SEPARATOR & _sampleName
         ' Computed once. The fields are read-only, so the hash stays valid while the key sits
         ' in a Dictionary.
@@ -62,7 +62,8 @@ Friend Class LigandSampleKey
         If other IsNot Nothing Then
             ' String.Equals is ordinal and case-sensitive, so "Ab, S" and "ab, S" are
             ' different keys.
-            Return other._key.Equals(_key)
+            Return other._key.Equals(_key) AndAlso _
+                (other._ligandName & String.Empty).Length = (_ligandName & String.Empty).Length
         Else
             ' Nothing or an object of any other type is never equal.
             Return False
