@@ -905,7 +905,7 @@ Public Class Thermodynamics
             _evaluationManager.GetSharedData(evalItemData)
             results = evalItemData.Results
 
-            If Not results Is Nothing And results.HasChildNodes Then
+            If Not results Is Nothing AndAlso results.HasChildNodes Then
 
                 For Each ligandNode As System.Xml.XmlNode In results.GetChildNodes
                     Dim ligandSection As New Solrato.XmlManagement.XmlSection(ligandNode)
@@ -964,7 +964,7 @@ Public Class Thermodynamics
 
             ' Create mode then selects the first sample, so the selected ligand must have at
             ' least one sample in the shared data.
-            If Not results Is Nothing And results.HasChildNodes Then
+            If Not results Is Nothing AndAlso results.HasChildNodes Then
 
                 For Each ligandNode As System.Xml.XmlNode In results.GetChildNodes
                     Dim ligandSection As New Solrato.XmlManagement.XmlSection(ligandNode)
@@ -1055,7 +1055,7 @@ Public Class Thermodynamics
 
 
             '  Read from the EvaluationData XMK file the ligand Nodes
-            If Not results Is Nothing And results.HasChildNodes Then
+            If Not results Is Nothing AndAlso results.HasChildNodes Then
 
                 _importEvaluationUserControl.ModelComboBox.Items.Clear()
 
@@ -1274,7 +1274,7 @@ Public Class Thermodynamics
         results = evalData.Results
 
         '  Read from the EvaluationData XMK file the ligand Nodes
-        If Not results Is Nothing And results.HasChildNodes Then
+        If Not results Is Nothing AndAlso results.HasChildNodes Then
 
             For Each ligandNode In results.GetChildNodes
 
@@ -1306,6 +1306,7 @@ Public Class Thermodynamics
                         'Set the model number
                         modelNumber = (New Solrato.XmlManagement.XmlSection(tempSection.GetNode("Index"))).GetString()
 
+                        description = ""
                         If tempSection.ContainsSetting(DESCRIPTION_XML_NODE) Then
                             description = (New XmlSection(tempSection.GetNode(DESCRIPTION_XML_NODE))).GetString()
                         End If
