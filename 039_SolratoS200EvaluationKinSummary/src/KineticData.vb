@@ -162,7 +162,7 @@ Friend Class KineticData
 	End Function
 
 	Private Function ModelFitNotMarked(fit As ModelFit) As Boolean
-		Return fit.ID >= _markedFits
+		Return fit.ID > _markedFits
 	End Function
 
 	Friend ReadOnly Property Files() As Integer
@@ -459,6 +459,9 @@ Friend Class KineticData
 			End If
 		End If
 
+		If modelFitCollection Is Nothing Then
+			modelFitCollection = Enumerable.Empty(Of ModelFit)()
+		End If
 		modelFitCollection = modelFitCollection.Distinct
 
 		' When fitPending is given, the result is narrowed to pending or non-pending fits.
