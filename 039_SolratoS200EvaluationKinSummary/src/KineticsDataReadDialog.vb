@@ -294,6 +294,7 @@ Friend Class KineticsDataReadDialog
             End If
 
         Catch ex As Exception
+            e.Cancel = True
             MessageBox.Show(ex.ToString())
 
         End Try
@@ -316,6 +317,11 @@ Friend Class KineticsDataReadDialog
                 Return SaveFileProcess(worker)
 
             End If
+        Catch When _openFile
+            ' A read that fails is undone as a cancelled one is (OpenFileProcess marks first), since
+            ' the dialog then ends with Cancel and the caller shows the data as before.
+            _kinData.Sweep()
+            Throw
         Finally
             _kinData.ParentForm = ownerSave
         End Try
@@ -366,6 +372,8 @@ Friend Class KineticsDataReadDialog
             ' Counted for every file, including failed ones, so the progress keeps advancing.
             filesProcessed += 1
         Next
+
+        _fits = _kinData.ModelFitCount - firstFit
 
         Return True
     End Function
