@@ -37,8 +37,8 @@ Public Class MainForm
     Private _printTime As DateTime
 
 	''' <summary>
-	''' Only one details form exists at a time, so a visible earlier one is closed first. When the
-	''' fit creates no form, Exit Try leaves through Finally, which resets the cursor.
+	''' Only one details form exists at a time, so an earlier one is closed if visible and disposed
+	''' first. When the fit creates no form, Exit Try leaves through Finally, which resets the cursor.
 	''' </summary>
 	Private Sub OpenResultForm(ByVal fit As ModelFit, ByVal parentForm As Form)
 		Cursor.Current = Cursors.WaitCursor
@@ -46,8 +46,9 @@ Public Class MainForm
 			If Not _resultForm Is Nothing Then
 				If _resultForm.Visible Then
 					_resultForm.Close()
-					_resultForm = Nothing
 				End If
+				_resultForm.Dispose()
+				_resultForm = Nothing
 			End If
 			_resultForm = fit.CreateResultForm()
 			If _resultForm Is Nothing Then
