@@ -74,6 +74,7 @@ Partial Friend Class FilePropertiesDialog
         Next
 
         e.Variables.SetVariable(variableName, rtfBox.Rtf)
+        rtfBox.Dispose()
 
     End Sub
 
