@@ -207,8 +207,7 @@ Partial Friend Class FilePropertiesDialog
                 Return environment.Substring(i + l, j - (i + l))
             Else
                 ' This is the last section, read to the end of the string 
-                Return environment.Substring(i + l, environment.Length - 1 - _
-                                             (i + l))
+                Return environment.Substring(i + l)
             End If
         End If
         ' A missing key returns Nothing, which FixNAString then shows as N/A.
