@@ -419,10 +419,11 @@ Public Class MainForm
             End If
             index = _kinData.Files
 
-            Dim dialog As New KineticsDataReadDialog(_kinData, fileNames, True)
-            If (dialog.ShowDialog() = DialogResult.Cancel) Then
-                Exit Try
-            End If
+            Using dialog As New KineticsDataReadDialog(_kinData, fileNames, True)
+                If (dialog.ShowDialog() = DialogResult.Cancel) Then
+                    Exit Try
+                End If
+            End Using
 
             ' This is the difference in _kinData.Files across the read, that is, the number of
             ' files the dialog added. Zero means nothing was read.
@@ -524,10 +525,11 @@ Public Class MainForm
 
             ' This is the same dialog as in FileOpen, here with False as its third argument and
             ' the chosen name as the only file.
-            Dim dialog As New KineticsDataReadDialog(_kinData, New String() {fileName}, False)
-            If (dialog.ShowDialog = DialogResult.Cancel) Then
-                Return False
-            End If
+            Using dialog As New KineticsDataReadDialog(_kinData, New String() {fileName}, False)
+                If (dialog.ShowDialog = DialogResult.Cancel) Then
+                    Return False
+                End If
+            End Using
 
             ' The name and clean state change only when the dialog was not cancelled.
             CurrentFileName = fileName
@@ -1080,6 +1082,7 @@ Public Class MainForm
             Dim printerName As String = ""
             Dim printerDialog As New PrinterDialog
             If printerDialog.DoModal(Me, printerName) <> DialogResult.OK Then
+                printerDialog.Dispose()
                 Exit Sub
             End If
 
@@ -1129,6 +1132,7 @@ Public Class MainForm
                 reportConfiguration.AddReportSection(My.Resources.KAKDPLOT_REPORT_SECTION, My.Resources.KDPLOT_REPORT_SECTION_DISPLAY, Nothing, True)
                 reportConfiguration.AddReportSection(My.Resources.KAKDPLOTTABLE_REPORT_SECTION, My.Resources.KDPLOTTABLE_REPORT_SECTION_DISPLAY, Nothing, True)
             End If
+            printerDialog.Dispose()
 
             ' The time is taken once before printing, so every page shows the same time.
             _printTime = DateTime.Now
