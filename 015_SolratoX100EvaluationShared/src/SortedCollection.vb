@@ -236,7 +236,7 @@ Public Class SortedCollection
     Public Function Clone() As Object _
     Implements ICloneable.Clone
         ' Double and Integer items are copied by value. Any other item must implement
-        ' ICloneable, or the cast fails, a message box appears, and Nothing is returned.
+        ' ICloneable, or the cast fails and the exception is passed to the caller.
         Dim objClone As Object
         Dim clonedCollection As New SortedCollection
         Try
@@ -257,8 +257,7 @@ Public Class SortedCollection
             objClone = clonedCollection
             Return objClone
         Catch ex As Exception
-            MsgBox("SortedCollection: Clone(): " & ex.StackTrace, MsgBoxStyle.Exclamation)
-            Return Nothing
+            Throw
         End Try
     End Function
 
