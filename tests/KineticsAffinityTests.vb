@@ -81,14 +81,7 @@ Public Class KineticsAffinityTests
     ' Remove Ranges: 0 to +2 s from injection start is cut out of every curve; the rest of each curve stays.
     <Fact>
     Public Sub RemoveRangesCutsOnlyTheRangeFromEachCurve()
-        Dim data As New EvaluationDataManager()
-        data.OpenResultFile(MakeResultFile(100000.0, 0.001, {25, 100}, 180))
-        KinAffSettings.Initialize(data.GetDataReader(), False, False)
-        Dim fits As New ModelFitCollection(data.GetDataReader(), EnumsAndHelp.KineticsAffinityMode.KineticScreen, New ItemAndEvaluationName(Function() "Screen", Function() "screen"), Nothing,
-                                           ThumbnailPlotType.Sensorgram, {New SampleMultipleRmaxKey(1, "A", 0, "L", New CurveNameCombination({"Fc=2-1"}))})
-        Dim subset As SampleSubSetItem = Assert.Single(Assert.Single(fits).CurveSet)
-        MasterCutSettings.CutMasterAndDetail(subset, New MasterCutSettings() With {.StartEnd = 2}, Nothing)
-        For Each curve As KinCurveItem In subset
+        For Each curve As KinCurveItem In CutSubset()
             Dim minX, maxX As Double
             curve.GetXMinMax(minX, maxX)
             Assert.InRange(maxX - minX, 399.0, 400.0)
