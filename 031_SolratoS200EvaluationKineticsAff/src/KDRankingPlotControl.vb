@@ -49,7 +49,7 @@ Partial Public Class KDRankingPlotControl
 
         ' This runs after the menu is initialised so that the labels item's check mark matches
         ' DisplayDataLabels.
-        ChartUtils.SetChartCustomMenuChecked(23, DisplayDataLabels, _chart)
+        ChartUtils.SetChartCustomMenuChecked(ChartUtils._CUSTOM_MENU_SHOWLABELS, DisplayDataLabels, _chart)
     End Sub
 
     Protected Overrides Sub ShowStandardLabels(ByVal show As Boolean)
@@ -143,14 +143,14 @@ Partial Public Class KDRankingPlotControl
             Dim iMenuItem As Integer = e.nID
             Select Case iMenuItem
 
-                Case 11
+                Case ChartUtils._CUSTOM_MENU_LABELS
                     Dim bShowPoints As Boolean
-                    bShowPoints = ChartUtils.IsChartCustomMenuChecked(11, _chart)
+                    bShowPoints = ChartUtils.IsChartCustomMenuChecked(ChartUtils._CUSTOM_MENU_LABELS, _chart)
                     ' The check state read before toggling decides whether labels are shown.
                     ShowStandardLabels(Not bShowPoints)
-                    ChartUtils.SetChartCustomMenuChecked(11, Not bShowPoints, _chart)
+                    ChartUtils.SetChartCustomMenuChecked(ChartUtils._CUSTOM_MENU_LABELS, Not bShowPoints, _chart)
 
-                Case 12
+                Case ChartUtils._CUSTOM_MENU_EXCLUDE_CYCLE
                     If Not SelectedPoint Is Nothing Then
                         Dim item = ChartUtils.FindPlotItem(SelectedPoint, PlotItems)
                         If item IsNot Nothing Then
@@ -168,7 +168,7 @@ Partial Public Class KDRankingPlotControl
                         End If
                     End If
 
-                Case 13
+                Case ChartUtils._CUSTOM_MENU_SENSORGRAM
                     If Not SelectedPoint Is Nothing Then
                         ' The tooltip is removed before the details view opens.
                         TooltipMgr.RemoveTooltip()
@@ -179,7 +179,7 @@ Partial Public Class KDRankingPlotControl
                         End If
                     End If
 
-                Case 15
+                Case ChartUtils._CUSTOM_MENU_RESTOREPOINTS
                     If IsKineticsSummary Then
                         ' Every model fit is rechecked, not only KD fits.
                         For Each fit In KinData.ModelFits
@@ -192,15 +192,15 @@ Partial Public Class KDRankingPlotControl
                     PlotKineticData(KinData)
                     OnRestoreExcluded()
 
-                Case 23
-                    DisplayDataLabels = Not ChartUtils.IsChartCustomMenuChecked(23, _chart)
-                    ChartUtils.SetChartCustomMenuChecked(23, DisplayDataLabels, _chart)
+                Case ChartUtils._CUSTOM_MENU_SHOWLABELS
+                    DisplayDataLabels = Not ChartUtils.IsChartCustomMenuChecked(ChartUtils._CUSTOM_MENU_SHOWLABELS, _chart)
+                    ChartUtils.SetChartCustomMenuChecked(ChartUtils._CUSTOM_MENU_SHOWLABELS, DisplayDataLabels, _chart)
 
                     ' Labels are drawn only inside PlotKineticData, so toggling them needs a full
                     ' replot.
                     PlotKineticData(KinData)
 
-                Case 14
+                Case ChartUtils._CUSTOM_MENU_EXPORT_POINTS
 
             End Select
         Catch ex As Exception

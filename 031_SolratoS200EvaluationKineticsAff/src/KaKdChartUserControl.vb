@@ -97,7 +97,7 @@ Public Class KaKdChartUserControl
         _chart.AutoRedraw = True
 
         ' Synchronize custom menu commands
-        ChartUtils.SetChartCustomMenuChecked(23, DisplayDataLabels, _chart)
+        ChartUtils.SetChartCustomMenuChecked(ChartUtils._CUSTOM_MENU_SHOWLABELS, DisplayDataLabels, _chart)
     End Sub
 #End Region
 
@@ -385,15 +385,15 @@ Public Class KaKdChartUserControl
         ' Any exception ends in the exception dialog and is not rethrown.
         Try
             Select Case e.nID
-                Case 11
+                Case ChartUtils._CUSTOM_MENU_LABELS
                     ' Toggle the command that controls if standard labels shall be displayed
-                    Dim showDataLabel As Boolean = ChartUtils.IsChartCustomMenuChecked(11, _chart)
+                    Dim showDataLabel As Boolean = ChartUtils.IsChartCustomMenuChecked(ChartUtils._CUSTOM_MENU_LABELS, _chart)
                     ShowStandardLabels(Not showDataLabel)
 
                     ' Update check mark of custom menu item
-                    ChartUtils.SetChartCustomMenuChecked(11, Not showDataLabel, _chart)
+                    ChartUtils.SetChartCustomMenuChecked(ChartUtils._CUSTOM_MENU_LABELS, Not showDataLabel, _chart)
 
-                Case 12
+                Case ChartUtils._CUSTOM_MENU_EXCLUDE_CYCLE
                     ' Exclude the selected fit
                     If Not SelectedPoint Is Nothing Then
                         Try
@@ -417,7 +417,7 @@ Public Class KaKdChartUserControl
                         End Try
                     End If
 
-                Case 13
+                Case ChartUtils._CUSTOM_MENU_SENSORGRAM
                     ' View fit details
                     If Not SelectedPoint Is Nothing Then
                         TooltipMgr.RemoveTooltip()
@@ -427,10 +427,10 @@ Public Class KaKdChartUserControl
                         End If
                     End If
 
-                Case 15
+                Case ChartUtils._CUSTOM_MENU_RESTOREPOINTS
                     ' Restore excluded fits
                     If IsKineticsSummary Then
-                        ' Mirrors case 12: the summary rechecks every fit, and other views include
+                        ' Mirrors the exclude case: the summary rechecks every fit, and other views include
                         ' all fits.
                         Dim allModelFits() As ModelFit = KinData.ModelFits
                         For index As Integer = 0 To allModelFits.Length - 1
@@ -442,14 +442,14 @@ Public Class KaKdChartUserControl
                     UpdateChart()
                     OnRestoreExcluded()
 
-                Case 23
+                Case ChartUtils._CUSTOM_MENU_SHOWLABELS
                     ' Toggle data labels
-                    DisplayDataLabels = Not ChartUtils.IsChartCustomMenuChecked(23, _chart)
-                    ChartUtils.SetChartCustomMenuChecked(23, DisplayDataLabels, _chart)
+                    DisplayDataLabels = Not ChartUtils.IsChartCustomMenuChecked(ChartUtils._CUSTOM_MENU_SHOWLABELS, _chart)
+                    ChartUtils.SetChartCustomMenuChecked(ChartUtils._CUSTOM_MENU_SHOWLABELS, DisplayDataLabels, _chart)
                     UpdateChart()
                     OnChartSettingsChanged()
 
-                Case 14
+                Case ChartUtils._CUSTOM_MENU_EXPORT_POINTS
 
             End Select
 
