@@ -103,9 +103,9 @@ Partial Public Class KDRankingPlotControl
                 LeftMouseButtonDown = True
 
                 Dim ret As Integer = BChart5.cPt2Point(bcChart.lChart, e.x, e.y, bcPointItem)
-                ' Any return other than 300 is treated as a miss, which removes the cursors and
+                ' Any return other than a marker hit is treated as a miss, which removes the cursors and
                 ' reports that no point is selected.
-                If 300 <> ret Then
+                If BChart5.BCO_PI_MARKER <> ret Then
                     BChart5.cCursorDeleteAll(bcChart.lChart)
                     RaiseNoPointSelected()
                 Else

@@ -490,8 +490,8 @@ Public Class KaKdChartUserControl
                 LeftMouseButtonDown = True
 
                 result = BChart5.cPt2Point(chart.lChart, e.x, e.y, pointItem)
-                ' Only a result of 300 counts as a hit.
-                If result <> 300 Then ' no valid point
+                ' Only a marker hit counts as a hit.
+                If result <> BChart5.BCO_PI_MARKER Then ' no valid point
                     BChart5.cCursorDeleteAll(chart.lChart)
                     RaiseNoPointSelected()
                 Else
