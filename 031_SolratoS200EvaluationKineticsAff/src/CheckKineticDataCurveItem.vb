@@ -88,7 +88,7 @@ Friend Class CheckKineticDataCurveItem
             End If
             [step] = CType(((x1 - (x2 + CORR1X)) / (POINTS_SEGMENT_JOIN_CORR + 1)), Single)
             For j As Integer = 0 To POINTS_SEGMENT_JOIN_CORR - 1
-                lxarray.Add(CType(lxarray(lxarray.Count - 1) + [step], Single))
+                lxarray.Add(lxarray(lxarray.Count - 1) + [step])
 
             Next j
         Next i

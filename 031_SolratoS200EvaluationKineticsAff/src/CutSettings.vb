@@ -54,7 +54,7 @@ Dim cutsSubsetSection As XmlSection = Util.CreateSection(node)
             _cutsSubsets.Add(Integer.Parse(cutsSubsetSection.GetAttribute(_INDEX_ATTRIBUTE).Value, _
                                            Globalization.NumberStyles.Integer, _
                                            Globalization.NumberFormatInfo.InvariantInfo), _
-                                           DirectCast(cutsSubsetSection.GetString().Split(_SEPARATOR).ToArray, String()))
+                                           cutsSubsetSection.GetString().Split(_SEPARATOR).ToArray)
         Next
     End Sub
 #End Region

@@ -432,7 +432,7 @@ Friend Class DetailsControl
         ctrl.Height = height
         ctrl.Left = 0
         ctrl.Width = Width
-        ctrl.Anchor = CType(AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Bottom Or AnchorStyles.Right, AnchorStyles)
+        ctrl.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Bottom Or AnchorStyles.Right
         ' top is ByRef, which moves the caller's layout cursor past this control.
         top += height
     End Sub

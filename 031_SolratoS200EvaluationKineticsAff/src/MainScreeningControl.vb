@@ -44,7 +44,7 @@ Partial Class MainScreeningControl
             ' MainScreeningFormSettings should be set before this, because the area state is read
             ' from it here.
             If value IsNot Nothing AndAlso value.ModelFitCount > 0 Then
-                _detailsControl.Model = CType(value.Current, ModelFit)
+                _detailsControl.Model = value.Current
                 _detailsControl.LoadAreaStateFromSettings(MainScreeningFormSettings)
             End If
         End Set
@@ -120,7 +120,7 @@ Partial Class MainScreeningControl
         Dim numberofcolumns As Integer = (totaldistance - detailspanelwidth - distancefromright) \ masterthumbnailwidth
         ' When the control is narrower than the details area plus margin, the column count drops
         ' to zero or below; Max still keeps one column visible (163 in the example).
-        splitpos = CInt(System.Math.Max(masterthumbnailwidth * numberofcolumns + distancefromright, masterthumbnailwidth + distancefromright))
+        splitpos = System.Math.Max(masterthumbnailwidth * numberofcolumns + distancefromright, masterthumbnailwidth + distancefromright)
 
         _splitter.SplitPosition = splitpos
 
@@ -143,7 +143,7 @@ Partial Class MainScreeningControl
             ' The area state is reloaded on each change of model, so the detail layout follows the
             ' saved form settings.
             CurrentItem = e.Model
-            _detailsControl.Model = CType(e.Model, ModelFit)
+            _detailsControl.Model = e.Model
             _detailsControl.LoadAreaStateFromSettings(MainScreeningFormSettings)
 
         Catch ex As Exception

@@ -163,7 +163,7 @@ Public Class ThumbnailViewUserControl
 
                 previouslySelectedFits = (From i As Integer In .SelectedIndexes Select CType(.Controls(i), IThumbnail).Fit).ToArray
 
-                thumbnailControls = .Controls.OfType(Of Control)().ToList().Cast(Of IThumbnail)().Where(Function(p) modelFits.Contains(CType(p, IThumbnail).Fit)).Cast(Of Control)()
+                thumbnailControls = .Controls.OfType(Of Control)().ToList().Cast(Of IThumbnail)().Where(Function(p) modelFits.Contains(p.Fit)).Cast(Of Control)()
 
                 If Not isUpdatedCollectionProvided Then
                     RemoveThumbnails(thumbnailControls.ToArray(), Me)
