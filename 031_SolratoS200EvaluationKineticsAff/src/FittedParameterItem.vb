@@ -92,8 +92,7 @@ Public Class FittedParameterItem
 
   Friend Function Clone() As FittedParameterItem
     ' All three fields are Doubles or a String, so the copy shares nothing mutable with this item.
-    Dim cloneItem As FittedParameterItem = New FittedParameterItem(_name, _value, _stdErr)
-    Return cloneItem
+    Return New FittedParameterItem(_name, _value, _stdErr)
   End Function
 
 End Class

@@ -140,8 +140,7 @@ Partial Public Class KDRankingPlotControl
 
     Protected Overrides Sub HandleChartCustomMenu(ByVal sender As System.Object, ByVal e As _DBchartEvents_CustomMenuEvent)
         Try
-            Dim iMenuItem As Integer = e.nID
-            Select Case iMenuItem
+            Select Case e.nID
 
                 Case ChartUtils._CUSTOM_MENU_LABELS
                     Dim bShowPoints As Boolean

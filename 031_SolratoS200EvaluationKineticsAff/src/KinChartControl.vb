@@ -617,8 +617,7 @@ Partial Public Class KinChartControl
            Dim xHandle As New Solrato.Data.DataManagementBase.Handle(xArray)
            Dim yHandle As New Solrato.Data.DataManagementBase.Handle(yArray)
 		Try
-			Dim chartCurveIdAsInteger As Integer = BChart5.cCrvCreate(_chart.lChart, curveName, -1, 0, 0, 0, RGB(color.R, color.G, color.B))
-			chartCurveId = chartCurveIdAsInteger
+			chartCurveId = BChart5.cCrvCreate(_chart.lChart, curveName, -1, 0, 0, 0, RGB(color.R, color.G, color.B))
 			If chartCurveId < 0 Then
 				Throw New BChartException("cCrvCreate", chartCurveId)
 			End If

@@ -304,8 +304,7 @@ Public Class KinCurveItem
         If Not _included Then col = Color.FromArgb(System.Math.Min(col.R + EXCLUDED_INCREASE_FACTOR, 255), System.Math.Min(col.G + EXCLUDED_INCREASE_FACTOR, 255), System.Math.Min(col.B + EXCLUDED_INCREASE_FACTOR, 255))
 
         ' RGB packs the colour as R + G*256 + B*65536 for the chart library.
-        Dim col2 As Integer = RGB(col.R, col.G, col.B)
-        Return _bDataCurve.CreateLinkedBChartCurve(chartId, ToolTip, False, col2, 0, False, PS_SOLID)
+        Return _bDataCurve.CreateLinkedBChartCurve(chartId, ToolTip, False, RGB(col.R, col.G, col.B), 0, False, PS_SOLID)
     End Function
 
     Public Function DisplayInChart(ByVal chart As AxBchartLib.AxBchart, ByVal curveName As String, ByVal color As Color) As Integer
@@ -373,8 +372,7 @@ Public Class KinCurveItem
         Dim y As Double() = Nothing
         _bDataCurve.GetArrays(True, x, y)
 
-        Dim result As Double = CurveMathUtil.CurveCalcChar(expression, x, y)
-        Return result
+        Return CurveMathUtil.CurveCalcChar(expression, x, y)
     End Function
 
     Friend Property Included() As Boolean

@@ -602,8 +602,7 @@ Public Class TemplateParameterItem
     Friend Function Clone() As TemplateParameterItem
 
         ' Goes through the copy constructor, so fit options are deep-copied as well.
-        Dim newTemplateParameterItem As TemplateParameterItem = New TemplateParameterItem(Me, _name)
-        Return newTemplateParameterItem
+        Return New TemplateParameterItem(Me, _name)
 
     End Function
 
