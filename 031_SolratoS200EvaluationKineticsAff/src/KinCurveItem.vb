@@ -90,35 +90,35 @@ Public Class KinCurveItem
     Friend Sub New(ByVal curve As CurveItem, ByVal concentrationUnit As String, ByVal ligandLevel As Double)
         Me.New()
 
-        Dim capureSaImjection As String = ""
+        Dim sampleInjectionName As String = ""
         For Each injection As InjectionItem In curve.Cycle.Injections
             If injection.Name.StartsWith("Sample") Then
-                capureSaImjection = injection.Name
+                sampleInjectionName = injection.Name
                 ' Flow is taken only from the first sample injection.
                 _flow = injection.Flow
                 Exit For
             End If
         Next
 
-        If capureSaImjection <> "" Then
-            Dim saImjection As SampleInjectionItem
-            If capureSaImjection.EndsWith(" #1") Then
+        If sampleInjectionName <> "" Then
+            Dim newInjection As SampleInjectionItem
+            If sampleInjectionName.EndsWith(" #1") Then
                 ' The base name without " #1" is also used later for the ligand keyword
                 ' lookup.
-                capureSaImjection = capureSaImjection.Replace(" #1", "")  ' first capture are added as 1
+                sampleInjectionName = sampleInjectionName.Replace(" #1", "")  ' first capture are added as 1
                 Dim inj As Integer = 1
                 Do
-                    Dim accessName As String = capureSaImjection & " #" & inj
+                    Dim accessName As String = sampleInjectionName & " #" & inj
                     Dim injection As InjectionItem = curve.Cycle.Injections(accessName)
                     If injection Is Nothing Then
                         Exit Do
                     Else
-                        saImjection = New SampleInjectionItem(injection, curve, concentrationUnit)
-                        If saImjection.Status = EnumsAndHelp.CurveStatus.Ok Then
-                            _sampleInjections.Add(saImjection)
+                        newInjection = New SampleInjectionItem(injection, curve, concentrationUnit)
+                        If newInjection.Status = EnumsAndHelp.CurveStatus.Ok Then
+                            _sampleInjections.Add(newInjection)
                         Else
                             ' a wrongly defined capture: stop adding capture injections and skip this curve
-                            _status = saImjection.Status
+                            _status = newInjection.Status
                             ' Leaving here keeps the injections already added but sets no XY
                             ' data, numbers or tooltip. The caller has to check Status.
                             Exit Sub
@@ -127,13 +127,13 @@ Public Class KinCurveItem
                     inj += 1
                 Loop
             Else
-                Dim injection As InjectionItem = curve.Cycle.Injections(capureSaImjection)
-                saImjection = New SampleInjectionItem(injection, curve, concentrationUnit)
-                If saImjection.Status = EnumsAndHelp.CurveStatus.Ok Then
-                    _sampleInjections.Add(saImjection)
+                Dim injection As InjectionItem = curve.Cycle.Injections(sampleInjectionName)
+                newInjection = New SampleInjectionItem(injection, curve, concentrationUnit)
+                If newInjection.Status = EnumsAndHelp.CurveStatus.Ok Then
+                    _sampleInjections.Add(newInjection)
                 Else
                     ' a wrongly defined capture: skip this curve
-                    _status = saImjection.Status
+                    _status = newInjection.Status
                     Exit Sub
                 End If
             End If
@@ -203,7 +203,7 @@ Public Class KinCurveItem
 
                 ' The ligand keyword is looked up under the base injection name, without any "
                 ' #n" suffix.
-                keyw = curve.GetKeyword(capureSaImjection, _NODE_LIGAND, 0)
+                keyw = curve.GetKeyword(sampleInjectionName, _NODE_LIGAND, 0)
                 If keyw Is Nothing Then
                     Me._ligand = ""
                 Else
@@ -751,12 +751,12 @@ Public Class KinCurveItem
     ''' </summary>
     Public Sub DisplayRptResponseVsConcentration(ByVal chartId As Integer, ByVal color As Color)
         Dim pointItem As BchartLib.bcPointItem
-        Dim curveColor As Integer
-        Dim qq As Color
+        Dim retVal As Integer
+        Dim pointColor As Color
         If color = Color.Empty Then
-            qq = _color
+            pointColor = _color
         Else
-            qq = color
+            pointColor = color
         End If
 
         For Each sampleInjection As SampleInjectionItem In _sampleInjections
@@ -766,7 +766,7 @@ Public Class KinCurveItem
                 pointItem.x = CSng(sampleInjection.MolarConc)
                 pointItem.y = CSng(sampleInjection.RptResponse)
 
-                pointItem.Data.Style.Color = Util.ColorToUint32(qq)
+                pointItem.Data.Style.Color = Util.ColorToUint32(pointColor)
                 pointItem.AllowExport = -1
 
                 Dim tagString As String = ""
@@ -777,9 +777,9 @@ Public Class KinCurveItem
                 tagString = tagString & "  " & sampleInjection.Conc.ToString & " " & _concUnit
                 pointItem.Tag = tagString
 
-                curveColor = BChart5.cPointAdd(chartId, pointItem)
-                If curveColor <> 0 Then
-                    Throw New BChartException("cPointAdd", curveColor)
+                retVal = BChart5.cPointAdd(chartId, pointItem)
+                If retVal <> 0 Then
+                    Throw New BChartException("cPointAdd", retVal)
                 End If
             End If
         Next
