@@ -1546,17 +1546,17 @@ Public Class ModelFit
         If _mode = KineticsAffinityMode.AffinityScreen Then
             previewGenerator.AddRow("Report point")
             With ReportPointSettings
-                Dim relTolikaInjection As String = ""
+                Dim relativeText As String = ""
                 ' Any other Relative value leaves this text empty.
                 Select Case .Relative
                     Case RelativeToInjection.AfterInjectionStart
-                        relTolikaInjection = "after injection start"
+                        relativeText = "after injection start"
                     Case RelativeToInjection.BeforeInjectionStop
-                        relTolikaInjection = "before injection stop"
+                        relativeText = "before injection stop"
                     Case RelativeToInjection.AfterInjectionStop
-                        relTolikaInjection = "after injection stop"
+                        relativeText = "after injection stop"
                 End Select
-                previewGenerator.AddIndentedRow("Position:", .Position.ToString(NumberFormatInfo.CurrentInfo) & " (s) " & relTolikaInjection)
+                previewGenerator.AddIndentedRow("Position:", .Position.ToString(NumberFormatInfo.CurrentInfo) & " (s) " & relativeText)
                 previewGenerator.AddIndentedRow("Window:", .Window.ToString(NumberFormatInfo.CurrentInfo) & " (s)")
             End With
             previewGenerator.AddEmptyRow()
