@@ -168,15 +168,15 @@ Partial Friend Class ModelAdministrationDialog
         stream = formType.Assembly.GetManifestResourceStream(formType, "ReadOnlyModel.bmp")
         Dim _readOnlyModel As New Bitmap(stream)
 
-        Dim readygoStyle As Syncfusion.Windows.Forms.Grid.GridStyleInfo = _grid.ColStyles(_COL_RED_DOT)
+        Dim redDotColumnStyle As Syncfusion.Windows.Forms.Grid.GridStyleInfo = _grid.ColStyles(_COL_RED_DOT)
         Dim images As New ImageList
         images.Images.Add(_smallRedDot)
         ' Order matters: index 0 is the red dot shown for pre-defined rows and index 1 is the
         ' read-only image that UpdateGrid and _grid_SelectionChanged rely on.
         images.Images.Add(_readOnlyModel)
-        readygoStyle.ImageList = images
-        readygoStyle.CellType = "Image"
-        readygoStyle.ImageSizeMode = Syncfusion.Windows.Forms.Grid.GridImageSizeMode.Stretch
+        redDotColumnStyle.ImageList = images
+        redDotColumnStyle.CellType = "Image"
+        redDotColumnStyle.ImageSizeMode = Syncfusion.Windows.Forms.Grid.GridImageSizeMode.Stretch
 
         _gridWrapper = New X100.SharedModules.Grid.GridWrapper(_grid, Nothing)
 
@@ -455,18 +455,18 @@ Partial Friend Class ModelAdministrationDialog
     ''' come only from the current mode.
     ''' </summary>
     Private Function GetAllModelNames() As Specialized.StringCollection
-        Dim boot As New Specialized.StringCollection
+        Dim modelNames As New Specialized.StringCollection
         For Each predef As ModelCreatorItem In _preDefinedModels
-            boot.Add(predef.DisplayName.ToUpper)
+            modelNames.Add(predef.DisplayName.ToUpper)
         Next
         Dim s As String = _mode.ToString
         For Each sec As XmlSection In _userDefinedModels
             If sec.GetAttribute("Type").Value = s Then
-                boot.Add(sec.GetAttribute("Name").Value.ToUpper)
+                modelNames.Add(sec.GetAttribute("Name").Value.ToUpper)
             End If
         Next
 
-        Return boot
+        Return modelNames
     End Function
 
 #End Region
