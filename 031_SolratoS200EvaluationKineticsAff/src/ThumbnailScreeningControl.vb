@@ -241,7 +241,7 @@ Friend Class ThumbnailScreeningControl
             currentCursor = Cursor.Current
 
             Dim scaleSame As Boolean = True
-            Dim charMinSame As Boolean = True
+            Dim sensorgramScaleSame As Boolean = True
             Using settingsDialog As New ThumbnailSettingsDialog
                 settingsDialog.Icon = Me.FindForm.Icon
                 settingsDialog.SensorgramTabPageSelected = (Settings.ThumbnailPlotType = ThumbnailPlotType.Sensorgram)
@@ -255,12 +255,12 @@ Friend Class ThumbnailScreeningControl
                 ' Both scales are compared before they are overwritten, so the costly full redraw
                 ' runs only when one of them changed.
                 scaleSame = Settings.RespVsConcScale.SettingsEquals(settingsDialog.RespVsConcScale)
-                charMinSame = Settings.SensorgramScale.SettingsEquals(settingsDialog.SensorgramScale)
+                sensorgramScaleSame = Settings.SensorgramScale.SettingsEquals(settingsDialog.SensorgramScale)
 
                 Settings.RespVsConcScale = settingsDialog.RespVsConcScale
                 Settings.SensorgramScale = settingsDialog.SensorgramScale
             End Using
-            If Not scaleSame OrElse Not charMinSame Then
+            If Not scaleSame OrElse Not sensorgramScaleSame Then
                 Cursor.Current = Cursors.WaitCursor
                 _thumbnailView.UpdateView(Nothing, True)
             End If
