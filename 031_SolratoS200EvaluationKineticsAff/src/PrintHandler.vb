@@ -414,13 +414,13 @@ Friend Module PrintHandler
                     For Each sp As ModelBase In If(fit.FitStatus = FitStatus.Accepted, {fit.ModelBase}, fit.AllModelBase.ToArray())
                         ' In kinetic screens every model base is expected to be a
                         ' ModelKinetics. DirectCast throws otherwise.
-                        Dim indexModelkint As ModelKinetics = DirectCast(sp, ModelKinetics)
+                        Dim kineticsModel As ModelKinetics = DirectCast(sp, ModelKinetics)
 
                         Dim indexHeader As String = " Page1 Index" & fitindex.ToString()
 
                         rc.AddReportSection(_PRINT_KINETICS_PAGE_1, classDisplayName + ": " + name & indexHeader, Nothing, True)
                         If fit.HasResults() Then
-                            If indexModelkint.HasQC AndAlso Solrato.S200.Evaluation.EvaluationManagement.EvaluationManager.ShowQualityControl Then
+                            If kineticsModel.HasQC AndAlso Solrato.S200.Evaluation.EvaluationManagement.EvaluationManager.ShowQualityControl Then
                                 rc.AddReportSection(_PRINT_KINETICS_PAGE_2, classDisplayName + ": " + name & " Page2 Index" & fitindex.ToString, Nothing, True)
                             End If
 
