@@ -203,10 +203,10 @@ Public Class KaKdChartUserControl
         BChart5.cAxisSetScaleEx(_chart.lChart, AxisPosition.XAxis, System.Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kdMinValue, LimitTypeE.Min)), _
             System.Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kdMaxValue, LimitTypeE.Max)), xOrg, yOrg, [Step], Mode)
 
-        BChart5.cAxisAdjustScale(_chart.lChart, AxisPosition.XAxis, CInt(AxisAutoScaleStyle.InitializeAutoScale Or AxisAutoScaleStyle.PointLabel) Or &H200)
+        BChart5.cAxisAdjustScale(_chart.lChart, AxisPosition.XAxis, CInt(AxisAutoScaleStyle.InitializeAutoScale Or AxisAutoScaleStyle.PointLabel) Or BChart5.BCAAS_USEASDEFAULT)
         BChart5.cAxisSetScaleEx(_chart.lChart, AxisPosition.YAxis, System.Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kaMinValue, LimitTypeE.Min)), _
             System.Math.Pow(10, ChartUtils.GetChartLimitLogarithm(_kaMaxValue, LimitTypeE.Max)), xOrg, yOrg, [Step], Mode)
-        BChart5.cAxisAdjustScale(_chart.lChart, AxisPosition.YAxis, CInt(AxisAutoScaleStyle.InitializeAutoScale Or AxisAutoScaleStyle.PointLabel) Or &H200)
+        BChart5.cAxisAdjustScale(_chart.lChart, AxisPosition.YAxis, CInt(AxisAutoScaleStyle.InitializeAutoScale Or AxisAutoScaleStyle.PointLabel) Or BChart5.BCAAS_USEASDEFAULT)
 
         ShowStandardLabels(True) 'Show standard labels
 
