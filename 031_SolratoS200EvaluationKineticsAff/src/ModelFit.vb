@@ -1095,8 +1095,8 @@ Public Class ModelFit
         chart.Update()
 
         ' Runs after Update, once every curve and fit is in the chart.
-        BChart5.cAxisAdjustScale(chart.lChart, BChartAxes.bcaLeftBot, 16)
-        BChart5.cAxisAdjustScale(chart.lChart, BChartAxes.bcaRightTop, 16)
+        BChart5.cAxisAdjustScale(chart.lChart, BChartAxes.bcaLeftBot, BChart5.BCAAS_INIT)
+        BChart5.cAxisAdjustScale(chart.lChart, BChartAxes.bcaRightTop, BChart5.BCAAS_INIT)
     End Sub
 
     Public Function CreateResultForm() As KineticsAffinityResultsForm
