@@ -571,7 +571,7 @@ Partial Public Class KinChartControl
 	''' <returns>The chart curve id</returns>
 	Friend Function CreateResidualCurve(ByVal curveName As String, ByVal xArray() As Double, ByVal yArray() As Double, ByVal color As Color) As Integer
 		Dim retVal As Integer
-		Dim chartCurveId As Integer = BChart5.cCrvCreate(_chart.lChart, curveName, -1, 0, 5, 0, RGB(color.R, color.G, color.B))
+		Dim chartCurveId As Integer = BChart5.cCrvCreate(_chart.lChart, curveName, -1, 0, BChart5.PS_NULL, 0, RGB(color.R, color.G, color.B))
 		If chartCurveId < 0 Then
 			Throw New BChartException("cCrvCreate", chartCurveId)
 		End If
@@ -617,7 +617,7 @@ Partial Public Class KinChartControl
            Dim xHandle As New Solrato.Data.DataManagementBase.Handle(xArray)
            Dim yHandle As New Solrato.Data.DataManagementBase.Handle(yArray)
 		Try
-			chartCurveId = BChart5.cCrvCreate(_chart.lChart, curveName, -1, 0, 0, 0, RGB(color.R, color.G, color.B))
+			chartCurveId = BChart5.cCrvCreate(_chart.lChart, curveName, -1, 0, BChart5.PS_SOLID, 0, RGB(color.R, color.G, color.B))
 			If chartCurveId < 0 Then
 				Throw New BChartException("cCrvCreate", chartCurveId)
 			End If
@@ -648,7 +648,7 @@ Partial Public Class KinChartControl
            Dim retVal As Integer
            ' Fixed horizontal cursors are kept in no list, so they cannot be dragged and show no
            ' tooltip.
-           Dim cursorId As Integer = BChart5.cCursorCreate(_chart.lChart, 2, RGB(color.R, color.G, color.B))
+           Dim cursorId As Integer = BChart5.cCursorCreate(_chart.lChart, BChart5.BCCT_HORZ, RGB(color.R, color.G, color.B))
            If cursorId <= 0 Then Throw New BChartException("cCursorCreate", cursorId)
            retVal = BChart5.cCursorMove(_chart.lChart, cursorId, 0, y)
            If retVal <> 0 Then Throw New BChartException("cCursorMove", retVal)
@@ -664,7 +664,7 @@ Partial Public Class KinChartControl
            ' The ids are stored so MouseDown can recognise a press on either cursor and start the
            ' mirrored drag. A second call overwrites them, and the cursors from the first call
            ' stay in the chart untracked.
-           _horizMirrorCursorId1 = BChart5.cCursorCreate(_chart.lChart, 2, RGB(color.R, color.G, color.B))
+           _horizMirrorCursorId1 = BChart5.cCursorCreate(_chart.lChart, BChart5.BCCT_HORZ, RGB(color.R, color.G, color.B))
            If _horizMirrorCursorId1 < 0 Then
                Throw New BChartException("cCursorCreate", _horizMirrorCursorId1)
            End If
@@ -672,7 +672,7 @@ Partial Public Class KinChartControl
            retVal = BChart5.cCursorMove(_chart.lChart, _horizMirrorCursorId1, 0, y)
            If retVal <> 0 Then Throw New BChartException("cCursorMove", retVal)
 
-           _horizMirrorCursorId2 = BChart5.cCursorCreate(_chart.lChart, 2, RGB(color.R, color.G, color.B))
+           _horizMirrorCursorId2 = BChart5.cCursorCreate(_chart.lChart, BChart5.BCCT_HORZ, RGB(color.R, color.G, color.B))
 
            If _horizMirrorCursorId2 < 0 Then
                Throw New BChartException("cCursorCreate", _horizMirrorCursorId2)
@@ -701,7 +701,7 @@ Partial Public Class KinChartControl
            ' The start position originalX + startAdjustment is not clamped to minX and maxX;
            ' originalX 100 with startAdjustment 5 places the cursor at 105. Clamping happens only
            ' while dragging.
-           Dim cursorId As Integer = BChart5.cCursorCreate(_chart.lChart, 1, RGB(color.R, color.G, color.B))
+           Dim cursorId As Integer = BChart5.cCursorCreate(_chart.lChart, BChart5.BCCT_VERT, RGB(color.R, color.G, color.B))
            If cursorId <= 0 Then Throw New BChartException("cCursorCreate", cursorId)
 		retVal = BChart5.cCursorMove(_chart.lChart, cursorId, originalX + startAdjustment, 0)
 		If retVal <> 0 Then Throw New BChartException("cCursorMove", retVal)
@@ -715,10 +715,10 @@ Partial Public Class KinChartControl
 
 	Public Sub CreateFixedVerticalCursor(ByVal x As Double, ByVal color As Color, Optional ByVal dotted As Boolean = False, Optional ByVal toolTip As String = "")
 		Dim retVal As Integer
-		Dim properties As Integer = 1
-		' Bit 2048 is added only for a dotted cursor. Fixed vertical cursors are not in
+		Dim properties As Integer = BChart5.BCCT_VERT
+		' BCCT_DOTTED is added only for a dotted cursor. Fixed vertical cursors are not in
 		' _verticalCursorList, so they cannot be dragged.
-		If dotted Then properties = properties Or 2048
+		If dotted Then properties = properties Or BChart5.BCCT_DOTTED
            Dim cursorId As Integer = BChart5.cCursorCreate(_chart.lChart, properties, RGB(color.R, color.G, color.B))
            If cursorId <= 0 Then Throw New BChartException("cCursorCreate", cursorId)
 		retVal = BChart5.cCursorMove(_chart.lChart, cursorId, x, 0)
@@ -742,7 +742,7 @@ Partial Public Class KinChartControl
 
 		' The marker curve is hidden from the legend and is not registered for tooltips or as
 		' temporary, so ClearTemporary keeps it.
-		_eventMarkerCurveId = BChart5.cCrvCreate(_chart.lChart, "Event", -1, 0, 5, 0, ColorTranslator.ToWin32(Color.Black))
+		_eventMarkerCurveId = BChart5.cCrvCreate(_chart.lChart, "Event", -1, 0, BChart5.PS_NULL, 0, ColorTranslator.ToWin32(Color.Black))
            If _eventMarkerCurveId < 0 Then Throw New BChartException("cCrvCreate", _eventMarkerCurveId)
 
            retVal = BChart5.cCrvMapToAxis(_chart.lChart, _eventMarkerCurveId, 0, axisId)
