@@ -56,12 +56,12 @@ Public Class ThumbnailExtendedStatusControl
             ' status is not applied.
             _statusButton.Image = toolStripMenuItem.Image
 
-            Dim Statuschanged As FitStatus = DetermineChange(toolStripMenuItem)
+            Dim newStatus As FitStatus = DetermineChange(toolStripMenuItem)
             If Not (Fit Is Nothing) Then
                 ' Accepted is applied only to a fit with results; every other status is always
                 ' applied. The data-changed update and the notification run either way.
-                If Fit.HasResults OrElse Statuschanged <> FitStatus.Accepted Then
-                    Fit.ChangeFitStatus(Statuschanged)
+                If Fit.HasResults OrElse newStatus <> FitStatus.Accepted Then
+                    Fit.ChangeFitStatus(newStatus)
                 End If
             End If
 
