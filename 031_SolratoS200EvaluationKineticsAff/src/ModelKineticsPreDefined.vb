@@ -453,9 +453,9 @@ Finished:
 			Return True
 		End If
 		If allowParametersDialog Then
-			Dim temp2 As New ParametersDialog(Me)
+			Dim dialog As New ParametersDialog(Me)
 			' Fitting may only proceed if the user confirms the start values with OK.
-			If temp2.DoModal(parametersDialogOwner) = DialogResult.OK Then
+			If dialog.DoModal(parametersDialogOwner) = DialogResult.OK Then
 				Return True
 			Else
 				Return False
