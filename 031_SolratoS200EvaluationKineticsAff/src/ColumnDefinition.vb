@@ -338,9 +338,8 @@ Public Class ColumnDefinition
             .Unit = unit
             .Alignment = ColumnAlignment.Right
         End With
-        Dim newColumn As ColumnDefinition = column
-        AssignParameterStandardErrorColumnDelegates(newColumn)
-        Return newColumn
+        AssignParameterStandardErrorColumnDelegates(column)
+        Return column
     End Function
 
     Public Shared Function CreateParameterTValueColumn(ByVal internalName As String, ByVal internalUnit As String) As ColumnDefinition
@@ -354,9 +353,8 @@ Public Class ColumnDefinition
             .InternalUnit = internalUnit
             .Alignment = ColumnAlignment.Right
         End With
-        Dim newColumn As ColumnDefinition = column
-        AssignParameterTValueColumnDelegates(newColumn)
-        Return newColumn
+        AssignParameterTValueColumnDelegates(column)
+        Return column
     End Function
 
     Public Shared Function CreateAnnotationColumn(ByVal annotationName As String) As ColumnDefinition
@@ -370,9 +368,8 @@ Public Class ColumnDefinition
             .InternalUnit = annotationName
             .Alignment = ColumnAlignment.Left
         End With
-        Dim newColumn As ColumnDefinition = column
-        AssignAnnotationCommentColumnDelegates(newColumn)
-        Return newColumn
+        AssignAnnotationCommentColumnDelegates(column)
+        Return column
     End Function
 
     Public Shared Function CreateRmaxCurveColumn(ByVal curveNumber As Integer) As ColumnDefinition

@@ -75,15 +75,13 @@ Friend Module PrintHandler
             Case _AFFINITY_DATA_TABLE, _KINETIC_DATA_TABLE
                 Using exportControl As New ScreeningExportControl
                     exportControl.Settings = settings
-                    Dim tabeName As String = If(mode = EnumsAndHelp.KineticsAffinityMode.AffinityScreen, _PRINT_AFFINITY, "Kinetics")
-                    e.Variables.SetVariable("Type", tabeName)
+                    e.Variables.SetVariable("Type", If(mode = EnumsAndHelp.KineticsAffinityMode.AffinityScreen, _PRINT_AFFINITY, "Kinetics"))
                     e.Variables.SetVariable("Description", "Data table")
                     exportControl.PrintTable(e, VARIABLE_DATA_TABLE)
                 End Using
 
             Case _AFFINITY_THUMBNAILS, _KINETIC_THUMBNAILS
-                Dim tabeName As String = If(mode = EnumsAndHelp.KineticsAffinityMode.AffinityScreen, _PRINT_AFFINITY, "Kinetics")
-                e.Variables.SetVariable("Type", tabeName)
+                e.Variables.SetVariable("Type", If(mode = EnumsAndHelp.KineticsAffinityMode.AffinityScreen, _PRINT_AFFINITY, "Kinetics"))
                 e.Variables.SetVariable("Description", "Thumbnails")
                 Using thumbnails As New ThumbnailViewUserControl
                     thumbnails.Settings = settings.ThumbnailSettings
@@ -98,8 +96,7 @@ Friend Module PrintHandler
                 ' section was registered. It must start with "Kinetics" or "Affinity",
                 ' otherwise no plot is printed.
                 If e.ReportSection.DisplayName.StartsWith("Kinetics") Then
-                    Dim tabeName As String = "Kinetics"
-                    e.Variables.SetVariable("Type", tabeName)
+                    e.Variables.SetVariable("Type", "Kinetics")
                     e.Variables.SetVariable("Description", "On-off rate map")
 
                     'ka/kd plot
@@ -113,8 +110,7 @@ Friend Module PrintHandler
                     End Using
                 End If
                 If e.ReportSection.DisplayName.StartsWith(_PRINT_AFFINITY) Then
-                    Dim tabeName As String = _PRINT_AFFINITY
-                    e.Variables.SetVariable("Type", tabeName)
+                    e.Variables.SetVariable("Type", _PRINT_AFFINITY)
                     e.Variables.SetVariable("Description", "KD plot")
                     'KD plot
                     Using chart As New KDRankingPlotControl
@@ -275,8 +271,7 @@ Friend Module PrintHandler
             Case _AFFINITY_DATA_TABLE, _KINETIC_DATA_TABLE
                 Using exportControl As New ScreeningExportControl
                     exportControl.Settings = settings
-                    Dim tabeName As String = If(mode = EnumsAndHelp.KineticsAffinityMode.AffinityScreen, _PRINT_AFFINITY, "Kinetics")
-                    e.Variables.SetVariable("Type", tabeName)
+                    e.Variables.SetVariable("Type", If(mode = EnumsAndHelp.KineticsAffinityMode.AffinityScreen, _PRINT_AFFINITY, "Kinetics"))
                     exportControl.PrintTable(e, VARIABLE_DATA_TABLE)
                 End Using
 
@@ -284,8 +279,7 @@ Friend Module PrintHandler
                 Using thumbnails As New ThumbnailViewUserControl
                     thumbnails.Settings = settings.ThumbnailSettings
                     thumbnails.KinData = settings.ModelFits
-                    Dim tabeName As String = If(mode = EnumsAndHelp.KineticsAffinityMode.AffinityScreen, _PRINT_AFFINITY, "Kinetics")
-                    e.Variables.SetVariable("Type", tabeName)
+                    e.Variables.SetVariable("Type", If(mode = EnumsAndHelp.KineticsAffinityMode.AffinityScreen, _PRINT_AFFINITY, "Kinetics"))
                     thumbnails.PrintThumbnails(e, VARIABLE_THUMBNAILS)
                 End Using
 
