@@ -170,36 +170,35 @@ Partial Friend Class ModelEditingDialog
     Private Sub UpdateParameters()
         Dim row As Integer
         Dim item As TemplateParameterItem
-        Dim gcb As GridControl = _parameterGrid
 
         _parameterGridWrapper.BeginUpdate()
         ' ReadOnly is lifted only while the cells are rewritten, then restored before
         ' EndUpdate.
-        gcb.ReadOnly = False
+        _parameterGrid.ReadOnly = False
         ' Row 0 holds the headers, so data starts at row 1. Clearing starts at row 1 so the
         ' headers are kept.
-        If gcb.RowCount > 0 Then
-            gcb.ClearCells(GridRangeInfo.Cells(1, 0, gcb.RowCount, gcb.ColCount), True)
+        If _parameterGrid.RowCount > 0 Then
+            _parameterGrid.ClearCells(GridRangeInfo.Cells(1, 0, _parameterGrid.RowCount, _parameterGrid.ColCount), True)
         End If
-        gcb.RowCount = _parameters.Count
+        _parameterGrid.RowCount = _parameters.Count
         row = 1
         For Each item In _parameters
-            gcb(row, _COL_NAME).Text = item.Name
-            gcb(row, _COL_FIT).Text = item.FitAsString
+            _parameterGrid(row, _COL_NAME).Text = item.Name
+            _parameterGrid(row, _COL_FIT).Text = item.FitAsString
             If item.MapTo = EnumsAndHelp.PrmMapTo.Nada Then
-                gcb(row, _COL_INIT_VAL_ATTACH_TO).Text = item.StartValueExpression
+                _parameterGrid(row, _COL_INIT_VAL_ATTACH_TO).Text = item.StartValueExpression
             Else
-                gcb(row, _COL_INIT_VAL_ATTACH_TO).Text = item.MapToAsString
+                _parameterGrid(row, _COL_INIT_VAL_ATTACH_TO).Text = item.MapToAsString
             End If
             If item.AllowNegativeValue Then
-                gcb(row, _COL_NEGATIVE).CellValue = "1"
+                _parameterGrid(row, _COL_NEGATIVE).CellValue = "1"
             Else
-                gcb(row, _COL_NEGATIVE).CellValue = "0"
+                _parameterGrid(row, _COL_NEGATIVE).CellValue = "0"
             End If
-            gcb(row, _COL_DESCRIPTION).Text = item.Description
+            _parameterGrid(row, _COL_DESCRIPTION).Text = item.Description
             row += 1
         Next
-        gcb.ReadOnly = True
+        _parameterGrid.ReadOnly = True
         _parameterGridWrapper.EndUpdate(True)
     End Sub
 

@@ -278,7 +278,6 @@ Friend Class ParametersDialog
         Dim parametersFitChoice As Specialized.StringCollection
 
         Dim kinModel As ModelKinetics
-        Dim _gridControl As GridControl
 
         kinModel = CType(model, ModelKinetics)
 
@@ -294,12 +293,11 @@ Friend Class ParametersDialog
         parametersFitChoice.Add(ParameterFitTranslation.FitToString(ParameterFit.Local))
         parametersFitChoice.Add(ParameterFitTranslation.FitToString(ParameterFit.NotFit))
 
-        _gridControl = _grid
         _gridWrapper.BeginUpdate()
 
         'center items
-        _gridControl.Model.TableStyle.HorizontalAlignment = GridHorizontalAlignment.Center
-        _gridControl.RowStyles.Item(_ROW_FIT_COMBO).HorizontalAlignment = _
+        _grid.Model.TableStyle.HorizontalAlignment = GridHorizontalAlignment.Center
+        _grid.RowStyles.Item(_ROW_FIT_COMBO).HorizontalAlignment = _
             GridHorizontalAlignment.Left
 
         ' One row per included curve after the three fixed rows (index 0 is the header).
@@ -328,11 +326,11 @@ Friend Class ParametersDialog
                 ' from there to store the fit choice.
                 _grid.Item(0, col).Tag = templateParameter
 
-                _gridControl.Item(_ROW_FIT_COMBO, col).CellType = "ComboBox"
-                _gridControl.Item(_ROW_FIT_COMBO, col).ChoiceList = parametersFitChoice
-                _gridControl.Item(_ROW_FIT_COMBO, col).ExclusiveChoiceList = True
+                _grid.Item(_ROW_FIT_COMBO, col).CellType = "ComboBox"
+                _grid.Item(_ROW_FIT_COMBO, col).ChoiceList = parametersFitChoice
+                _grid.Item(_ROW_FIT_COMBO, col).ExclusiveChoiceList = True
 
-                _gridControl.Item(_ROW_FIT_COMBO, col).Text = _
+                _grid.Item(_ROW_FIT_COMBO, col).Text = _
                     ParameterFitTranslation.FitToString(templateParameter.Fit)
 
                 col = col + 1
@@ -340,8 +338,8 @@ Friend Class ParametersDialog
         Next 'templateParameter
 
         ' Flag for templatla parameters, since global is avaiable also for template parameters
-        _gridControl.Item(_ROW_FIT_COMBO, _ROW_PARAMETER).Text = " "
-        _gridControl.Item(_ROW_GLOBAL, _ROW_PARAMETER).Text = " "
+        _grid.Item(_ROW_FIT_COMBO, _ROW_PARAMETER).Text = " "
+        _grid.Item(_ROW_GLOBAL, _ROW_PARAMETER).Text = " "
 
         'initialize rowindex for the parameters in first column
         cycle = 0
@@ -388,7 +386,7 @@ Friend Class ParametersDialog
         Next 'cycle
 
         ' Populate Fit and GlobalValue columns
-        colCount = _gridControl.ColCount
+        colCount = _grid.ColCount
         For col = 1 To colCount
             ' This runs after all tags are set, because the column fill reads parameter values
             ' from them.
@@ -421,12 +419,11 @@ Friend Class ParametersDialog
         parametersFitChoice.Add(ParameterFitTranslation.FitToString(ParameterFit.Local))
         parametersFitChoice.Add(ParameterFitTranslation.FitToString(ParameterFit.NotFit))
 
-        Dim _gridControl As GridControl = _grid
         _gridWrapper.BeginUpdate()
 
         'center items
-        _gridControl.Model.TableStyle.HorizontalAlignment = GridHorizontalAlignment.Center
-        _gridControl.RowStyles.Item(_ROW_FIT_COMBO).HorizontalAlignment = _
+        _grid.Model.TableStyle.HorizontalAlignment = GridHorizontalAlignment.Center
+        _grid.RowStyles.Item(_ROW_FIT_COMBO).HorizontalAlignment = _
             GridHorizontalAlignment.Left
 
         ' One row per subset. Unlike kinetics, every template parameter gets a column, visible
@@ -441,19 +438,19 @@ Friend Class ParametersDialog
             _grid.Item(0, col).Text = templateParameter.Name
             _grid.Item(0, col).Tag = templateParameter
 
-            _gridControl.Item(_ROW_FIT_COMBO, col).CellType = "ComboBox"
-            _gridControl.Item(_ROW_FIT_COMBO, col).ChoiceList = parametersFitChoice
-            _gridControl.Item(_ROW_FIT_COMBO, col).ExclusiveChoiceList = True
+            _grid.Item(_ROW_FIT_COMBO, col).CellType = "ComboBox"
+            _grid.Item(_ROW_FIT_COMBO, col).ChoiceList = parametersFitChoice
+            _grid.Item(_ROW_FIT_COMBO, col).ExclusiveChoiceList = True
 
-            _gridControl.Item(_ROW_FIT_COMBO, col).Text = _
+            _grid.Item(_ROW_FIT_COMBO, col).Text = _
                 ParameterFitTranslation.FitToString(templateParameter.Fit)
 
             col = col + 1
         Next 'templateParameter
 
         ' Flag for templatla parameters, since global is avaiable also for template parameters
-        _gridControl.Item(_ROW_FIT_COMBO, _ROW_PARAMETER).Text = " "
-        _gridControl.Item(_ROW_GLOBAL, _ROW_PARAMETER).Text = " "
+        _grid.Item(_ROW_FIT_COMBO, _ROW_PARAMETER).Text = " "
+        _grid.Item(_ROW_GLOBAL, _ROW_PARAMETER).Text = " "
 
         'initialize row indexes for the parameters in first column
         cycleVal = 0
@@ -481,7 +478,7 @@ Friend Class ParametersDialog
         Next 'cycle
 
         ' Populate Fit and GlobalValue columns
-        Dim colCount As Integer = _gridControl.ColCount
+        Dim colCount As Integer = _grid.ColCount
         For col = 1 To colCount
             UpdateParameterColumn(col)
         Next col
@@ -503,7 +500,6 @@ Friend Class ParametersDialog
         Dim parameter As FittedParameterItem
         Dim sumValues As Double
         Dim numberOfValues As Double
-        Dim gridCtrl As GridControl = _grid
 
         If ParameterFitTranslation.StringToFit(_grid.Item(_ROW_FIT_COMBO, colIndex).Text) = ParameterFit.Global Then
 
@@ -511,12 +507,12 @@ Friend Class ParametersDialog
             sumValues = 0
             numberOfValues = 0
             ' Disable curve pr cycle grid
-            For row As Integer = 3 To gridCtrl.RowCount
+            For row As Integer = 3 To _grid.RowCount
 
-                gridCtrl.Item(row, colIndex).Text = ""
-                gridCtrl.Item(row, colIndex).BaseStyle = _DISABLED_CELL
+                _grid.Item(row, colIndex).Text = ""
+                _grid.Item(row, colIndex).BaseStyle = _DISABLED_CELL
 
-                parameter = CType(gridCtrl.Item(row, colIndex).Tag, FittedParameterItem)
+                parameter = CType(_grid.Item(row, colIndex).Tag, FittedParameterItem)
                 ' NaN values are left out of the average. For example, 1.5, NaN and 2.5 give
                 ' (1.5 + 2.5) / 2 = 2, shown as "2". If every value is NaN, the global cell is
                 ' left empty.
@@ -527,25 +523,25 @@ Friend Class ParametersDialog
 
             Next 'row
 
-            gridCtrl.Item(_ROW_GLOBAL, colIndex).BaseStyle = _ENABLED_CELL
+            _grid.Item(_ROW_GLOBAL, colIndex).BaseStyle = _ENABLED_CELL
             If numberOfValues < 1 Then
-                gridCtrl.Item(_ROW_GLOBAL, colIndex).Text = ""
+                _grid.Item(_ROW_GLOBAL, colIndex).Text = ""
             Else
                 ' calculate average
                 Dim avg As Double = sumValues / numberOfValues
-                gridCtrl.Item(_ROW_GLOBAL, colIndex).Text = _
+                _grid.Item(_ROW_GLOBAL, colIndex).Text = _
                     avg.ToString(_DOUBLE_FORMATTER)
             End If
         Else
-            gridCtrl.Item(_ROW_GLOBAL, colIndex).Text = ""
-            gridCtrl.Item(_ROW_GLOBAL, colIndex).BaseStyle = _DISABLED_CELL
+            _grid.Item(_ROW_GLOBAL, colIndex).Text = ""
+            _grid.Item(_ROW_GLOBAL, colIndex).BaseStyle = _DISABLED_CELL
 
             ' Enable curve grid
-            For row As Integer = 3 To gridCtrl.RowCount
+            For row As Integer = 3 To _grid.RowCount
 
                 ' enable and reset value to _cellValue for editing
-                gridCtrl.Item(row, colIndex).BaseStyle = _ENABLED_CELL
-                parameter = CType(gridCtrl.Item(row, colIndex).Tag, FittedParameterItem)
+                _grid.Item(row, colIndex).BaseStyle = _ENABLED_CELL
+                parameter = CType(_grid.Item(row, colIndex).Tag, FittedParameterItem)
                 ' A NaN value shows as an empty cell, which Verify then rejects until the user
                 ' enters a number.
                 If Double.IsNaN(parameter.Value) Then
