@@ -34,8 +34,8 @@ Public MustInherit Class WindowItemCollectionBase
         End If
         ' Names must be unique so that Item(String), ContainsKey and Remove(String) always resolve
         ' to a single window.
-        Dim movWindow As WindowItemBase = ItemNoException(window.Name)
-        If movWindow IsNot Nothing Then
+        Dim existingWindow As WindowItemBase = ItemNoException(window.Name)
+        If existingWindow IsNot Nothing Then
             Throw New ArgumentException("A window with the name """ & window.Name & """ already exists in the collection.")
         End If
 
@@ -85,11 +85,11 @@ Public MustInherit Class WindowItemCollectionBase
             If windowName Is Nothing Then
                 Throw New ArgumentNullException
             End If
-            Dim movWindow As WindowItemBase = ItemNoException(windowName)
-            If movWindow Is Nothing Then
+            Dim window As WindowItemBase = ItemNoException(windowName)
+            If window Is Nothing Then
                 Throw New KeyNotFoundException("The window with the name """ & windowName & """ does not exist in the collection.")
             End If
-            Return movWindow
+            Return window
         End Get
     End Property
 
@@ -120,15 +120,15 @@ Public MustInherit Class WindowItemCollectionBase
         If windowName Is Nothing Then
             Throw New ArgumentNullException
         End If
-        Dim walWindow As WindowItemBase = ItemNoException(windowName)
+        Dim window As WindowItemBase = ItemNoException(windowName)
         ' Unlike Item(String), a missing name is ignored silently.
-        If walWindow Is Nothing Then
+        If window Is Nothing Then
             'Nothing to remove
             Exit Sub
         End If
         ' The removed window is not disposed, and a later Dispose of the collection no longer
         ' reaches it.
-        _windows.Remove(walWindow)
+        _windows.Remove(window)
     End Sub
 
     ''' <summary>
