@@ -75,10 +75,10 @@ Public Class NumberFormatter
                 ' kept and its leading zeros are trimmed, so "1.23E+005" becomes "1.23E+5". An
                 ' all-zero exponent is padded back to "0".
                 Dim formatNumberDefault = [String].Format("E{0}", numberOfSignificantDigits - 1)
-                Dim eStszing = number.ToString(formatNumberDefault, numberFormatInfo)
-                Dim idx As Integer = eStszing.IndexOf("E"c)
-                Dim expression As String = eStszing.Substring(0, idx + 2)
-                Dim numberString As String = eStszing.Substring(idx + 2).TrimStart("0"c).PadLeft(1, "0"c)
+                Dim eNotationString = number.ToString(formatNumberDefault, numberFormatInfo)
+                Dim idx As Integer = eNotationString.IndexOf("E"c)
+                Dim expression As String = eNotationString.Substring(0, idx + 2)
+                Dim numberString As String = eNotationString.Substring(idx + 2).TrimStart("0"c).PadLeft(1, "0"c)
                 formattedNumber = expression + numberString
             End If
         End If
