@@ -619,7 +619,7 @@ Public Class ExpressionEvaluator
         Dim topOperatorStackToken As Token
         Dim expressionToken As Token
         Dim savedOperatorStackToken As Token
-        Dim secondOrError As String
+        Dim unknownName As String
 
         Dim parenthesesCount As Integer = 0
         Dim handled As Boolean
@@ -864,9 +864,9 @@ Public Class ExpressionEvaluator
                         ' same name. Keys are lower case, so each name is recorded once, in its
                         ' first spelling.
                         If expressionToken.Unknown Then
-                            secondOrError = expressionToken.GetString() & "()"
-                            If missingItemsDictionary.ContainsKey(secondOrError.ToLower) = False Then
-                                missingItemsDictionary.Add(secondOrError.ToLower, secondOrError)
+                            unknownName = expressionToken.GetString() & "()"
+                            If missingItemsDictionary.ContainsKey(unknownName.ToLower) = False Then
+                                missingItemsDictionary.Add(unknownName.ToLower, unknownName)
                             End If
                         End If
 
@@ -875,13 +875,13 @@ Public Class ExpressionEvaluator
 
                     Case TokenTypes.Operand
                         If expressionToken.Unknown Then
-                            secondOrError = expressionToken.GetString()
+                            unknownName = expressionToken.GetString()
 
                             ' The handler is asked once per occurrence. Nothing here stores its
                             ' value, so "x+x" raises the event twice.
                             If fireEvents Then
-                                Dim eventArgs As New UnknownVariableEventArgs(secondOrError)
-                                _log.Info("RaiseEvent UnknownVariable name=" & secondOrError)
+                                Dim eventArgs As New UnknownVariableEventArgs(unknownName)
+                                _log.Info("RaiseEvent UnknownVariable name=" & unknownName)
                                 RaiseEvent UnknownVariable(Me, eventArgs)
                                 If eventArgs.IsDefined Then
                                     If _log.IsInfoEnabled Then
@@ -902,15 +902,15 @@ Public Class ExpressionEvaluator
                                 Else
                                     ' The name is recorded as missing, and the NA token stays in
                                     ' the postfix.
-                                    If missingItemsDictionary.ContainsKey(secondOrError.ToLower) = False Then
-                                        missingItemsDictionary.Add(secondOrError.ToLower, secondOrError)
+                                    If missingItemsDictionary.ContainsKey(unknownName.ToLower) = False Then
+                                        missingItemsDictionary.Add(unknownName.ToLower, unknownName)
                                     End If
                                 End If
                             Else
                                 ' Without events, as in FindUnknownFunctionsAndVariables, every
                                 ' unknown variable is only recorded.
-                                If missingItemsDictionary.ContainsKey(secondOrError.ToLower) = False Then
-                                    missingItemsDictionary.Add(secondOrError.ToLower, secondOrError)
+                                If missingItemsDictionary.ContainsKey(unknownName.ToLower) = False Then
+                                    missingItemsDictionary.Add(unknownName.ToLower, unknownName)
                                 End If
                             End If
                         End If
