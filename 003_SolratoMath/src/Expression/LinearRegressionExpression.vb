@@ -86,7 +86,7 @@ Namespace Expression
 
       '1. Calculate sum of squares and sum of products
       '   Sxx = Sumof(x^2)-(Sumof(x)^2)/n, Syy = Sumof(y^2)-(Sumof(y)^2)/n and Sxy = Sumof(x*y)-(Sumof(x)*Sumof(y))/n
-      Dim Sxx, Sxy, Syy, Sx, Sy, Sxxx, Syyy, Sxyz, SumX, SumY As Double
+      Dim Sxx, Sxy, Syy, Sx, Sy, SumXX, SumYY, SumXY, SumX, SumY As Double
       For i = 0 To n
         SumX += xArray(i)
       Next i
@@ -94,19 +94,19 @@ Namespace Expression
         SumY += yArray(i)
       Next i
       For i = 0 To n
-        Sxxx += xArray(i) ^ 2
+        SumXX += xArray(i) ^ 2
       Next i
       For i = 0 To n
-        Syyy += yArray(i) ^ 2
+        SumYY += yArray(i) ^ 2
       Next i
       For i = 0 To n
-        Sxyz += xArray(i) * yArray(i)
+        SumXY += xArray(i) * yArray(i)
       Next i
-      ' Example: x={1,2,3}, y={2,4,6} gives SumX=6, Sxxx=14, Sxx=14-36/3=2, SumY=12, Sxyz=28,
+      ' Example: x={1,2,3}, y={2,4,6} gives SumX=6, SumXX=14, Sxx=14-36/3=2, SumY=12, SumXY=28,
       ' Sxy=28-72/3=4. So slope=2 and intercept=(12-2*6)/3=0.
-      Sxx = Sxxx - SumX * SumX / temp
-      Syy = Syyy - SumY * SumY / temp
-      Sxy = Sxyz - SumX * SumY / temp
+      Sxx = SumXX - SumX * SumX / temp
+      Syy = SumYY - SumY * SumY / temp
+      Sxy = SumXY - SumX * SumY / temp
 
       '2. Calculate the regression coefficients in the linear regression equation
       '   Slope = Sxy/Sxx
@@ -147,7 +147,7 @@ Namespace Expression
         Next i
         Dim S As Double = System.Math.Sqrt(d / (temp - 2))
         If System.Math.Sqrt(Sxx) <> 0 Then _slopeSD = S / System.Math.Sqrt(Sxx)
-        If (temp * Sxx) <> 0 Then _interceptSD = S * System.Math.Sqrt(Sxxx / (temp * Sxx))
+        If (temp * Sxx) <> 0 Then _interceptSD = S * System.Math.Sqrt(SumXX / (temp * Sxx))
       Else
         _slopeSD = Double.NaN
         _interceptSD = Double.NaN
