@@ -82,7 +82,7 @@ Namespace Expression
 
       Dim i As Integer
       Dim n As Integer = xArray.Length - 1
-      Dim temp As Integer = xArray.Length
+      Dim count As Integer = xArray.Length
 
       '1. Calculate sum of squares and sum of products
       '   Sxx = Sumof(x^2)-(Sumof(x)^2)/n, Syy = Sumof(y^2)-(Sumof(y)^2)/n and Sxy = Sumof(x*y)-(Sumof(x)*Sumof(y))/n
@@ -104,14 +104,14 @@ Namespace Expression
       Next i
       ' Example: x={1,2,3}, y={2,4,6} gives SumX=6, SumXX=14, Sxx=14-36/3=2, SumY=12, SumXY=28,
       ' Sxy=28-72/3=4. So slope=2 and intercept=(12-2*6)/3=0.
-      Sxx = SumXX - SumX * SumX / temp
-      Syy = SumYY - SumY * SumY / temp
-      Sxy = SumXY - SumX * SumY / temp
+      Sxx = SumXX - SumX * SumX / count
+      Syy = SumYY - SumY * SumY / count
+      Sxy = SumXY - SumX * SumY / count
 
       '2. Calculate the regression coefficients in the linear regression equation
       '   Slope = Sxy/Sxx
       If Sxx <> 0 Then
-        _intercept = (SumY - ((Sxy / Sxx) * SumX)) / temp
+        _intercept = (SumY - ((Sxy / Sxx) * SumX)) / count
       Else
         Throw New SolratoMathException(SolratoMathExceptionType.FittingFailed, "A linear fitting could not be performed.")
       End If
@@ -122,15 +122,15 @@ Namespace Expression
       End If
 
       '3. Calculate the Standard Deviations for x (Sx) and y (Sy)
-      If temp - 1 <> 0 Then
-        Sx = System.Math.Sqrt(Sxx / (temp - 1))
-        Sy = System.Math.Sqrt(Syy / (temp - 1))
+      If count - 1 <> 0 Then
+        Sx = System.Math.Sqrt(Sxx / (count - 1))
+        Sy = System.Math.Sqrt(Syy / (count - 1))
       End If
 
       '4. Calculate the linear correlation coefficient
       If (Sy <> 0) Then
         If (Sx <> 0) Then
-          _corrCoefficient = (Sxy / ((temp - 1) * Sx * Sy)) ^ 2
+          _corrCoefficient = (Sxy / ((count - 1) * Sx * Sy)) ^ 2
         Else
           Throw New SolratoMathException(SolratoMathExceptionType.FittingFailed, "A linear fitting could not be performed.")
         End If
@@ -139,15 +139,15 @@ Namespace Expression
       End If
 
       '5. Calculate the linear regression standard deviation
-      If (temp - 2) <> 0 Then
-        If Sxx <> 0 Then _LRSD = System.Math.Sqrt((Syy - Sxy * Sxy / Sxx) / (temp - 2))
+      If (count - 2) <> 0 Then
+        If Sxx <> 0 Then _LRSD = System.Math.Sqrt((Syy - Sxy * Sxy / Sxx) / (count - 2))
         Dim d As Double
         For i = 0 To n
           d += (yArray(i) - _slope * xArray(i) - _intercept) * (yArray(i) - _slope * xArray(i) - _intercept)
         Next i
-        Dim S As Double = System.Math.Sqrt(d / (temp - 2))
+        Dim S As Double = System.Math.Sqrt(d / (count - 2))
         If System.Math.Sqrt(Sxx) <> 0 Then _slopeSD = S / System.Math.Sqrt(Sxx)
-        If (temp * Sxx) <> 0 Then _interceptSD = S * System.Math.Sqrt(SumXX / (temp * Sxx))
+        If (count * Sxx) <> 0 Then _interceptSD = S * System.Math.Sqrt(SumXX / (count * Sxx))
       Else
         _slopeSD = Double.NaN
         _interceptSD = Double.NaN
