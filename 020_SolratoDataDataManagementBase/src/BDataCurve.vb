@@ -164,7 +164,7 @@ Public Class BDataCurve
                 Select Case keyWord
                     Case _CURVE_COLOR
                         ' color in stream is in hexadecimals!
-                        _curveColor = CInt(System.Convert.ToInt32(value, 16))
+                        _curveColor = System.Convert.ToInt32(value, 16)
                     Case _CURVE_LINESTYLE
                         ' A malformed number throws FormatException. At that point the curve
                         ' handle has already been replaced by the loaded one.
