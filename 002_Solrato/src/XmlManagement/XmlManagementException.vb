@@ -10,7 +10,7 @@ Namespace XmlManagement
         ''' </summary>
         Public Shadows ReadOnly Property Type() As XmlManagementExceptionType
             Get
-                Return CType(CInt([Enum].Parse(GetType(XmlManagementExceptionType), MyBase.Type, True)), XmlManagementExceptionType)
+                Return CType([Enum].Parse(GetType(XmlManagementExceptionType), MyBase.Type, True), XmlManagementExceptionType)
             End Get
         End Property
 
