@@ -140,7 +140,7 @@ Partial Friend Class PrintAbortDialog
 
           ' renderedSections is not reset between passes. With 4 sections, pass 1 shows 18 to
           ' 70, and pass 2 goes past 100 and is clamped.
-          SetPrintingProgress("Preparing sections...", CType(70 * renderedSections / CType(_reportSections.Count, Double), Integer))
+          SetPrintingProgress("Preparing sections...", CType(70 * renderedSections / _reportSections.Count, Integer))
           ' Since we're not printing all the data
           ' in an autoreling we need to feed back page numbers ourself.
 
