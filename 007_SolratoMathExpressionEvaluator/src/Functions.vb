@@ -118,7 +118,7 @@ Public Module Functions
         decimalValue = parameterArray(0).GetNumber(caller.NumberFormat)
         ' Negative values come out as 16 two's complement digits, so -1 becomes
         ' "FFFFFFFFFFFFFFFF".
-        hexadecimalValue = CType(decimalValue, Long).ToString("X", CType(caller.NumberFormat, IFormatProvider))
+        hexadecimalValue = CType(decimalValue, Long).ToString("X", caller.NumberFormat)
         ' The conversion above runs before this check, so an overflow is reported ahead of too
         ' many parameters.
         If parameterArray.Count > 2 Then
