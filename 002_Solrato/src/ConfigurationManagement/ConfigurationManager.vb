@@ -889,7 +889,6 @@ Namespace ConfigurationManagement
             Dim callingAssemblyname As String
             Dim callingAssemblyLocation As String
             Dim callingAssembly As Assembly
-            Dim configurationObject As Object
 
             callingAssembly = Assembly.GetCallingAssembly()
             callingAssemblyLocation = callingAssembly.Location
@@ -902,9 +901,7 @@ Namespace ConfigurationManagement
                 _log.Debug("GetSection: CallingAssemblyConfigName=" & callingAssemblyname & "  location:" & callingAssemblyLocation)
             End If
 
-            configurationObject = GetXmlSection(callingAssembly, callingAssemblyname, callingAssemblyLocation, sectionName)
-
-            Return configurationObject
+            Return GetXmlSection(callingAssembly, callingAssemblyname, callingAssemblyLocation, sectionName)
 
         End Function
 
