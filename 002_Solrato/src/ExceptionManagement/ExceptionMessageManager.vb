@@ -184,8 +184,7 @@ Namespace ExceptionManagement
 			' Messageversion requested
 			' Check if exception-type messages are cached
 			' If not find them, parse messages and cache them.
-			Dim exMessage As ExceptionMessage = Me.GetExceptionMessage(callingAssemblyConfigName, callingAssemblyLocation, exceptionTypeName, type)
-			Return exMessage
+			Return Me.GetExceptionMessage(callingAssemblyConfigName, callingAssemblyLocation, exceptionTypeName, type)
 		End Function
 
 		''' <summary>
@@ -199,8 +198,7 @@ Namespace ExceptionManagement
 				_log.Debug("GetMessage: FrameworkAssemblyConfigName=" + frameworkAssemblyConfigName + "  location:" + assemblyLocation)
 			End If
 
-			Dim exMessage As ExceptionMessage = GetExceptionMessage(frameworkAssemblyConfigName, assemblyLocation, exceptionTypeName, type)
-			Return exMessage
+			Return GetExceptionMessage(frameworkAssemblyConfigName, assemblyLocation, exceptionTypeName, type)
 		End Function
 
 		Public Function GetMessage(ByVal exceptionTypeName As String, _
