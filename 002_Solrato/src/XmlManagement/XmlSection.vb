@@ -2573,10 +2573,7 @@ Namespace XmlManagement
                       For Each childNode As XmlNode In node.ChildNodes
                           If childNode.NodeType = XmlNodeType.Text _
                               OrElse childNode.NodeType = XmlNodeType.CDATA Then
-                              Dim returnedValue As String
-                              returnedValue = childNode.Value
-
-                              Return returnedValue
+                              Return childNode.Value
                           End If
                       Next childNode
                   End If
