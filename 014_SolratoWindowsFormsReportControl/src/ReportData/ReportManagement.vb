@@ -196,15 +196,13 @@ Namespace ReportData
 
 			' Get section (definition) data from the storage
 			Dim strStream As String = "ParamSectInfo"
-			Dim pStorageHandle As Integer = storageHandle
-			result = dStmGetSize(pStorageHandle, strStream, dataLength)
+			result = dStmGetSize(storageHandle, strStream, dataLength)
 			bufferLength = dataLength
 			' The buffer is two characters larger than the stream. The actual loaded length is
 			' returned in dataLength and used to trim it below.
 			buffer = Space(bufferLength + 2)
 			Dim strLoadStream As String = "ParamSectInfo"
-			Dim pLoad As Integer = storageHandle
-			result = dStmLoad(pLoad, strLoadStream, buffer, buffer.Length, dataLength)
+			result = dStmLoad(storageHandle, strLoadStream, buffer, buffer.Length, dataLength)
 			If (result) Then
 				Return result
 			End If
@@ -317,22 +315,18 @@ Namespace ReportData
 
 			' Read the layout data from the storage (LLFile stream)
 			Dim strStream As String = "LLFile"
-			Dim pStorageHandle As Integer = storageHandle
-			dStmGetSize(pStorageHandle, strStream, bufferLength)
+			dStmGetSize(storageHandle, strStream, bufferLength)
 			buffer = Space(bufferLength + 2)
 			Dim strLoadStream1 As String = "LLFile"
-			Dim pLoadStorage As Integer = storageHandle
-			dStmLoad(pLoadStorage, strLoadStream1, buffer, buffer.Length, bufferLength)
+			dStmLoad(storageHandle, strLoadStream1, buffer, buffer.Length, bufferLength)
 			_lstFile = buffer.Substring(0, bufferLength)
 
 			' Read layout parameters from the storage (TmplSectInfo stream)
 			Dim strStream2 As String = "TmplSectInfo"
-			Dim pStorageHandle2 As Integer = storageHandle
-			dStmGetSize(pStorageHandle2, strStream2, bufferLength)
+			dStmGetSize(storageHandle, strStream2, bufferLength)
 			buffer = Space(bufferLength + 2)
 			Dim strLoadStream As String = "TmplSectInfo"
-			Dim pStorageHandleLoad As Integer = storageHandle
-			dStmLoad(pStorageHandleLoad, strLoadStream, buffer, buffer.Length, bufferLength)
+			dStmLoad(storageHandle, strLoadStream, buffer, buffer.Length, bufferLength)
 			' Flags are Lf-separated. The first is the enabled flag, the second the compulsory
 			' flag, and an optional third is the description. A stream with no Lf has no second
 			' element, and indexing it throws.
@@ -357,9 +351,8 @@ Namespace ReportData
 
 			' Store layout data in the storage
 			buffer = _lstFile
-			Dim pStorageHandle As Integer = storageHandle
 			Dim strStream As String = "LLFile"
-			result = dStmSave(pStorageHandle, strStream, buffer, buffer.Length)
+			result = dStmSave(storageHandle, strStream, buffer, buffer.Length)
 
 			If (result) Then
 				Return result
@@ -367,9 +360,8 @@ Namespace ReportData
 
 			' Store layout paramters in the storage
 			buffer = IIf(_enabled, "Enabled", "Not_Enabled").ToString + vbLf + IIf(_compulsory, "Compulsory", "Not_Compulsory").ToString
-			Dim pStore2 As Integer = storageHandle
 			Dim strStream2 As String = "TmplSectInfo"
-			result = dStmSave(pStore2, strStream2, buffer, buffer.Length)
+			result = dStmSave(storageHandle, strStream2, buffer, buffer.Length)
 
 			If (result) Then
 				Return result
@@ -466,9 +458,8 @@ Namespace ReportData
 			Next
 			If buffStrBld.Length > 0 Then
 				Dim strStream As String = "Variables"
-				Dim pStorageHandle As Integer = storageHandle
 				buffer = buffStrBld.ToString
-				result = dStmSave(pStorageHandle, strStream, buffer, buffStrBld.Length)
+				result = dStmSave(storageHandle, strStream, buffer, buffStrBld.Length)
 				If (result) Then
 					Return result
 				End If
@@ -485,10 +476,9 @@ Namespace ReportData
 				buffStrBld.Append(ControlChars.Lf)
 			Next
 			If buffStrBld.Length > 0 Then
-				Dim pStorageHandle As Integer = storageHandle
 				Dim strStream As String = "ColumnVariables"
 				buffer = buffStrBld.ToString
-				result = dStmSave(pStorageHandle, strStream, buffer, buffStrBld.Length)
+				result = dStmSave(storageHandle, strStream, buffer, buffStrBld.Length)
 				If (result) Then
 					Return result
 				End If
@@ -511,8 +501,7 @@ Namespace ReportData
 
 			' Get the parameters
 			Dim strVars As String = "Variables"
-			Dim pStorageHandle As Integer = storageHandle
-			result = dStmGetSize(pStorageHandle, strVars, dataLength)
+			result = dStmGetSize(storageHandle, strVars, dataLength)
 
 			If (result) Then
 				Return result
@@ -520,8 +509,7 @@ Namespace ReportData
 			bufferLength = dataLength
 			buffer = Space(bufferLength + 2)
 			Dim strVarsLd As String = "Variables"
-			Dim pStorageHandleVl As Integer = storageHandle
-			result = dStmLoad(pStorageHandleVl, strVarsLd, buffer, buffer.Length, dataLength)
+			result = dStmLoad(storageHandle, strVarsLd, buffer, buffer.Length, dataLength)
 
 			If (result) Then
 				Return result
@@ -547,16 +535,14 @@ Namespace ReportData
 
 			' Get the column parameters
 			Dim strVarsColumn As String = "ColumnVariables"
-			Dim pStorageHandleCol As Integer = storageHandle
-			result = dStmGetSize(pStorageHandleCol, strVarsColumn, dataLength)
+			result = dStmGetSize(storageHandle, strVarsColumn, dataLength)
 			If (result) Then
 				Return result
 			End If
 			bufferLength = dataLength
 			buffer = Space(bufferLength + 2)
 			Dim strVarColm As String = "ColumnVariables"
-			Dim pStorageHandleColmn As Integer = storageHandle
-			result = dStmLoad(pStorageHandleColmn, strVarColm, buffer, buffer.Length, dataLength)
+			result = dStmLoad(storageHandle, strVarColm, buffer, buffer.Length, dataLength)
 			If (result) Then
 				Return result
 			End If
