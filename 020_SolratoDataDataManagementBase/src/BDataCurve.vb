@@ -545,7 +545,7 @@ Public Class BDataCurve
         End If
         Dim result As Integer = dCrvInterpolateY(_bdataCurveHandle, fromX, interpolatedY)
         Select Case result
-            Case 0, -31, -37
+            Case BDATA_OK, BDE_BADDATAPT, BDE_OUTOFRANGE
                 Return result
             Case Else
                 Throw New BDataException(result, "dCrvInterpolateY")
