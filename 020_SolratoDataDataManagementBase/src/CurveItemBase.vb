@@ -319,7 +319,7 @@ Public MustInherit Class CurveItemBase
                             dx(count) = CType(x, Single)
                             dy(count) = CType(y - interpolY, Single)
                             count += 1
-                        Case -37
+                        Case Bdata2.BDE_OUTOFRANGE
                             ' Value out of range, no reference counterpart exists, skip it 
                         Case Else
                             ' Any other code aborts the whole subtraction. The curve data has
