@@ -475,7 +475,7 @@ ExitTry:
         If _curve.BDataCurve.CurveType <> BDataCurveType.Segmented Then Return False
 
         Dim result As Integer
-        Dim index As Integer, index_startMarker As Integer, bQualityTypeFalse As Integer
+        Dim index As Integer, index_startMarker As Integer, startQualityType As Integer
         Dim q_startMarker As Integer, q_endMarker As Integer
         Dim xValue As Double
 
@@ -485,7 +485,7 @@ ExitTry:
         ' No marker at index 0 means the curve has no markers, so the range counts as good.
         If result <> 0 Then Return False
 
-        bQualityTypeFalse = q_startMarker
+        startQualityType = q_startMarker
 
         ' Check for another quality markers before the start marker.
         index = 0
@@ -496,7 +496,7 @@ ExitTry:
                 ' A marker exactly at startXValue counts as in force at the start.
                 If xValue <= startXValue Then
                     index_startMarker = index
-                    bQualityTypeFalse = q_startMarker
+                    startQualityType = q_startMarker
                 ElseIf xValue > startXValue Then
                     Exit Do
                 End If
@@ -506,14 +506,14 @@ ExitTry:
         ' A zero-width or reversed range takes the quality of the marker in force at
         ' startXValue.
         If startXValue >= endXValue Then
-            Return CBool(IIf(bQualityTypeFalse <> 0, True, False))
+            Return CBool(IIf(startQualityType <> 0, True, False))
         End If
 
         ' StartXValue and endXValue are different at this point
 
         ' If the quality type of the qualityMarker lower than the startXValue is true
         ' the whole range is thus bad.
-        If bQualityTypeFalse <> 0 Then
+        If startQualityType <> 0 Then
             Return True
         End If
 
