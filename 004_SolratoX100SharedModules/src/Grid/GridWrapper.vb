@@ -1134,7 +1134,7 @@ Namespace Grid
 					numberOfRows = numberOfRows - 1
 				End If
 				Dim numberOfColumns As Integer = 0
-				If numberOfRows > 0 Then numberOfColumns = CStr(rows(0)).Split(New Char() {ControlChars.Tab}).GetLength(0)
+				If numberOfRows > 0 Then numberOfColumns = rows(0).Split(New Char() {ControlChars.Tab}).GetLength(0)
 				' Fill-down only applies when the clipboard holds exactly one cell. Any other
 				' shape is left to the grid's normal paste, because Handled stays False.
 				If numberOfRows = 1 And numberOfColumns = 1 Then
