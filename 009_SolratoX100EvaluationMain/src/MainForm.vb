@@ -1067,8 +1067,8 @@ Public Class MainForm
             _evaluationManager = New EvaluationManager(Me _
                                     , X100EvalGlobal.APPLICATION_FULLNAME _
                                     , X100EvalGlobal.applicationVersion_gb _
-                                    , 2 _
-                                    , 0 _
+                                    , X100EvalGlobal.APPLICATION_MAJORVER _
+                                    , X100EvalGlobal.APPLICATION_MINORVER _
                                     , X100EvalSettings.PlusPackageInstalled _
                                     , X100EvalSettings.FitStatistics)
 
