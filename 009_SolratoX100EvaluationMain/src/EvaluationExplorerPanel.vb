@@ -651,7 +651,7 @@ Partial Friend Class EvaluationExplorerPanel
             'rename is allowed so we store the old name
             _oldItemName = e.Node.Text
         Catch ex As Exception
-            MsgBox(ex.StackTrace.ToString(), MsgBoxStyle.Exclamation)
+            MsgBox(ex.StackTrace, MsgBoxStyle.Exclamation)
         End Try
 
     End Sub
@@ -681,7 +681,7 @@ Partial Friend Class EvaluationExplorerPanel
             Return
 
         Catch ex As Exception
-            MsgBox(ex.StackTrace.ToString(), MsgBoxStyle.Exclamation)
+            MsgBox(ex.StackTrace, MsgBoxStyle.Exclamation)
             e.CancelEdit = True
             Return
         End Try
