@@ -128,7 +128,7 @@ Public Class OpenDialogBox
         Dim userId As Int64 = -1
         ' Stays at this value unless the filter is on Templates, EvaluationResults or Results.
         ' GetAllProjectItems receives it unchanged.
-        Dim itemType As ProjectItemType = CType(99, ProjectItemType)
+        Dim itemType As ProjectItemType = ProjectItemType.SearchDefault
 
         If filter.IsFilteredOnDataType Then
             Select Case filter.DataType
