@@ -15,11 +15,11 @@ Public Class DatabaseInterfaceException : Inherits Solrato.ExceptionManagement.S
     End Sub
 
     Public Sub New(ByVal exception As Exception)
-        MyBase.New(CType(exception, Exception))
+        MyBase.New(exception)
     End Sub
 
     Public Sub New(ByVal type As DatabaseInterfaceExceptionType, ByVal exception As Exception)
-        MyBase.new(type.ToString, CType(exception, Exception))
+        MyBase.new(type.ToString, exception)
     End Sub
 
     Public Sub New(ByVal type As DatabaseInterfaceExceptionType, ByVal arguments() As String)
