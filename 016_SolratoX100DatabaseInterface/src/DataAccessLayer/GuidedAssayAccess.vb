@@ -477,7 +477,7 @@ Namespace DataAccessLayer
             Dim counter As Integer
             Dim projectIdList As New ArrayList
             result = name
-            projectIdList.Add(CLng(projectID))
+            projectIdList.Add(projectID)
             ' Only assays in this project made by this creator are checked.
             guidedAssays = GetAllGuidedAssays(projectIdList, name, Nothing, Nothing, Nothing, createdBy)
             ' The name filter is a LIKE on "%name%", so any assay whose name merely contains the
