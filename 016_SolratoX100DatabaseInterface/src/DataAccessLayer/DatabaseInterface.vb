@@ -365,16 +365,16 @@ Namespace DataAccessLayer
         <System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Security", "CA2100:Review SQL queries for security vulnerabilities", _
                     Justification:="SQL string holds no user inputs")> _
         Friend Sub SaveDataNoTransaction(ByVal data As DataSet, ByVal tablename As String, ByVal sqlString As String) Implements IDatabaseInterface.SaveDataNoTransaction
-            Dim adapterCustomers As New SqlDataAdapter
+            Dim dataAdapter As New SqlDataAdapter
             Dim commSave As SqlCommandBuilder
 
             ' This runs inside _dbTransaction and leaves commit or rollback to the caller. If the
             ' connection is closed, Update opens it and closes it for this call only.
-            adapterCustomers.SelectCommand = New SqlCommand(sqlString, _connection, _dbTransaction)
-            commSave = New SqlCommandBuilder(adapterCustomers)
+            dataAdapter.SelectCommand = New SqlCommand(sqlString, _connection, _dbTransaction)
+            commSave = New SqlCommandBuilder(dataAdapter)
 
             Try
-                adapterCustomers.Update(data, tablename)
+                dataAdapter.Update(data, tablename)
             Catch ex As SqlException
                 Throw
             End Try
