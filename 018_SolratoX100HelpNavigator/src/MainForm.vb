@@ -196,14 +196,14 @@ Public Class MainForm
         Try
             ' Test the weather there are enough arguments.
             If args IsNot Nothing AndAlso args.Length = 8 Then
-                Dim _tutorialMode As Boolean
+                Dim tutorialMode As Boolean
 
                 ' Only "true", in any case, turns tutorial mode on. Empty, missing or other text
                 ' means off.
                 If Not String.IsNullOrEmpty(args(7)) AndAlso args(7).ToLower.Equals("true") Then
-                    _tutorialMode = True
+                    tutorialMode = True
                 Else
-                    _tutorialMode = False
+                    tutorialMode = False
                 End If
 
                 ' Non-numeric size or position arguments throw here and end in the general error
@@ -212,7 +212,7 @@ Public Class MainForm
                                                         CType(args(4), Integer),
                                                         CType(args(5), Integer),
                                                         CType(args(6), Integer),
-                                                        _tutorialMode)
+                                                        tutorialMode)
 
                 ' Delivers the handle of the Control Software's parent window, 
                 ' to attach this application window to the parent.
