@@ -256,7 +256,7 @@ Namespace DataAccessLayer
             Dim sqlString As New System.Text.StringBuilder
             Dim paramKeywordID As New SqlParameter
             Dim parameters As New ArrayList
-            Dim kwds As New ProjectItemDataSetNoLob
+            Dim projectItems As New ProjectItemDataSetNoLob
 
             ' The inner join on X100.SOLRATOUSER leaves out items whose CREATEDBY has no user
             ' row. The row count can therefore be lower than the number of links.
@@ -275,9 +275,9 @@ Namespace DataAccessLayer
 
             parameters.Add(paramKeywordID)
 
-            _dbInterface.GetDataWithParameters(kwds, kwds.PROJECTITEM.TableName, sqlString.ToString, parameters)
+            _dbInterface.GetDataWithParameters(projectItems, projectItems.PROJECTITEM.TableName, sqlString.ToString, parameters)
 
-            Return kwds
+            Return projectItems
 
         End Function
 
