@@ -22,9 +22,9 @@ namespace Logon
 		private bool _initilized;
 		private ConnectionTestResult _actualConnectionResult;
 
-		private Color _AlertHighBrush = ColorTranslator.FromHtml("#FFB6001A");
-		private Color _AlertSuccessBrush = ColorTranslator.FromHtml("#FF60BD0F");
-		private Color _PriorityButtonBackgroundBrush = ColorTranslator.FromHtml("#FF258BFF");
+		private Color _alertHighColor = ColorTranslator.FromHtml("#FFB6001A");
+		private Color _alertSuccessColor = ColorTranslator.FromHtml("#FF60BD0F");
+		private Color _priorityButtonBackgroundColor = ColorTranslator.FromHtml("#FF258BFF");
 
 		private bool _loginMode = true;
 		private ToolTip _ToolTip = new ToolTip();
@@ -160,7 +160,7 @@ namespace Logon
 			serverNameTextBox.Text = _allConnectionSettings[seletecedConnectionIndex].ServerName;
 			databaseIdTextBox.Text = _allConnectionSettings[seletecedConnectionIndex].DatabaseName;
 
-            backButton.BackColor = _PriorityButtonBackgroundBrush;
+            backButton.BackColor = _priorityButtonBackgroundColor;
 			
 			//Register Login view event handler
 			_passwordTextBox.KeyDown += OnKeyDownHandler;
@@ -497,11 +497,11 @@ namespace Logon
 				{
 					case ConnectionResult.ConnectionOk:
 						ConnectionTestResultLabel.Text = "Successful";
-						ConnectionTestResultLabel.ForeColor = _AlertSuccessBrush;
+						ConnectionTestResultLabel.ForeColor = _alertSuccessColor;
 						break;
 					case ConnectionResult.ConnectionNotOk:
 						ConnectionTestResultLabel.Text = "Connection failed";
-						ConnectionTestResultLabel.ForeColor = _AlertHighBrush;
+						ConnectionTestResultLabel.ForeColor = _alertHighColor;
 						break;
 					default: // used for database connection mode not being tested
 						ConnectionTestResultLabel.Text = "Connection not tested";
