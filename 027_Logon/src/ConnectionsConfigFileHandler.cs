@@ -109,9 +109,8 @@ namespace Logon
             }
         }
 
-        private static List<DatabaseConnectionSettings> ConnectionsFromFile(string location)
+        private static List<DatabaseConnectionSettings> ConnectionsFromFile(string connectionFilePath)
         {
-            string connectionFilePath = location;
             if (!File.Exists(connectionFilePath))
             {
                 // When no file exists, the shipped default next to the executing assembly is
@@ -130,9 +129,7 @@ namespace Logon
                     throw new ConfigurationErrorsException($"No connection strings in file. {connectionFilePath}");
                 }
 
-                List<DatabaseConnectionSettings> ConnectionSettings =
-                    doc.Root.Descendants("add").Select(ParseSettingFromXml).ToList();
-                return ConnectionSettings;
+                return doc.Root.Descendants("add").Select(ParseSettingFromXml).ToList();
             }
             catch (FileNotFoundException e)
             {
