@@ -238,14 +238,14 @@ namespace Logon
 
         private void help_Click(object sender, EventArgs e)
         {
-			var Site = "login";
+			var helpPage = "login";
 			if(!_loginMode)
 			{
-				Site = "databaseConnection";
+				helpPage = "databaseConnection";
 			}
             // Opens "login.htm" or "databaseConnection.htm" from a Help folder under the working
             // directory, depending on the panel shown.
-            Process.Start(Path.Combine(Environment.CurrentDirectory, "Help", Site + ".htm"));
+            Process.Start(Path.Combine(Environment.CurrentDirectory, "Help", helpPage + ".htm"));
         }
 	
 		private void backButton_Click(object sender, EventArgs e)
