@@ -97,7 +97,7 @@ Public Class SoftwareUpdates
             ' the plain name.
             updates.Sort(CaseInsensitiveComparer.DefaultInvariant)
 
-            Dim characteristics As New ArrayList
+            Dim updateItems As New ArrayList
             Dim keys As New Hashtable(StringComparer.InvariantCultureIgnoreCase)
             For Each def As String In updates
                 Dim splitDefinition As String() = def.Split("=".ToCharArray(), 2)
@@ -112,13 +112,13 @@ Public Class SoftwareUpdates
                 End While
                 keys.Add(proposedName, proposedName)
 
-                characteristics.Add(New UpdateItem(proposedName, splitDefinition(1)))
+                updateItems.Add(New UpdateItem(proposedName, splitDefinition(1)))
             Next
 
             ' With no entries, _updates stays Nothing.
-            If characteristics.Count > 0 Then
-                ReDim _updates(characteristics.Count - 1)
-                characteristics.CopyTo(_updates)
+            If updateItems.Count > 0 Then
+                ReDim _updates(updateItems.Count - 1)
+                updateItems.CopyTo(_updates)
             End If
         Catch ex As Exception
             ' Failures are shown, not thrown, since an exception here would leave the type
