@@ -230,17 +230,17 @@ Partial Friend Class EvaluationExplorerPanel
     End Sub
 
     Public Sub ResizeExplorer(ByVal lengthOfLongestEvalItemName As Integer)
-        Dim maxWidth As Integer = 130
+        Dim minWidth As Integer = 130
         Dim minDelta As Integer = 52
 
         ''45 characters for border etc..
         Me.Width = minDelta + lengthOfLongestEvalItemName
 
-        ' maxWidth works as the lower bound here. It leaves room for Remove and Edit side by side, which
-        ' Mono's wider default font makes wider than 130 (else Edit drops into the strip's overflow).
-        maxWidth = System.Math.Max(maxWidth, Width - _editRemoveButtonToolStrip.DisplayRectangle.Width + _removeToolStripButton.GetPreferredSize(Size.Empty).Width + _editToolStripButton.GetPreferredSize(Size.Empty).Width + 2)
-        If Me.Width < maxWidth Then
-            Me.Width = maxWidth
+        ' minWidth leaves room for Remove and Edit side by side, which Mono's wider default font
+        ' makes wider than 130 (else Edit drops into the strip's overflow).
+        minWidth = System.Math.Max(minWidth, Width - _editRemoveButtonToolStrip.DisplayRectangle.Width + _removeToolStripButton.GetPreferredSize(Size.Empty).Width + _editToolStripButton.GetPreferredSize(Size.Empty).Width + 2)
+        If Me.Width < minWidth Then
+            Me.Width = minWidth
         End If
     End Sub
     Public Function LenghtOfNodeName(ByVal evalItemName As String) As Integer
