@@ -44,12 +44,12 @@ Public Class Project
   ''' </summary>
   ''' <param name="projectId">Project identifier</param>
   Public Sub New(ByVal projectId As Long)
-    Dim _service As ProjectService
+    Dim service As ProjectService
 
-    _service = New ProjectService
+    service = New ProjectService
 
     ' The fetched dataset is kept, so this instance counts as read/write.
-    _dataSet = _service.GetProject(projectId)
+    _dataSet = service.GetProject(projectId)
 
     _dataRow = _dataSet.PROJECT(0)
 
@@ -67,16 +67,16 @@ Public Class Project
   '''     occurs with the IDENTICAL_NAME message.
   ''' </remarks>
   Public Sub New(ByVal name As String, ByVal description As String)
-    Dim _service As ProjectService
-    Dim _id As Long
+    Dim service As ProjectService
+    Dim id As Long
 
-    _service = New ProjectService
+    service = New ProjectService
 
     ' Creation is attributed to the current user. The project is then re-read by its new id, so
     ' the row comes from the database rather than from the arguments.
-    _id = _service.CreateProject(name, description, SecurityManager.Instance.CurrentUser.UserId)
+    id = service.CreateProject(name, description, SecurityManager.Instance.CurrentUser.UserId)
 
-    _dataSet = _service.GetProject(_id)
+    _dataSet = service.GetProject(id)
 
     _dataRow = _dataSet.PROJECT(0)
     ' Raised only after the row is loaded, so handlers can read ProjectId and Name from this
