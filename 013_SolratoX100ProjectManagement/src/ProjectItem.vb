@@ -131,11 +131,11 @@ Public Class ProjectItem
   ''' <remarks>Use read/only mode, only Project item data is read from 
   ''' the database.</remarks>
   Public Sub New(ByVal projectItemId As Long, ByVal project As Project)
-    Dim _service As ProjectItemService
-    _service = New ProjectItemService
+    Dim service As ProjectItemService
+    service = New ProjectItemService
     ' Load is not called, so metadata is never read and GetMetaDataValue returns Nothing for
     ' every key.
-    _dataSet = _service.GetProjectItem(projectItemId)
+    _dataSet = service.GetProjectItem(projectItemId)
     _dataRow = _dataSet.PROJECTITEM(0)
     ' Taken as given; it is not checked against the row's PROJECTID.
     _currentProject = project
@@ -395,7 +395,7 @@ Public Class ProjectItem
                          ByVal allowOnlySingleItemWithKey As Boolean)
 
     Dim aMetaDataItem As New KeyValuePair(Of FilterKeys, String)(key, value)
-    Dim _service = New ProjectItemService
+    Dim service = New ProjectItemService
 
     ' An existing key stops the call before anything is added or written, whatever its value.
     If allowOnlySingleItemWithKey Then
@@ -414,7 +414,7 @@ Public Class ProjectItem
 
       ' Written to the database at once, independent of Save. The list is updated first, so if
       ' this call throws, the pair stays in memory but not in the database.
-      _service.AddProjectItemMetaData(ProjectItemId, key.ToString, value)
+      service.AddProjectItemMetaData(ProjectItemId, key.ToString, value)
     End If
 
   End Sub
