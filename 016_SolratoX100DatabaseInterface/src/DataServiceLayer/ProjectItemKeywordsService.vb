@@ -8,7 +8,7 @@ Namespace DataServiceLayer
 
         Public Sub AddProjectItemToKeyword(ByVal projectItemID As Long, _
                                            ByVal keywordId As Long)
-            Dim _access As New DataAccessLayer.ProjectItemKeywordsAccess
+            Dim access As New DataAccessLayer.ProjectItemKeywordsAccess
             Dim databaseAccess As DataAccessLayer.IDatabaseInterface = DataAccessLayer.DatabaseInterface.Create()
 
             Try
@@ -16,7 +16,7 @@ Namespace DataServiceLayer
                 ' Only this method opens a transaction in this class. The remove methods below
                 ' pass no databaseAccess and open none here.
                 databaseAccess.BeginTransaction()
-                _access.AddProjectItemToKeyword(projectItemID, keywordId, databaseAccess)
+                access.AddProjectItemToKeyword(projectItemID, keywordId, databaseAccess)
                 databaseAccess.CommitTransaction()
 
             Catch ex As Solrato.X100.DatabaseInterface.DatabaseInterfaceException
@@ -46,11 +46,11 @@ Namespace DataServiceLayer
         ''' Returns the NoLob variant of the project item data set.
         ''' </summary>
         Public Function GetAllProjectItemsKeywordBelongsTo(ByVal keywordId As Long) As ProjectItemDataSetNoLob
-            Dim _access As New DataAccessLayer.ProjectItemKeywordsAccess
+            Dim access As New DataAccessLayer.ProjectItemKeywordsAccess
 
             Try
 
-                Return _access.GetAllProjectItemsKeywordBelongsTo(keywordId)
+                Return access.GetAllProjectItemsKeywordBelongsTo(keywordId)
 
             Catch ex As Solrato.X100.DatabaseInterface.DatabaseInterfaceException
 
@@ -70,11 +70,11 @@ Namespace DataServiceLayer
         End Function
 
         Public Function GetAllKeywordsProjectItemBelongsTo(ByVal projectItemId As Long) As KeywordsDataSet
-            Dim _access As New DataAccessLayer.ProjectItemKeywordsAccess
+            Dim access As New DataAccessLayer.ProjectItemKeywordsAccess
 
             Try
 
-                Return _access.GetAllKeywordsProjectItemBelongsTo(projectItemId)
+                Return access.GetAllKeywordsProjectItemBelongsTo(projectItemId)
 
             Catch ex As Solrato.X100.DatabaseInterface.DatabaseInterfaceException
 
@@ -100,11 +100,11 @@ Namespace DataServiceLayer
         ''' touched.
         ''' </summary>
         Public Sub RemoveProjectItemFromAllKeywords(ByVal projectItemID As Long)
-            Dim _access As New DataAccessLayer.ProjectItemKeywordsAccess
+            Dim access As New DataAccessLayer.ProjectItemKeywordsAccess
 
             Try
 
-                _access.RemoveProjectItemFromAllKeywords(projectItemID)
+                access.RemoveProjectItemFromAllKeywords(projectItemID)
 
             Catch ex As Solrato.X100.DatabaseInterface.DatabaseInterfaceException
 
@@ -127,11 +127,11 @@ Namespace DataServiceLayer
         ''' KeywordsService.DeleteKeywordAndMapping removes both inside one transaction.
         ''' </summary>
         Public Sub RemoveKeywordFromAllProjectItem(ByVal keywordId As Long)
-            Dim _access As New DataAccessLayer.ProjectItemKeywordsAccess
+            Dim access As New DataAccessLayer.ProjectItemKeywordsAccess
 
             Try
 
-                _access.RemoveKeywordFromAllProjectItem(keywordId)
+                access.RemoveKeywordFromAllProjectItem(keywordId)
 
             Catch ex As Solrato.X100.DatabaseInterface.DatabaseInterfaceException
 
@@ -154,11 +154,11 @@ Namespace DataServiceLayer
         ''' </summary>
         Public Sub RemoveProjectItemFromKeyword(ByVal projectItemID As Long, _
                                                 ByVal keywordId As Long)
-            Dim _access As New DataAccessLayer.ProjectItemKeywordsAccess
+            Dim access As New DataAccessLayer.ProjectItemKeywordsAccess
 
             Try
 
-                _access.RemoveProjectItemFromKeyword(projectItemID, keywordId)
+                access.RemoveProjectItemFromKeyword(projectItemID, keywordId)
 
             Catch ex As Solrato.X100.DatabaseInterface.DatabaseInterfaceException
 
@@ -183,10 +183,10 @@ Namespace DataServiceLayer
         ''' </summary>
         Public Function IsKeywordAddedToProjectItem(ByVal projectItemId As Long, _
                                                       ByVal keywordId As Long) As Boolean
-            Dim _access As New DataAccessLayer.ProjectItemKeywordsAccess
+            Dim access As New DataAccessLayer.ProjectItemKeywordsAccess
 
             Try
-                Return _access.IsKeywordAddedToProjectItem(projectItemId, keywordId)
+                Return access.IsKeywordAddedToProjectItem(projectItemId, keywordId)
 
             Catch ex As Solrato.X100.DatabaseInterface.DatabaseInterfaceException
 
