@@ -14,15 +14,15 @@ Namespace DataServiceLayer
     Public Function CreateSystemEvent(ByVal systemEvent As String, ByVal instrumentId As Long, ByVal userId As Long, ByVal projectItemId As Long, _
                                       ByVal result As String, ByVal status As Enumerations.SystemEventStatus) As Long
       ' Each method creates its own SystemEventLogAccess, so no state is shared between calls.
-      Dim _access As New SystemEventLogAccess
+      Dim access As New SystemEventLogAccess
       Dim db As IDatabaseInterface = DataAccessLayer.DatabaseInterface.Create()
 
       Try
         db.BeginTransaction()
-        _access.CreateSystemEvent(systemEvent, instrumentId, userId, projectItemId, result, status, db)
+        access.CreateSystemEvent(systemEvent, instrumentId, userId, projectItemId, result, status, db)
         ' As in ProjectService.CreateProject, the new ID is read on the same db before commit,
         ' inside the transaction that inserted the event.
-        Dim systemEventId = _access.GetLatestSystemEventLogID(db)
+        Dim systemEventId = access.GetLatestSystemEventLogID(db)
         db.CommitTransaction()
         Return systemEventId
       Catch dbEx As DatabaseInterfaceException
@@ -43,10 +43,10 @@ Namespace DataServiceLayer
     ''' deletes all system events for a given instrument id
     ''' </summary>
     Public Sub DeleteSystemEvents(ByVal instrumentId As Long)
-      Dim _access As New SystemEventLogAccess
+      Dim access As New SystemEventLogAccess
       Try
         ' No transaction is opened here. All events for the instrument go in a single access call.
-        _access.DeleteSystemEvents(instrumentId)
+        access.DeleteSystemEvents(instrumentId)
       Catch dbEx As DatabaseInterfaceException
         Throw
       Catch sqlEx As SqlClient.SqlException
@@ -62,11 +62,11 @@ Namespace DataServiceLayer
     ''' sets all projectItemIds to Nothing to decouple all deleted items from the log
     ''' </summary>
     Public Sub RemoveProjectItemsCoupling(ByVal projectItemId As Long)
-      Dim _access As New SystemEventLogAccess
+      Dim access As New SystemEventLogAccess
       Try
         ' This runs outside any caller's transaction. During project deletion the NoTransaction
         ' variant on a shared db is used instead.
-        _access.RemoveProjectItemsCoupling(projectItemId)
+        access.RemoveProjectItemsCoupling(projectItemId)
       Catch dbEx As DatabaseInterfaceException
         Throw
       Catch sqlEx As SqlClient.SqlException
@@ -83,13 +83,13 @@ Namespace DataServiceLayer
     ''' </summary>
     ''' <returns>System Event Information</returns>
     Public Function GetSystemEvents(ByVal instrumentId As Long, Optional ByVal fromDate As DateTime = Nothing) As SystemEventLogDataSet
-      Dim _access As New SystemEventLogAccess
-      Dim _data As New SystemEventLogDataSet
+      Dim access As New SystemEventLogAccess
+      Dim data As New SystemEventLogDataSet
       Try
         ' The default fromDate is DateTime.MinValue (1/1/0001), because Nothing for a DateTime is
         ' not null.
-        _data = _access.GetSystemEvents(instrumentId, fromDate)
-        Return _data
+        data = access.GetSystemEvents(instrumentId, fromDate)
+        Return data
       Catch dbEx As DatabaseInterfaceException
         Throw
       Catch sqlEx As SqlClient.SqlException
@@ -105,13 +105,13 @@ Namespace DataServiceLayer
     ''' <returns>System Event log information</returns>
     ''' <remarks>if from date is nothing all system events will be returned</remarks>
     Public Function GetSystemEvents(ByVal instrumentId As Long, ByVal systemEvent As String, Optional ByVal fromDate As DateTime = Nothing) As SystemEventLogDataSet
-      Dim _access As New SystemEventLogAccess
-      Dim _data As New SystemEventLogDataSet
+      Dim access As New SystemEventLogAccess
+      Dim data As New SystemEventLogDataSet
       Try
         ' This overload is selected only when the second argument is a String. A numeric second
         ' argument selects the userId overload instead.
-        _data = _access.GetSystemEvents(instrumentId, systemEvent, fromDate)
-        Return _data
+        data = access.GetSystemEvents(instrumentId, systemEvent, fromDate)
+        Return data
       Catch dbEx As DatabaseInterfaceException
         Throw
       Catch sqlEx As SqlClient.SqlException
@@ -125,13 +125,13 @@ Namespace DataServiceLayer
     ''' gets the latest system events for the given instrument and the given system event.
     ''' </summary>
     Public Function GetLatestSystemEvents(ByVal instrumentId As Long, ByVal systemEvent As String) As SystemEventLogDataSet
-      Dim _access As New SystemEventLogAccess
-      Dim _data As SystemEventLogDataSet
+      Dim access As New SystemEventLogAccess
+      Dim data As SystemEventLogDataSet
       Try
         ' There is no date filter here; which rows count as latest is decided by
         ' SystemEventLogAccess.
-        _data = _access.GetLatestSystemEvents(instrumentId, systemEvent)
-        Return _data
+        data = access.GetLatestSystemEvents(instrumentId, systemEvent)
+        Return data
       Catch dbEx As DatabaseInterfaceException
         Throw
       Catch sqlEx As SqlClient.SqlException
@@ -147,11 +147,11 @@ Namespace DataServiceLayer
     ''' Gets System Event Simple for a given sytemeventlogid.
     ''' </summary>
     Public Function GetSystemEventSimple(ByVal systemEventLogId As Long) As SystemEventLogSimpleDataSet
-      Dim _access As New SystemEventLogAccess
-      Dim _data As SystemEventLogSimpleDataSet
+      Dim access As New SystemEventLogAccess
+      Dim data As SystemEventLogSimpleDataSet
       Try
-        _data = _access.GetSystemEventSimple(systemEventLogId)
-        Return _data
+        data = access.GetSystemEventSimple(systemEventLogId)
+        Return data
       Catch dbEx As DatabaseInterfaceException
         Throw
       Catch sqlEx As SqlClient.SqlException
@@ -165,13 +165,13 @@ Namespace DataServiceLayer
     ''' Returns a list of system event for a given instrument, a given user and a given fromData.
     ''' </summary>
     Public Function GetSystemEvents(ByVal instrumentId As Long, ByVal userId As Long, Optional ByVal fromDate As DateTime = Nothing) As SystemEventLogDataSet
-      Dim _access As New SystemEventLogAccess
-      Dim _data As New SystemEventLogDataSet
+      Dim access As New SystemEventLogAccess
+      Dim data As New SystemEventLogDataSet
       Try
         ' A user id stored in a String would bind to the systemEvent overload and filter by event
         ' name instead, so pass it as a number.
-        _data = _access.GetSystemEvents(instrumentId, userId, fromDate)
-        Return _data
+        data = access.GetSystemEvents(instrumentId, userId, fromDate)
+        Return data
       Catch dbEx As DatabaseInterfaceException
         Throw
       Catch sqlEx As SqlClient.SqlException
@@ -187,9 +187,9 @@ Namespace DataServiceLayer
     ''' Updates the system event
     ''' </summary>
     Public Sub UpdateSystemEventLog(ByVal data As SystemEventLogSimpleDataSet)
-      Dim _access As New SystemEventLogAccess
+      Dim access As New SystemEventLogAccess
       Try
-        _access.UpdateSystemEventLog(data)
+        access.UpdateSystemEventLog(data)
       Catch dbEx As DatabaseInterfaceException
         Throw
       Catch sqlEx As SqlClient.SqlException
