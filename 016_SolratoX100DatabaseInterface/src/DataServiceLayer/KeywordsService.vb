@@ -215,20 +215,20 @@ Namespace DataServiceLayer
         Public Sub DeleteKeyword(ByVal keywordID As Long)
 
             Dim databaseAccess As DataAccessLayer.IDatabaseInterface = DataAccessLayer.DatabaseInterface.Create()
-            Dim _keywordAccess As New DataAccessLayer.KeywordsAccess
+            Dim keywordAccess As New DataAccessLayer.KeywordsAccess
             Dim result As New KeywordsDataSet
 
             Try
 
                 ' Existence is checked before the transaction starts. A missing ID then gives
                 ' DeleteKeywordFailedKeywordNotExisting instead of a delete that removes nothing.
-                result = _keywordAccess.GetKeyword(keywordID)
+                result = keywordAccess.GetKeyword(keywordID)
 
                 If result.KEYWORDS.Rows.Count > 0 Then
 
                     databaseAccess.BeginTransaction()
 
-                    _keywordAccess.DeleteKeyword(keywordID, databaseAccess)
+                    keywordAccess.DeleteKeyword(keywordID, databaseAccess)
 
                     databaseAccess.CommitTransaction()
 
@@ -264,14 +264,14 @@ Namespace DataServiceLayer
         Public Sub DeleteKeywordAndMapping(ByVal keywordID As Long)
 
             Dim databaseAccess As DataAccessLayer.IDatabaseInterface = DataAccessLayer.DatabaseInterface.Create()
-            Dim _keywordAccess As New DataAccessLayer.KeywordsAccess
-            Dim _guidedAssaykeywordAccess As New DataAccessLayer.GuidedAssayKeywordsAccess
-            Dim _projectItemKeywordAccess As New DataAccessLayer.ProjectItemKeywordsAccess
+            Dim keywordAccess As New DataAccessLayer.KeywordsAccess
+            Dim guidedAssayKeywordAccess As New DataAccessLayer.GuidedAssayKeywordsAccess
+            Dim projectItemKeywordAccess As New DataAccessLayer.ProjectItemKeywordsAccess
             Dim result As New KeywordsDataSet
 
             Try
 
-                result = _keywordAccess.GetKeyword(keywordID)
+                result = keywordAccess.GetKeyword(keywordID)
 
                 If result.KEYWORDS.Rows.Count > 0 Then
 
@@ -280,9 +280,9 @@ Namespace DataServiceLayer
                     ' Links are removed before the keyword row, so no link is left pointing at a
                     ' deleted keyword. All three steps share databaseAccess, so one commit applies
                     ' them together and a failure rolls all three back.
-                    _guidedAssaykeywordAccess.RemoveKeywordFromAllGuidedAssayNoTransaction(keywordID, databaseAccess)
-                    _projectItemKeywordAccess.RemoveKeywordFromAllProjectItemNoTransaction(keywordID, databaseAccess)
-                    _keywordAccess.DeleteKeyword(keywordID, databaseAccess)
+                    guidedAssayKeywordAccess.RemoveKeywordFromAllGuidedAssayNoTransaction(keywordID, databaseAccess)
+                    projectItemKeywordAccess.RemoveKeywordFromAllProjectItemNoTransaction(keywordID, databaseAccess)
+                    keywordAccess.DeleteKeyword(keywordID, databaseAccess)
 
                     databaseAccess.CommitTransaction()
 
