@@ -331,11 +331,11 @@ Public Class MainForm
     ''' </summary>
     Private Sub MainForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
-        Dim _message As New StringBuilder
+        Dim message As New StringBuilder
 
         Try
-            _message.Append("<close />")
-            SendMessage(_message.ToString())
+            message.Append("<close />")
+            SendMessage(message.ToString())
 
         Catch ex As Exception
             ExceptionManager.Instance.LogException(ex)
@@ -402,7 +402,7 @@ Public Class MainForm
     End Sub
 
     Private Sub HandleInstruction()
-        Dim _closeHelpNavigator As Boolean = False
+        Dim closeHelpNavigator As Boolean = False
 
         Try
             ' Disabled so user input processed by the DoEvents calls below cannot act on the form
@@ -414,7 +414,7 @@ Public Class MainForm
             ' ignored.
             If xmlMessage.Root.Name.Equals("connect") Then
             ElseIf xmlMessage.Root.Name.Equals("close") Then
-                _closeHelpNavigator = True
+                closeHelpNavigator = True
                 _clientConnection.Close()
                 _serverConnection.Close()
                 ' The form is disabled above, and Mono ignores Close on a disabled form.
@@ -458,7 +458,7 @@ Public Class MainForm
         Catch ex As Threading.ThreadAbortException
             ' The application is only exited if the abort arrives while a close instruction is
             ' being handled.
-            If _closeHelpNavigator Then
+            If closeHelpNavigator Then
                 Application.Exit()
             End If
 
@@ -468,7 +468,7 @@ Public Class MainForm
         Finally
             ' Closing the form posted the quit message, which Mono's DoEvents would take from the
             ' message loop, leaving the navigator running without a window.
-            If Not _closeHelpNavigator Then Application.DoEvents()
+            If Not closeHelpNavigator Then Application.DoEvents()
             Me.Enabled = True
         End Try
 
