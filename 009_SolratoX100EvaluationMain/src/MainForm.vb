@@ -1685,7 +1685,6 @@ Public Class MainForm
     Private Sub ModelMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _kineticsModelMenuItem.Click, _affinityModelsMenuItem.Click
         Try
             Dim assemblyName As String
-            Dim modelsAdministrationCLass As String
             Dim modelType As String
             If sender Is _affinityModelsMenuItem Then
                 modelType = "Affinity"
@@ -1697,8 +1696,7 @@ Public Class MainForm
             Try
                 Dim assemblyFileInfo As New System.IO.FileInfo(Me.GetType.Assembly.Location)
                 assemblyName = assemblyFileInfo.DirectoryName & "\" & _KINETICS_AFFINITY_ASSEMBLY_NAME
-                modelsAdministrationCLass = _KINETICS_AFFINITY_MODEL_ADMINISTRATION_CLASS
-                Dim dummy As Object = Activator.CreateInstance(Assembly.LoadFrom(assemblyName).GetType(modelsAdministrationCLass), BindingFlags.Instance Or BindingFlags.Public, Nothing, New Object() {Me, modelType}, Nothing)
+                Dim dummy As Object = Activator.CreateInstance(Assembly.LoadFrom(assemblyName).GetType(_KINETICS_AFFINITY_MODEL_ADMINISTRATION_CLASS), BindingFlags.Instance Or BindingFlags.Public, Nothing, New Object() {Me, modelType}, Nothing)
             Catch ex As Exception
                 ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
             Finally
