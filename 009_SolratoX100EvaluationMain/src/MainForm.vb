@@ -1345,8 +1345,8 @@ Public Class MainForm
             Dim tempItem As EvaluationItemBase
             Dim menuItem As ToolStripMenuItem = CType(sender, ToolStripMenuItem)
             If Not IsNothing(menuItem.Tag) AndAlso menuItem.Tag.GetType.Name = "EvaluationItemUIProperties" AndAlso (CType(menuItem.Tag, EvaluationItemUIProperties)).IsExecutable Then
-                Dim htKey As String = _itemCreator_MenuMap(menuItem).ToString
-                tempItem = CreateEvaluationItem(Me, htKey)
+                Dim className As String = _itemCreator_MenuMap(menuItem).ToString
+                tempItem = CreateEvaluationItem(Me, className)
                 If tempItem Is Nothing Then
                     Exit Sub
                 End If
