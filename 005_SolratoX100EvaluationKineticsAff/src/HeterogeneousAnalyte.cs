@@ -82,11 +82,11 @@ namespace Solrato.X100.Evaluation.KineticsAffinity.Models
         {
             List<ReportParameterItem> Rmax1;
             List<ReportParameterItem> Rmax2;
-            ReportParameterItem index;
-            ReportParameterItem index2;
+            ReportParameterItem oldRmax1;
+            ReportParameterItem oldRmax2;
 
-            index = null;
-            index2 = null;
+            oldRmax1 = null;
+            oldRmax2 = null;
 
             Rmax1 = new List<ReportParameterItem>();
             Rmax2 = new List<ReportParameterItem>();
@@ -104,7 +104,7 @@ namespace Solrato.X100.Evaluation.KineticsAffinity.Models
             {
                 if (reportPrm.Name == "Rmax1 (RU)")
                 {
-                    index = reportPrm;
+                    oldRmax1 = reportPrm;
                     break;
                 }
             }
@@ -112,20 +112,20 @@ namespace Solrato.X100.Evaluation.KineticsAffinity.Models
             // Inserting before the old entry and then removing it keeps the per-subset items at
             // the report position of the original; if the entry is absent, IndexOf returns -1 and
             // InsertRange throws.
-            base._reportParameters.InsertRange(base._reportParameters.IndexOf(index), Rmax1);
-            base._reportParameters.Remove(index);
+            base._reportParameters.InsertRange(base._reportParameters.IndexOf(oldRmax1), Rmax1);
+            base._reportParameters.Remove(oldRmax1);
 
             foreach (ReportParameterItem reportPrm in base._reportParameters)
             {
                 if (reportPrm.Name == "Rmax2 (RU)")
                 {
-                    index2 = reportPrm;
+                    oldRmax2 = reportPrm;
                     break;
                 }
             }
 
-            base._reportParameters.InsertRange(base._reportParameters.IndexOf(index2), Rmax2);
-            base._reportParameters.Remove(index2);
+            base._reportParameters.InsertRange(base._reportParameters.IndexOf(oldRmax2), Rmax2);
+            base._reportParameters.Remove(oldRmax2);
         }
         protected override ModelBase Clone()
         {

@@ -107,10 +107,10 @@ namespace Solrato.X100.Evaluation.KineticsAffinity.Models
         {
             List<ReportParameterItem> Rmax1;
             List<ReportParameterItem> Rmax2;
-            ReportParameterItem index;
-            ReportParameterItem index2;
-            index = null;
-            index2 = null;
+            ReportParameterItem oldRmax1;
+            ReportParameterItem oldRmax2;
+            oldRmax1 = null;
+            oldRmax2 = null;
 
             Rmax1 = new List<ReportParameterItem>();
             Rmax2 = new List<ReportParameterItem>();
@@ -127,21 +127,21 @@ namespace Solrato.X100.Evaluation.KineticsAffinity.Models
             {
                 if (reportPrm.Name == "Rmax1 (RU)")
                 {
-                    index = reportPrm;
+                    oldRmax1 = reportPrm;
                 }
 
                 if (reportPrm.Name == "Rmax2 (RU)")
                 {
-                    index2 = reportPrm;
+                    oldRmax2 = reportPrm;
                 }
             }
-            // Rmax1 must be replaced first so that the index of index2 is looked up again after
+            // Rmax1 must be replaced first so that the index of oldRmax2 is looked up again after
             // the list has grown.
-            base._reportParameters.InsertRange(base._reportParameters.IndexOf(index), Rmax1);
-            base._reportParameters.Remove(index);
+            base._reportParameters.InsertRange(base._reportParameters.IndexOf(oldRmax1), Rmax1);
+            base._reportParameters.Remove(oldRmax1);
 
-            base._reportParameters.InsertRange(base._reportParameters.IndexOf(index2), Rmax2);
-            base._reportParameters.Remove(index2);
+            base._reportParameters.InsertRange(base._reportParameters.IndexOf(oldRmax2), Rmax2);
+            base._reportParameters.Remove(oldRmax2);
         }
         protected override ModelBase Clone()
         {
