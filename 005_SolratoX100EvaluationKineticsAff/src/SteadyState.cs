@@ -76,8 +76,7 @@ namespace Solrato.X100.Evaluation.KineticsAffinity.Models
 			else
 			{
 				int i = 0;
-                foreach (SampleSubSetItem _subSet in base._curveSet) {
-                    SampleSubSetItem subSet = _subSet;
+                foreach (SampleSubSetItem subSet in base._curveSet) {
                     // The subset index i must follow the enumeration order of the curve set for
                     // the parameter value to match its subset.
                     kd = base.GetParameterValue(i, "KD");
