@@ -744,7 +744,7 @@ StartUpdate:
 
             Dim failedToAdjust As Boolean
 
-            Dim sscurveListLoopVar As SensorgramCurveListItem = New SensorgramCurveListItem(Me._dataReader, _sensorgramInstance.ConvertArrayListToStringArrayList(_sensorgramInstance.SensorgramSetting.SelectedCycles), _sensorgramInstance.ConvertArrayListToStringArrayList(_sensorgramInstance.SensorgramSetting.SelectedCurveNames), CType(_sensorgramInstance.SensorgramSetting.SelectedCycleTypes, CycleASP))
+            Dim selectedCurves As SensorgramCurveListItem = New SensorgramCurveListItem(Me._dataReader, _sensorgramInstance.ConvertArrayListToStringArrayList(_sensorgramInstance.SensorgramSetting.SelectedCycles), _sensorgramInstance.ConvertArrayListToStringArrayList(_sensorgramInstance.SensorgramSetting.SelectedCurveNames), CType(_sensorgramInstance.SensorgramSetting.SelectedCycleTypes, CycleASP))
 
             If Me._sensorgramInstance.SensorgramSetting.ShowReferenceLine Then
                 Me._referenceLinePanel.Visible = True
@@ -781,7 +781,7 @@ StartUpdate:
             ' once per pass.
             failedToAdjustSensorgram = False
 
-            For Each curveLoopVar As CurveItem In sscurveListLoopVar
+            For Each curveLoopVar As CurveItem In selectedCurves
                 sensorgramCurve = New SensorgramCurveItem(curveLoopVar)
                 Dim originalName As String = sensorgramCurve.Name
                 ' Every stored cut that has an entry for this curve is applied, in stack order
