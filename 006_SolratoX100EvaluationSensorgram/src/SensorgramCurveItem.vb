@@ -49,7 +49,7 @@ Friend Class SensorgramCurveItem
       Get
          ' Format is "file-cycle", e.g. file 3, cycle 12 gives "3-12". SensorgramCurveListItem
          ' parses cycle names in this same form.
-         Return _cycle.FileNumber.ToString() & "-" & DirectCast(_cycle, CycleItemBase).CycleNumber.ToString()
+         Return _cycle.FileNumber.ToString() & "-" & _cycle.CycleNumber.ToString()
       End Get
    End Property
 
@@ -79,7 +79,7 @@ Friend Class SensorgramCurveItem
 
    Friend ReadOnly Property CycleNumber() As Integer
       Get
-         Return DirectCast(_cycle, CycleItemBase).CycleNumber
+         Return _cycle.CycleNumber
       End Get
    End Property
 

@@ -59,8 +59,8 @@ Friend Class SensorgramCurveListItem
       Public Function Compare(ByVal x As CurveItem, ByVal y As CurveItem) As Integer Implements System.Collections.Generic.IComparer(Of CurveItem).Compare
          If x.Cycle.FileNumber <> y.Cycle.FileNumber Then
             Return x.Cycle.FileNumber.CompareTo(y.Cycle.FileNumber)
-         ElseIf DirectCast(x.Cycle, CycleItemBase).CycleNumber <> DirectCast(y.Cycle, CycleItemBase).CycleNumber Then
-            Return DirectCast(x.Cycle, CycleItemBase).CycleNumber.CompareTo(DirectCast(y.Cycle, CycleItemBase).CycleNumber)
+         ElseIf x.Cycle.CycleNumber <> y.Cycle.CycleNumber Then
+            Return x.Cycle.CycleNumber.CompareTo(y.Cycle.CycleNumber)
          Else
             Return x.Name.CompareTo(y.Name)
          End If
