@@ -309,19 +309,19 @@ Public Class KinCurveItem
             .Item(row, 5).Text = _sampleName
             .Item(row, 6).Text = curveName
 
-            Dim [cstr] As String = ""
+            Dim concStr As String = ""
             Dim stimeStr As String = ""
             Dim dissEndStr As String = ""
             ' Add injection concentrations in column 7 and contact and dissociation times in columns 10 and 11
             For i As Integer = 0 To NoInjections - 1
-                [cstr] += _sampleInjections(i).ConcAsString + ControlChars.NewLine
+                concStr += _sampleInjections(i).ConcAsString + ControlChars.NewLine
 
                 ' does currently only work if data from single experiment design.
                 ' At a later stage we may implement a menu item that define the column to be displayed.
             Next
             ' Concentrations are one per line. The trailing newline is trimmed so the cell does
             ' not show an empty last line.
-            .Item(row, 7).Text = [cstr].TrimEnd(New Char() {ControlChars.Cr, ControlChars.Lf})
+            .Item(row, 7).Text = concStr.TrimEnd(New Char() {ControlChars.Cr, ControlChars.Lf})
             ' Me(0) is the default property InjectionStartTime, so this is the contact time of the
             ' first injection. For example, start 0 and stop 120 give "120.0". The grid needs at
             ' least one injection, otherwise index 0 throws.
