@@ -539,8 +539,7 @@ Public Class TemplateParameterItem
     ''' </summary>
     Friend Function Clone() As TemplateParameterItem
         ' Copies through the template constructor, keeping the same name.
-        Dim ttp As New TemplateParameterItem(Me, _name)
-        Return ttp
+        Return New TemplateParameterItem(Me, _name)
     End Function
 
 #End Region
