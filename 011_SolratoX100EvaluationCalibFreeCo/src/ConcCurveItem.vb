@@ -578,8 +578,7 @@ Public Class ConcCurveItem
             Return v
         Else
             _bDataCurve.GetArrays(True, xValues, yValues)
-            v = CurveMathUtil.CurveCalcChar(expression, xValues, yValues)
-            Return v
+            Return CurveMathUtil.CurveCalcChar(expression, xValues, yValues)
         End If
     End Function
 
