@@ -80,11 +80,11 @@ Public Class KinCurveItem
         Dim sampleInjectionName As String = ""
         ' Only the first injection whose name starts with "Sample" is used, and the flow of that
         ' injection is stored for the whole curve.
-        For Each Fc As InjectionItem In curve.Cycle.Injections
-            If Fc.Name.StartsWith("Sample") Then
+        For Each injection As InjectionItem In curve.Cycle.Injections
+            If injection.Name.StartsWith("Sample") Then
                 ' Assumption that there is only one type of sample injection in the cycle
-                sampleInjectionName = Fc.Name
-                _flow = Fc.Flow
+                sampleInjectionName = injection.Name
+                _flow = injection.Flow
                 Exit For
             End If
         Next
@@ -102,9 +102,9 @@ Public Class KinCurveItem
             ' numbering are never read.
             Dim i As Integer = 1
             While True
-                Dim fc As InjectionItem = curve.Cycle.Injections(sampleInjectionName & " #" & CType(i, String))
-                If fc Is Nothing Then Exit While
-                Dim sampleInjection As New SampleInjectionItem(fc, curve, concentrationUnit)
+                Dim injection As InjectionItem = curve.Cycle.Injections(sampleInjectionName & " #" & CType(i, String))
+                If injection Is Nothing Then Exit While
+                Dim sampleInjection As New SampleInjectionItem(injection, curve, concentrationUnit)
                 ' The first injection whose status is not Ok ends construction with that status.
                 ' Injections added before it stay in the list, and no curve data is read.
                 If sampleInjection.Status = CurveStatus.Ok Then
@@ -116,8 +116,8 @@ Public Class KinCurveItem
                 i += 1
             End While
         Else
-            Dim fc As InjectionItem = curve.Cycle.Injections(sampleInjectionName)
-            Dim sampleInjection As New SampleInjectionItem(fc, curve, concentrationUnit)
+            Dim injection As InjectionItem = curve.Cycle.Injections(sampleInjectionName)
+            Dim sampleInjection As New SampleInjectionItem(injection, curve, concentrationUnit)
             If sampleInjection.Status = CurveStatus.Ok Then
                 _sampleInjections.Add(sampleInjection)
             Else
@@ -138,15 +138,15 @@ Public Class KinCurveItem
 
         ' find earliest start time and latest stop time.
 
-        For Each Fc As SampleInjectionItem In _sampleInjections
-            If Fc.StartTime < cycleBeg Then cycleBeg = Fc.StartTime
-            If Fc.IsDissociationValid Then
-                If Fc.DissociationEndTime > cycleEnd Then
-                    cycleEnd = Fc.DissociationEndTime
+        For Each sampleInjection As SampleInjectionItem In _sampleInjections
+            If sampleInjection.StartTime < cycleBeg Then cycleBeg = sampleInjection.StartTime
+            If sampleInjection.IsDissociationValid Then
+                If sampleInjection.DissociationEndTime > cycleEnd Then
+                    cycleEnd = sampleInjection.DissociationEndTime
                 End If
             Else
-                If Fc.StopTime > cycleEnd Then
-                    cycleEnd = Fc.StopTime
+                If sampleInjection.StopTime > cycleEnd Then
+                    cycleEnd = sampleInjection.StopTime
                 End If
             End If
         Next
