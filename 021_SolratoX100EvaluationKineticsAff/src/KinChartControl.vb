@@ -632,8 +632,8 @@ Partial Public Class KinChartControl
                 ' the invariant culture, so the "." separator round-trips under any user
                 ' locale; e.g. 12.37 becomes 12.4. The clamp above runs before this rounding,
                 ' so a bound off the 0.1 grid (e.g. min 2.04) can still yield 2.0.
-                Dim xStr As Double = Double.Parse((x).ToString("0.0", NumberFormatInfo.InvariantInfo), NumberFormatInfo.InvariantInfo)
-                Me.CursorMove(Me._trackVerticalCursorId, xStr, 0.0R)
+                Dim roundedX As Double = Double.Parse((x).ToString("0.0", NumberFormatInfo.InvariantInfo), NumberFormatInfo.InvariantInfo)
+                Me.CursorMove(Me._trackVerticalCursorId, roundedX, 0.0R)
                 Return
             End If
 
