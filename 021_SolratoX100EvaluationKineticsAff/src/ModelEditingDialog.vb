@@ -346,8 +346,7 @@ Friend Class ModelEditingDialog
     End Sub
 
     Private Sub RestoreParameters(ByVal modelSection As XmlSection)
-        Dim list As TemplateParameterListItem = New TemplateParameterListItem(modelSection)
-        _parameters = list
+        _parameters = New TemplateParameterListItem(modelSection)
     End Sub
 
     Private Sub RestoreReportParameters(ByVal modelSection As XmlSection)
