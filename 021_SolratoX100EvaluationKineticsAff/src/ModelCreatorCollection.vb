@@ -55,8 +55,8 @@ Public Class ModelCreatorCollection : Implements IEnumerable
                 ' Any exception skips the rest of that library silently, including types not
                 ' yet examined.
                 Try
-                    Dim tt As Type() = Reflection.Assembly.LoadFrom(fInfo.FullName).GetTypes()
-                    For Each t In tt
+                    Dim assemblyTypes As Type() = Reflection.Assembly.LoadFrom(fInfo.FullName).GetTypes()
+                    For Each t In assemblyTypes
                         Dim baseType As Type = t
                         ' Walks up to the type just below Object. Only classes whose topmost
                         ' base is ModelBase are taken.
