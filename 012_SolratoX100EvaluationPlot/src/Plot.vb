@@ -864,7 +864,7 @@ Public Class Plot
                 Catch ex As DataManagementException
                     ' Only a DataManagementException of this type marks the point invalid. Any
                     ' other type leaves pointValid unchanged.
-                    If ex.Type = CType(8, DataManagementExceptionType) Then
+                    If ex.Type = DataManagementExceptionType.KeywordItemNotFound Then
                         pointValid = False
                     End If
 
@@ -1103,7 +1103,7 @@ Public Class Plot
         Next
 
         ' A single update is raised after all tags have been applied, not one per tag.
-        _evaluationManager.Update(CType(4, UpdateType))
+        _evaluationManager.Update(UpdateType.CycleIncludeState)
     End Sub
 
     ''' <summary>
@@ -1429,8 +1429,8 @@ Public Class Plot
 
     Public Overrides Sub UpdatePrintSections()
         ClearAllPrintSections()
-        AddPrintSection("Plot", _className + ": " + _name, CType(4, PrintInclusionStatus))
-        AddPrintSection("Plot-XYtable", _name + ": " + "Table", CType(1, PrintInclusionStatus))
+        AddPrintSection("Plot", _className + ": " + _name, PrintInclusionStatus.InvisibleAndYes)
+        AddPrintSection("Plot-XYtable", _name + ": " + "Table", PrintInclusionStatus.No)
     End Sub
 
     Protected Overrides Function IncludeInExportToXML() As Boolean
@@ -1446,18 +1446,18 @@ Public Class Plot
 
         Select Case Me.PlotSettings.PlotType
             Case PlotType.ReportPointVsVariable
-                xAxisElement.AddChildNode("Variable", Me.PlotSettings.XAxisVariableName, CType(1, XmlSectionValueNodeType))
+                xAxisElement.AddChildNode("Variable", Me.PlotSettings.XAxisVariableName, XmlSectionValueNodeType.Text)
 
             Case PlotType.ReportPointVsReportPoint
-                xAxisElement.AddChildNode("ReportPoint", Me.PlotSettings.XAxisReportPointName, CType(1, XmlSectionValueNodeType))
-                xAxisElement.AddChildNode("ResponseType", Me.PlotSettings.XAxisResponseType, CType(1, XmlSectionValueNodeType))
+                xAxisElement.AddChildNode("ReportPoint", Me.PlotSettings.XAxisReportPointName, XmlSectionValueNodeType.Text)
+                xAxisElement.AddChildNode("ResponseType", Me.PlotSettings.XAxisResponseType, XmlSectionValueNodeType.Text)
         End Select
 
         section.AddChildSection(xAxisElement)
 
         yAxisElement = New XmlSection("<YAxis></YAxis>")
-        yAxisElement.AddChildNode("ReportPoint", Me.PlotSettings.YAxisReportPointName, CType(1, XmlSectionValueNodeType))
-        yAxisElement.AddChildNode("ResponseType", Me.PlotSettings.YAxisResponseType, CType(1, XmlSectionValueNodeType))
+        yAxisElement.AddChildNode("ReportPoint", Me.PlotSettings.YAxisReportPointName, XmlSectionValueNodeType.Text)
+        yAxisElement.AddChildNode("ResponseType", Me.PlotSettings.YAxisResponseType, XmlSectionValueNodeType.Text)
 
         section.AddChildSection(yAxisElement)
 
@@ -1468,14 +1468,14 @@ Public Class Plot
 
             ' The XML uses the invariant culture for ranking boundaries, while the Excel
             ' export uses the user's culture.
-            rankingElement.AddChildNode("RankingBoundary1", Me.PlotSettings.FirstRankingValue.ToString(Globalization.NumberFormatInfo.InvariantInfo), CType(1, XmlSectionValueNodeType))
+            rankingElement.AddChildNode("RankingBoundary1", Me.PlotSettings.FirstRankingValue.ToString(Globalization.NumberFormatInfo.InvariantInfo), XmlSectionValueNodeType.Text)
             ' The second boundary exists only for two-boundary ranking.
             If _plotSettings.RankingType = RankingType.Two Then
-                rankingElement.AddChildNode("RankingBoundary2", Me.PlotSettings.SecondRankingValue.ToString(Globalization.NumberFormatInfo.InvariantInfo), CType(1, XmlSectionValueNodeType))
+                rankingElement.AddChildNode("RankingBoundary2", Me.PlotSettings.SecondRankingValue.ToString(Globalization.NumberFormatInfo.InvariantInfo), XmlSectionValueNodeType.Text)
             End If
-            rankingElement.AddChildNode("RankedAsHigh", GetRankedVariables(_plotSettings.XAxisVariableName, RankingValue.High), CType(1, XmlSectionValueNodeType))
-            rankingElement.AddChildNode("RankedAsMedium", GetRankedVariables(_plotSettings.XAxisVariableName, RankingValue.Medium), CType(1, XmlSectionValueNodeType))
-            rankingElement.AddChildNode("RankedAsLow", GetRankedVariables(_plotSettings.XAxisVariableName, RankingValue.Low), CType(1, XmlSectionValueNodeType))
+            rankingElement.AddChildNode("RankedAsHigh", GetRankedVariables(_plotSettings.XAxisVariableName, RankingValue.High), XmlSectionValueNodeType.Text)
+            rankingElement.AddChildNode("RankedAsMedium", GetRankedVariables(_plotSettings.XAxisVariableName, RankingValue.Medium), XmlSectionValueNodeType.Text)
+            rankingElement.AddChildNode("RankedAsLow", GetRankedVariables(_plotSettings.XAxisVariableName, RankingValue.Low), XmlSectionValueNodeType.Text)
 
             section.AddChildSection(rankingElement)
         End If
