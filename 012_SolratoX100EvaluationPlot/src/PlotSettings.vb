@@ -909,19 +909,19 @@ Friend Class PlotSettings
 
         Dim curveSetting As XmlManagement.XmlSection
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_PLOT_EVAL_ITEM_NAME_XML_NODE))
-        _plotName = CStr(curveSetting.GetString)
+        _plotName = curveSetting.GetString
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_PLOT_TYPE_XML_NODE))
         _plotType = CType([Enum].Parse(GetType(PlotType), curveSetting.GetString), PlotType)
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_X_AXIS_REPORT_POINT_NAME_XML_NODE))
-        _xAxisReportPointName = CStr(curveSetting.GetString)
+        _xAxisReportPointName = curveSetting.GetString
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_X_AXIS_RESPONSE_TYPE_XML_NODE))
-        _xAxisResponseType = CStr(curveSetting.GetString)
+        _xAxisResponseType = curveSetting.GetString
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_X_AXIS_VARIABLE_NAME_XML_NODE))
-        _xAxisVariableName = CStr(curveSetting.GetString)
+        _xAxisVariableName = curveSetting.GetString
 
         Dim temp As String = plotDefSection.GetString(_X_AXIS_LABEL_FORMAT_XML_NODE)
 
@@ -933,10 +933,10 @@ Friend Class PlotSettings
         End If
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_Y_AXIS_REPORT_POINT_NAME_XML_NODE))
-        _yAxisReportPointName = CStr(curveSetting.GetString)
+        _yAxisReportPointName = curveSetting.GetString
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_Y_AXIS_RESPONSE_TYPE_XML_NODE))
-        _yAxisResponseType = CStr(curveSetting.GetString)
+        _yAxisResponseType = curveSetting.GetString
 
         ' Filter sections are read only when this flag is set, matching SaveSettings.
         _allowFilter = plotDefSection.GetBoolean(_ALLOW_FILTER)
@@ -946,7 +946,7 @@ Friend Class PlotSettings
 
                 For Each node In fileListingSection.GetChildNodes
                     curveSetting = New XmlManagement.XmlSection(node)
-                    _filteredCurveTypes.Add(curveSetting.GetString, CStr(curveSetting.GetString))
+                    _filteredCurveTypes.Add(curveSetting.GetString, curveSetting.GetString)
                 Next
             End If
 
@@ -955,7 +955,7 @@ Friend Class PlotSettings
 
                 For Each node In fileListingSection.GetChildNodes
                     curveSetting = New XmlManagement.XmlSection(node)
-                    _filteredCycleASPs.Add(curveSetting.GetString, CStr(curveSetting.GetString))
+                    _filteredCycleASPs.Add(curveSetting.GetString, curveSetting.GetString)
                 Next
             End If
         End If
@@ -965,7 +965,7 @@ Friend Class PlotSettings
             If Not secSection Is Nothing Then
                 For Each node In secSection.GetChildNodes
                     curveSetting = New XmlManagement.XmlSection(node)
-                    _availableCurveNames.Add(curveSetting.GetString, CStr(curveSetting.GetString))
+                    _availableCurveNames.Add(curveSetting.GetString, curveSetting.GetString)
                 Next
             End If
 
@@ -973,7 +973,7 @@ Friend Class PlotSettings
             If Not secSection Is Nothing Then
                 For Each node In secSection.GetChildNodes
                     curveSetting = New XmlManagement.XmlSection(node)
-                    _availableCycleASPs.Add(curveSetting.GetString, CStr(curveSetting.GetString))
+                    _availableCycleASPs.Add(curveSetting.GetString, curveSetting.GetString)
                 Next
             End If
         End If
@@ -1019,7 +1019,7 @@ Cont:
         secSection = plotDefSection.GetSection(_SELECTED_CURVE_NAMES_XML_SECTION)
         For Each node In secSection.GetChildNodes
             curveSetting = New XmlManagement.XmlSection(node)
-            _selectedCurveNames.Add(CStr(curveSetting.GetString))
+            _selectedCurveNames.Add(curveSetting.GetString)
 
         Next
 
@@ -1027,13 +1027,13 @@ Cont:
             secSection = plotDefSection.GetSection(_AVAILABLE_VARIABLE_VALUES_XML_SECTION)
             For Each node In secSection.GetChildNodes
                 curveSetting = New XmlManagement.XmlSection(node)
-                _availableVariableValues.Add(CStr(curveSetting.GetString), CStr(curveSetting.GetString))
+                _availableVariableValues.Add(curveSetting.GetString, curveSetting.GetString)
             Next
 
             secSection = plotDefSection.GetSection(_SELECTED_VARIABLE_VALUES_XML_SECTION)
             For Each node In secSection.GetChildNodes
                 curveSetting = New XmlManagement.XmlSection(node)
-                _selectedVariableValues.Add(CStr(curveSetting.GetString))
+                _selectedVariableValues.Add(curveSetting.GetString)
             Next
         End If
 
@@ -1042,38 +1042,38 @@ Cont:
             ' This runs after the GetCycleTypes fallback above, so the value stored in the method
             ' wins over the one computed from the file.
             curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_CYCLE_TYPE_XML_NODE))
-            _cycleTypes = CType([Enum].Parse(GetType(Data.EvaluationDataManagement.CycleASP), CStr(curveSetting.GetString)), Data.EvaluationDataManagement.CycleASP)
+            _cycleTypes = CType([Enum].Parse(GetType(Data.EvaluationDataManagement.CycleASP), curveSetting.GetString), Data.EvaluationDataManagement.CycleASP)
         End If
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_SELECTED_CYCLE_TYPES_XML_NODE))
         ' An empty node parses as "0", which is no cycle purpose selected. Verification in
         ' template mode later turns that into every purpose found.
-        If CStr(curveSetting.GetString.Trim) <> "" Then
+        If curveSetting.GetString.Trim <> "" Then
             ' Enum.Parse accepts both the comma-separated name list and a plain number, so a
             ' combined value written with ToString reads back.
-            _selectedCycleTypes = CType([Enum].Parse(GetType(Data.EvaluationDataManagement.CycleASP), CStr(curveSetting.GetString)), Data.EvaluationDataManagement.CycleASP)
+            _selectedCycleTypes = CType([Enum].Parse(GetType(Data.EvaluationDataManagement.CycleASP), curveSetting.GetString), Data.EvaluationDataManagement.CycleASP)
         Else
             _selectedCycleTypes = CType([Enum].Parse(GetType(Data.EvaluationDataManagement.CycleASP), "0"), Data.EvaluationDataManagement.CycleASP)
         End If
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_LABELS_VISIBLE_XML_NODE))
-        _labelsVisible = CBool(curveSetting.GetBoolean)
+        _labelsVisible = curveSetting.GetBoolean
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_COLOR_BY_XML_NODE))
-        _colorBy = CStr(curveSetting.GetString)
+        _colorBy = curveSetting.GetString
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_PLOT_FITTED_CURVES_NODE))
-        _plotFittedCurves = CBool(curveSetting.GetBoolean)
+        _plotFittedCurves = curveSetting.GetBoolean
         'New properties
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_SHOW_PARAMETER_TABLE_NODE))
-        _showParameterGrid = CBool(curveSetting.GetBoolean)
+        _showParameterGrid = curveSetting.GetBoolean
         _fitByColors = plotDefSection.GetBoolean(_FIT_BY_COLOR_NODE)
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_FITTING_FUNCTION_NODE))
-        _fittingFunction = CType([Enum].Parse(GetType(FittingFunction), CStr(curveSetting.GetString)), FittingFunction)
+        _fittingFunction = CType([Enum].Parse(GetType(FittingFunction), curveSetting.GetString), FittingFunction)
 
         curveSetting = New XmlManagement.XmlSection(plotDefSection.GetNode(_RANKING_TYPE_XML_NODE))
-        _rankingType = CType([Enum].Parse(GetType(RankingType), CStr(curveSetting.GetString)), RankingType)
+        _rankingType = CType([Enum].Parse(GetType(RankingType), curveSetting.GetString), RankingType)
         _firstRankingValue = plotDefSection.GetDouble(_FIRST_RANKING_VALUE_XML_NODE)
         _secondRankingValue = plotDefSection.GetDouble(_SECOND_RANKING_VALUE_XML_NODE)
         _highRankingValue = plotDefSection.GetDouble(_HIGH_RANKING_VALUE_XML_NODE)
