@@ -559,7 +559,7 @@ Public Class Plot
             Case Else
                 ' An unrecognised response type makes the evaluation manager remove this plot.
                 ' The method still runs on and returns the point.
-                _evaluationManager.RemoveMe(CType(_plotResultWindow.MdiParent, Form), Me)
+                _evaluationManager.RemoveMe(_plotResultWindow.MdiParent, Me)
         End Select
 
         ' Now set the x value to that of the selected item for the x-axis report point
@@ -616,7 +616,7 @@ Public Class Plot
                         pointValid = False
                     End If
                 Case Else
-                    _evaluationManager.RemoveMe(CType(_plotResultWindow.MdiParent, Form), Me)
+                    _evaluationManager.RemoveMe(_plotResultWindow.MdiParent, Me)
             End Select
         Else
             'x report point not valid -> not calculated
@@ -684,7 +684,7 @@ Public Class Plot
                         pointValid = False
                     End If
                 Case Else
-                    _evaluationManager.RemoveMe(CType(_plotResultWindow.MdiParent, Form), Me)
+                    _evaluationManager.RemoveMe(_plotResultWindow.MdiParent, Me)
             End Select
 
             ' A y value that is infinite or NaN, for example after a division by zero
@@ -1415,8 +1415,8 @@ Public Class Plot
     ' Handles name changes
     Protected Overrides Sub updateName()
         If Not _plotResultWindow Is Nothing Then
-            CType(_plotResultWindow, Control).Name = Me.Name
-            CType(_plotResultWindow, Form).Text = Me.Name
+            _plotResultWindow.Name = Me.Name
+            _plotResultWindow.Text = Me.Name
 
             _plotSettings.PlotName = Me.Name
             _plotResultWindow.UpdateChartName()
