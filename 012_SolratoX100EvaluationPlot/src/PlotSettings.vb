@@ -1489,7 +1489,7 @@ Cont:
     Friend Function IsCycleTypeSelected(ByVal cycleType As Data.EvaluationDataManagement.CycleASP) As Boolean
         ' True if the argument shares any bit with the selection, so a combined argument matches
         ' when any one of its members is selected.
-        Return CBool((_selectedCycleTypes And cycleType) > 0)
+        Return (_selectedCycleTypes And cycleType) > 0
     End Function
 
     ''' <summary>
