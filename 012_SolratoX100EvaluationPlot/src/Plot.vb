@@ -470,7 +470,7 @@ Public Class Plot
                     OrElse kw.Value Is Nothing _
                     OrElse kw.Value.Trim.Length = 0 Then
                     ' This is the "empty" variable
-                    Return New ColorByItem(CType(point, Object))
+                    Return New ColorByItem(point)
                 Else
 
                     If _dataReader.NumericalKeywordNames.IndexOf(keyword) >= 0 Then
@@ -480,14 +480,14 @@ Public Class Plot
                                            Globalization.NumberFormatInfo.InvariantInfo, _
                                            nr) Then
 
-                            Return New ColorByItem(nr, CType(point, Object))
+                            Return New ColorByItem(nr, point)
 
                         Else
-                            Return New ColorByItem(CType(point, Object))
+                            Return New ColorByItem(point)
                         End If
                     End If
 
-                    Return New ColorByItem(kw.Value, CType(point, Object))
+                    Return New ColorByItem(kw.Value, point)
 
                 End If
         End Select
