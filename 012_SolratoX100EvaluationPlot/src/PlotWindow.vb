@@ -1303,7 +1303,7 @@ Friend Class PlotWindow
                 .RowCount = 0
                 ' Setting the row count to 0 first drops all previous rows before the grid is
                 ' sized to the new number of points.
-                .RowCount = CInt(_plotInstance.PlotPoints.Count)
+                .RowCount = _plotInstance.PlotPoints.Count
 
                 Dim columnIndex As Integer
                 Dim column As String
@@ -1374,7 +1374,7 @@ Friend Class PlotWindow
 
                 ' Setting the width of the columns according to the content
                 ' using the method in the GridWrapper
-                _valueGridWrapper.ResizeColumnsToFitContents(0, 0, CType(.RowCount, Integer), .ColCount, True, False)
+                _valueGridWrapper.ResizeColumnsToFitContents(0, 0, .RowCount, .ColCount, True, False)
 
                 Dim totalWidth As Integer
                 ' ********************************************************
