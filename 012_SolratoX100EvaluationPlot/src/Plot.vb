@@ -784,7 +784,7 @@ Public Class Plot
                             End If
 
                             'check if Value is numeric -> Val must work
-                            result.x = CType(result.DefaultXValue, Single)
+                            result.x = result.DefaultXValue
 
                             ' Any exception from the repeated keyword lookup below ends in the
                             ' catch, which marks the point invalid.
