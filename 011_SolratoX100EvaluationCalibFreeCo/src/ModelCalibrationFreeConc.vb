@@ -74,7 +74,7 @@ Public MustInherit Class ModelCalibrationFreeConc
 			Me.AddResultRow( _
 				fitControl, _
 				seriesIndex, _
-				CInt(cCurveItemX.CycleNumber.ToString), _
+				cCurveItemX.CycleNumber, _
 				Me._index)
 		End If
 	End Sub
