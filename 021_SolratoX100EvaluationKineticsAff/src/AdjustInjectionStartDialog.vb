@@ -26,7 +26,7 @@ Partial Friend Class AdjustInjectionStartDialog
 		MyBase.Icon = parent.Icon
 		' The dialog is 90% of the parent's size; for example, a 1000 x 800 parent gives 900 x
 		' 720.
-		MyBase.Size = New System.Drawing.Size(CType(CType(parent.Width * 0.9, Integer), Integer), CType(CType(parent.Height * 0.9, Integer), Integer))
+		MyBase.Size = New System.Drawing.Size(CType(parent.Width * 0.9, Integer), CType(parent.Height * 0.9, Integer))
 		MyBase.StartPosition = FormStartPosition.CenterParent
 
            _chart.Init("Time", "s", "Response", "RU", False)
@@ -42,7 +42,7 @@ Partial Friend Class AdjustInjectionStartDialog
 		KineticsAffinity.ShowHelpTopic(Me, EnumsAndHelp.HelpTopic.AdjustInjection, False)
 		If (MyBase.ShowDialog(parent) = DialogResult.OK) Then
 			' The cursor position becomes the new t0 adjustment in seconds.
-			adjustment = CType(_chart.GetVerticalCursorPosition, Double)
+			adjustment = _chart.GetVerticalCursorPosition
 		End If
 
 		Return MyBase.DialogResult

@@ -237,7 +237,7 @@ Public MustInherit Class ModelAffinity
                 expression = _model & "|" & _variable
                 For Each paramName As String In GetParameterNames()
                     key = ParameterKey(subset.SubsetIndex, paramName)
-                    prm = CType(_parameters(key), FittedParameterItem)
+                    prm = _parameters(key)
                     expression += "|" & prm.Name & "=" & Str(prm.Value).Trim
                 Next
 

@@ -98,7 +98,7 @@ Friend Class SelectCurvesControl
       If Not keyItem Is Nothing AndAlso keyItem.Value.Trim <> "" Then
         sample = keyItem.Value
         temperature = curve.Temperature
-        cyclesHashKey = GenerateCyclesHashKey(sample, CInt(temperature))
+        cyclesHashKey = GenerateCyclesHashKey(sample, temperature)
 
         ' Groups cycles by sample and temperature. A sample at two temperatures gets two keys.
         If _cyclesHash.ContainsKey(cyclesHashKey) Then
