@@ -206,7 +206,7 @@ Public MustInherit Class ModelBase
     Dim key As String = ParameterKey(seriesIndex, cycleName, parameterName)
     ' The dictionary indexer throws KeyNotFoundException when the key is absent. It never
     ' returns Nothing.
-    Return CType(_parameters(key), FittedParameterItem)
+    Return _parameters(key)
   End Function
 
   Friend Function GetParameter(ByVal seriesIndex As Integer, ByVal cycleName As String, ByVal parameterName As String, ByVal injectionIndex As Integer) As FittedParameterItem
@@ -214,12 +214,12 @@ Public MustInherit Class ModelBase
     ' 2 becomes "0:Cycle1:Rmax#2".
     Dim pnt As String = parameterName + "#" + injectionIndex.ToString()
     Dim key As String = ParameterKey(seriesIndex, cycleName, pnt)
-    Return CType(_parameters(key), FittedParameterItem)
+    Return _parameters(key)
   End Function
 
   Friend Function GetParameter(ByVal seriesIndex As Integer, ByVal parameterName As String) As FittedParameterItem
     Dim key As String = ParameterKey(seriesIndex, parameterName)
-    Return CType(_parameters(key), FittedParameterItem)
+    Return _parameters(key)
   End Function
 
   ' Returns a parameter with name "parameterName", for any series and cycle.
@@ -229,7 +229,7 @@ Public MustInherit Class ModelBase
     For Each key As String In _parameters.Keys
       Dim parameterNameInKey As String = key.Substring(key.LastIndexOf(":") + 1)
       If parameterNameInKey = parameterName Then
-        Return CType(_parameters(key), FittedParameterItem)
+        Return _parameters(key)
       End If
     Next
     Return Nothing
@@ -397,7 +397,7 @@ Public MustInherit Class ModelBase
     Dim [paramArray] As New Text.StringBuilder
     Dim fittedParameter As FittedParameterItem
     For Each key As String In _parameters.Keys
-      fittedParameter = CType(_parameters(key), FittedParameterItem)
+      fittedParameter = _parameters(key)
       ' With no fitted parameters the builder stays empty and nothing is removed below.
       [paramArray].Append(key & "|" & fittedParameter.Value.ToString(Globalization.NumberFormatInfo.InvariantInfo) & "|" & fittedParameter.StandardError.ToString(Globalization.NumberFormatInfo.InvariantInfo) & ";")
     Next
