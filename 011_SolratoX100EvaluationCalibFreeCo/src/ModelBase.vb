@@ -212,8 +212,8 @@ Public MustInherit Class ModelBase
   Friend Function GetParameter(ByVal seriesIndex As Integer, ByVal cycleName As String, ByVal parameterName As String, ByVal injectionIndex As Integer) As FittedParameterItem
     ' Per-injection parameters are stored under "name#injection", for example Rmax at injection
     ' 2 becomes "0:Cycle1:Rmax#2".
-    Dim pnt As String = parameterName + "#" + injectionIndex.ToString()
-    Dim key As String = ParameterKey(seriesIndex, cycleName, pnt)
+    Dim parameterNameWithInjectionIndex As String = parameterName + "#" + injectionIndex.ToString()
+    Dim key As String = ParameterKey(seriesIndex, cycleName, parameterNameWithInjectionIndex)
     Return _parameters(key)
   End Function
 
