@@ -107,55 +107,55 @@ Public Class WizardGridControl
 
             'col0 - Sensorgram object
             'col1 - 0 = sample series row, 1 = sample series child row
-            .Item(0, 1).Text = My.Resources.HEADER_COL_ROW_TYPE
+            .Item(0, GRID_COL_ROW_TYPE).Text = My.Resources.HEADER_COL_ROW_TYPE
 
             'col2 - tick to include/exclude
-            .Item(0, 2).Text = My.Resources.HEADER_COL_CHECK
-            .ColWidths(2) = 50
-            .ColStyles(2).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
+            .Item(0, GRID_COL_CHECK).Text = My.Resources.HEADER_COL_CHECK
+            .ColWidths(GRID_COL_CHECK) = GRID_COL_WIDTH_CHECK
+            .ColStyles(GRID_COL_CHECK).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
 
             'col3 - 0-based index of sample series
-            .Item(0, 3).Text = My.Resources.HEADER_COL_SERIES_INDEX
+            .Item(0, GRID_COL_SERIES_INDEX).Text = My.Resources.HEADER_COL_SERIES_INDEX
 
             'col4 - 0-based index of sub series
-            .Item(0, 4).Text = My.Resources.HEADER_COL_SUB_SERIES_INDEX
+            .Item(0, GRID_COL_SUB_SERIES_INDEX).Text = My.Resources.HEADER_COL_SUB_SERIES_INDEX
 
             'col5 - file
-            .Item(0, 5).Text = My.Resources.HEADER_COL_FILE
-            .ColWidths(5) = 50
-            .ColStyles(5).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
+            .Item(0, GRID_COL_FILE).Text = My.Resources.HEADER_COL_FILE
+            .ColWidths(GRID_COL_FILE) = GRID_COL_WIDTH_FILE
+            .ColStyles(GRID_COL_FILE).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
 
             'col6 - cycle
-            .Item(0, 6).Text = My.Resources.HEADER_COL_CYCLE
-            .ColWidths(6) = 50
-            .ColStyles(6).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .Item(0, GRID_COL_CYCLE).Text = My.Resources.HEADER_COL_CYCLE
+            .ColWidths(GRID_COL_CYCLE) = GRID_COL_WIDTH_CYCLE
+            .ColStyles(GRID_COL_CYCLE).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
 
             'col7 - Curve
-            .Item(0, 7).Text = My.Resources.HEADER_COL_CURVE
-            .ColWidths(7) = 50
-            .ColStyles(7).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .Item(0, GRID_COL_CURVE).Text = My.Resources.HEADER_COL_CURVE
+            .ColWidths(GRID_COL_CURVE) = GRID_COL_WIDTH_CURVE
+            .ColStyles(GRID_COL_CURVE).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
 
             'col8 - Ligand
-            .Item(0, 8).Text = My.Resources.HEADER_COL_LIGAND
-            .ColWidths(8) = 50
-            .ColStyles(8).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .Item(0, GRID_COL_LIGAND).Text = My.Resources.HEADER_COL_LIGAND
+            .ColWidths(GRID_COL_LIGAND) = GRID_COL_WIDTH_LIGAND
+            .ColStyles(GRID_COL_LIGAND).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
 
             'col9 - Sample
-            .Item(0, 9).Text = My.Resources.HEADER_COL_SAMPLE
-            .ColWidths(9) = 50
-            .ColStyles(9).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .Item(0, GRID_COL_SAMPLE).Text = My.Resources.HEADER_COL_SAMPLE
+            .ColWidths(GRID_COL_SAMPLE) = GRID_COL_WIDTH_SAMPLE
+            .ColStyles(GRID_COL_SAMPLE).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
 
             'col10 - dilution factor
             'the column headers contains an space between Dilution and factor to
             'prevent an evaluateDilutionString to halt the evaluation
-            .Item(0, 10).Text = My.Resources.HEADER_DILUTION_FACTOR.Replace(" ", ControlChars.Lf)
-            .ColWidths(10) = 60
-            .ColStyles(10).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .Item(0, GRID_COL_DILUTION_FACTOR).Text = My.Resources.HEADER_DILUTION_FACTOR.Replace(" ", ControlChars.Lf)
+            .ColWidths(GRID_COL_DILUTION_FACTOR) = GRID_COL_WIDTH_DILUTION_FACTOR
+            .ColStyles(GRID_COL_DILUTION_FACTOR).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
 
             'col11 - analyte concentration
-            .ColStyles(11).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .ColStyles(GRID_COL_CONC).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
             ' G2 shows two significant digits, for example 0.012345 as 0.012.
-            .ColStyles(11).Format = "G2"
+            .ColStyles(GRID_COL_CONC).Format = "G2"
 
 
             'we want to draw in this cell a comboBox at the bottom to indicate the enabled state (which does not work fine in this ComboBox mode)
@@ -163,165 +163,165 @@ Public Class WizardGridControl
             Dim lineBorder As New GridBorder(GridBorderStyle.DashDotDot, Color.Black, GridBorderWeight.Medium)
             ' The concentration header is a combo box listing the configured units. Exclusive
             ' restricts the choice to these entries.
-            .Item(0, 11).CellType = GridCellTypeName.ComboBox
+            .Item(0, GRID_COL_CONC).CellType = GridCellTypeName.ComboBox
             Dim list As New System.Collections.Specialized.StringCollection
             For index As Integer = 0 To CalibrationFreeConcSettings.ConcentrationUnits.Count - 1
                 list.Add(CalibrationFreeConcSettings.ConcentrationUnits(index))
             Next index
-            .Item(0, 11).ChoiceList = list
-            .Item(0, 11).DropDownStyle = Syncfusion.Windows.Forms.Grid.GridDropDownStyle.Exclusive
-            .Item(0, 11).Text = My.Resources.HEADER_COL_CONC & ControlChars.Lf & "(" & _currentConcentrationUnit & ")"
-            .Item(0, 11).Borders.Bottom = lineBorder
+            .Item(0, GRID_COL_CONC).ChoiceList = list
+            .Item(0, GRID_COL_CONC).DropDownStyle = Syncfusion.Windows.Forms.Grid.GridDropDownStyle.Exclusive
+            .Item(0, GRID_COL_CONC).Text = My.Resources.HEADER_COL_CONC & ControlChars.Lf & "(" & _currentConcentrationUnit & ")"
+            .Item(0, GRID_COL_CONC).Borders.Bottom = lineBorder
 
             ' _noEdit holds CInt of the Boolean, so True becomes -1. Any nonzero value disables
             ' the unit combo.
             If _noEdit Then
-                _grid(0, 11).Enabled = False
+                _grid(0, GRID_COL_CONC).Enabled = False
             End If
 
             'col12 - calculated concentration
-            .Item(0, 12).Text = My.Resources.HEADER_COL_CALC_CONC & ControlChars.Lf & "(" & _currentConcentrationUnit & ")"
-            .ColStyles(12).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .Item(0, GRID_COL_CALCULATED_CONC).Text = My.Resources.HEADER_COL_CALC_CONC & ControlChars.Lf & "(" & _currentConcentrationUnit & ")"
+            .ColStyles(GRID_COL_CALCULATED_CONC).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
             ' The calculated concentration is the main result and is drawn bold.
-            .ColStyles(12).Font.Bold = True
-            .ColStyles(12).Format = "G2"
+            .ColStyles(GRID_COL_CALCULATED_CONC).Font.Bold = True
+            .ColStyles(GRID_COL_CALCULATED_CONC).Format = "G2"
 
             'col13 - flow rate
-            .Item(0, 13).Text = My.Resources.HEADER_COL_FLOW & ControlChars.Lf & "(" & CalibrationFreeConcSettings.FlowUnit & ")"
-            .ColWidths(13) = 60
-            .ColStyles(13).Format = "F0"
+            .Item(0, GRID_COL_FLOW).Text = My.Resources.HEADER_COL_FLOW & ControlChars.Lf & "(" & CalibrationFreeConcSettings.FlowUnit & ")"
+            .ColWidths(GRID_COL_FLOW) = GRID_COL_WIDTH_FLOW
+            .ColStyles(GRID_COL_FLOW).Format = "F0"
 
             'col14 - initial rate
             If wizardStep = EnumsAndHelp.WizardGridMode.BaselineDrift Then
-                .Item(0, 14).Text = My.Resources.HEADER_COL_INITIAL_RATE & ControlChars.Lf & _
+                .Item(0, GRID_COL_INITIAL_RATE).Text = My.Resources.HEADER_COL_INITIAL_RATE & ControlChars.Lf & _
                                     My.Resources.HEADER_COL_PRELIMINARY & " (" & CalibrationFreeConcSettings.InitialRateUnit & ")"
             ElseIf wizardStep = EnumsAndHelp.WizardGridMode.ConcentrationResult Then
-                .Item(0, 14).Text = My.Resources.HEADER_COL_INITIAL_RATE & ControlChars.Lf & _
+                .Item(0, GRID_COL_INITIAL_RATE).Text = My.Resources.HEADER_COL_INITIAL_RATE & ControlChars.Lf & _
                                     My.Resources.HEADER_COL_FINAL & " (" & CalibrationFreeConcSettings.InitialRateUnit & ")"
             End If
-            .ColWidths(14) = 74
-            .ColStyles(14).Format = "G3"
+            .ColWidths(GRID_COL_INITIAL_RATE) = GRID_COL_WIDTH_INITIAL_RATE
+            .ColStyles(GRID_COL_INITIAL_RATE).Format = "G3"
 
             'col15 - QC-Ratio
             If wizardStep = EnumsAndHelp.WizardGridMode.BaselineDrift Then
-                .Item(0, 15).Text = My.Resources.HEADER_COL_QC_RATIO & ControlChars.Lf & _
+                .Item(0, GRID_COL_QC_RATIO).Text = My.Resources.HEADER_COL_QC_RATIO & ControlChars.Lf & _
                                     My.Resources.HEADER_COL_PRELIMINARY
             ElseIf wizardStep = EnumsAndHelp.WizardGridMode.ConcentrationResult Then
-                .Item(0, 15).Text = My.Resources.HEADER_COL_QC_RATIO & ControlChars.Lf & _
+                .Item(0, GRID_COL_QC_RATIO).Text = My.Resources.HEADER_COL_QC_RATIO & ControlChars.Lf & _
                                    My.Resources.HEADER_COL_FINAL
             End If
-            .ColWidths(15) = 54
-            .ColStyles(15).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
-            .ColStyles(15).Format = "G3"
+            .ColWidths(GRID_COL_QC_RATIO) = GRID_COL_WIDTH_QC_RATIO
+            .ColStyles(GRID_COL_QC_RATIO).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .ColStyles(GRID_COL_QC_RATIO).Format = "G3"
 
             'col16 - temp
-            .Item(0, 16).Text = My.Resources.HEADER_COL_TEMP & ControlChars.Lf & "(" & CalibrationFreeConcSettings.TemperatureUnit & ")"
-            .ColWidths(16) = 50
-            .ColStyles(16).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
-            .ColStyles(16).Format = "F0"
+            .Item(0, GRID_COL_TEMP).Text = My.Resources.HEADER_COL_TEMP & ControlChars.Lf & "(" & CalibrationFreeConcSettings.TemperatureUnit & ")"
+            .ColWidths(GRID_COL_TEMP) = GRID_COL_WIDTH_TEMP
+            .ColStyles(GRID_COL_TEMP).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .ColStyles(GRID_COL_TEMP).Format = "F0"
 
             'col17 - MW analyte
-            .Item(0, 17).Text = My.Resources.HEADER_COL_MOLECULAR_WEIGHT & ControlChars.Lf & "(" & CalibrationFreeConcSettings.MWUnit & ")"
-            .ColWidths(17) = 50
-            .ColStyles(17).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .Item(0, GRID_COL_MOLECULAR_WEIGHT).Text = My.Resources.HEADER_COL_MOLECULAR_WEIGHT & ControlChars.Lf & "(" & CalibrationFreeConcSettings.MWUnit & ")"
+            .ColWidths(GRID_COL_MOLECULAR_WEIGHT) = GRID_COL_WIDTH_MOLECULAR_WEIGHT
+            .ColStyles(GRID_COL_MOLECULAR_WEIGHT).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
 
             'col18 - diffusion
-            .Item(0, 18).Text = My.Resources.HEADER_COL_DIFFUSION & ControlChars.Lf & "(" & CalibrationFreeConcSettings.DiffusionConstantUnit & ")"
-            .ColWidths(18) = 70
-            .ColStyles(18).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
-            .ColStyles(18).Format = "G4"
+            .Item(0, GRID_COL_DIFFUSION).Text = My.Resources.HEADER_COL_DIFFUSION & ControlChars.Lf & "(" & CalibrationFreeConcSettings.DiffusionConstantUnit & ")"
+            .ColWidths(GRID_COL_DIFFUSION) = GRID_COL_WIDTH_DIFFUSION
+            .ColStyles(GRID_COL_DIFFUSION).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .ColStyles(GRID_COL_DIFFUSION).Format = "G4"
 
             'col19 - blank used
             'the column headers contains an space between Blank and used to
             'prevent an isBlank halts the evaluation
-            .Item(0, 19).Text = My.Resources.HEADER_COL_BLANK_USED.Replace(" ", ControlChars.Lf)
-            .ColWidths(19) = 50
-            .ColStyles(19).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .Item(0, GRID_COL_BLANK_USED).Text = My.Resources.HEADER_COL_BLANK_USED.Replace(" ", ControlChars.Lf)
+            .ColWidths(GRID_COL_BLANK_USED) = GRID_COL_WIDTH_BLANK_USED
+            .ColStyles(GRID_COL_BLANK_USED).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
 
             'col20 - chi square
-            .Item(0, 20).Text = My.Resources.HEADER_COL_CHI_SQUARE & ControlChars.Lf & "(" & CalibrationFreeConcSettings.ChiSquareUnit & ")"
-            .ColWidths(20) = 70
-            .ColStyles(20).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
-            .ColStyles(20).Format = "G2"
+            .Item(0, GRID_COL_CHI_SQUARE).Text = My.Resources.HEADER_COL_CHI_SQUARE & ControlChars.Lf & "(" & CalibrationFreeConcSettings.ChiSquareUnit & ")"
+            .ColWidths(GRID_COL_CHI_SQUARE) = GRID_COL_WIDTH_CHI_SQUARE
+            .ColStyles(GRID_COL_CHI_SQUARE).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .ColStyles(GRID_COL_CHI_SQUARE).Format = "G2"
 
             'col21 - col t
-            .Item(0, 21).Text = My.Resources.HEADER_COL_COL_T & ControlChars.Lf & "(" & My.Resources.HEADER_COL_CONC & ")"
-            .ColWidths(21) = 70
-            .ColStyles(21).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
-            .ColStyles(21).Format = "G2"
+            .Item(0, GRID_COL_T).Text = My.Resources.HEADER_COL_COL_T & ControlChars.Lf & "(" & My.Resources.HEADER_COL_CONC & ")"
+            .ColWidths(GRID_COL_T) = GRID_COL_WIDTH_T
+            .ColStyles(GRID_COL_T).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .ColStyles(GRID_COL_T).Format = "G2"
 
             'col22 - standard error
-            .Item(0, 22).Text = My.Resources.HEADER_COL_STANDARD_ERROR & ControlChars.Lf & "(" & My.Resources.HEADER_COL_CONC & ")"
-            .ColWidths(22) = 90
-            .ColStyles(22).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
-            .ColStyles(22).Format = "G2"
+            .Item(0, GRID_COL_STANDARD_ERROR).Text = My.Resources.HEADER_COL_STANDARD_ERROR & ControlChars.Lf & "(" & My.Resources.HEADER_COL_CONC & ")"
+            .ColWidths(GRID_COL_STANDARD_ERROR) = GRID_COL_WIDTH_STANDARD_ERROR
+            .ColStyles(GRID_COL_STANDARD_ERROR).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .ColStyles(GRID_COL_STANDARD_ERROR).Format = "G2"
 
             'col23 - included cycles
-            .Item(0, 23).Text = My.Resources.HEADER_COL_INCLUDED_CYCLES
-            .ColWidths(23) = 90
-            .ColStyles(23).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .Item(0, GRID_COL_INCLUDED_CYCLES).Text = My.Resources.HEADER_COL_INCLUDED_CYCLES
+            .ColWidths(GRID_COL_INCLUDED_CYCLES) = GRID_COL_WIDTH_INCLUDED_CYCLES
+            .ColStyles(GRID_COL_INCLUDED_CYCLES).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
 
             'col24 - bl. subtraction
-            .Item(0, 24).Text = My.Resources.HEADER_COL_BLANK_SUBTRACTED.Replace(" ", ControlChars.Lf)
-            .ColWidths(24) = 50
-            .ColStyles(24).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .Item(0, GRID_COL_BLANK_SUBTRACTED).Text = My.Resources.HEADER_COL_BLANK_SUBTRACTED.Replace(" ", ControlChars.Lf)
+            .ColWidths(GRID_COL_BLANK_SUBTRACTED) = GRID_COL_WIDTH_BLANK_SUBTRACTED
+            .ColStyles(GRID_COL_BLANK_SUBTRACTED).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
 
             'col25 - fit status
-            .Item(0, 25).Text = My.Resources.HEADER_COL_FIT_STATUS.Replace(" ", ControlChars.Lf)
-            .ColWidths(25) = 60
-            .ColStyles(25).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+            .Item(0, GRID_COL_FIT_STATUS).Text = My.Resources.HEADER_COL_FIT_STATUS.Replace(" ", ControlChars.Lf)
+            .ColWidths(GRID_COL_FIT_STATUS) = GRID_COL_WIDTH_FIT_STATUS
+            .ColStyles(GRID_COL_FIT_STATUS).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
 
             ' A width of 0 hides the file column when only one result file exists.
             If Not CalibrationFreeConcSettings.MoreThanOneResultFile Then
-                .ColWidths(5) = 0
+                .ColWidths(GRID_COL_FILE) = 0
             End If
 
             ' BaselineDrift hides all result columns. The result step shows them, turns off the
             ' cycle checkboxes in column 6 and hides the tick column 2.
             If wizardStep = EnumsAndHelp.WizardGridMode.BaselineDrift Then
-                .ColWidths(11) = 0
-                .ColWidths(12) = 0
-                .ColWidths(20) = 0
-                .ColWidths(21) = 0
-                .ColWidths(22) = 0
-                .ColWidths(23) = 0
-                .ColWidths(24) = 0
-                .ColWidths(25) = 0
+                .ColWidths(GRID_COL_CONC) = 0
+                .ColWidths(GRID_COL_CALCULATED_CONC) = 0
+                .ColWidths(GRID_COL_CHI_SQUARE) = 0
+                .ColWidths(GRID_COL_T) = 0
+                .ColWidths(GRID_COL_STANDARD_ERROR) = 0
+                .ColWidths(GRID_COL_INCLUDED_CYCLES) = 0
+                .ColWidths(GRID_COL_BLANK_SUBTRACTED) = 0
+                .ColWidths(GRID_COL_FIT_STATUS) = 0
             Else
-                .ColWidths(11) = 90
-                .ColWidths(12) = 80
-                .ColWidths(20) = 70
-                .ColWidths(21) = 70
-                .ColWidths(22) = 90
-                .ColWidths(23) = 90
-                .ColWidths(24) = 50
-                .ColWidths(25) = 60
+                .ColWidths(GRID_COL_CONC) = GRID_COL_WIDTH_CONC
+                .ColWidths(GRID_COL_CALCULATED_CONC) = GRID_COL_WIDTH_CALCULATED_CONC
+                .ColWidths(GRID_COL_CHI_SQUARE) = GRID_COL_WIDTH_CHI_SQUARE
+                .ColWidths(GRID_COL_T) = GRID_COL_WIDTH_T
+                .ColWidths(GRID_COL_STANDARD_ERROR) = GRID_COL_WIDTH_STANDARD_ERROR
+                .ColWidths(GRID_COL_INCLUDED_CYCLES) = GRID_COL_WIDTH_INCLUDED_CYCLES
+                .ColWidths(GRID_COL_BLANK_SUBTRACTED) = GRID_COL_WIDTH_BLANK_SUBTRACTED
+                .ColWidths(GRID_COL_FIT_STATUS) = GRID_COL_WIDTH_FIT_STATUS
 
 
-                .ColStyles(6).Enabled = False
-                .ColWidths(2) = 0
+                .ColStyles(GRID_COL_CYCLE).Enabled = False
+                .ColWidths(GRID_COL_CHECK) = 0
 
                 'standard error only has to be shown if other fit statistics ist selected
                 Select Case EvaluationItemBase.FitStatistics
                     Case FitStatistics.AbsoluteError
-                        .ColWidths(21) = 0
+                        .ColWidths(GRID_COL_T) = 0
                     Case FitStatistics.StandardError
-                        .ColWidths(22) = 0
+                        .ColWidths(GRID_COL_STANDARD_ERROR) = 0
                 End Select
 
             End If
 
             'collapse columns in cycle view
-            .ColWidths(6) = IIf(cyclesExpanded, 50I, 0I)
-            .ColWidths(13) = IIf(cyclesExpanded, 60I, 0I)
-            .ColWidths(19) = IIf(cyclesExpanded, 50I, 0I)
-            .ColWidths(14) = IIf(cyclesExpanded, 74I, 0I)
+            .ColWidths(GRID_COL_CYCLE) = IIf(cyclesExpanded, GRID_COL_WIDTH_CYCLE, 0I)
+            .ColWidths(GRID_COL_FLOW) = IIf(cyclesExpanded, GRID_COL_WIDTH_FLOW, 0I)
+            .ColWidths(GRID_COL_BLANK_USED) = IIf(cyclesExpanded, GRID_COL_WIDTH_BLANK_USED, 0I)
+            .ColWidths(GRID_COL_INITIAL_RATE) = IIf(cyclesExpanded, GRID_COL_WIDTH_INITIAL_RATE, 0I)
 
             ' System columns
-            .ColWidths(4) = 0
-            .ColWidths(3) = 0
+            .ColWidths(GRID_COL_SUB_SERIES_INDEX) = 0
+            .ColWidths(GRID_COL_SERIES_INDEX) = 0
             .ColWidths(0) = 0
-            .ColWidths(1) = 0
+            .ColWidths(GRID_COL_ROW_TYPE) = 0
 
         End With
     End Sub
@@ -354,7 +354,7 @@ Public Class WizardGridControl
         For index As Integer = 1 To _grid.RowCount
             ' Only sample series rows (column 1 = "0") are converted; child rows keep their
             ' values.
-            If _grid.Item(index, 1).Text = "0" Then
+            If _grid.Item(index, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SAMPLE_SERIES Then
                 RecalculateConcentrations(index, oldConcUnit, newConcUnit)
             End If
         Next index
@@ -428,7 +428,7 @@ Public Class WizardGridControl
 
     Friend Sub LockConcentrationUnit()
         ' Disables the header combo so the concentration unit can no longer be changed.
-        _grid(0, 11).Enabled = False
+        _grid(0, GRID_COL_CONC).Enabled = False
     End Sub
 
     ''' <summary>
@@ -445,24 +445,24 @@ Public Class WizardGridControl
         Dim colTValid As Boolean = False
         Dim standardErrorValid As Boolean = False
 
-        If TypeOf _grid.Item(row, 17).CellValue Is Double Then
-            mW = CType(_grid.Item(row, 17).CellValue, Double)
+        If TypeOf _grid.Item(row, GRID_COL_MOLECULAR_WEIGHT).CellValue Is Double Then
+            mW = CType(_grid.Item(row, GRID_COL_MOLECULAR_WEIGHT).CellValue, Double)
             mWValid = True
         End If
-        If TypeOf _grid.Item(row, 11).CellValue Is Double Then
-            concAnalyte = CType(_grid.Item(row, 11).CellValue, Double)
+        If TypeOf _grid.Item(row, GRID_COL_CONC).CellValue Is Double Then
+            concAnalyte = CType(_grid.Item(row, GRID_COL_CONC).CellValue, Double)
             concAnalyteValid = True
         End If
-        If TypeOf _grid.Item(row, 12).CellValue Is Double Then
-            concAnalyteCalc = CType(_grid.Item(row, 12).CellValue, Double)
+        If TypeOf _grid.Item(row, GRID_COL_CALCULATED_CONC).CellValue Is Double Then
+            concAnalyteCalc = CType(_grid.Item(row, GRID_COL_CALCULATED_CONC).CellValue, Double)
             concAnalyteCalcValid = True
         End If
-        If TypeOf _grid.Item(row, 22).CellValue Is Double Then
-            val = CType(_grid.Item(row, 22).CellValue, Double)
+        If TypeOf _grid.Item(row, GRID_COL_STANDARD_ERROR).CellValue Is Double Then
+            val = CType(_grid.Item(row, GRID_COL_STANDARD_ERROR).CellValue, Double)
             standardErrorValid = True
         End If
-        If TypeOf _grid.Item(row, 21).CellValue Is Double Then
-            colT = CType(_grid.Item(row, 21).CellValue, Double)
+        If TypeOf _grid.Item(row, GRID_COL_T).CellValue Is Double Then
+            colT = CType(_grid.Item(row, GRID_COL_T).CellValue, Double)
             colTValid = True
         End If
 
@@ -475,40 +475,40 @@ Public Class WizardGridControl
             ' A cell is written only when the converter reports success; otherwise it is set to
             ' "N/A". newConc is reused for all four columns.
             If concAnalyteValid AndAlso ConcentrationConverter.RecalcConc(sOldConc, oldConcUnit, newConc, newConcUnit, mW) Then
-                _grid.Item(row, 11).CellValue = newConc
+                _grid.Item(row, GRID_COL_CONC).CellValue = newConc
             Else
-                _grid.Item(row, 11).Text = "N/A"
+                _grid.Item(row, GRID_COL_CONC).Text = "N/A"
             End If
 
             'conc analyte calc
             sOldConc = concAnalyteCalc
             If concAnalyteCalcValid AndAlso ConcentrationConverter.RecalcConc(sOldConc, oldConcUnit, newConc, newConcUnit, mW) Then
-                _grid.Item(row, 12).CellValue = newConc
+                _grid.Item(row, GRID_COL_CALCULATED_CONC).CellValue = newConc
             Else
-                _grid.Item(row, 12).Text = "N/A"
+                _grid.Item(row, GRID_COL_CALCULATED_CONC).Text = "N/A"
             End If
 
             'standard error
             sOldConc = val
             If standardErrorValid AndAlso ConcentrationConverter.RecalcConc(sOldConc, oldConcUnit, newConc, newConcUnit, mW) Then
-                _grid.Item(row, 22).CellValue = newConc
+                _grid.Item(row, GRID_COL_STANDARD_ERROR).CellValue = newConc
             Else
-                _grid.Item(row, 22).Text = "N/A"
+                _grid.Item(row, GRID_COL_STANDARD_ERROR).Text = "N/A"
             End If
 
             'col T
             sOldConc = colT
             If colTValid AndAlso ConcentrationConverter.RecalcConc(sOldConc, oldConcUnit, newConc, newConcUnit, mW) Then
-                _grid.Item(row, 21).CellValue = newConc
+                _grid.Item(row, GRID_COL_T).CellValue = newConc
             Else
-                _grid.Item(row, 21).Text = "N/A"
+                _grid.Item(row, GRID_COL_T).Text = "N/A"
             End If
 
         Else
-            _grid.Item(row, 12).Text = "N/A"
-            _grid.Item(row, 11).Text = "N/A"
-            _grid.Item(row, 22).Text = "N/A"
-            _grid.Item(row, 21).Text = "N/A"
+            _grid.Item(row, GRID_COL_CALCULATED_CONC).Text = "N/A"
+            _grid.Item(row, GRID_COL_CONC).Text = "N/A"
+            _grid.Item(row, GRID_COL_STANDARD_ERROR).Text = "N/A"
+            _grid.Item(row, GRID_COL_T).Text = "N/A"
         End If
     End Sub
 
@@ -566,12 +566,12 @@ Public Class WizardGridControl
                 Return
             End If
 
-            Dim sampleSeriesIndex As Integer = CInt(_grid.Item(cell.RowIndex, 3).Text)
+            Dim sampleSeriesIndex As Integer = CInt(_grid.Item(cell.RowIndex, GRID_COL_SERIES_INDEX).Text)
             ' The checkbox value of the clicked cell is the new include state.
             Dim includeState As Boolean = CType(_grid.Item(cell.RowIndex, cell.ColIndex).CellValue, Boolean)
 
-            If _grid.Item(cell.RowIndex, 1).Text = "1" Then
-                Dim subSeriesIndex As Integer = CInt(_grid.Item(cell.RowIndex, 4).Text)
+            If _grid.Item(cell.RowIndex, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SUB_ROW Then
+                Dim subSeriesIndex As Integer = CInt(_grid.Item(cell.RowIndex, GRID_COL_SUB_SERIES_INDEX).Text)
                 RaiseEvent SampleSeriesChildRowIncludeStateChanged(sampleSeriesIndex, subSeriesIndex, includeState, cell.RowIndex)
             Else
                 RaiseEvent SampleSeriesRowIncludeStateChanged(sampleSeriesIndex, includeState, cell.RowIndex, True)
@@ -610,8 +610,8 @@ Public Class WizardGridControl
 
                 ' Resets the stored header text to the current unit, so the cell text matches the
                 ' converted values even after the combo has changed it.
-                _grid.Item(0, 11).Text = My.Resources.HEADER_COL_CONC & ControlChars.Lf & "(" & _currentConcentrationUnit & ")"
-                _grid.Item(0, 12).Text = My.Resources.HEADER_COL_CALC_CONC & ControlChars.Lf & "(" & _currentConcentrationUnit & ")"
+                _grid.Item(0, GRID_COL_CONC).Text = My.Resources.HEADER_COL_CONC & ControlChars.Lf & "(" & _currentConcentrationUnit & ")"
+                _grid.Item(0, GRID_COL_CALCULATED_CONC).Text = My.Resources.HEADER_COL_CALC_CONC & ControlChars.Lf & "(" & _currentConcentrationUnit & ")"
 
                 _grid.PointToRowCol(New System.Drawing.Point(e.X, e.Y), row, col)
 
@@ -675,8 +675,8 @@ Public Class WizardGridControl
                 For row As Integer = range.Top To range.Bottom
                     ' Only sample series rows are collected, each as "series|gridRow", for example
                     ' "3|7" for series 3 in grid row 7.
-                    If _grid.Item(row, 1).Text = "0" Then
-                        Dim sampleSeriesIndex As String = _grid.Item(row, 3).Text
+                    If _grid.Item(row, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SAMPLE_SERIES Then
+                        Dim sampleSeriesIndex As String = _grid.Item(row, GRID_COL_SERIES_INDEX).Text
                         Dim rowIndex As String = row.ToString()
                         selectedCurves.Add(sampleSeriesIndex & "|" & rowIndex)
                     End If
@@ -710,14 +710,14 @@ Public Class WizardGridControl
         ' hide columns
         With _grid
             ' These widths must match the collapsed and expanded widths in DisplayHeader.
-            .ColWidths(6) = IIf(expanded, 50I, 0I)
-            .ColWidths(13) = IIf(expanded, 60I, 0I)
-            .ColWidths(19) = IIf(expanded, 50I, 0I)
-            .ColWidths(14) = IIf(expanded, 74I, 0I)
+            .ColWidths(GRID_COL_CYCLE) = IIf(expanded, GRID_COL_WIDTH_CYCLE, 0I)
+            .ColWidths(GRID_COL_FLOW) = IIf(expanded, GRID_COL_WIDTH_FLOW, 0I)
+            .ColWidths(GRID_COL_BLANK_USED) = IIf(expanded, GRID_COL_WIDTH_BLANK_USED, 0I)
+            .ColWidths(GRID_COL_INITIAL_RATE) = IIf(expanded, GRID_COL_WIDTH_INITIAL_RATE, 0I)
 
             ' hide rows
             For i As Integer = 1 To .RowCount
-                If .Item(i, 1).Text = "1" Then
+                If .Item(i, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SUB_ROW Then
                     ' Only cycle child rows (column 1 = "1") are hidden or shown; series rows stay
                     ' visible.
                     .HideRows(i) = Not expanded
@@ -758,7 +758,7 @@ Public Class WizardGridControl
             For index As Integer = e.Range.Top To e.Range.Bottom
                 ' Row 0 is the header and holds no series index.
                 If index > 0 Then
-                    list.Add(_grid.Item(index, 3).Text)
+                    list.Add(_grid.Item(index, GRID_COL_SERIES_INDEX).Text)
                 End If
             Next index
 
