@@ -512,22 +512,22 @@ Public Class ConcCurveItem
     ''' </summary>
     Friend Sub DisplayInGrid(ByVal grid As GridControl, ByVal rowIndex As Integer)
         With grid
-            .Item(rowIndex, 6).CellType = "CheckBox"
-            .Item(rowIndex, 6).CheckBoxOptions = New GridCheckBoxCellInfo(True.ToString, False.ToString, "", True)
-            .Item(rowIndex, 6).Description = Me.CycleNumber.ToString
-            .Item(rowIndex, 6).CellValue = _included
-            .Item(rowIndex, 13).CellValue = Me.Flow.ToString
+            .Item(rowIndex, GRID_COL_CYCLE).CellType = "CheckBox"
+            .Item(rowIndex, GRID_COL_CYCLE).CheckBoxOptions = New GridCheckBoxCellInfo(True.ToString, False.ToString, "", True)
+            .Item(rowIndex, GRID_COL_CYCLE).Description = Me.CycleNumber.ToString
+            .Item(rowIndex, GRID_COL_CYCLE).CellValue = _included
+            .Item(rowIndex, GRID_COL_FLOW).CellValue = Me.Flow.ToString
             ' Double.Equals treats NaN as equal to NaN, unlike the = operator, so this test
             ' detects an undetermined rate.
             If _initialRate.Equals(Double.NaN) Then
-                .Item(rowIndex, 14).CellValue = "nd"
+                .Item(rowIndex, GRID_COL_INITIAL_RATE).CellValue = "nd"
             Else
-                .Item(rowIndex, 14).CellValue = _initialRate
+                .Item(rowIndex, GRID_COL_INITIAL_RATE).CellValue = _initialRate
             End If
             If CalibrationFreeConcSettings.MoreThanOneResultFile Then
-                .Item(rowIndex, 19).Text = CStr(IIf(BlankCycleForSubtraction > 0, "#" & BlankFileNumberForSubtraction.ToString & "-" & BlankCycleForSubtraction.ToString, "N/A"))
+                .Item(rowIndex, GRID_COL_BLANK_USED).Text = CStr(IIf(BlankCycleForSubtraction > 0, "#" & BlankFileNumberForSubtraction.ToString & "-" & BlankCycleForSubtraction.ToString, "N/A"))
             Else
-                .Item(rowIndex, 19).Text = CStr(IIf(BlankCycleForSubtraction > 0, BlankCycleForSubtraction.ToString, "N/A"))
+                .Item(rowIndex, GRID_COL_BLANK_USED).Text = CStr(IIf(BlankCycleForSubtraction > 0, BlankCycleForSubtraction.ToString, "N/A"))
             End If
         End With
     End Sub

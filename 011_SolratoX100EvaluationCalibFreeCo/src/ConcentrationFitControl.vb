@@ -212,7 +212,7 @@ Public Class ConcentrationFitControl
         ' Walks up from the bottom row. If no row matches, the loop ends at 0 and row 0 is
         ' selected.
         Do Until rowIndex < 1
-            If _grid.Grid.Item(rowIndex, 1).Text = "0" Then
+            If _grid.Grid.Item(rowIndex, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SAMPLE_SERIES Then
                 Exit Do
             End If
             rowIndex -= 1
@@ -430,50 +430,50 @@ FitDone:
         With _grid.Grid
             ' Column 1 marks the row kind ("0" series, "1" cycle) and column 3 holds the series
             ' index on both kinds, so a cycle row maps back to its series.
-            .Item(_currentRowIndex, 5).Text = CStr(sampleSeriesInfo.FileNumber)
-            .Item(_currentRowIndex, 1).Text = "0"
-            .Item(_currentRowIndex, 3).Text = seriesIndex.ToString()
-            .Item(_currentRowIndex, 7).Text = sampleSeriesInfo.Curve
-            .Item(_currentRowIndex, 8).Text = sampleSeriesInfo.Ligand
-            .Item(_currentRowIndex, 9).Text = sampleSeriesInfo.Sample
-            .Item(_currentRowIndex, 16).CellValue = sampleSeriesInfo.Temp
+            .Item(_currentRowIndex, GRID_COL_FILE).Text = CStr(sampleSeriesInfo.FileNumber)
+            .Item(_currentRowIndex, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SAMPLE_SERIES
+            .Item(_currentRowIndex, GRID_COL_SERIES_INDEX).Text = seriesIndex.ToString()
+            .Item(_currentRowIndex, GRID_COL_CURVE).Text = sampleSeriesInfo.Curve
+            .Item(_currentRowIndex, GRID_COL_LIGAND).Text = sampleSeriesInfo.Ligand
+            .Item(_currentRowIndex, GRID_COL_SAMPLE).Text = sampleSeriesInfo.Sample
+            .Item(_currentRowIndex, GRID_COL_TEMP).CellValue = sampleSeriesInfo.Temp
             ' A NaN QC ratio is shown as "nd" instead of a number.
-            .Item(_currentRowIndex, 15).CellValue = IIf(Double.IsNaN(series.QCRatio), "nd", series.QCRatio)
-            .Item(_currentRowIndex, 17).CellValue = sampleSeriesInfo.MolecularWeight
-            .Item(_currentRowIndex, 18).CellValue = sampleSeriesInfo.DiffusionConstant
-            .Item(_currentRowIndex, 10).CellValue = sampleSeriesInfo.DilutionFactor
+            .Item(_currentRowIndex, GRID_COL_QC_RATIO).CellValue = IIf(Double.IsNaN(series.QCRatio), "nd", series.QCRatio)
+            .Item(_currentRowIndex, GRID_COL_MOLECULAR_WEIGHT).CellValue = sampleSeriesInfo.MolecularWeight
+            .Item(_currentRowIndex, GRID_COL_DIFFUSION).CellValue = sampleSeriesInfo.DiffusionConstant
+            .Item(_currentRowIndex, GRID_COL_DILUTION_FACTOR).CellValue = sampleSeriesInfo.DilutionFactor
             ' set results of fit...
 
             If fitStatus = EnumsAndHelp.FitResultStatus.Completed Or fitStatus = EnumsAndHelp.FitResultStatus.Accepted Then
-                .Item(_currentRowIndex, 11).CellValue = conc
+                .Item(_currentRowIndex, GRID_COL_CONC).CellValue = conc
                 ' Calculated concentration = fitted conc x dilution factor, e.g. 2.0 x 5 = 10.0.
-                .Item(_currentRowIndex, 12).CellValue = conc * sampleSeriesInfo.DilutionFactor
-                .Item(_currentRowIndex, 20).CellValue = chi2
-                .Item(_currentRowIndex, 21).CellValue = tValue
-                .Item(_currentRowIndex, 22).CellValue = stdErrorConc
+                .Item(_currentRowIndex, GRID_COL_CALCULATED_CONC).CellValue = conc * sampleSeriesInfo.DilutionFactor
+                .Item(_currentRowIndex, GRID_COL_CHI_SQUARE).CellValue = chi2
+                .Item(_currentRowIndex, GRID_COL_T).CellValue = tValue
+                .Item(_currentRowIndex, GRID_COL_STANDARD_ERROR).CellValue = stdErrorConc
             Else
                 ' Non-numeric text here tells the export methods to write these cells as text, not
                 ' numbers.
-                .Item(_currentRowIndex, 11).Text = "N/A"
-                .Item(_currentRowIndex, 12).Text = "N/A"
-                .Item(_currentRowIndex, 20).Text = "N/A"
-                .Item(_currentRowIndex, 21).Text = "N/A"
-                .Item(_currentRowIndex, 22).Text = "N/A"
+                .Item(_currentRowIndex, GRID_COL_CONC).Text = "N/A"
+                .Item(_currentRowIndex, GRID_COL_CALCULATED_CONC).Text = "N/A"
+                .Item(_currentRowIndex, GRID_COL_CHI_SQUARE).Text = "N/A"
+                .Item(_currentRowIndex, GRID_COL_T).Text = "N/A"
+                .Item(_currentRowIndex, GRID_COL_STANDARD_ERROR).Text = "N/A"
             End If
-            .Item(_currentRowIndex, 24).Text = CStr(IIf(series.BlankSubtracted, _
+            .Item(_currentRowIndex, GRID_COL_BLANK_SUBTRACTED).Text = CStr(IIf(series.BlankSubtracted, _
                 My.Resources.MESSAGE_YES, My.Resources.MESSAGE_NO))
-            .Item(_currentRowIndex, 23).Text = series.GetIncludedCyclesString()
+            .Item(_currentRowIndex, GRID_COL_INCLUDED_CYCLES).Text = series.GetIncludedCyclesString()
             Select Case fitStatus
                 Case EnumsAndHelp.FitResultStatus.Completed
-                    .Item(_currentRowIndex, 25).Text = My.Resources.FIT_STATUS_COMPLETED
+                    .Item(_currentRowIndex, GRID_COL_FIT_STATUS).Text = My.Resources.FIT_STATUS_COMPLETED
                 Case EnumsAndHelp.FitResultStatus.Accepted
-                    .Item(_currentRowIndex, 25).Text = My.Resources.FIT_STATUS_ACCEPTED
+                    .Item(_currentRowIndex, GRID_COL_FIT_STATUS).Text = My.Resources.FIT_STATUS_ACCEPTED
                 Case EnumsAndHelp.FitResultStatus.Aborted
                     .RowStyles(_currentRowIndex).TextColor = ABORTED_ROW_TEXT_COLOR
-                    .Item(_currentRowIndex, 25).Text = My.Resources.FIT_STATUS_ABORTED
+                    .Item(_currentRowIndex, GRID_COL_FIT_STATUS).Text = My.Resources.FIT_STATUS_ABORTED
                 Case Else
                     .RowStyles(_currentRowIndex).TextColor = ABORTED_ROW_TEXT_COLOR
-                    .Item(_currentRowIndex, 25).Text = My.Resources.FIT_STATUS_FAILED
+                    .Item(_currentRowIndex, GRID_COL_FIT_STATUS).Text = My.Resources.FIT_STATUS_FAILED
             End Select
 
             If fitStatus = EnumsAndHelp.FitResultStatus.Accepted Or fitStatus = EnumsAndHelp.FitResultStatus.Completed Then
@@ -495,20 +495,20 @@ FitDone:
             ' Mimic temperature and sample, as a cycle can not have these values in practice
             With _grid.Grid
                 ' Cycle index within the series, counted from 0.
-                .Item(_currentRowIndex, 4).Text = curveIndex.ToString()
-                .Item(_currentRowIndex, 1).Text = "1"
+                .Item(_currentRowIndex, GRID_COL_SUB_SERIES_INDEX).Text = curveIndex.ToString()
+                .Item(_currentRowIndex, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SUB_ROW
                 ' Cycle rows are blanked in the series columns so they do not repeat the series
                 ' values.
-                .Item(_currentRowIndex, 2).Text = ""
-                .Item(_currentRowIndex, 5).Text = ""
-                .Item(_currentRowIndex, 3).Text = seriesIndex.ToString()
+                .Item(_currentRowIndex, GRID_COL_CHECK).Text = ""
+                .Item(_currentRowIndex, GRID_COL_FILE).Text = ""
+                .Item(_currentRowIndex, GRID_COL_SERIES_INDEX).Text = seriesIndex.ToString()
 
-                .Item(_currentRowIndex, 8).Text = ""
-                .Item(_currentRowIndex, 7).Text = ""
-                .Item(_currentRowIndex, 9).Text = ""
-                .Item(_currentRowIndex, 16).Text = ""
-                .Item(_currentRowIndex, 17).Text = ""
-                .Item(_currentRowIndex, 18).Text = ""
+                .Item(_currentRowIndex, GRID_COL_LIGAND).Text = ""
+                .Item(_currentRowIndex, GRID_COL_CURVE).Text = ""
+                .Item(_currentRowIndex, GRID_COL_SAMPLE).Text = ""
+                .Item(_currentRowIndex, GRID_COL_TEMP).Text = ""
+                .Item(_currentRowIndex, GRID_COL_MOLECULAR_WEIGHT).Text = ""
+                .Item(_currentRowIndex, GRID_COL_DIFFUSION).Text = ""
 
             End With
 
@@ -587,12 +587,12 @@ FitDone:
             For rowIndex As Int32 = 0 To .RowCount
                 If .HideRows.Item(rowIndex) = False Then
                 ' column 'included'
-                If .ColWidths.Item(6) > 0 Then
+                If .ColWidths.Item(GRID_COL_CYCLE) > 0 Then
                     If rowIndex = 0 Then
                         workSheet.InsertText(My.Resources.COL_INCLUDED)
 
-                    ElseIf .Item(rowIndex, 6).Text.Length > 0 Then
-                        If CBool(.Item(rowIndex, 6).CellValue) Then
+                    ElseIf .Item(rowIndex, GRID_COL_CYCLE).Text.Length > 0 Then
+                        If CBool(.Item(rowIndex, GRID_COL_CYCLE).CellValue) Then
                             workSheet.InsertText(My.Resources.MESSAGE_YES)
                         Else
                             workSheet.InsertText(My.Resources.MESSAGE_NO)
@@ -662,7 +662,7 @@ FitDone:
                 ' Save header
                 columnTitels = New Specialized.StringCollection
                 ' column 'included'
-                If .ColWidths.Item(6) > 0 Then
+                If .ColWidths.Item(GRID_COL_CYCLE) > 0 Then
                     columnTitels.Add(My.Resources.COL_INCLUDED)
                 End If
 
@@ -688,9 +688,9 @@ FitDone:
                 For rowIndex As Int32 = 1 To .RowCount
                     If .HideRows.Item(rowIndex) = False Then
                         ' column 'included'
-                        If .ColWidths.Item(6) > 0 Then
-                            If .Item(rowIndex, 6).Text.Length > 0 Then
-                                If CBool(.Item(rowIndex, 6).CellValue) Then
+                        If .ColWidths.Item(GRID_COL_CYCLE) > 0 Then
+                            If .Item(rowIndex, GRID_COL_CYCLE).Text.Length > 0 Then
+                                If CBool(.Item(rowIndex, GRID_COL_CYCLE).CellValue) Then
                                     rowText.Append(My.Resources.MESSAGE_YES)
                                 Else
                                     rowText.Append(My.Resources.MESSAGE_NO)

@@ -650,47 +650,47 @@ Public Class SampleSeriesItem
         cyclenumer = 1
 
         g = grid.Grid
-        g(rowIndex, 1).Text = "0".ToString
-        g(rowIndex, 2).CellType = "CheckBox"
-        g(rowIndex, 2).CheckBoxOptions = New GridCheckBoxCellInfo(True.ToString, False.ToString, "Indeterminate", True)
+        g(rowIndex, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SAMPLE_SERIES
+        g(rowIndex, GRID_COL_CHECK).CellType = "CheckBox"
+        g(rowIndex, GRID_COL_CHECK).CheckBoxOptions = New GridCheckBoxCellInfo(True.ToString, False.ToString, "Indeterminate", True)
         number = GetNumberOfIncludedCurves()
         ' The check box shows the series state when all or none of the curves are included,
         ' and Indeterminate for a mix.
         If number = 0 Or number = _blankSubtractedSampleCurves.Count Then
-            g(rowIndex, 2).CellValue = _included
+            g(rowIndex, GRID_COL_CHECK).CellValue = _included
         Else
-            g(rowIndex, 2).TriState = True
-            g(rowIndex, 2).CellValue = "Indeterminate"
+            g(rowIndex, GRID_COL_CHECK).TriState = True
+            g(rowIndex, GRID_COL_CHECK).CellValue = "Indeterminate"
         End If
-        g(rowIndex, 5).Text = CStr(_sampleSeriesInformation.FileNumber)
-        g(rowIndex, 3).Text = seriesIndex.ToString
-        g(rowIndex, 8).Text = _sampleSeriesInformation.Ligand
-        g(rowIndex, 7).Text = _sampleSeriesInformation.Curve
-        g(rowIndex, 9).Text = _sampleSeriesInformation.Sample
+        g(rowIndex, GRID_COL_FILE).Text = CStr(_sampleSeriesInformation.FileNumber)
+        g(rowIndex, GRID_COL_SERIES_INDEX).Text = seriesIndex.ToString
+        g(rowIndex, GRID_COL_LIGAND).Text = _sampleSeriesInformation.Ligand
+        g(rowIndex, GRID_COL_CURVE).Text = _sampleSeriesInformation.Curve
+        g(rowIndex, GRID_COL_SAMPLE).Text = _sampleSeriesInformation.Sample
 
-        g(rowIndex, 10).CellValue = _sampleSeriesInformation.DilutionFactor
-        g(rowIndex, 16).CellValue = _sampleSeriesInformation.Temp
+        g(rowIndex, GRID_COL_DILUTION_FACTOR).CellValue = _sampleSeriesInformation.DilutionFactor
+        g(rowIndex, GRID_COL_TEMP).CellValue = _sampleSeriesInformation.Temp
         ' An undefined QC ratio is shown as "nd".
-        g(rowIndex, 15).CellValue = IIf(Double.IsNaN(_QCRatio), "nd", _QCRatio)
-        g(rowIndex, 17).CellValue = _sampleSeriesInformation.MolecularWeight
-        g(rowIndex, 18).CellValue = _sampleSeriesInformation.DiffusionConstant
+        g(rowIndex, GRID_COL_QC_RATIO).CellValue = IIf(Double.IsNaN(_QCRatio), "nd", _QCRatio)
+        g(rowIndex, GRID_COL_MOLECULAR_WEIGHT).CellValue = _sampleSeriesInformation.MolecularWeight
+        g(rowIndex, GRID_COL_DIFFUSION).CellValue = _sampleSeriesInformation.DiffusionConstant
         g.RowStyles(rowIndex).BackColor = grid.SAMPLE_SERIES_ROW_COLOR
 
         g.HideRows(rowIndex) = False
         rowIndex += 1
 
         For Each curve As ConcCurveItem In _blankSubtractedSampleCurves.Values
-            g(rowIndex, 4).Text = (cyclenumer - 1).ToString
-            g(rowIndex, 1).Text = "1"
-            g(rowIndex, 2).Text = ""
-            g(rowIndex, 5).Text = ""
-            g(rowIndex, 3).Text = seriesIndex.ToString
-            g(rowIndex, 8).Text = ""
-            g(rowIndex, 7).Text = ""
-            g(rowIndex, 9).Text = ""
-            g(rowIndex, 16).Text = ""
-            g(rowIndex, 17).Text = ""
-            g(rowIndex, 18).Text = ""
+            g(rowIndex, GRID_COL_SUB_SERIES_INDEX).Text = (cyclenumer - 1).ToString
+            g(rowIndex, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SUB_ROW
+            g(rowIndex, GRID_COL_CHECK).Text = ""
+            g(rowIndex, GRID_COL_FILE).Text = ""
+            g(rowIndex, GRID_COL_SERIES_INDEX).Text = seriesIndex.ToString
+            g(rowIndex, GRID_COL_LIGAND).Text = ""
+            g(rowIndex, GRID_COL_CURVE).Text = ""
+            g(rowIndex, GRID_COL_SAMPLE).Text = ""
+            g(rowIndex, GRID_COL_TEMP).Text = ""
+            g(rowIndex, GRID_COL_MOLECULAR_WEIGHT).Text = ""
+            g(rowIndex, GRID_COL_DIFFUSION).Text = ""
             curve.DisplayInGrid(grid.Grid, rowIndex)
             g.HideRows(rowIndex) = (Not cyclesExpanded)
             g.RowStyles(rowIndex).BackColor = grid.SAMPLE_SERIES_SUBROW_COLOR

@@ -458,7 +458,7 @@ Friend Class SelectCurvesControl
             If userClick Then
                 SetChildRowsIncludeStates(gridRowIndex, includeState)
                 ' Remove tristate if userclick
-                _grid.Grid(gridRowIndex, 2).TriState = False
+                _grid.Grid(gridRowIndex, GRID_COL_CHECK).TriState = False
             End If
 
             If updateChartNeeded Then
@@ -482,7 +482,7 @@ Friend Class SelectCurvesControl
             Dim seriesGridRowIndex As Integer
             Dim synchRowIndex As Integer = gridRowIndex
             'First Get seriesRowIndex
-            While synchRowIndex >= 0 AndAlso _grid.Grid(synchRowIndex, 1).Text = "1" 'level is subSeries
+            While synchRowIndex >= 0 AndAlso _grid.Grid(synchRowIndex, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SUB_ROW 'level is subSeries
                 synchRowIndex -= 1
             End While
 
@@ -496,10 +496,10 @@ Friend Class SelectCurvesControl
             Dim numberOfChildren As Integer = 0
             ' The bound is inclusive because the last grid row has index RowCount; the loop
             ' stops at the first row that is not a child, i.e. the next series row.
-            While synchRowIndex <= _grid.Grid.RowCount AndAlso _grid.Grid(synchRowIndex, 1).Text = "1" 'level is subSeries
+            While synchRowIndex <= _grid.Grid.RowCount AndAlso _grid.Grid(synchRowIndex, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SUB_ROW 'level is subSeries
                 ' Column 6 holds a child's include state, column 2 the series checkbox, and
                 ' columns 3 and 4 the series and sub-series indices.
-                If CBool(_grid.Grid(synchRowIndex, 6).CellValue) Then
+                If CBool(_grid.Grid(synchRowIndex, GRID_COL_CYCLE).CellValue) Then
                     numberOfChildrenSelected += 1
                 End If
                 numberOfChildren += 1
@@ -509,16 +509,16 @@ Friend Class SelectCurvesControl
             'Adjust the tristate & include state for series row depending on number of children
             If includeState Then
                 If numberOfChildrenSelected = numberOfChildren Then
-                    _grid.Grid(seriesGridRowIndex, 2).CellValue = True
-                    _grid.Grid(seriesGridRowIndex, 2).TriState = False
+                    _grid.Grid(seriesGridRowIndex, GRID_COL_CHECK).CellValue = True
+                    _grid.Grid(seriesGridRowIndex, GRID_COL_CHECK).TriState = False
                     If numberOfChildrenSelected = 1 Then
                         _grid_SampleSeriesRowChanged(seriesIndex, includeState, seriesGridRowIndex, False)
                         Return
                     End If
 
                 Else
-                    _grid.Grid(seriesGridRowIndex, 2).TriState = True
-                    _grid.Grid(seriesGridRowIndex, 2).CellValue = "Indeterminate"
+                    _grid.Grid(seriesGridRowIndex, GRID_COL_CHECK).TriState = True
+                    _grid.Grid(seriesGridRowIndex, GRID_COL_CHECK).CellValue = "Indeterminate"
                     ' After an include, exactly one selected child means the series had none
                     ' before, so the series row itself must become included; userClick False
                     ' keeps its other children as they are.
@@ -537,12 +537,12 @@ Friend Class SelectCurvesControl
                 ' Excluding the last selected child excludes the whole series row as well.
                 If numberOfChildrenSelected = 0 Then
                     'Change state of series row item
-                    _grid.Grid(seriesGridRowIndex, 2).CellValue = False
-                    _grid.Grid(seriesGridRowIndex, 2).TriState = False
+                    _grid.Grid(seriesGridRowIndex, GRID_COL_CHECK).CellValue = False
+                    _grid.Grid(seriesGridRowIndex, GRID_COL_CHECK).TriState = False
                     _grid_SampleSeriesRowChanged(seriesIndex, includeState, seriesGridRowIndex, False)
                 Else
-                    _grid.Grid(seriesGridRowIndex, 2).TriState = True
-                    _grid.Grid(seriesGridRowIndex, 2).CellValue = "Indeterminate"
+                    _grid.Grid(seriesGridRowIndex, GRID_COL_CHECK).TriState = True
+                    _grid.Grid(seriesGridRowIndex, GRID_COL_CHECK).CellValue = "Indeterminate"
                     UpdateChart()
                 End If
             End If
@@ -732,10 +732,10 @@ Friend Class SelectCurvesControl
     ''' </summary>
     Private Sub SetChildRowsIncludeStates(ByVal seriesGridRowIndex As Integer, ByVal includeState As Boolean)
         Dim synchRowIndex As Integer = seriesGridRowIndex + 1
-        While synchRowIndex <= _grid.Grid.RowCount AndAlso _grid.Grid(synchRowIndex, 1).Text = "1" 'level is subSeries
-            _grid.Grid(synchRowIndex, 6).CellValue = includeState
-            Dim seriesIndex As Integer = Int32.Parse(_grid.Grid(synchRowIndex, 3).Text)
-            Dim subSeriesIndex As Integer = Int32.Parse(_grid.Grid(synchRowIndex, 4).Text)
+        While synchRowIndex <= _grid.Grid.RowCount AndAlso _grid.Grid(synchRowIndex, GRID_COL_ROW_TYPE).Text = ROW_TYPE_SUB_ROW 'level is subSeries
+            _grid.Grid(synchRowIndex, GRID_COL_CYCLE).CellValue = includeState
+            Dim seriesIndex As Integer = Int32.Parse(_grid.Grid(synchRowIndex, GRID_COL_SERIES_INDEX).Text)
+            Dim subSeriesIndex As Integer = Int32.Parse(_grid.Grid(synchRowIndex, GRID_COL_SUB_SERIES_INDEX).Text)
             _calibrationFreeConcInstance.SetSampleSubSeriesIncludedState(seriesIndex, subSeriesIndex, includeState)
 
             synchRowIndex += 1
