@@ -311,18 +311,18 @@ Friend Class BlankSubSetItem
 
                 ' The curve is stored in the Tag so a grid row can be mapped back to its
                 ' blank.
-                .Item(row, 0).Tag = curve
+                .Item(row, BlankSettings.BLANK_SETTING_COL_CURVE_TAG).Tag = curve
                 ' legend number, minus 1 because haeder row entry is counted
-                .Item(row, 1).Text = row - 1
-                .Item(row, 2).CellType = "CheckBox"
+                .Item(row, BlankSettings.BLANK_SETTING_COL_INDEX).Text = row - 1
+                .Item(row, BlankSettings.BLANK_SETTING_COL_CHECK).CellType = "CheckBox"
                 ' The check box stores "True" and "False" as its checked and unchecked values.
-                .Item(row, 2).CheckBoxOptions = New GridCheckBoxCellInfo(True.ToString, False.ToString, "", True)
-                .Item(row, 2).CellValue = curve.Included
-                .Item(row, 3).Text = curve.FileNumber
-                .Item(row, 4).Text = curve.CycleNumber
-                .Item(row, 6).Text = curve.Flow
-                .Item(row, 5).Text = curve.CurveName
-                .Item(row, 7).Text = curve.Temperature
+                .Item(row, BlankSettings.BLANK_SETTING_COL_CHECK).CheckBoxOptions = New GridCheckBoxCellInfo(True.ToString, False.ToString, "", True)
+                .Item(row, BlankSettings.BLANK_SETTING_COL_CHECK).CellValue = curve.Included
+                .Item(row, BlankSettings.BLANK_SETTING_COL_FILE).Text = curve.FileNumber
+                .Item(row, BlankSettings.BLANK_SETTING_COL_CYCLE).Text = curve.CycleNumber
+                .Item(row, BlankSettings.BLANK_SETTING_COL_FLOW).Text = curve.Flow
+                .Item(row, BlankSettings.BLANK_SETTING_COL_CURVE).Text = curve.CurveName
+                .Item(row, BlankSettings.BLANK_SETTING_COL_TEMP).Text = curve.Temperature
 
                 row += 1
             Next
