@@ -303,8 +303,8 @@ Public Sub LoadWizStepSettings(ByVal wizardSettings As WizardSettingsItem) Imple
 	_curveSetAfterCut = _curveSetAfterBlank.Copy(False)
 
 	_subsetGb.Visible = (_curveSetAfterBlank.NoSubsets > 1)
-	' The subset list and grid column 2 are only shown when there is more than one subset.
-	_grid.Grid.HideCols(2) = (_curveSetAfterBlank.NoSubsets = 1)
+	' The subset list and the subset column are only shown when there is more than one subset.
+	_grid.Grid.HideCols(COL_SUBSET) = (_curveSetAfterBlank.NoSubsets = 1)
 
 	_curveSetAfterCut.UpdateListBox(_subsetLb)
 	For n As Integer = 0 To _subsetLb.Items.Count - 1

@@ -300,14 +300,14 @@ Public Class KinCurveItem
                              ByVal subsetIndex As Integer, _
                              ByVal curveName As String)
         With grid
-            .Item(row, 1).CellType = "CheckBox"
-            .Item(row, 1).CheckBoxOptions = New Syncfusion.Windows.Forms.Grid.GridCheckBoxCellInfo(True.ToString, False.ToString, "", True)
-            .Item(row, 1).CellValue = _included
-            .Item(row, 3).Text = _fileNumber.ToString
-            .Item(row, 4).Text = _cycleNumber.ToString()
-            .Item(row, 2).Text = subsetIndex.ToString()
-            .Item(row, 5).Text = _sampleName
-            .Item(row, 6).Text = curveName
+            .Item(row, COL_CHECK).CellType = "CheckBox"
+            .Item(row, COL_CHECK).CheckBoxOptions = New Syncfusion.Windows.Forms.Grid.GridCheckBoxCellInfo(True.ToString, False.ToString, "", True)
+            .Item(row, COL_CHECK).CellValue = _included
+            .Item(row, COL_FILE).Text = _fileNumber.ToString
+            .Item(row, COL_CYCLE).Text = _cycleNumber.ToString()
+            .Item(row, COL_SUBSET).Text = subsetIndex.ToString()
+            .Item(row, COL_SAMPLE).Text = _sampleName
+            .Item(row, COL_CURVE).Text = curveName
 
             Dim concStr As String = ""
             Dim stimeStr As String = ""
@@ -321,22 +321,22 @@ Public Class KinCurveItem
             Next
             ' Concentrations are one per line. The trailing newline is trimmed so the cell does
             ' not show an empty last line.
-            .Item(row, 7).Text = concStr.TrimEnd(New Char() {ControlChars.Cr, ControlChars.Lf})
+            .Item(row, COL_CONC).Text = concStr.TrimEnd(New Char() {ControlChars.Cr, ControlChars.Lf})
             ' Me(0) is the default property InjectionStartTime, so this is the contact time of the
             ' first injection. For example, start 0 and stop 120 give "120.0". The grid needs at
             ' least one injection, otherwise index 0 throws.
             stimeStr = SharedModules.NumberFormatter.FormatDecimals(Me.InjectionStopTime(0) - Me(0), 1, System.Globalization.NumberFormatInfo.CurrentInfo)
 
-            .Item(row, 10).Text = stimeStr
+            .Item(row, COL_ASS).Text = stimeStr
             ' Dissociation time is taken from the last injection: its dissociation end minus its
             ' stop time.
             dissEndStr = SharedModules.NumberFormatter.FormatDecimals(Me.InjectionDissociationEndTime(NoInjections - 1) - Me.InjectionStopTime(NoInjections - 1), 1, System.Globalization.NumberFormatInfo.CurrentInfo)
-            .Item(row, 11).Text = dissEndStr
-            .Item(row, 9).Text = _flow.ToString
-            .Item(row, 8).Text = _assayStep
+            .Item(row, COL_DISS).Text = dissEndStr
+            .Item(row, COL_FLOW).Text = _flow.ToString
+            .Item(row, COL_ASSAY_STEP).Text = _assayStep
 
             ' Added keyword for ligand level
-            .Item(row, 12).Text = _ligand
+            .Item(row, COL_LIGAND).Text = _ligand
 
         End With
     End Sub

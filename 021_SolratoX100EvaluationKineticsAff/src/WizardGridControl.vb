@@ -79,67 +79,67 @@ Public Class WizardGridControl
 
             Select Case mode
                 Case EnumsAndHelp.WizardGridMode.SelectCurves
-                    .Item(0, 1).Text = "Include"
+                    .Item(0, COL_CHECK).Text = "Include"
                 Case EnumsAndHelp.WizardGridMode.CutCurves
-                    .Item(0, 1).Text = "Edit"
+                    .Item(0, COL_CHECK).Text = "Edit"
             End Select
-            .ColWidths(1) = 50
-            .ColStyles(1).HorizontalAlignment = GridHorizontalAlignment.Center
+            .ColWidths(COL_CHECK) = 50
+            .ColStyles(COL_CHECK).HorizontalAlignment = GridHorizontalAlignment.Center
 
-            .Item(0, 2).Text = "Rmax#"
-            .ColWidths(2) = 50
+            .Item(0, COL_SUBSET).Text = "Rmax#"
+            .ColWidths(COL_SUBSET) = 50
 
-            .Item(0, 3).Text = "File#"
-            .ColWidths(3) = 50
+            .Item(0, COL_FILE).Text = "File#"
+            .ColWidths(COL_FILE) = 50
 
-            .Item(0, 4).Text = "Cycle#"
-            .ColWidths(4) = 50
+            .Item(0, COL_CYCLE).Text = "Cycle#"
+            .ColWidths(COL_CYCLE) = 50
 
-            .Item(0, 5).Text = "Sample"
-            .ColWidths(5) = 150
-            .ColStyles(5).HorizontalAlignment = GridHorizontalAlignment.Left
+            .Item(0, COL_SAMPLE).Text = "Sample"
+            .ColWidths(COL_SAMPLE) = 150
+            .ColStyles(COL_SAMPLE).HorizontalAlignment = GridHorizontalAlignment.Left
 
-            .Item(0, 6).Text = "Curve"
-            .ColWidths(6) = 80
-            .ColStyles(6).HorizontalAlignment = GridHorizontalAlignment.Left
+            .Item(0, COL_CURVE).Text = "Curve"
+            .ColWidths(COL_CURVE) = 80
+            .ColStyles(COL_CURVE).HorizontalAlignment = GridHorizontalAlignment.Left
 
             ' A unit is put in the header only when all curves share one concentration unit.
             If KinAffSettings.OnlyOneConcentrationUnit Then
-                .Item(0, 7).Text = "Conc" + ControlChars.CrLf + "(" + KinAffSettings.ConcentrationUnit(1) + ")"
+                .Item(0, COL_CONC).Text = "Conc" + ControlChars.CrLf + "(" + KinAffSettings.ConcentrationUnit(1) + ")"
             Else
-                .Item(0, 7).Text = "Conc"
+                .Item(0, COL_CONC).Text = "Conc"
             End If
-            .ColWidths(7) = 80
+            .ColWidths(COL_CONC) = 80
 
-            .Item(0, 8).Text = "Assay Step"
-            .ColWidths(8) = 120
-            .ColStyles(8).HorizontalAlignment = GridHorizontalAlignment.Left
+            .Item(0, COL_ASSAY_STEP).Text = "Assay Step"
+            .ColWidths(COL_ASSAY_STEP) = 120
+            .ColStyles(COL_ASSAY_STEP).HorizontalAlignment = GridHorizontalAlignment.Left
 
-            .Item(0, 9).Text = "Flow" + ControlChars.CrLf + "(µl/min)"
-            .ColWidths(9) = 80
-            .ColStyles(9).Format = "F0"
+            .Item(0, COL_FLOW).Text = "Flow" + ControlChars.CrLf + "(µl/min)"
+            .ColWidths(COL_FLOW) = 80
+            .ColStyles(COL_FLOW).Format = "F0"
 
-            .Item(0, 10).Text = "Contact Time" + ControlChars.CrLf + "(s)"
-            .ColWidths(10) = 85
+            .Item(0, COL_ASS).Text = "Contact Time" + ControlChars.CrLf + "(s)"
+            .ColWidths(COL_ASS) = 85
 
-            .ColStyles(10).Format = "F0"
+            .ColStyles(COL_ASS).Format = "F0"
 
-            .Item(0, 11).Text = "Diss. Time" + ControlChars.CrLf + "(s)"
-            .ColWidths(11) = 85
-            .ColStyles(11).Format = "F0"
+            .Item(0, COL_DISS).Text = "Diss. Time" + ControlChars.CrLf + "(s)"
+            .ColWidths(COL_DISS) = 85
+            .ColStyles(COL_DISS).Format = "F0"
 
-            .Item(0, 12).Text = "Ligand"
-            .ColWidths(12) = 150
-            .ColStyles(12).HorizontalAlignment = GridHorizontalAlignment.Left
+            .Item(0, COL_LIGAND).Text = "Ligand"
+            .ColWidths(COL_LIGAND) = 150
+            .ColStyles(COL_LIGAND).HorizontalAlignment = GridHorizontalAlignment.Left
 
             ' Hidden columns still hold their values, and the event handlers read columns 2, 3 and
             ' 4 even when they are hidden, so rows must fill them in every mode.
-            .HideCols(2) = (mode = EnumsAndHelp.WizardGridMode.SelectCurves)
-            .HideCols(3) = Not KinAffSettings.MoreThanOneResultFile
-            .HideCols(5) = (mode = EnumsAndHelp.WizardGridMode.CutCurves)
-            .HideCols(6) = (mode = EnumsAndHelp.WizardGridMode.SelectCurves)
-            .HideCols(8) = Not KinAffSettings.ShowAssayStepColumn
-            .HideCols(12) = Not KinAffSettings.ShowLigandColumn
+            .HideCols(COL_SUBSET) = (mode = EnumsAndHelp.WizardGridMode.SelectCurves)
+            .HideCols(COL_FILE) = Not KinAffSettings.MoreThanOneResultFile
+            .HideCols(COL_SAMPLE) = (mode = EnumsAndHelp.WizardGridMode.CutCurves)
+            .HideCols(COL_CURVE) = (mode = EnumsAndHelp.WizardGridMode.SelectCurves)
+            .HideCols(COL_ASSAY_STEP) = Not KinAffSettings.ShowAssayStepColumn
+            .HideCols(COL_LIGAND) = Not KinAffSettings.ShowLigandColumn
         End With
 
     End Sub
@@ -183,9 +183,9 @@ Public Class WizardGridControl
             ' Column 2 shows the subset as 1-based, so it is reduced by one here, e.g. "3" becomes
             ' 2. File and cycle are passed as shown. Empty or non-numeric text makes the
             ' conversion throw, which the Catch below turns into a dialog.
-            Dim subsetIndex As Integer = CType(_grid(cell.RowIndex, 2).Text, Integer) - 1
-            Dim fileIndex As Integer = CType(_grid(cell.RowIndex, 3).Text, Integer)
-            Dim cycleNumber As Integer = CType(_grid(cell.RowIndex, 4).Text, Integer)
+            Dim subsetIndex As Integer = CType(_grid(cell.RowIndex, COL_SUBSET).Text, Integer) - 1
+            Dim fileIndex As Integer = CType(_grid(cell.RowIndex, COL_FILE).Text, Integer)
+            Dim cycleNumber As Integer = CType(_grid(cell.RowIndex, COL_CYCLE).Text, Integer)
             Dim includeCurves As Boolean = CType(_grid(cell.RowIndex, cell.ColIndex).CellValue, Boolean)
 
             RaiseEvent CurveIncludeStateChanged(subsetIndex, fileIndex, cycleNumber, includeCurves)
@@ -219,7 +219,7 @@ Public Class WizardGridControl
                 ' A selection is cancelled as a whole as soon as one row in it has no checkbox in
                 ' column 1, so header-like or non-curve rows can never be part of a multi-row
                 ' include or exclude.
-                If _grid.Item(row, 1).CellType <> "CheckBox" Then
+                If _grid.Item(row, COL_CHECK).CellType <> "CheckBox" Then
                     e.Cancel = True
                     Exit Sub
                 End If
@@ -232,7 +232,7 @@ Public Class WizardGridControl
     Private Sub _grid_CurrentCellMoving(ByVal sender As Object, ByVal e As Syncfusion.Windows.Forms.Grid.GridCurrentCellMovingEventArgs) Handles _grid.CurrentCellMoving
         Try
             ' The current cell may only move onto rows whose column 1 holds a checkbox.
-            If _grid.Item(e.RowIndex, 1).CellType <> "CheckBox" Then
+            If _grid.Item(e.RowIndex, COL_CHECK).CellType <> "CheckBox" Then
                 e.Cancel = True
             End If
         Catch ex As Exception
@@ -292,9 +292,9 @@ Public Class WizardGridControl
             Dim cycleNumber As String
             For Each range As GridRangeInfo In _grid.Selections.GetSelectedRows(True, False)
                 For row As Integer = range.Top To range.Bottom
-                    subsetIndex = _grid(row, 2).Text
-                    fileIndex = _grid(row, 3).Text
-                    cycleNumber = _grid(row, 4).Text
+                    subsetIndex = _grid(row, COL_SUBSET).Text
+                    fileIndex = _grid(row, COL_FILE).Text
+                    cycleNumber = _grid(row, COL_CYCLE).Text
                     ' Each key has the form "subset:file-cycle", e.g. "3:1-5". The subset is taken
                     ' as shown in column 2, without the minus one applied in the single-curve
                     ' event.
