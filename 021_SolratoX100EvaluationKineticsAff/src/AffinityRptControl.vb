@@ -113,8 +113,8 @@ Partial Friend Class AffinityRptControl
     ''' </summary>
     Public Sub LoadWizStepSettings(ByVal wizardSettings As WizardSettingsItem) Implements Evaluation.KineticsAffinity.IWizStep.LoadWizStepSettings
         If Not wizardSettings.DoRptSettingsExist() Then
-            _window = 5
-            _position = 4
+            _window = AFFINITY_RPT_WINDOW
+            _position = AFFINITY_RPT_POSITION
             _relative = EnumsAndHelp.RelativeToInjection.BeforeInjectionStop
         Else
             wizardSettings.GetAffinityRpt(_window, _position, _relative)

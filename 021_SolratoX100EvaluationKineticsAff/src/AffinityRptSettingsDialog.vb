@@ -91,8 +91,7 @@ Friend Class AffinityRptSettingsDialog
             ' The window box is editable, so any typed value arrives here, not only 5, 10 or
             ' 15.
             Dim window As Integer = Integer.Parse(Me._windowCb.Text.Trim(), Globalization.NumberStyles.Integer)
-            ' Keep these limits in step with the 1 and 35 in the InvalidWindow message.
-            If (window < 1 Or window > 35) Then
+            If (window < AFFINITY_RPT_MIN_WINDOW Or window > AFFINITY_RPT_MAX_WINDOW) Then
                 Return InvalidWindow()
             End If
         Catch ex As Exception
@@ -113,7 +112,7 @@ Friend Class AffinityRptSettingsDialog
     ' always returns false
     Private Function InvalidWindow() As Boolean
         Util.EvalMessageBox( _
-            "Enter an integer window value between <VAR1> and <VAR2>.".Replace("<VAR1>", 1.ToString()).Replace("<VAR2>", 35.ToString()), _
+            "Enter an integer window value between <VAR1> and <VAR2>.".Replace("<VAR1>", AFFINITY_RPT_MIN_WINDOW.ToString()).Replace("<VAR2>", AFFINITY_RPT_MAX_WINDOW.ToString()), _
             MessageBoxButtons.OK, MessageBoxIcon.Error)
         Me._windowCb.SelectAll()
         Me._windowCb.Focus()
