@@ -177,8 +177,8 @@ Public Class KinCurveItem
         ' p0 and p1 are the indices of the points nearest 15 s and 5 s before cycleBeg. Both lie
         ' inside the 60 s of lead data read above, so the baseline window is part of the stored
         ' curve.
-        curve.GetPointFromX(cycleBeg + (-15), p0, dummy2, dummy2)
-        curve.GetPointFromX(cycleBeg + (-5), p1, dummy2, dummy2)
+        curve.GetPointFromX(cycleBeg + Y_TRANSFORM_AVERAGING_START, p0, dummy2, dummy2)
+        curve.GetPointFromX(cycleBeg + Y_TRANSFORM_AVERAGING_END, p1, dummy2, dummy2)
 
         Dim reference As Double = 0.0
         Dim noPoints As Integer = 0
