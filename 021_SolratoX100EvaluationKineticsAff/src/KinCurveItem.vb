@@ -355,9 +355,9 @@ Public Class KinCurveItem
         ' An excluded curve is drawn pale by adding 220 to each channel of the chosen color,
         ' capped at 255. For example, (30, 100, 200) becomes (250, 255, 255).
         If Not _included Then
-            colorToUse = Drawing.Color.FromArgb(System.Math.Min(colorToUse.R + 220, 255), _
-                                                System.Math.Min(colorToUse.G + 220, 255), _
-                                                System.Math.Min(colorToUse.B + 220, 255))
+            colorToUse = Drawing.Color.FromArgb(System.Math.Min(colorToUse.R + EXCLUDED_INCREASE_FACTOR, 255), _
+                                                System.Math.Min(colorToUse.G + EXCLUDED_INCREASE_FACTOR, 255), _
+                                                System.Math.Min(colorToUse.B + EXCLUDED_INCREASE_FACTOR, 255))
         End If
         Dim rgbColor As Integer = RGB(colorToUse.R, colorToUse.G, colorToUse.B)
         Dim curveId As Integer = _bDataCurve.CreateLinkedBChartCurve(chart.ChartId, toolTip, False, rgbColor, 0, False, 6)
