@@ -554,7 +554,7 @@ Public Class ConcCurveItem
                 lineStyle = 6
                 ' This lightens displayColor, capping each channel at 255. (100, 50, 200)
                 ' becomes (255, 230, 255).
-                displayColor = System.Drawing.Color.FromArgb(System.Math.Min(displayColor.R + 180, 255), System.Math.Min(displayColor.G + 180, 255), System.Math.Min(displayColor.B + 180, 255))
+                displayColor = System.Drawing.Color.FromArgb(System.Math.Min(displayColor.R + EXCLUDED_INCREASE_FACTOR, 255), System.Math.Min(displayColor.G + EXCLUDED_INCREASE_FACTOR, 255), System.Math.Min(displayColor.B + EXCLUDED_INCREASE_FACTOR, 255))
         End Select
         ' The VB RGB function packs the color as R + G*256 + B*65536.
         v = RGB(displayColor.R, displayColor.G, displayColor.B)
