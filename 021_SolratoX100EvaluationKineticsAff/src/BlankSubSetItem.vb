@@ -41,18 +41,18 @@ Friend Class BlankSubSetItem : Inherits SubSetItem
         ' UpdateAverageTimes.
         For i As Integer = 0 To _noInjections - 1
             ' Check if the injection start position is within tolerance (tolerance = 1.5 s / 2 = 0.75 s)
-            If System.Math.Abs(_averageStartTimes(i) - blankCurve(i)) > 0.75 Then
+            If System.Math.Abs(_averageStartTimes(i) - blankCurve(i)) > MAX_DIFF_START Then
                 Return False
             End If
 
             ' Check if the injection stop position is within tolerance (tolerance = 1.5 s / 2 = 0.75 s)
-            If System.Math.Abs(_averageStopTimes(i) - blankCurve.InjectionStopTime(i)) > 0.75 Then
+            If System.Math.Abs(_averageStopTimes(i) - blankCurve.InjectionStopTime(i)) > MAX_DIFF_STOP Then
                 Return False
             End If
         Next
 
         ' Check if the dissociation end time is within tolerance
-        If System.Math.Abs(_averageDissEndTime - blankCurve.InjectionDissociationEndTime(_noInjections - 1)) > 2 Then
+        If System.Math.Abs(_averageDissEndTime - blankCurve.InjectionDissociationEndTime(_noInjections - 1)) > MAX_DIFF_DISSEND Then
             Return False
         End If
 
