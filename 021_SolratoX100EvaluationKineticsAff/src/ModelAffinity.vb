@@ -520,7 +520,7 @@ Public MustInherit Class ModelAffinity
                 counter1 += 1
             Next
 
-            .Item(1, .ColCount).Text = SharedModules.NumberFormatter.FormatToSignificantDigits(_chi2, 3, Nothing)
+            .Item(1, .ColCount).Text = SharedModules.NumberFormatter.FormatToSignificantDigits(_chi2, _CHI2_DIGITS, Nothing)
             .Item(1, .ColCount).Tag = _chi2
             ' After the loop counter1 equals ColCount, so this line colours the Chi2 cell.
             .Item(1, counter1).BackColor = Color.White

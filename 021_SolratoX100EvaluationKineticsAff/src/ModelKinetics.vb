@@ -970,7 +970,7 @@ Public MustInherit Class ModelKinetics
                 Next reportParameter
 
                 .Item(1, .ColCount - 1).Text = _
-                    NumberFormatter.FormatToSignificantDigits(_chi2, 3, Nothing)
+                    NumberFormatter.FormatToSignificantDigits(_chi2, _CHI2_DIGITS, Nothing)
                 .Item(1, .ColCount - 1).Tag = _chi2
 
                 Try
