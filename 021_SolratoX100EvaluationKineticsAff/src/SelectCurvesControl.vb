@@ -479,7 +479,7 @@ Friend Class SelectCurvesControl
 
       ' Allows at most 5 and at least 1 subset. Sample and temperature are locked while several
       ' subsets exist, because they all share them.
-      _addButton.Enabled = _curveSetBeforeBlank.NoSubsets < 5
+      _addButton.Enabled = _curveSetBeforeBlank.NoSubsets < MAX_SUBSETS
       _deleteButton.Enabled = _curveSetBeforeBlank.NoSubsets > 1
       _sampleCb.Enabled = _curveSetBeforeBlank.NoSubsets = 1
       _temperatureCb.Enabled = _sampleCb.Enabled
