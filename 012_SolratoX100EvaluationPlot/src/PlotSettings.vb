@@ -806,21 +806,21 @@ Friend Class PlotSettings
     ''' </summary>
     Friend Function SaveSettingsPreview(ByVal name As String, _
                                         ByVal dataReader As Data.EvaluationDataManagement.DataReader) As String
-        Dim test As New [Shared].EvalItemPreviewGenerator
-        test.AddUnderlinedRow("Plot: '" + name + "'")
+        Dim previewGenerator As New [Shared].EvalItemPreviewGenerator
+        previewGenerator.AddUnderlinedRow("Plot: '" + name + "'")
         Select Case PlotType
             Case PlotType.ReportPointVsVariable
-                test.AddRow("Type:", "Report point vs Variable")
+                previewGenerator.AddRow("Type:", "Report point vs Variable")
             Case PlotType.ReportPointVsReportPoint
-                test.AddRow("Type:", "Report point vs Report point")
+                previewGenerator.AddRow("Type:", "Report point vs Report point")
         End Select
-        test.AddRow("Color by:", ColorBy)
+        previewGenerator.AddRow("Color by:", ColorBy)
         If PlotFittedCurves Then
             Select Case FittingFunction
                 Case FittingFunction.Linear
-                    test.AddRow("Curve fitting", "Linear")
+                    previewGenerator.AddRow("Curve fitting", "Linear")
                 Case FittingFunction.Parameter
-                    test.AddRow("Curve fitting", "4-parameter")
+                    previewGenerator.AddRow("Curve fitting", "4-parameter")
             End Select
         End If
         If RankingType <> RankingType.None Then
@@ -828,71 +828,71 @@ Friend Class PlotSettings
                 Case RankingType.One
                     ' Ranking boundaries use the current culture's number format, so the decimal
                     ' separator follows the user's settings.
-                    test.AddRow("Ranking boundary:", FirstRankingValue.ToString(Globalization.NumberFormatInfo.CurrentInfo))
+                    previewGenerator.AddRow("Ranking boundary:", FirstRankingValue.ToString(Globalization.NumberFormatInfo.CurrentInfo))
                 Case RankingType.Two
-                    test.AddRow("Ranking boundary 1:", FirstRankingValue.ToString(Globalization.NumberFormatInfo.CurrentInfo))
-                    test.AddRow("Ranking boundary 2:", SecondRankingValue.ToString(Globalization.NumberFormatInfo.CurrentInfo))
+                    previewGenerator.AddRow("Ranking boundary 1:", FirstRankingValue.ToString(Globalization.NumberFormatInfo.CurrentInfo))
+                    previewGenerator.AddRow("Ranking boundary 2:", SecondRankingValue.ToString(Globalization.NumberFormatInfo.CurrentInfo))
             End Select
         End If
-        test.AddEmptyRow()
-        test.AddRow("Y-axis")
-        test.AddIndentedRow("Report point:", YAxisReportPointName)
-        test.AddIndentedRow("Response type:", YAxisResponseType)
-        test.AddEmptyRow()
-        test.AddRow("X-axis")
+        previewGenerator.AddEmptyRow()
+        previewGenerator.AddRow("Y-axis")
+        previewGenerator.AddIndentedRow("Report point:", YAxisReportPointName)
+        previewGenerator.AddIndentedRow("Response type:", YAxisResponseType)
+        previewGenerator.AddEmptyRow()
+        previewGenerator.AddRow("X-axis")
         Select Case PlotType
             Case PlotType.ReportPointVsVariable
-                test.AddIndentedRow("Variable:", XAxisVariableName)
+                previewGenerator.AddIndentedRow("Variable:", XAxisVariableName)
             Case PlotType.ReportPointVsReportPoint
-                test.AddIndentedRow("Report point:", XAxisReportPointName)
-                test.AddIndentedRow("Response type:", XAxisResponseType)
+                previewGenerator.AddIndentedRow("Report point:", XAxisReportPointName)
+                previewGenerator.AddIndentedRow("Response type:", XAxisResponseType)
         End Select
 
-        test.AddEmptyRow()
-        test.AddRow("Selected curves")
+        previewGenerator.AddEmptyRow()
+        previewGenerator.AddRow("Selected curves")
         For Each curve As String In _selectedCurveNames
-            test.AddIndentedRow(dataReader.GetDescriptiveCurveName(curve))
+            previewGenerator.AddIndentedRow(dataReader.GetDescriptiveCurveName(curve))
         Next
 
-        test.AddEmptyRow()
-        test.AddRow("Selected cycle ASPs")
+        previewGenerator.AddEmptyRow()
+        previewGenerator.AddRow("Selected cycle ASPs")
         ' Each purpose is tested with And, so a combined selection lists every member in this
         ' fixed order.
         If (SelectedCycleTypes And Data.EvaluationDataManagement.CycleASP.Calibration) > 0 Then
-            test.AddIndentedRow("Calibration")
+            previewGenerator.AddIndentedRow("Calibration")
         End If
         If (SelectedCycleTypes And Data.EvaluationDataManagement.CycleASP.Conditioning) > 0 Then
-            test.AddIndentedRow("Conditioning")
+            previewGenerator.AddIndentedRow("Conditioning")
         End If
         If (SelectedCycleTypes And Data.EvaluationDataManagement.CycleASP.ControlSample) > 0 Then
-            test.AddIndentedRow("Control sample")
+            previewGenerator.AddIndentedRow("Control sample")
         End If
         If (SelectedCycleTypes And Data.EvaluationDataManagement.CycleASP.Other) > 0 Then
-            test.AddIndentedRow("Other")
+            previewGenerator.AddIndentedRow("Other")
         End If
         If (SelectedCycleTypes And Data.EvaluationDataManagement.CycleASP.Sample) > 0 Then
-            test.AddIndentedRow("Sample")
+            previewGenerator.AddIndentedRow("Sample")
         End If
         If (SelectedCycleTypes And Data.EvaluationDataManagement.CycleASP.SolventCorrection) > 0 Then
-            test.AddIndentedRow("Solvent correction")
+            previewGenerator.AddIndentedRow("Solvent correction")
         End If
         If (SelectedCycleTypes And Data.EvaluationDataManagement.CycleASP.StartUp) > 0 Then
-            test.AddIndentedRow("Start up")
+            previewGenerator.AddIndentedRow("Start up")
         End If
         If (SelectedCycleTypes And Data.EvaluationDataManagement.CycleASP.Undefined) > 0 Then
-            test.AddIndentedRow("Undefined")
+            previewGenerator.AddIndentedRow("Undefined")
         End If
 
-        test.AddEmptyRow()
+        previewGenerator.AddEmptyRow()
 
         If ValueGridColumnListChecked.Count > 0 Then
-            test.AddRow("Table columns")
+            previewGenerator.AddRow("Table columns")
             For Each col As String In ValueGridColumnListChecked
-                test.AddIndentedRow(col)
+                previewGenerator.AddIndentedRow(col)
             Next
         End If
 
-        Return test.ToString
+        Return previewGenerator.ToString
     End Function
 
     ''' <summary>
