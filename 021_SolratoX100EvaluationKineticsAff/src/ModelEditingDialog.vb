@@ -1877,18 +1877,18 @@ Friend Class ModelEditingDialog
     Private Sub _newReactantButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _newReactantButton.Click
         Dim reactant As ReactantItem = Nothing
         Dim currentNames As StringCollection
-        Dim tmp As ReactantItem
+        Dim existingReactant As ReactantItem
         Dim currentParameters As StringCollection
         Try
             currentNames = New StringCollection()
-            For Each tmp In _reactants
+            For Each existingReactant In _reactants
                 ' Names are upper-cased, so NewReactantDialog can reject duplicates regardless of
                 ' case.
-                currentNames.Add(tmp.Name.ToUpper)
+                currentNames.Add(existingReactant.Name.ToUpper)
             Next
             currentParameters = New StringCollection()
-            For Each tmp2 As TemplateParameterItem In _parameters
-                currentParameters.Add(tmp2.Name.ToUpper)
+            For Each parameter As TemplateParameterItem In _parameters
+                currentParameters.Add(parameter.Name.ToUpper)
             Next
             Dim dlgNewReactant As NewReactantDialog = New NewReactantDialog
             If dlgNewReactant.DoModal(Me, reactant, currentNames, currentParameters) = System.Windows.Forms.DialogResult.OK Then
