@@ -637,10 +637,10 @@ Partial Class BarChartForm
         Dim list As New ArrayList()
 
         For i As Integer = 1 To _cycleGrid.RowCount
-            cycleNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
-            fileAndCycle = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), cycleNumber)
+            cycleNumber = _cycleGrid(i, _CYCLE_COL).Text
+            fileAndCycle = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text, cycleNumber)
             If _barChartInstance.Settings.SelectedCycles.Contains(fileAndCycle) Then
-                sampleName = _cycleGrid(i, _SAMPLE_COL).Text.ToString()
+                sampleName = _cycleGrid(i, _SAMPLE_COL).Text
                 If list.Contains(sampleName) = False Then
                     list.Add(sampleName)
                 End If
@@ -660,10 +660,10 @@ Partial Class BarChartForm
         Dim list As New ArrayList()
 
         For i As Integer = 1 To _cycleGrid.RowCount
-            cycleNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
-            fileAndCycle = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), cycleNumber)
+            cycleNumber = _cycleGrid(i, _CYCLE_COL).Text
+            fileAndCycle = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text, cycleNumber)
             If _barChartInstance.Settings.SelectedCycles.Contains(fileAndCycle) Then
-                concentration = _cycleGrid(i, _CONC_COL).Text.ToString()
+                concentration = _cycleGrid(i, _CONC_COL).Text
                 If list.Contains(concentration) = False Then
                     list.Add(concentration)
                 End If
@@ -683,10 +683,10 @@ Partial Class BarChartForm
         Dim list As New ArrayList()
 
         For i As Integer = 1 To _cycleGrid.RowCount
-            cycleNumber = _cycleGrid(i, _CYCLE_COL).Text.ToString()
-            fileAndCycle = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text.ToString(), cycleNumber)
+            cycleNumber = _cycleGrid(i, _CYCLE_COL).Text
+            fileAndCycle = Util.FileAndCycleAsString(_cycleGrid(i, _FILE_COL).Text, cycleNumber)
             If _barChartInstance.Settings.SelectedCycles.Contains(fileAndCycle) Then
-                cyclePurpose = _cycleGrid(i, _CYCLE_PURPOSE_COL).Text.ToString()
+                cyclePurpose = _cycleGrid(i, _CYCLE_PURPOSE_COL).Text
                 If list.Contains(cyclePurpose) = False Then
                     list.Add(cyclePurpose)
                 End If
