@@ -527,7 +527,7 @@ Public Class CalibrationData
             calibItem = TryCast(calibrationCurveItm.CalibrationItemSet.Item(fileNumberPlusCycleNumber), CalibrationItem)
 
             If calibItem.Included = False Then
-              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber.ToString(), XmlSectionValueNodeType.String)
+              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber, XmlSectionValueNodeType.String)
             End If
           Next
         Next
@@ -541,7 +541,7 @@ Public Class CalibrationData
             calibItem = TryCast(calibrationCurveItm.CalibrationItemSet.Item(fileNumberPlusCycleNumber), CalibrationItem)
 
             If calibItem.Included = False Then
-              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber.ToString(), XmlSectionValueNodeType.String)
+              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber, XmlSectionValueNodeType.String)
             End If
           Next
         Next
@@ -555,7 +555,7 @@ Public Class CalibrationData
             calibItem = TryCast(calibrationCurveItm.CalibrationItemSet.Item(fileNumberPlusCycleNumber), CalibrationItem)
 
             If calibItem.Included = False Then
-              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber.ToString(), XmlSectionValueNodeType.String)
+              ExcludedPointsSection.AddChildNode(FILE_AND_CYCLE_NUMBER_XML_NODE, fileNumberPlusCycleNumber, XmlSectionValueNodeType.String)
             End If
           Next
         Next
