@@ -333,7 +333,7 @@ Public Class DataReader
             Return Nothing
         End If
 
-        Return CStr(result.Value)
+        Return result.Value
     End Function
 
     ''' -----------------------------------------------------------------------------
