@@ -378,7 +378,7 @@ Public Class ReportPointItemCollection
     End Sub
 
     Friend Overloads Sub Add(ByVal rpt As ReportPointItem)
-        MyBase.Add(CType(rpt, Solrato.Data.DataManagementBase.ReportPointItemBase))
+        MyBase.Add(rpt)
     End Sub
 
     Friend Sub SetCurve(ByVal curve As CurveItemBase)
