@@ -1366,7 +1366,7 @@ Public Class KeywordTable
 
                         Try
                             'Add sample command
-                            AddColumn(currentDataTable, theCurrentCurve.KeyWords.Item(theKeyString).Key.ToString, Type.GetType(SYSTEM_TYPE_STRING), False, theCurrentCurve.KeyWords.Item(theKeyString).Type.ToString)
+                            AddColumn(currentDataTable, theCurrentCurve.KeyWords.Item(theKeyString).Key, Type.GetType(SYSTEM_TYPE_STRING), False, theCurrentCurve.KeyWords.Item(theKeyString).Type.ToString)
                         Catch ex As Exception
                             If Not theCurrentCurve.KeyWords.ContainsKey(theKeyString) Then
                                 X100.Evaluation.Shared.Util.EvalMessageBox("Keyword '" & theKeyString & "' could not be found in keyword collection" & _
@@ -1407,7 +1407,7 @@ Public Class KeywordTable
                                 ' Sample command column, and must not already be a column.
                                 ' _availableKeywords is filled by AddColumn, so each key gets
                                 ' one column however many cycles have it.
-                                If InStr(theKeywordItem.Key, AddUnderscoreToInjectionName(theCurrentInjectionString)) = 1 And theKeywordItem.Key <> theKeyString And Not _availableKeywords.Contains(CStr(theKeywordItem.Key)) Then
+                                If InStr(theKeywordItem.Key, AddUnderscoreToInjectionName(theCurrentInjectionString)) = 1 And theKeywordItem.Key <> theKeyString And Not _availableKeywords.Contains(theKeywordItem.Key) Then
 
                                     ' Get the type of the current value of the keyword
                                     'It it is number then save as type double, else save it as a string
@@ -1501,11 +1501,11 @@ Public Class KeywordTable
                                 ' Unlike Sample injections, these have no separate command
                                 ' column. Every unhidden key with the injection's prefix
                                 ' becomes a column, once.
-                                If InStr(theKeywordItem.Key, AddUnderscoreToInjectionName(theCurrentInjectionString)) = 1 And Not _availableKeywords.Contains(CStr(theKeywordItem.Key)) Then
+                                If InStr(theKeywordItem.Key, AddUnderscoreToInjectionName(theCurrentInjectionString)) = 1 And Not _availableKeywords.Contains(theKeywordItem.Key) Then
 
                                     ' Get the type of the current value of the keyword
                                     'It it is number then save as type double, else save it as a string
-                                    AddColumn(currentDataTable, theKeywordItem.Key.ToString, GetKeywordSystemType(theKeywordItem.Key.ToString), False, theKeywordItem.Type.ToString)
+                                    AddColumn(currentDataTable, theKeywordItem.Key, GetKeywordSystemType(theKeywordItem.Key), False, theKeywordItem.Type.ToString)
                                 End If
                             End If
 
