@@ -178,13 +178,11 @@ Public Module Util
         ' i is the index of the first "-" within fileAndCycle
         ' partial file name is fileAndCycle up to i-1 
         ' cycle number is fileAndCycle starting with i+1 up to end of string.
-        Dim fileNumber As Integer
         Dim i As Integer
         ' The first "-" splits the label, so "3-12" gives 3. With no "-", i is -1 and
         ' Substring throws; a non-numeric file part makes Integer.Parse throw FormatException.
         i = fileAndCycle.IndexOf("-")
-        fileNumber = Integer.Parse(fileAndCycle.Substring(0, i))
-        Return fileNumber
+        Return Integer.Parse(fileAndCycle.Substring(0, i))
     End Function
 
     ''' <summary>
@@ -199,14 +197,12 @@ Public Module Util
         ' partial file name is fileAndCycle up to i-1 
         ' cycle number is fileAndCycle starting with i+1 up to end of string.
 
-        Dim cycleNumber As Integer
         Dim i As Integer
         ' Everything after the first "-" must parse as an integer: "3-12" gives 12, but
         ' "3-12-5" throws FormatException. With no "-", i is -1 and the whole string is
         ' parsed, so "7" returns 7.
         i = fileAndCycle.IndexOf("-")
-        cycleNumber = Integer.Parse(fileAndCycle.Substring(i + 1))
-        Return cycleNumber
+        Return Integer.Parse(fileAndCycle.Substring(i + 1))
     End Function
 
     ''' <summary>
