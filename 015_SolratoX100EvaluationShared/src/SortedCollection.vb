@@ -237,7 +237,6 @@ Public Class SortedCollection
     Implements ICloneable.Clone
         ' Double and Integer items are copied by value. Any other item must implement
         ' ICloneable, or the cast fails and the exception is passed to the caller.
-        Dim objClone As Object
         Dim clonedCollection As New SortedCollection
         Try
             With clonedCollection
@@ -254,8 +253,7 @@ Public Class SortedCollection
                 Next
             End With
 
-            objClone = clonedCollection
-            Return objClone
+            Return clonedCollection
         Catch ex As Exception
             Throw
         End Try
