@@ -506,9 +506,7 @@ Friend Class SolventCorrectionCurveItem
 
 
     Friend Function IsPointIncluded(ByVal pointIndex As Integer) As Boolean
-        Dim included As Boolean
-        included = _pointsIncluded(pointIndex)
-        Return included
+        Return _pointsIncluded(pointIndex)
     End Function
 
 
