@@ -508,9 +508,8 @@ Friend Class CustomRptSettingsItem
     Private Function GetFileNumber(ByVal fileAndCycle As String) As Integer
 
         Dim delimiterIdx As Integer = fileAndCycle.IndexOf("-")
-        Dim fileNumber As Integer = Integer.Parse(fileAndCycle.Substring(0, delimiterIdx))
 
-        Return fileNumber
+        Return Integer.Parse(fileAndCycle.Substring(0, delimiterIdx))
     End Function
 
     ''' <summary>
@@ -519,9 +518,8 @@ Friend Class CustomRptSettingsItem
     Private Function GetCycleNumber(ByVal fileAndCycle As String) As Integer
 
         Dim delimiterIdx As Integer = fileAndCycle.IndexOf("-")
-        Dim cycleNumber As Integer = Integer.Parse(fileAndCycle.Substring(delimiterIdx + 1))
 
-        Return cycleNumber
+        Return Integer.Parse(fileAndCycle.Substring(delimiterIdx + 1))
     End Function
 
     ''' <summary>
