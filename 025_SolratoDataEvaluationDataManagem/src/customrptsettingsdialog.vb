@@ -341,8 +341,7 @@ Friend Class CustomRptSettingsDialog
         End If
         InitializeGrid(Me._cycleGrid, Me._cycleGridWrapper)
 
-        Dim wrappedGrid As GridControl = Me._cycleGrid
-        With wrappedGrid
+        With Me._cycleGrid
             Me._cycleGridWrapper.AddColToGridModel()
             .Item(0, _CYCLE_CHECKBOX_COL).CellValue = "Selected"
             ' This width only lasts until ResizeCycleGrid, which sets the file column to 30,
@@ -377,8 +376,7 @@ Friend Class CustomRptSettingsDialog
         End If
         InitializeGrid(Me._cycleTypeGrid, Me._cycleTypeGridWrapper)
 
-        Dim wrappedGrid As GridControl = Me._cycleTypeGrid
-        With wrappedGrid
+        With Me._cycleTypeGrid
             Me._cycleTypeGridWrapper.AddColToGridModel()
             .Item(0, _TYPE_CHECKBOX_COL).CellValue = "Selected"
             .ColWidths.Item(_TYPE_CHECKBOX_COL) = 60
