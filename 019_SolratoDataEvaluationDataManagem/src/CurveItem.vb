@@ -118,7 +118,7 @@ Public Class CurveItem
 
     ' Included is always True here. The type comes from the first "CurveType=" line of the
     ' attributes stream and stays Undefined if there is none.
-    If Util.LoadStream(storageHandle, ChrW(3) & "Attributes", oldSaveStream) Then
+    If Util.LoadStream(storageHandle, FileHandlingsConstants.STREAM_ATTRIBUTES, oldSaveStream) Then
       Dim line As String
       Dim param As String
       Dim lines As String()

@@ -53,13 +53,13 @@ Public Class KeywordItemCollection
         str.Insert(0, "Version=1" & ControlChars.Lf)
 
         'Save keywords in the stream
-        Util.SaveStream(storageHandle, ChrW(3) & "Keywords", str.ToString)
+        Util.SaveStream(storageHandle, FileHandlingsConstants.STREAM_KEYWORDS, str.ToString)
     End Sub
 
     Friend Sub OpenEvaluationFile(ByVal curve As CurveItem, ByVal storageHandle As Integer)
         Dim stream As String = ""
 
-        Util.LoadStream(storageHandle, ChrW(3) & "Keywords", stream)
+        Util.LoadStream(storageHandle, FileHandlingsConstants.STREAM_KEYWORDS, stream)
         stream = stream.Substring(stream.IndexOf(ControlChars.Lf) + 1)
 
         For Each entry As String In stream.Split(ControlChars.Lf)

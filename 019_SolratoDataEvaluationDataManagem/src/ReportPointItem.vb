@@ -314,7 +314,7 @@ Public Class ReportPointItemCollection
         stream.Insert(0, "1" & ControlChars.Lf)
 
         ' This stream name must match the one used by both open methods below.
-        Util.SaveStream(storageHandle, ChrW(3) & "RPoints", stream.ToString())
+        Util.SaveStream(storageHandle, FileHandlingsConstants.STREAM_RPOINTS, stream.ToString())
     End Sub
 
     Friend Sub OpenEvaluationFile(ByVal curve As CurveItem, ByVal storageHandle As Integer)
@@ -322,7 +322,7 @@ Public Class ReportPointItemCollection
         'or .igr RC6
         Dim reportPointFileStream As String = ""
 
-        Util.LoadStream(storageHandle, ChrW(3) & "RPoints", reportPointFileStream)
+        Util.LoadStream(storageHandle, FileHandlingsConstants.STREAM_RPOINTS, reportPointFileStream)
         'Skip stream version
         reportPointFileStream = reportPointFileStream.Substring(reportPointFileStream.IndexOf(ControlChars.Lf) + 1)
 
@@ -344,7 +344,7 @@ Public Class ReportPointItemCollection
         Dim reportPointFileStream As String = ""
         Dim versionEndIdx As Integer
 
-        Util.LoadStream(storageHandle, ChrW(3) & "RPoints", reportPointFileStream)
+        Util.LoadStream(storageHandle, FileHandlingsConstants.STREAM_RPOINTS, reportPointFileStream)
         'Skip stream version
         versionEndIdx = reportPointFileStream.IndexOf(ControlChars.Lf)
         ' A stream without a line feed, including an empty one, holds no records and leaves
