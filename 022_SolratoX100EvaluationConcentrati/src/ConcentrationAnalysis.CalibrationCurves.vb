@@ -60,25 +60,25 @@ Partial Public Class ConcentrationAnalysis
     ''' cleared.
     ''' </summary>
     Private Sub TestCalibrationCurve(ByVal theCollection As Hashtable, ByVal theCycleType As CycleASP, ByRef groupId As Integer, ByVal tempGroupId As Integer, ByRef anycurvefailedToFit As Boolean)
-        Dim Maintained As Boolean = False
+        Dim dropPreviousCurve As Boolean = False
         Dim list As New ArrayList()
-        Dim CurveItemsAdded As CalibrationCurveItem = theCollection.Item(tempGroupId)
+        Dim previousCurve As CalibrationCurveItem = theCollection.Item(tempGroupId)
         ' Test here if the replicates are not injected.
         ' Only check this for the bulk buffer.
         If theCycleType = CycleASP.Calibration Then
-            If theCollection.Count > 0 AndAlso CurveItemsAdded.CalibrationItemSet.Count = 2 Then
-                For Each calibItem As CalibrationItem In CurveItemsAdded.CalibrationItemSet.Items
+            If theCollection.Count > 0 AndAlso previousCurve.CalibrationItemSet.Count = 2 Then
+                For Each calibItem As CalibrationItem In previousCurve.CalibrationItemSet.Items
                     If list.Contains(calibItem.SampleConcentration) Then
-                        Maintained = True
+                        dropPreviousCurve = True
                     Else
                         list.Add(calibItem.SampleConcentration)
                     End If
                 Next
-            ElseIf theCollection.Count > 0 AndAlso CurveItemsAdded.CalibrationItemSet.Count < 2 Then
-                Maintained = True
+            ElseIf theCollection.Count > 0 AndAlso previousCurve.CalibrationItemSet.Count < 2 Then
+                dropPreviousCurve = True
             End If
         End If
-        If Maintained = True Then
+        If dropPreviousCurve = True Then
             theCollection.Remove(tempGroupId)
             groupId = tempGroupId
             anycurvefailedToFit = True
