@@ -407,7 +407,7 @@ Partial Friend Class BarChartForm
         Dim cycleItem As Solrato.Data.EvaluationDataManagement.CycleItem
 
         Dim defaultList As New ArrayList
-        Dim cycle As KeywordItem
+        Dim keyword As KeywordItem
         Dim tempCollection As New Specialized.StringCollection
         Dim defaultSelectedCurvesFromEvalChart As New ArrayList
 
@@ -419,7 +419,7 @@ Partial Friend Class BarChartForm
         End If
         Dim colorValue As Color
         Dim comparision_string As String
-        Dim modus_string As String
+        Dim concentrationText As String
         Dim assayStepPurpose As String
         Dim concentration As Double
 
@@ -479,11 +479,11 @@ Partial Friend Class BarChartForm
             End If
 
             ' get the first sample name
-            cycle = curve.GetKeyword(KeywordType.CYCLE_NAME, curve.FirstSampleInjectionName)
+            keyword = curve.GetKeyword(KeywordType.CYCLE_NAME, curve.FirstSampleInjectionName)
 
-            If Not cycle Is Nothing AndAlso Not cycle.Value = "" Then
-                Me._cycleGrid(selectionNumber, _SAMPLE_COL).CellValue = cycle.Value
-                comparision_string = cycle.Value
+            If Not keyword Is Nothing AndAlso Not keyword.Value = "" Then
+                Me._cycleGrid(selectionNumber, _SAMPLE_COL).CellValue = keyword.Value
+                comparision_string = keyword.Value
             Else
                 Me._cycleGrid(selectionNumber, _SAMPLE_COL).CellValue = ""
                 ' Missing or empty sample names leave the cell empty and share one colour
@@ -492,31 +492,31 @@ Partial Friend Class BarChartForm
             End If
 
             ' fill Conc columns in grid
-            modus_string = _UNKOWN_CONC
+            concentrationText = _UNKOWN_CONC
 
-            cycle = curve.GetKeyword(KeywordType.CONCENTRATION, _
+            keyword = curve.GetKeyword(KeywordType.CONCENTRATION, _
                                         curve.FirstSampleInjectionName)
 
-            If Not cycle Is Nothing AndAlso Not cycle.Value = "" Then
+            If Not keyword Is Nothing AndAlso Not keyword.Value = "" Then
                 ' Parsing uses the invariant culture, so "1.5" parses on any system locale and
                 ' "1,5" does not. An unparsed value leaves the cell empty.
-                If Double.TryParse(cycle.Value, NumberStyles.Float, NumberFormatInfo.InvariantInfo, concentration) Then
+                If Double.TryParse(keyword.Value, NumberStyles.Float, NumberFormatInfo.InvariantInfo, concentration) Then
                     Me._cycleGrid(selectionNumber, _CONC_COL).CellValue = concentration
 
-                    modus_string = cycle.Value
+                    concentrationText = keyword.Value
                 End If
 
             End If
 
-            For Each cycle In curve.KeyWords
+            For Each keyword In curve.KeyWords
                 ' Only keywords mapped to a titration column are parsed;
                 ' _cycleTableConcColumns gives the target column.
-                If Me._cycleTableConcColumns.ContainsKey(cycle.Key) AndAlso Double.TryParse(cycle.Value, _
+                If Me._cycleTableConcColumns.ContainsKey(keyword.Key) AndAlso Double.TryParse(keyword.Value, _
                                              NumberStyles.Float, _
                                              NumberFormatInfo.InvariantInfo, _
                                              concentration) Then
 
-                    Me._cycleGrid(selectionNumber, Me._cycleTableConcColumns(cycle.Key)).CellValue = concentration
+                    Me._cycleGrid(selectionNumber, Me._cycleTableConcColumns(keyword.Key)).CellValue = concentration
 
                 End If
 
@@ -589,11 +589,11 @@ Partial Friend Class BarChartForm
 
             ElseIf Me._barChartInstance.Settings.ColorBy = ColorBy.Conc Then
 
-                If Me._barChartInstance.Settings.ConcAndColorDict.ContainsKey(modus_string) Then
-                    colorValue = Me._barChartInstance.Settings.ConcAndColorDict.Item(modus_string)
+                If Me._barChartInstance.Settings.ConcAndColorDict.ContainsKey(concentrationText) Then
+                    colorValue = Me._barChartInstance.Settings.ConcAndColorDict.Item(concentrationText)
                 Else
                     colorValue = Me.GetNextColor()
-                    Me._barChartInstance.Settings.ConcAndColorDict.Add(modus_string, colorValue)
+                    Me._barChartInstance.Settings.ConcAndColorDict.Add(concentrationText, colorValue)
                 End If
                 Me._cycleGrid(selectionNumber, _COLOR_COL).Tag = colorValue
 
