@@ -297,10 +297,10 @@ Public Class SolventCorrection
       curve.DisplayInGrid(gridWrapper.Grid, row)
       row = row + 1
     Next
-    gridWrapper.MultiColumnSort(False, 4, ListSortDirection.Ascending)
-    gridWrapper.MultiColumnSort(False, 3, ListSortDirection.Ascending)
+    gridWrapper.MultiColumnSort(False, COL_CURVE, ListSortDirection.Ascending)
+    gridWrapper.MultiColumnSort(False, COL_CYCLE, ListSortDirection.Ascending)
     ' The file column is sorted only when it is shown.
-    If MultipleFiles Then gridWrapper.MultiColumnSort(False, 2, ListSortDirection.Ascending)
+    If MultipleFiles Then gridWrapper.MultiColumnSort(False, COL_FILE, ListSortDirection.Ascending)
     gridWrapper.EndUpdate(True)
   End Sub
 
@@ -310,7 +310,7 @@ Public Class SolventCorrection
     Dim rpRangeCurveItem As SolventCorrectionCurveItem
     For row As Integer = 1 To syncGrid.RowCount
       ' The cast requires column 1's Tag to hold the curve item, so rows must come from FillGrid.
-      rpRangeCurveItem = CType(syncGrid(row, 1).Tag, SolventCorrectionCurveItem)
+      rpRangeCurveItem = CType(syncGrid(row, COL_CURVE_TAG).Tag, SolventCorrectionCurveItem)
       rpRangeCurveItem.DisplayInGrid(syncGrid, row)
     Next
     gridWrapper.EndUpdate(True)
@@ -407,45 +407,45 @@ Public Class SolventCorrection
     ' FillGrid sorts by the column indexes 2 to 4 set here.
     syncGrid.ColCount = 6
 
-    syncGrid(0, 1).Text = "Included"
-    syncGrid.ColWidths(1) = 70
-    syncGrid.ColStyles(1).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
-    syncGrid.ColStyles(1).CellType = "CheckBox"
+    syncGrid(0, COL_CHECK).Text = "Included"
+    syncGrid.ColWidths(COL_CHECK) = 70
+    syncGrid.ColStyles(COL_CHECK).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Center
+    syncGrid.ColStyles(COL_CHECK).CellType = "CheckBox"
     ' The check box stores "1" and "0".
-    syncGrid.ColStyles(1).CheckBoxOptions = New Syncfusion.Windows.Forms.Grid.GridCheckBoxCellInfo("1", "0", "", True)
+    syncGrid.ColStyles(COL_CHECK).CheckBoxOptions = New Syncfusion.Windows.Forms.Grid.GridCheckBoxCellInfo(GRID_CHECKED, GRID_NOT_CHECKED, "", True)
     Select Case mode
       Case WindowMode.Settings
-        syncGrid.ColStyles(1).Enabled = True
+        syncGrid.ColStyles(COL_CHECK).Enabled = True
       Case WindowMode.Results
-        syncGrid.ColStyles(1).Enabled = False
+        syncGrid.ColStyles(COL_CHECK).Enabled = False
     End Select
 
-    syncGrid(0, 2).Text = "File"
-    syncGrid.ColWidths(2) = 50
-    syncGrid.ColStyles(2).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
-    syncGrid.HideCols(2) = Not MultipleFiles ' Hide column only for single file case.
-    syncGrid.ColStyles(2).Enabled = False
+    syncGrid(0, COL_FILE).Text = "File"
+    syncGrid.ColWidths(COL_FILE) = 50
+    syncGrid.ColStyles(COL_FILE).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
+    syncGrid.HideCols(COL_FILE) = Not MultipleFiles ' Hide column only for single file case.
+    syncGrid.ColStyles(COL_FILE).Enabled = False
 
-    syncGrid(0, 3).Text = "Cycle"
-    syncGrid.ColWidths(3) = 60
-    syncGrid.ColStyles(3).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
-    syncGrid.ColStyles(3).Enabled = False
+    syncGrid(0, COL_CYCLE).Text = "Cycle"
+    syncGrid.ColWidths(COL_CYCLE) = 60
+    syncGrid.ColStyles(COL_CYCLE).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
+    syncGrid.ColStyles(COL_CYCLE).Enabled = False
 
-    syncGrid(0, 4).Text = "Curve"
-    syncGrid.ColWidths(4) = 60
-    syncGrid.ColStyles(4).Enabled = False
+    syncGrid(0, COL_CURVE).Text = "Curve"
+    syncGrid.ColWidths(COL_CURVE) = 60
+    syncGrid.ColStyles(COL_CURVE).Enabled = False
 
-    syncGrid(0, 5).Text = "Chi² (RU²)"
-    syncGrid.ColWidths(5) = 80
-    syncGrid.ColStyles(5).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
-    syncGrid.ColStyles(5).Format = "G4"
-    syncGrid.ColStyles(5).Enabled = False
+    syncGrid(0, COL_CHI2).Text = "Chi² (RU²)"
+    syncGrid.ColWidths(COL_CHI2) = 80
+    syncGrid.ColStyles(COL_CHI2).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
+    syncGrid.ColStyles(COL_CHI2).Format = "G4"
+    syncGrid.ColStyles(COL_CHI2).Enabled = False
 
-    syncGrid(0, 6).Text = "Y0 (RU)"
-    syncGrid.ColWidths(6) = 70
-    syncGrid.ColStyles(6).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
-    syncGrid.ColStyles(6).Format = "F1"
-    syncGrid.ColStyles(6).Enabled = False
+    syncGrid(0, COL_Y0).Text = "Y0 (RU)"
+    syncGrid.ColWidths(COL_Y0) = 70
+    syncGrid.ColStyles(COL_Y0).HorizontalAlignment = Syncfusion.Windows.Forms.Grid.GridHorizontalAlignment.Right
+    syncGrid.ColStyles(COL_Y0).Format = "F1"
+    syncGrid.ColStyles(COL_Y0).Enabled = False
 
 
     gridWrapper.EndUpdate(True)
