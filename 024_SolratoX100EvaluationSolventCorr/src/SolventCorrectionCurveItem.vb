@@ -287,18 +287,18 @@ Friend Class SolventCorrectionCurveItem
         With grid
 
             'set tag to this item so it can be found again from the grid.
-            .Item(rowIndex, 1).Tag = Me
+            .Item(rowIndex, COL_CURVE_TAG).Tag = Me
 
             If _included Then
-                .Item(rowIndex, 1).CellValue = "1"
+                .Item(rowIndex, COL_CHECK).CellValue = GRID_CHECKED
             Else
-                .Item(rowIndex, 1).CellValue = "0"
+                .Item(rowIndex, COL_CHECK).CellValue = GRID_NOT_CHECKED
             End If
-            .Item(rowIndex, 2).CellValue = _commonCycleCollection.FileIndex
-            .Item(rowIndex, 3).CellValue = _commonCycleCollection.CycleNumber
-            .Item(rowIndex, 4).Text = _curveName
-            .Item(rowIndex, 5).CellValue = _expression.Chi2
-            .Item(rowIndex, 6).CellValue = _expression.GetParameter("c").Value
+            .Item(rowIndex, COL_FILE).CellValue = _commonCycleCollection.FileIndex
+            .Item(rowIndex, COL_CYCLE).CellValue = _commonCycleCollection.CycleNumber
+            .Item(rowIndex, COL_CURVE).Text = _curveName
+            .Item(rowIndex, COL_CHI2).CellValue = _expression.Chi2
+            .Item(rowIndex, COL_Y0).CellValue = _expression.GetParameter("c").Value
         End With
     End Sub
 
