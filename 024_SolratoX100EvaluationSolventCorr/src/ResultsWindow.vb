@@ -172,22 +172,22 @@ Friend Class ResultsWindow
             For row As Integer = 1 To .RowCount
                 tableRowItem = e.TableRows.AddTableRow()
                 tableRowItem.SetColumnVariable("CurvesGrid.TableName", "SolventCorrectionCurves")
-                If Convert.ToString(.Item(row, 1).CellValue) = "1" Then
+                If Convert.ToString(.Item(row, COL_CHECK).CellValue) = GRID_CHECKED Then
                     tableRowItem.SetColumnVariable("CurvesGrid.Included", "Yes")
                 Else
                     tableRowItem.SetColumnVariable("CurvesGrid.Included", "No")
                 End If
                 ' When the file column is hidden in the grid, the report shows a blank file
                 ' too.
-                If .Cols.Hidden(2) Then
+                If .Cols.Hidden(COL_FILE) Then
                     tableRowItem.SetColumnVariable("CurvesGrid.File", "")
                 Else
-                    tableRowItem.SetColumnVariable("CurvesGrid.File", .Item(row, 2).Text)
+                    tableRowItem.SetColumnVariable("CurvesGrid.File", .Item(row, COL_FILE).Text)
                 End If
-                tableRowItem.SetColumnVariable("CurvesGrid.Cycle", .Item(row, 3).Text)
-                tableRowItem.SetColumnVariable("CurvesGrid.Curve", .Item(row, 4).Text)
-                tableRowItem.SetColumnVariable("CurvesGrid.Chi2", .Item(row, 5).FormattedText)
-                tableRowItem.SetColumnVariable("CurvesGrid.Y0", .Item(row, 6).FormattedText)
+                tableRowItem.SetColumnVariable("CurvesGrid.Cycle", .Item(row, COL_CYCLE).Text)
+                tableRowItem.SetColumnVariable("CurvesGrid.Curve", .Item(row, COL_CURVE).Text)
+                tableRowItem.SetColumnVariable("CurvesGrid.Chi2", .Item(row, COL_CHI2).FormattedText)
+                tableRowItem.SetColumnVariable("CurvesGrid.Y0", .Item(row, COL_Y0).FormattedText)
             Next
         End With
         If _solventCorrection.SensorgramsOutsideRange Then
