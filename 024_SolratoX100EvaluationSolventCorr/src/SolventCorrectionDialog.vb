@@ -116,7 +116,7 @@ Friend Class SolventCorrectionDialog
         For Each rangeInfo As GridRangeInfo In _grid.Selections.GetSelectedRows(True, False)
             For rowIndex As Integer = rangeInfo.Top To rangeInfo.Bottom
                 If rowIndex > 0 Then      'top row is the "click to select all" row
-                    curves.Add(_grid(rowIndex, 1).Tag)
+                    curves.Add(_grid(rowIndex, COL_CURVE_TAG).Tag)
                 End If
             Next
         Next
@@ -342,11 +342,11 @@ Friend Class SolventCorrectionDialog
                 ' Every flag is reset first, so rows that are not selected are never restored as
                 ' selected.
                 For row = 1 To _grid.RowCount
-                    _grid(row, 0).Tag = False
+                    _grid(row, COL_SORT_TAG).Tag = False
                 Next
                 For Each rangeInfo As GridRangeInfo In _grid.Selections.GetSelectedRows(True, False)
                     For rowSelected As Integer = rangeInfo.Top To rangeInfo.Bottom
-                        _grid(rowSelected, 0).Tag = True
+                        _grid(rowSelected, COL_SORT_TAG).Tag = True
                     Next
                 Next
                 _grid.Selections.Clear()
@@ -356,7 +356,7 @@ Friend Class SolventCorrectionDialog
 
                 ' Restore row selection
                 For row = 1 To _grid.RowCount
-                    If CBool(_grid(row, 0).Tag) Then
+                    If CBool(_grid(row, COL_SORT_TAG).Tag) Then
                         _grid.Selections.SelectRange(GridRangeInfo.Rows(row, row), True)
                     End If
                 Next
@@ -378,10 +378,10 @@ Friend Class SolventCorrectionDialog
             Dim row As Integer
             Dim solventCorrectionItem As SolventCorrectionCurveItem
             row = _grid.CurrentCell.RowIndex
-            solventCorrectionItem = CType(_grid(row, 1).Tag, SolventCorrectionCurveItem)
+            solventCorrectionItem = CType(_grid(row, COL_CURVE_TAG).Tag, SolventCorrectionCurveItem)
 
             ' A cell value of "1" in column 1 means the curve is checked.
-            If _grid(row, 1).CellValue.ToString = "1" Then
+            If _grid(row, COL_CHECK).CellValue.ToString = GRID_CHECKED Then
                 solventCorrectionItem.Include()
             Else
                 If Not solventCorrectionItem.TryExclude() Then
