@@ -214,7 +214,7 @@ Public Class ImmobilizedLigandsTableDialog
     End Sub
 
     Private Sub FillReportWithGrid(ByVal variableName As String, ByRef grid As Syncfusion.Windows.Forms.Grid.GridDataBoundGrid, ByRef e As PrepareReportSectionEventArgs)
-        Dim tmp = New GridDataBoundWrapper(grid)
+        Dim wrapper = New GridDataBoundWrapper(grid)
         ' Selection is copied out and cleared so highlighted cells do not show in the report
         ' images, then restored at the end.
         Dim selectedRanges As New ArrayList
@@ -228,9 +228,9 @@ Public Class ImmobilizedLigandsTableDialog
         intFlowchartColumnVariableWidth = e.GetColumnVariableProperty(variableName, VariableProperties.Width)
         ' One report table row is added for each metafile the wrapper returns, all at the same
         ' position and width.
-        Dim metafileList As ArrayList = tmp.CreateMetafiles(intFlowchartColumnVariableStartPosition, intFlowchartColumnVariableWidth)
-        For Each Range As System.Drawing.Imaging.Metafile In metafileList
-            e.TableRows.AddTableRow().SetColumnVariable(variableName, Range)
+        Dim metafileList As ArrayList = wrapper.CreateMetafiles(intFlowchartColumnVariableStartPosition, intFlowchartColumnVariableWidth)
+        For Each meta As System.Drawing.Imaging.Metafile In metafileList
+            e.TableRows.AddTableRow().SetColumnVariable(variableName, meta)
         Next
         For Each Range As Syncfusion.Windows.Forms.Grid.GridRangeInfo In selectedRanges
             grid.Selections.SelectRange(Range, True)
