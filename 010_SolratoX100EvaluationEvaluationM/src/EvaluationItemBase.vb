@@ -430,10 +430,10 @@ Public MustInherit Class EvaluationItemBase
     ''' code can already use Name and the creation flags.
     ''' </summary>
     Friend Sub Open(ByVal section As XmlSection)
-        _name = CType(section.GetString(_NODE_NAME), String)
+        _name = section.GetString(_NODE_NAME)
 
-        _createdByPublishedMethod = CType(section.GetBoolean(_NODE_CREATED_BY_PUBLISHED_METHOD), Boolean)
-        _createdByDefaultMethod = CType(section.GetBoolean(_NODE_CREATED_BY_DEFAULT_METHOD), Boolean)
+        _createdByPublishedMethod = section.GetBoolean(_NODE_CREATED_BY_PUBLISHED_METHOD)
+        _createdByDefaultMethod = section.GetBoolean(_NODE_CREATED_BY_DEFAULT_METHOD)
 
         OpenItemSpecific(section)
     End Sub
