@@ -561,7 +561,7 @@ Partial Public Class ConcentrationAnalysis
 
                         If Not reportPoint Is Nothing Then
 
-                            theCycleIndex = DirectCast(reportPoint.Curve.Cycle, CycleItem).CycleNumber
+                            theCycleIndex = reportPoint.Curve.Cycle.CycleNumber
 
                             Dim isValid As Boolean = False
 
@@ -574,7 +574,7 @@ Partial Public Class ConcentrationAnalysis
                                 isValid = True
 
                             Else
-                                theKeywordItem = DirectCast(reportPoint.Curve.GetKeyword(KeywordType.SampleConc), KeywordItem)
+                                theKeywordItem = reportPoint.Curve.GetKeyword(KeywordType.SampleConc)
 
                                 If Not theKeywordItem Is Nothing AndAlso _
                                     Double.TryParse(theKeywordItem.Value, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.InvariantInfo, theConcentration) Then
@@ -627,7 +627,7 @@ Partial Public Class ConcentrationAnalysis
 
                                 End If
 
-                                theFileIndex = DirectCast(reportPoint.Curve.Cycle, CycleItem).FileNumber
+                                theFileIndex = reportPoint.Curve.Cycle.FileNumber
                                 theConcentrationUnit = _dataReader.GetConcentrationUnit(theFileIndex, Nothing)
 
                                 ' Key in "file:cycle" form, e.g. file 1 cycle 12 gives "1:12".
