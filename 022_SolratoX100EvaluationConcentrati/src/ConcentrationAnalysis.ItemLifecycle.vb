@@ -295,8 +295,7 @@ Partial Public Class ConcentrationAnalysis
         'the context menu, to hold the target event handler
         Dim menu As New ContextMenu()
 
-        Dim ConcentrationAnalysisFormi As New ConcentrationAnalysisForm()
-        _concentrationAnalysisWindow = ConcentrationAnalysisFormi
+        _concentrationAnalysisWindow = New ConcentrationAnalysisForm()
 
         ' Method Series Editing
         'this form is to display the windows of Orgianl and Result after roll back.
