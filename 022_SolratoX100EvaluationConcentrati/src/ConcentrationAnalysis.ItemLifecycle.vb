@@ -194,9 +194,9 @@ Partial Public Class ConcentrationAnalysis
         _X100ConfigSettings.AssayStepValid = controlConfig.GetBoolean("AssayStepValid")
 
         ' Method Series Editing
-        Dim ConcentrationAnalysisFormi As New ConcentrationAnalysisForm()
-        ConcentrationAnalysisFormi.init(_evaluationManager.PublishedMode, _X100ConfigSettings.UseControlSamples)
-        _concentrationAnalysisWindow = ConcentrationAnalysisFormi
+        Dim analysisForm As New ConcentrationAnalysisForm()
+        analysisForm.init(_evaluationManager.PublishedMode, _X100ConfigSettings.UseControlSamples)
+        _concentrationAnalysisWindow = analysisForm
 
         ' Get a reference to the user control.
         ' This must be done after the _concentrationAnalysisWindow has been instantiated.
