@@ -416,8 +416,7 @@ Partial Public Class ConcentrationAnalysis
 
     Protected Overrides Sub OpenFromMethodItemSpecific(ByRef section As XmlSection, ByRef cancel As Boolean, ByRef message As String)
         ' Create a new calibration data object
-        Dim NewCalibrationData As New CalibrationData()
-        _currentCalibrationData = NewCalibrationData
+        _currentCalibrationData = New CalibrationData()
         ' The config settings are read here as OnCreate reads them: an item made from a method has none yet.
         _X100ConfigSettings = New ConcentrationConfigSettings()
         Dim controlConfig As XmlSection = CType(ConfigurationManager.Instance.GetSection("ControlSamples"), XmlSection)
