@@ -325,8 +325,7 @@ Public Class BindingAnalysis : Inherits EvaluationItemBase
             Else
                 ' IndexOf returns -1 for a name not in the list, which clears the selection.
                 ' An empty combo is left untouched.
-                Dim selectionIndex As Integer = combo.Items.IndexOf(name)
-                combo.SelectedIndex = selectionIndex
+                combo.SelectedIndex = combo.Items.IndexOf(name)
             End If
         End If
     End Sub
