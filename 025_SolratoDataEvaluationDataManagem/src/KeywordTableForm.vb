@@ -497,8 +497,7 @@ Friend Class KeywordTableForm
                     e.Cancel = True
                     currentCell.ErrorMessage = "Not a valid number!"
 
-                    Dim currentCellValue As String = _keywordGrid(currentCell.RowIndex, currentCell.ColIndex).Text
-                    currentCell.Renderer.ControlText = currentCellValue
+                    currentCell.Renderer.ControlText = _keywordGrid(currentCell.RowIndex, currentCell.ColIndex).Text
                 End If
             End If
 
