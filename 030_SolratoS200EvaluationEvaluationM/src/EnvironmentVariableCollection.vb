@@ -63,12 +63,12 @@ Class EnvironmentVariableCollection
 
       ' Parse the string
       Dim split As String() = data.Replace(ControlChars.Cr, "").Split(Ascii.LineFeed)
-      For Each Something As String In split
-        If Something.Length > 0 Then
-          index = Something.IndexOf("=")
+      For Each line As String In split
+        If line.Length > 0 Then
+          index = line.IndexOf("=")
           ' Dictionary.Add throws if a key repeats or is already in the collection, since Open
           ' does not clear it first.
-          _variables.Add(Something.Substring(0, index), Something.Substring(index + 1))
+          _variables.Add(line.Substring(0, index), line.Substring(index + 1))
         End If
       Next
     Else
