@@ -1608,7 +1608,7 @@ Public Class EvaluationManager
     Public Sub CustomReportPoints()
         Dim customRptPointHdlr As New CustomReportPointsHandler()
         Dim customRptpnts As UI.CustomReportPoints
-        Dim repointUpdate As Boolean
+        Dim removeEvaluationItems As Boolean
         Try
             customRptpnts = _
                 customRptPointHdlr.EditCustomReportPoints(GetDataReader(), _
@@ -1617,10 +1617,10 @@ Public Class EvaluationManager
             ' Changes are kept only when the dialog is accepted. If report points were
             ' changed, all items are removed and the published or default method is applied
             ' again.
-            If customRptPointHdlr.ShowCustomReportPoints(_mainForm, repointUpdate) Then
+            If customRptPointHdlr.ShowCustomReportPoints(_mainForm, removeEvaluationItems) Then
                 _dataManager.CustomReportPoints = customRptpnts.GetSettings()
 
-                If repointUpdate Then
+                If removeEvaluationItems Then
                     RemoveEvaluation(False)
                     If _publishedMode And _isGxPPackageInstalled Then
                         Dim packageError As Integer
