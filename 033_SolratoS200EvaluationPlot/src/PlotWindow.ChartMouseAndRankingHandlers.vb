@@ -226,9 +226,9 @@ Partial Friend Class PlotWindow
               BChart5.cCursorMove(_bchart.lChart, _currentMovingRankingLine.CursorId, xValue, yValue)
               ' The label point kept for this cursor is moved to the same height and kept above
               ' the line.
-              Dim bcOwner As bcPointItem = _rankingLinesCursorTable.Item(_currentMovingRankingLine.CursorId)
-              bcOwner.y = CSng(yValue)
-              bcOwner.LabelPlacement = piLabelPlacement.plAbovePoint
+              Dim label As bcPointItem = _rankingLinesCursorTable.Item(_currentMovingRankingLine.CursorId)
+              label.y = CSng(yValue)
+              label.LabelPlacement = piLabelPlacement.plAbovePoint
               _bchart.Refresh()
               _currentMovingRankingLine.Level = yValue
             End If
