@@ -260,16 +260,16 @@ Partial Friend Class PlotWindow
                 ' Without a CaptureStarted or CaptureEnded injection, the bound stays
                 ' Single.MaxValue, so a report point counts as inside the capture window only if
                 ' it lies between the earliest start and the earliest end time.
-                Dim favStart As Single = Single.MaxValue
-                Dim eStart As Single = Single.MaxValue
+                Dim captureStart As Single = Single.MaxValue
+                Dim captureEnd As Single = Single.MaxValue
                 For Each injData As InjectionItem In rp.Curve.Cycle.Injections
                   If injData.Type = InjectionType.CaptureEnded Then
-                    eStart = System.Math.Min(eStart, injData.StartTime)
+                    captureEnd = System.Math.Min(captureEnd, injData.StartTime)
                   ElseIf injData.Type = InjectionType.CaptureStarted Then
-                    favStart = System.Math.Min(favStart, injData.StartTime)
+                    captureStart = System.Math.Min(captureStart, injData.StartTime)
                   End If
                 Next
-                If rp.Time >= favStart And rp.Time <= eStart And capture Then
+                If rp.Time >= captureStart And rp.Time <= captureEnd And capture Then
                   Return True
                 End If
               End If
