@@ -567,8 +567,8 @@ Public MustInherit Class EvaluationItemBase
 
         _name = settings.Section.GetString(_NODE_NAME)
 
-        _createdByPublishedMethod = CType(settings.Section.GetBoolean(_NODE_CREATED_BY_PUBLISHED_METHOD), Boolean)
-        _createdByDefaultMethod = CType(settings.Section.GetBoolean(_NODE_CREATED_BY_DEFAULT_METHOD), Boolean)
+        _createdByPublishedMethod = settings.Section.GetBoolean(_NODE_CREATED_BY_PUBLISHED_METHOD)
+        _createdByDefaultMethod = settings.Section.GetBoolean(_NODE_CREATED_BY_DEFAULT_METHOD)
 
         ' With deferred view creation the settings are kept, and the item-specific load waits
         ' until TriggerOpenItemSpecific runs. ItemSettings then owns the settings object and
