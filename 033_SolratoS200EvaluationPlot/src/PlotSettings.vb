@@ -2170,7 +2170,7 @@ Friend Class PlotSettings
     Friend Function IsCycleTypeSelected(ByVal cycleType As CycleASP) As Boolean
         ' True when any bit of cycleType is selected. For a combined value, one matching bit
         ' is enough.
-        Return CBool((_selectedCycleTypes And cycleType) > 0)
+        Return (_selectedCycleTypes And cycleType) > 0
     End Function
 
     Friend Function ConvertArrayListToStringArrayList(ByVal array As ArrayList) As List(Of String)
