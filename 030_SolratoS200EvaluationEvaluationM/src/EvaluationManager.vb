@@ -2232,9 +2232,9 @@ Public Class EvaluationManager
             document.Save(fileName)
 
         Catch ioe As System.IO.IOException
-            Util.EvalMessageBox(ioe.Message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Util.EvalMessageBox(ioe.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Catch uae As UnauthorizedAccessException
-            Util.EvalMessageBox(uae.Message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Util.EvalMessageBox(uae.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Catch eme As Exception
             ExceptionManager.Instance.ShowDialog(_mainForm, eme)
         Finally
@@ -2301,9 +2301,9 @@ Public Class EvaluationManager
             End If
 
         Catch ioe As System.IO.IOException
-            Util.EvalMessageBox(ioe.Message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Util.EvalMessageBox(ioe.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Catch uae As UnauthorizedAccessException
-            Util.EvalMessageBox(uae.Message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Util.EvalMessageBox(uae.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Catch eme As Exception
             ExceptionManager.Instance.ShowDialog(_mainForm, eme)
         Finally
@@ -2493,10 +2493,10 @@ Public Class EvaluationManager
         Try
             outFile = New StreamWriter(fileName, False)
         Catch ioe As System.IO.IOException
-            Util.EvalMessageBox(ioe.Message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Util.EvalMessageBox(ioe.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         Catch uae As UnauthorizedAccessException
-            Util.EvalMessageBox(uae.Message.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Util.EvalMessageBox(uae.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         Catch eme As Exception
             ExceptionManager.Instance.ShowDialog(_mainForm, eme)
