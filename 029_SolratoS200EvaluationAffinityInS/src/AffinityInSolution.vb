@@ -4115,7 +4115,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         Dim calibrationGrid, sampleGrid As GridControl
 
         ' Calibration curve name part
-        section.AddChildNode("/" & section.Root.Name.ToString, "CalibrationCurveName", _concStepUserControl.CalibrationCurveSettingsLabelText, XmlSectionValueNodeType.IsText)
+        section.AddChildNode("/" & section.Root.Name, "CalibrationCurveName", _concStepUserControl.CalibrationCurveSettingsLabelText, XmlSectionValueNodeType.IsText)
 
         ' Calibration table part
         calibrationGrid = New GridControl
