@@ -100,7 +100,7 @@ Friend Class ConcentrationStepUserControl
 
         'the evaluation mode will be be different only in unpublished, publisehd or result state
         _evaluationMode = currentEvaluationMode
-        ' The flag picks which set of mode rules applies; mode 2 in either set switches to the
+        ' The flag picks which set of mode rules applies; Result in either set switches to the
         ' result layout.
         If isPublished Then
             'initiate the controls when it is published
@@ -128,15 +128,15 @@ Friend Class ConcentrationStepUserControl
         'set the controls in the correct state
         Select Case _evaluationMode
             ' Only the sensorgram and sample combos are touched here; the other settings keep
-            ' their designer state. There is no Case Else, so a mode other than 0 to 2 changes
+            ' their designer state. There is no Case Else, so a mode other than these three changes
             ' nothing.
-            Case 0
+            Case EvaluationMode.Create
                 _sensorgramComboBox.Enabled = True
                 _sampleSeriesComboBox.Enabled = True
-            Case 1
+            Case EvaluationMode.Edit
                 _sensorgramComboBox.Enabled = False
                 _sampleSeriesComboBox.Enabled = False
-            Case 2
+            Case EvaluationMode.Result
                 InitiateControlsInResultMode()
         End Select
     End Sub
@@ -150,14 +150,14 @@ Friend Class ConcentrationStepUserControl
         'set the controls in the correct state
 
         Select Case _evaluationMode
-            ' Mode 0 locks the curve settings but leaves the sample combo enabled; mode 1 also
-            ' locks the sample. Any value other than 0 and 1 falls to the result layout.
-            Case 0
+            ' Create locks the curve settings but leaves the sample combo enabled; Edit also
+            ' locks the sample. Any value other than Create and Edit falls to the result layout.
+            Case EvaluationMode.Create
                 _sensorgramComboBox.Enabled = False
                 _reportPointComboBox.Enabled = False
                 _responseTypeComboBox.Enabled = False
                 _fittingFunctionComboBox.Enabled = False
-            Case 1
+            Case EvaluationMode.Edit
                 _sensorgramComboBox.Enabled = False
                 _reportPointComboBox.Enabled = False
                 _responseTypeComboBox.Enabled = False
@@ -635,10 +635,10 @@ Friend Class ConcentrationStepUserControl
     Private Sub OnGridCurrentCellActivating(ByVal sender As Object, ByVal e As GridCurrentCellActivatingEventArgs) _
         Handles _calibrationGrid.CurrentCellActivating
         Try
-            ' Outside mode 2 the current cell is forced into column 0, so no cell in another
-            ' column becomes current; only in mode 2 can it move freely. The moving handler
+            ' Outside Result the current cell is forced into column 0, so no cell in another
+            ' column becomes current; only in Result can it move freely. The moving handler
             ' below applies the same rule.
-            If _evaluationMode <> 2 Then
+            If _evaluationMode <> EvaluationMode.Result Then
                 e.ColIndex = 0
             End If
 
@@ -650,7 +650,7 @@ Friend Class ConcentrationStepUserControl
     Private Sub OnGridCurrentCellMoving(ByVal sender As Object, ByVal e As GridCurrentCellMovingEventArgs) _
         Handles _calibrationGrid.CurrentCellMoving
         Try
-            If _evaluationMode <> 2 Then
+            If _evaluationMode <> EvaluationMode.Result Then
                 e.ColIndex = 0
             End If
 
@@ -668,8 +668,8 @@ Friend Class ConcentrationStepUserControl
             End If
 
             'this is the event happens when we load the evaluation file
-            If _evaluationMode = 0 Then
-                ' Only in mode 0 does a sample index change raise UpdateWindowName.
+            If _evaluationMode = EvaluationMode.Create Then
+                ' Only in Create does a sample index change raise UpdateWindowName.
                 RaiseEvent UpdateWindowName()
             End If
 
