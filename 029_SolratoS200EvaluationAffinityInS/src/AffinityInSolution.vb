@@ -4076,12 +4076,12 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         workSheet.InsertTextRow("Constant concentration B:", _currentCalibrationData.SampleConcBFix.ToString(NumberFormatInfo.CurrentInfo))
         workSheet.GotoNextRow()
         workSheet.InsertTextRow("KD:", _currentCalibrationData.SampleCurve.KDMolar.ToString(NumberFormatInfo.CurrentInfo))
-        ' FitStatistics 0 exports the standard error of KD and 1 its t-value; any other value
+        ' StandardError exports the standard error of KD and TValue its t-value; any other value
         ' exports neither.
         Select Case EvaluationItemBase.FitStatistics
-            Case 0
+            Case FitStatistics.StandardError
                 workSheet.InsertTextRow("SE(KD):", _currentCalibrationData.SampleCurve.SEKDMolar.ToString(NumberFormatInfo.CurrentInfo))
-            Case 1
+            Case FitStatistics.TValue
                 workSheet.InsertTextRow("T(KD):", _currentCalibrationData.SampleCurve.TValueKD.ToString(NumberFormatInfo.CurrentInfo))
         End Select
         workSheet.InsertTextRow("Chi2:", _currentCalibrationData.SampleCurve.Chi2.ToString(NumberFormatInfo.CurrentInfo))
@@ -4159,11 +4159,11 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         ' These values are written with the invariant culture so the XML reads the same in
         ' every locale.
         Select Case EvaluationItemBase.FitStatistics
-            Case 0
+            Case FitStatistics.StandardError
                 ' Standard error
 
                 section.AddChildNode("SEKD", _currentCalibrationData.SampleCurve.SEKDMolar.ToString(NumberFormatInfo.InvariantInfo), XmlSectionValueNodeType.IsText)
-            Case 1
+            Case FitStatistics.TValue
                 ' T-value
                 section.AddChildNode("TVALUEKD", _currentCalibrationData.SampleCurve.TValueKD.ToString(NumberFormatInfo.InvariantInfo), XmlSectionValueNodeType.IsText)
         End Select
