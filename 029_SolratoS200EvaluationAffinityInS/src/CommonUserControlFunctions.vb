@@ -111,9 +111,9 @@ Private Const _ROW_HEIGHT As Integer = 40
             .DefaultRowHeight = _DEFAULT_ROW_HEIGHT
             .Cols.Hidden(0) = True
 
-            ' Mode 2 allows left-button selection only and adds a copy menu. Other modes allow
+            ' Result allows left-button selection only and adds a copy menu. Other modes allow
             ' row, cell, multiple and keyboard selection with either mouse button.
-            If currentEvaluationMode <> 2 Then
+            If currentEvaluationMode <> EvaluationMode.Result Then
                 .ListBoxSelectionMode = System.Windows.Forms.SelectionMode.One
                 .AllowSelection = Syncfusion.Windows.Forms.Grid.GridSelectionFlags.Row
                 ' This assignment replaces the row-only value set on the line before.
