@@ -448,11 +448,11 @@ Partial Friend Class PlotWindow
 
             'a concatenation of all cycle types will be placed inside the report variable
             Dim cycleValueString As String = ""
-            For Each valueString1 As CycleASP In .GetSelectedCycleTypes
+            For Each cycleType As CycleASP In .GetSelectedCycleTypes
                 If cycleValueString = Nothing Then
-                    cycleValueString = FirstDeclaredName(valueString1)
+                    cycleValueString = FirstDeclaredName(cycleType)
                 Else
-                    cycleValueString = cycleValueString & " , " & FirstDeclaredName(valueString1)
+                    cycleValueString = cycleValueString & " , " & FirstDeclaredName(cycleType)
                 End If
             Next
             e.Variables.SetVariable("DataSelection.CycleASP", cycleValueString)
