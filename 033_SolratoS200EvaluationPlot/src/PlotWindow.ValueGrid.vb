@@ -410,14 +410,14 @@ Partial Friend Class PlotWindow
 	Private Sub FillValueGridColumnResultFile(ByVal columnPosition As Integer)
 		' Caches the file name per file number, so ResultFileName and RemoveFileExtension run
 		' once per file rather than once per point.
-		Dim fileNumberPlus As New Dictionary(Of Integer, String)
+		Dim resultFileNames As New Dictionary(Of Integer, String)
 		With _valueGridControl
 			Dim j As Integer = 1
 			For Each pPoint As PlotPoint In _plotInstance.PlotPoints
-				If Not fileNumberPlus.ContainsKey(pPoint.FileNumber) Then
-					fileNumberPlus.Add(pPoint.FileNumber, RemoveFileExtension(_plotInstance.DataReader.ResultFileName(pPoint.FileNumber)))
+				If Not resultFileNames.ContainsKey(pPoint.FileNumber) Then
+					resultFileNames.Add(pPoint.FileNumber, RemoveFileExtension(_plotInstance.DataReader.ResultFileName(pPoint.FileNumber)))
 				End If
-				.Item(j, columnPosition).CellValue = fileNumberPlus(pPoint.FileNumber)
+				.Item(j, columnPosition).CellValue = resultFileNames(pPoint.FileNumber)
 				j += 1
 			Next
 		End With
