@@ -478,8 +478,8 @@ Partial Friend Class PlotWindow
                 _selectedRowsTag.Clear()
                 currentRanges = _valueGridControl.Selections.GetSelectedRows(False, True)
                 For i As Integer = 0 To currentRanges.Count - 1
-                    Dim tempRange2 As GridRangeInfo = currentRanges(i)
-                    For j As Integer = tempRange2.Top To tempRange2.Bottom
+                    Dim range As GridRangeInfo = currentRanges(i)
+                    For j As Integer = range.Top To range.Bottom
                         _selectedRowsTag.Add(_valueGridControl.Item(j, 1).Tag)
                     Next
                 Next
