@@ -293,8 +293,7 @@ Partial Public Class MainForm : Inherits MdiParentBaseForm
                 commandString = sourceString.Substring(0, index - 2)
 
                 sourceString = Mid(sourceString, index)
-                returnCommandString = commandString
-                Return returnCommandString
+                Return commandString
             End If
         End If
 
