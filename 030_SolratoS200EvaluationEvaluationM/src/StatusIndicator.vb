@@ -224,8 +224,6 @@ Public Class StatusIndicatorItem
 	Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
 		Dim i As StatusIndicatorItem
 		i = CType(obj, StatusIndicatorItem)
-		Dim r As Integer
-		r = Me.Type.CompareTo(i.Type)
-		Return r
+		Return Me.Type.CompareTo(i.Type)
 	End Function
 End Class
