@@ -424,13 +424,12 @@ Friend Class FileItem
 
     Public Function SaveEvaluationFileInStorage(ByVal storageHandle As Integer, ByRef errorMessage As String) As Boolean
 
-        Dim iHandle As Integer = storageHandle
         Dim ireturnValue As Integer
 
         Dim sAppName As String = "S200Eval"
         ' The application version is packed as 256 * major + minor, so 2.3 gives 515. A minor
         ' version of 256 or more would overlap the next major.
-        ireturnValue = Bdata2.dStgFileSetAppInfo(iHandle, sAppName, 256 * _applicationMajorVersion + _applicationMinorVersion)
+        ireturnValue = Bdata2.dStgFileSetAppInfo(storageHandle, sAppName, 256 * _applicationMajorVersion + _applicationMinorVersion)
         If ireturnValue <> 0 Then
             errorMessage = "FileItem:SaveEvaluationFile dStgFileSetAppInfo returned BDE=" & ireturnValue
             Return False
