@@ -173,27 +173,21 @@ Friend Class SamplePointItem
     Friend Sub DrawSampleChart(ByVal chart As AxBchartLib.AxBchart,
                                ByVal displayPointLabels As Boolean)
 
-        Dim concA As Double = _concAVariable
-        Dim conc As Double = _concBCalculated
         ' The file, cycle and included flag are packed so the chart point can be mapped back with
         ' FromItemData.
         Dim itemData As Integer = ToItemData(_fileNumber, _cycleNumber, _included)
         Dim tag As String = ""
-        Dim labelText As String = _labelText
-        DrawInChart(chart, concA, conc, tag, itemData, labelText, displayPointLabels)
+        DrawInChart(chart, _concAVariable, _concBCalculated, tag, itemData, _labelText, displayPointLabels)
 
     End Sub
 
     Friend Sub DrawCalibrationChart(ByVal chart As AxBchartLib.AxBchart,
                                     ByVal showPointLabels As Boolean)
 
-        Dim concA As Double = _concBCalculated
-        Dim conc As Double = _value
         ' Colon-separated fields: -1, the cycle number, 8, the file number.
         Dim tag As String = "-1:" & _cycleNumber & ":" & 8 & ":" & _fileNumber
         Dim itemData As Integer = 0
-        Dim labelText As String = _labelText
-        DrawInChart(chart, concA, conc, tag, itemData, labelText, showPointLabels)
+        DrawInChart(chart, _concBCalculated, _value, tag, itemData, _labelText, showPointLabels)
 
     End Sub
 
