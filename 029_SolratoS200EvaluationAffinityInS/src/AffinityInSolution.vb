@@ -526,8 +526,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         chart.DlgLegend = 1
         chart.DlgScale = 1
 
-        Dim chartCustomMenu As AxBchartLib.AxBchart = chart
-        With chartCustomMenu
+        With chart
             ' the menuId can be set to anything, but the values 0 to -2 are reserved 
             ' for Copy, Print and About
             .CustomMenuClear()
