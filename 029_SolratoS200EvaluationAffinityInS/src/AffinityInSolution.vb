@@ -131,8 +131,8 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
     Private Const COL_FILE_NUMBER As Integer = 1
     ''' <summary>
     ''' Column layout of the calibration grid and its export copy: file, cycle, known ConcB,
-    ''' response or slope, calculated ConcB, CV, included. The grid code indexes cells by these
-    ''' literal numbers, so the values must stay in step with it.
+    ''' response or slope, calculated ConcB, CV, included. The fill, export and print code
+    ''' indexes cell texts by these; the cell tags hold other values and keep literal numbers.
     ''' </summary>
     Private Const COL_CYCLE As Integer = 2
     Private Const COL_KNOWN_CONC As Integer = 3
@@ -1651,8 +1651,8 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         calibrationCurveGroupCollection = _currentCalibrationData.CalibrationCurves
         If calibrationCurveGroupCollection.Count() > 0 Then
             Dim concentrationUnit As String = GetConcentrationUnitOfCurve(calibrationCurveGroupCollection, _concStepUserControl.CalibrationCurveComboBox)
-            grid(0, 3).Text = "Conc. B (" & concentrationUnit & ")"
-            grid(0, 5).Text = "Calc. Conc. B (" & concentrationUnit & ")"
+            grid(0, COL_KNOWN_CONC).Text = "Conc. B (" & concentrationUnit & ")"
+            grid(0, COL_CALC_CONC).Text = "Calc. Conc. B (" & concentrationUnit & ")"
 
             groupId = GetSelectedCurveNumber(_concStepUserControl.CalibrationCurveComboBox)
             theCalibrationCurve = calibrationCurveGroupCollection.Item(groupId)
@@ -1663,11 +1663,11 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
                 Select Case _currentCalibrationData.CalibResponseType
                     Case ResponseTypes.RelativeResponse
-                        grid(0, 4).Text = "Response (RU)"
+                        grid(0, COL_RESPONSE).Text = "Response (RU)"
                         calibrationValue = theCalibrationItem.RelativeResponse
 
                     Case ResponseTypes.Slope
-                        grid(0, 4).Text = "Slope (RU/s)"
+                        grid(0, COL_RESPONSE).Text = "Slope (RU/s)"
                         calibrationValue = theCalibrationItem.Slope
 
                 End Select
@@ -1688,11 +1688,11 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                     ' With one result file the file column is hidden, and Avg. is written in
                     ' the cycle column instead.
                     If _dataReader.NumberOfResultFiles > 1 Then
-                        grid.Cols.Hidden(1) = False
-                        grid(rowCounter, 1).Text = "Avg."
+                        grid.Cols.Hidden(COL_FILE_NUMBER) = False
+                        grid(rowCounter, COL_FILE_NUMBER).Text = "Avg."
                     Else
-                        grid.Cols.Hidden(1) = True
-                        grid(rowCounter, 2).Text = "Avg."
+                        grid.Cols.Hidden(COL_FILE_NUMBER) = True
+                        grid(rowCounter, COL_CYCLE).Text = "Avg."
                     End If
                     grid.RowStyles(rowCounter).BackColor = _gridColorArray(1)
 
@@ -1703,13 +1703,13 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                         lastValue = CalculateAverage(concentrationAL)
 
                         If Double.IsNaN(lastValue) Then
-                            grid(rowCounter, 4).Text = "N/A"
+                            grid(rowCounter, COL_RESPONSE).Text = "N/A"
                         Else
                             Select Case _currentCalibrationData.CalibResponseType
                                 Case ResponseTypes.RelativeResponse
-                                    grid(rowCounter, 4).Text = NumberFormatter.FormatDecimals(lastValue, 1, NumberFormatInfo.CurrentInfo)
+                                    grid(rowCounter, COL_RESPONSE).Text = NumberFormatter.FormatDecimals(lastValue, 1, NumberFormatInfo.CurrentInfo)
                                 Case ResponseTypes.Slope
-                                    grid(rowCounter, 4).Text = NumberFormatter.FormatToSignificantDigits(lastValue, 4, NumberFormatInfo.CurrentInfo)
+                                    grid(rowCounter, COL_RESPONSE).Text = NumberFormatter.FormatToSignificantDigits(lastValue, 4, NumberFormatInfo.CurrentInfo)
                                 Case Else
 
                             End Select
@@ -1717,19 +1717,19 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
                         lastValue = CalculateAverage(calibValueAL)
                         If Double.IsNaN(lastValue) Then
-                            grid(rowCounter, 5).Text = "N/A"
+                            grid(rowCounter, COL_CALC_CONC).Text = "N/A"
                         Else
-                            grid(rowCounter, 5).Text = DblToStr(lastValue)
+                            grid(rowCounter, COL_CALC_CONC).Text = DblToStr(lastValue)
                         End If
 
                         Dim CVValueArray As Double() = ArrayListToDouble(calibValueAL)
                         Try
                             cvValue = CV(CVValueArray)
-                            grid(rowCounter, 6).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
+                            grid(rowCounter, COL_CV).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
 
                         Catch ex As SolratoMathException
                             'the cv value cannot be calculated so it must be NaN, not a number
-                            grid(rowCounter, 6).Text = "N/A"
+                            grid(rowCounter, COL_CV).Text = "N/A"
                         End Try
 
                         calibValueAL.Clear()
@@ -1753,23 +1753,23 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 grid.Model.Data.RowCount = grid.Model.Data.RowCount + 1
                 grid.ResetVolatileData()
 
-                grid(rowCounter, 1).Text = theCalibrationItem.FileNumber.ToString
-                grid(rowCounter, 2).Text = theCalibrationItem.CycleNumber
-                grid(rowCounter, 3).Text = DblToStr(theCalibrationItem.ConcB)
+                grid(rowCounter, COL_FILE_NUMBER).Text = theCalibrationItem.FileNumber.ToString
+                grid(rowCounter, COL_CYCLE).Text = theCalibrationItem.CycleNumber
+                grid(rowCounter, COL_KNOWN_CONC).Text = DblToStr(theCalibrationItem.ConcB)
 
                 Select Case _currentCalibrationData.CalibResponseType
                     Case ResponseTypes.RelativeResponse
-                        grid(rowCounter, 4).Text = NumberFormatter.FormatDecimals(calibrationValue, 1, NumberFormatInfo.CurrentInfo)
+                        grid(rowCounter, COL_RESPONSE).Text = NumberFormatter.FormatDecimals(calibrationValue, 1, NumberFormatInfo.CurrentInfo)
                     Case ResponseTypes.Slope
-                        grid(rowCounter, 4).Text = NumberFormatter.FormatToSignificantDigits(calibrationValue, 4, NumberFormatInfo.CurrentInfo)
+                        grid(rowCounter, COL_RESPONSE).Text = NumberFormatter.FormatToSignificantDigits(calibrationValue, 4, NumberFormatInfo.CurrentInfo)
                     Case Else
                 End Select
 
                 If theCalibrationCurve.Included And theCalibrationItem.Included Then
                     If (Double.IsNaN(theCalibrationItem.CalcConcB)) Then
-                        grid(rowCounter, 5).Text = "N/A"
+                        grid(rowCounter, COL_CALC_CONC).Text = "N/A"
                     Else
-                        grid(rowCounter, 5).Text = NumberFormatter.FormatToSignificantDigits(theCalibrationItem.CalcConcB, 4, NumberFormatInfo.CurrentInfo)
+                        grid(rowCounter, COL_CALC_CONC).Text = NumberFormatter.FormatToSignificantDigits(theCalibrationItem.CalcConcB, 4, NumberFormatInfo.CurrentInfo)
                     End If
                 End If
 
@@ -1813,9 +1813,9 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 rowCounter = rowCounter + 1
 
                 If _dataReader.NumberOfResultFiles > 1 Then
-                    grid(rowCounter, 1).Text = "Avg."
+                    grid(rowCounter, COL_FILE_NUMBER).Text = "Avg."
                 Else
-                    grid(rowCounter, 2).Text = "Avg."
+                    grid(rowCounter, COL_CYCLE).Text = "Avg."
                 End If
                 grid.RowStyles(rowCounter).BackColor = _gridColorArray(1)
 
@@ -1823,22 +1823,22 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
                     lastValue = CalculateAverage(concentrationAL)
                     If Double.IsNaN(lastValue) Then
-                        grid(rowCounter, 4).Text = "N/A"
+                        grid(rowCounter, COL_RESPONSE).Text = "N/A"
                     Else
                         Select Case _currentCalibrationData.CalibResponseType
                             Case ResponseTypes.RelativeResponse
-                                grid(rowCounter, 4).Text = NumberFormatter.FormatDecimals(lastValue, 1, NumberFormatInfo.CurrentInfo)
+                                grid(rowCounter, COL_RESPONSE).Text = NumberFormatter.FormatDecimals(lastValue, 1, NumberFormatInfo.CurrentInfo)
                             Case ResponseTypes.Slope
-                                grid(rowCounter, 4).Text = NumberFormatter.FormatToSignificantDigits(lastValue, 4, NumberFormatInfo.CurrentInfo)
+                                grid(rowCounter, COL_RESPONSE).Text = NumberFormatter.FormatToSignificantDigits(lastValue, 4, NumberFormatInfo.CurrentInfo)
                         End Select
 
                     End If
 
                     lastValue = CalculateAverage(calibValueAL)
                     If Double.IsNaN(lastValue) Then
-                        grid(rowCounter, 5).Text = "N/A"
+                        grid(rowCounter, COL_CALC_CONC).Text = "N/A"
                     Else
-                        grid(rowCounter, 5).Text = DblToStr(lastValue)
+                        grid(rowCounter, COL_CALC_CONC).Text = DblToStr(lastValue)
                     End If
                 End If
                 grid.RowStyles(rowCounter - 1).Borders.Bottom = New GridBorder(CType(1, GridBorderStyle))
@@ -1847,9 +1847,9 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
                 Try
                     cvValue = CV(CVValueArray)
-                    grid(rowCounter, 6).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
+                    grid(rowCounter, COL_CV).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
                 Catch ex As SolratoMathException
-                    grid(rowCounter, 6).Text = "N/A"
+                    grid(rowCounter, COL_CV).Text = "N/A"
 
                 End Try
             End If
@@ -4038,15 +4038,15 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
             row = e.TableRows.AddTableRow()
 
             If _dataReader.NumberOfResultFiles > 1 Then
-                row.SetColumnVariable("CalibTable.File", theGrid(j, 1).Text)
+                row.SetColumnVariable("CalibTable.File", theGrid(j, COL_FILE_NUMBER).Text)
             Else
                 row.SetColumnVariable("CalibTable.File", "")
             End If
-            row.SetColumnVariable("CalibTable.Cycle", theGrid(j, 2).Text)
-            row.SetColumnVariable("CalibTable.ConcB", theGrid(j, 3).Text)
-            row.SetColumnVariable("CalibTable.Response", theGrid(j, 4).Text)
-            row.SetColumnVariable("CalibTable.CalcConc", theGrid(j, 5).Text)
-            row.SetColumnVariable("CalibTable.CV", theGrid(j, 6).Text)
+            row.SetColumnVariable("CalibTable.Cycle", theGrid(j, COL_CYCLE).Text)
+            row.SetColumnVariable("CalibTable.ConcB", theGrid(j, COL_KNOWN_CONC).Text)
+            row.SetColumnVariable("CalibTable.Response", theGrid(j, COL_RESPONSE).Text)
+            row.SetColumnVariable("CalibTable.CalcConc", theGrid(j, COL_CALC_CONC).Text)
+            row.SetColumnVariable("CalibTable.CV", theGrid(j, COL_CV).Text)
 
             If CStr(theGrid(j, 5).Tag) IsNot Nothing Then
                 row.SetColumnVariable("CalibTable.Excluded", CStr(theGrid(j, 5).Tag))
@@ -4229,17 +4229,17 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         grid.RowCount = 0
         grid.ClearCells(GridRangeInfo.Table, True)
 
-        grid(0, 1).Text = ("File" & " #")
-        grid(0, 2).Text = ("Cycle" & " #")
-        grid(0, 6).Text = ("CV" & "    (%)")
-        grid(0, 7).Text = ("Included")
+        grid(0, COL_FILE_NUMBER).Text = ("File" & " #")
+        grid(0, COL_CYCLE).Text = ("Cycle" & " #")
+        grid(0, COL_CV).Text = ("CV" & "    (%)")
+        grid(0, COL_INCLUDED).Text = ("Included")
 
 
         If calibrationCurveGroupCollection.Count() > 0 Then
             Dim i As Integer
             Dim concentrationUnit As String = GetConcentrationUnitOfCurve(calibrationCurveGroupCollection, _concStepUserControl.CalibrationCurveComboBox)
-            grid(0, 3).Text = "Conc. B (" & concentrationUnit & ")"
-            grid(0, 5).Text = "Calc. Conc. B (" & concentrationUnit & ")"
+            grid(0, COL_KNOWN_CONC).Text = "Conc. B (" & concentrationUnit & ")"
+            grid(0, COL_CALC_CONC).Text = "Calc. Conc. B (" & concentrationUnit & ")"
 
 
             i = GetSelectedCurveNumber(_concStepUserControl.CalibrationCurveComboBox)
@@ -4250,11 +4250,11 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
                 Select Case _currentCalibrationData.CalibResponseType
                     Case ResponseTypes.RelativeResponse
-                        grid(0, 4).Text = "Response (RU)"
+                        grid(0, COL_RESPONSE).Text = "Response (RU)"
                         calibrationValue = theCalibrationItem.RelativeResponse
 
                     Case ResponseTypes.Slope
-                        grid(0, 4).Text = "Slope (RU/s)"
+                        grid(0, COL_RESPONSE).Text = "Slope (RU/s)"
                         calibrationValue = theCalibrationItem.Slope
 
                 End Select
@@ -4267,36 +4267,36 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                     rowCounter = rowCounter + 1
 
                     If _dataReader.NumberOfResultFiles > 1 Then
-                        grid(rowCounter, 1).Text = "Avg."
+                        grid(rowCounter, COL_FILE_NUMBER).Text = "Avg."
                     Else
-                        grid(rowCounter, 2).Text = "Avg."
+                        grid(rowCounter, COL_CYCLE).Text = "Avg."
                     End If
 
                     If concentrationAL.Count() <> 0 And calibValueAL.Count() <> 0 Then
 
                         lastvalue = CalculateAverage(concentrationAL)
                         If Double.IsNaN(lastvalue) Then
-                            grid(rowCounter, 4).Text = "N/A"
+                            grid(rowCounter, COL_RESPONSE).Text = "N/A"
                         Else
-                            grid(rowCounter, 4).Text = lastvalue.ToString(numberFormat)
+                            grid(rowCounter, COL_RESPONSE).Text = lastvalue.ToString(numberFormat)
                         End If
 
 
                         lastvalue = CalculateAverage(calibValueAL)
                         If Double.IsNaN(lastvalue) Then
-                            grid(rowCounter, 5).Text = "N/A"
+                            grid(rowCounter, COL_CALC_CONC).Text = "N/A"
                         Else
-                            grid(rowCounter, 5).Text = lastvalue.ToString(numberFormat)
+                            grid(rowCounter, COL_CALC_CONC).Text = lastvalue.ToString(numberFormat)
                         End If
 
                         Dim CVValueArray As Double() = ArrayListToDouble(calibValueAL)
                         Try
                             cvValue = CV(CVValueArray)
-                            grid(rowCounter, 6).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
+                            grid(rowCounter, COL_CV).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
 
                         Catch ex As SolratoMathException
                             'the cv value cannot be calculated so it must be NaN, not a number
-                            grid(rowCounter, 6).Text = "N/A"
+                            grid(rowCounter, COL_CV).Text = "N/A"
                         End Try
 
                         calibValueAL.Clear()
@@ -4322,20 +4322,20 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 grid.Model.Data.RowCount = grid.Model.Data.RowCount + 1
                 grid.ResetVolatileData()
 
-                grid(rowCounter, 1).Text = theCalibrationItem.FileNumber.ToString(numberFormat)
-                grid(rowCounter, 2).Text = theCalibrationItem.CycleNumber.ToString(numberFormat)
-                grid(rowCounter, 3).Text = theCalibrationItem.ConcB.ToString(numberFormat)
-                grid(rowCounter, 4).Text = calibrationValue.ToString(numberFormat)
+                grid(rowCounter, COL_FILE_NUMBER).Text = theCalibrationItem.FileNumber.ToString(numberFormat)
+                grid(rowCounter, COL_CYCLE).Text = theCalibrationItem.CycleNumber.ToString(numberFormat)
+                grid(rowCounter, COL_KNOWN_CONC).Text = theCalibrationItem.ConcB.ToString(numberFormat)
+                grid(rowCounter, COL_RESPONSE).Text = calibrationValue.ToString(numberFormat)
                 If theCalibrationItem.Included Then
-                    grid(rowCounter, 7).Text = "Yes"
+                    grid(rowCounter, COL_INCLUDED).Text = "Yes"
                 Else
-                    grid(rowCounter, 7).Text = "No"
+                    grid(rowCounter, COL_INCLUDED).Text = "No"
                 End If
                 If theCalibrationCurve.Included And theCalibrationItem.Included Then
                     If (Double.IsNaN(theCalibrationItem.CalcConcB)) Then
-                        grid(rowCounter, 5).Text = "N/A"
+                        grid(rowCounter, COL_CALC_CONC).Text = "N/A"
                     Else
-                        grid(rowCounter, 5).Text = theCalibrationItem.CalcConcB.ToString(numberFormat)
+                        grid(rowCounter, COL_CALC_CONC).Text = theCalibrationItem.CalcConcB.ToString(numberFormat)
                     End If
                 End If
 
@@ -4351,33 +4351,33 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                 rowCounter = rowCounter + 1
 
                 If _dataReader.NumberOfResultFiles > 1 Then
-                    grid(rowCounter, 1).Text = "Avg."
+                    grid(rowCounter, COL_FILE_NUMBER).Text = "Avg."
                 Else
-                    grid(rowCounter, 2).Text = "Avg."
+                    grid(rowCounter, COL_CYCLE).Text = "Avg."
                 End If
 
                 If lastIncluded And curveIncluded Then
                     lastvalue = CalculateAverage(concentrationAL)
                     If Double.IsNaN(lastvalue) Then
-                        grid(rowCounter, 4).Text = "N/A"
+                        grid(rowCounter, COL_RESPONSE).Text = "N/A"
                     Else
-                        grid(rowCounter, 4).Text = lastvalue.ToString(numberFormat)
+                        grid(rowCounter, COL_RESPONSE).Text = lastvalue.ToString(numberFormat)
                     End If
                     lastvalue = CalculateAverage(calibValueAL)
                     If Double.IsNaN(lastvalue) Then
-                        grid(rowCounter, 5).Text = "N/A"
+                        grid(rowCounter, COL_CALC_CONC).Text = "N/A"
                     Else
-                        grid(rowCounter, 5).Text = lastvalue.ToString(numberFormat)
+                        grid(rowCounter, COL_CALC_CONC).Text = lastvalue.ToString(numberFormat)
                     End If
                 End If
                 CVValuesAL = calibValueAL
                 Dim CVValueArray As Double() = ArrayListToDouble(CVValuesAL)
                 Try
                     cvValue = CV(CVValueArray)
-                    grid(rowCounter, 6).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
+                    grid(rowCounter, COL_CV).Text = NumberFormatter.FormatToSignificantDigits(cvValue, 4, Nothing)
 
                 Catch ex As SolratoMathException
-                    grid(rowCounter, 6).Text = "N/A"
+                    grid(rowCounter, COL_CV).Text = "N/A"
 
                 End Try
             End If
@@ -4387,7 +4387,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         End If
         ' The column count is fixed at 7 after filling, so the table always has the seven
         ' columns captioned above.
-        grid.ColCount = 7
+        grid.ColCount = COL_INCLUDED
         grid.EndUpdate()
         grid.Refresh()
 
