@@ -113,7 +113,7 @@ Partial Friend Class PlotWindow
         ' which the check below uses to mean "not found".
         Dim rowIndex As Integer
         For rowIndex = 1 To valueGrid.RowCount
-          If valueGrid(rowIndex, 1).Tag.ToString() = clickedPoint.Tag Then
+          If valueGrid(rowIndex, _TAG_COLUMN).Tag.ToString() = clickedPoint.Tag Then
             Exit For
           End If
         Next

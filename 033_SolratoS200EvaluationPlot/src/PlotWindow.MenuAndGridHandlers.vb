@@ -424,7 +424,7 @@ Partial Friend Class PlotWindow
             ' Loop through all the plotpoints until we find the one that has been selected
             For Each pointItem In _plotInstance.PlotPoints
                 ' Column 1 of each row holds the tag that links the row to its plot point.
-                If pointItem.Tag = _valueGridControl.Item(cellNumber, 1).Tag.ToString Then
+                If pointItem.Tag = _valueGridControl.Item(cellNumber, _TAG_COLUMN).Tag.ToString Then
                     ' The corresponding plotpoint has been found
                     Dim curveColor As Integer
                     If pointItem.Visible = 0 Then
@@ -480,7 +480,7 @@ Partial Friend Class PlotWindow
                 For i As Integer = 0 To currentRanges.Count - 1
                     Dim range As GridRangeInfo = currentRanges(i)
                     For j As Integer = range.Top To range.Bottom
-                        _selectedRowsTag.Add(_valueGridControl.Item(j, 1).Tag)
+                        _selectedRowsTag.Add(_valueGridControl.Item(j, _TAG_COLUMN).Tag)
                     Next
                 Next
 
@@ -558,7 +558,7 @@ Partial Friend Class PlotWindow
                     For i = index1 To index2
                         For Each pointItem In _plotInstance.PlotPoints
 
-                            If pointItem.Tag = grid.Item(i, 1).Tag.ToString Then
+                            If pointItem.Tag = grid.Item(i, _TAG_COLUMN).Tag.ToString Then
                                 ' The corresponding plotpoint has been found
                                 count = count + 1
                                 x = pointItem.X

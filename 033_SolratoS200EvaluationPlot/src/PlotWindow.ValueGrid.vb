@@ -153,7 +153,7 @@ Partial Friend Class PlotWindow
 
 				Dim j As Integer = 1
 				For Each pPoint As PlotPoint In _plotInstance.PlotPoints
-					.Item(j, 1).Tag = pPoint.Tag
+					.Item(j, _TAG_COLUMN).Tag = pPoint.Tag
 					If _plotInstance.IsCycleIncluded(pPoint.FileNumber, pPoint.CycleNumber) = False Then
 						.RowStyles(j).Font.FontStyle = FontStyle.Strikeout
 						.RowStyles(j).TextColor = Color.Red
