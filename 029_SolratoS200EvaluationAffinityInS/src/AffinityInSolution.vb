@@ -160,8 +160,8 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
     Private Const PROCENT_HEIGHT_OF_PARENT As Double = 0.8
 
-    Private MY_COLOR As Color = Color.FromArgb(235, 235, 235)
-    Private _gridColorArray() As Color = {MY_COLOR, Color.White}
+    Private _lightGray As Color = Color.FromArgb(235, 235, 235)
+    Private _gridColorArray() As Color = {_lightGray, Color.White}
 
     ' markers
     Private Const MARKER_STYLE_INCLUDED As BchartLib.psMarkerStyle = CType(10, BchartLib.psMarkerStyle)
