@@ -433,13 +433,13 @@ Partial Friend Class PlotWindow
                         curveColor = 16711680 ' blue
                     End If
 
-                    Dim c1 As Integer
+                    Dim cursorId As Integer
                     ' The 1216 style is the one also used for a single selected point in
                     ' _valueGridControl_SelectionChanged.
-                    c1 = BChart5.cCursorCreate(_bchart.lChart, 1216, curveColor)
+                    cursorId = BChart5.cCursorCreate(_bchart.lChart, 1216, curveColor)
 
-                    BChart5.cCursorMove(_bchart.lChart, c1, pointItem.x, pointItem.y)
-                    BChart5.cCursorShow(_bchart.lChart, c1, -1)
+                    BChart5.cCursorMove(_bchart.lChart, cursorId, pointItem.x, pointItem.y)
+                    BChart5.cCursorShow(_bchart.lChart, cursorId, -1)
 
                 End If
             Next
@@ -542,14 +542,14 @@ Partial Friend Class PlotWindow
                 ' Repeat for all the selected rows
 
                 Dim pointItem As PlotPoint
-                ' The count is the number of matched points. x, y, curveColor and c1 keep the
+                ' The count is the number of matched points. x, y, curveColor and cursorId keep the
                 ' last match, for the single-point case below.
                 Dim count As Integer = 0
 
 
                 Dim x, y As Single
                 Dim curveColor As Integer
-                Dim c1 As Integer
+                Dim cursorId As Integer
                 Dim i, index1, index2 As Integer
                 For Each rangeInfo As GridRangeInfo In grid.Selections.GetSelectedRows(False, True)
 
@@ -570,10 +570,10 @@ Partial Friend Class PlotWindow
                                     curveColor = 16711680 ' blue
                                 End If
 
-                                c1 = BChart5.cCursorCreate(_bchart.lChart, 1024, curveColor)
+                                cursorId = BChart5.cCursorCreate(_bchart.lChart, 1024, curveColor)
 
-                                BChart5.cCursorMove(_bchart.lChart, c1, x, y)
-                                BChart5.cCursorShow(_bchart.lChart, c1, -1)
+                                BChart5.cCursorMove(_bchart.lChart, cursorId, x, y)
+                                BChart5.cCursorShow(_bchart.lChart, cursorId, -1)
 
                             End If
                         Next
@@ -583,10 +583,10 @@ Partial Friend Class PlotWindow
                 ' With exactly one matched point, its multi-selection marker is replaced by
                 ' the 1216 single-point style used in _valueGridControl_CurrentCellMoved.
                 If count = 1 Then
-                    BChart5.cCursorDelete(_bchart.lChart, c1)
-                    c1 = BChart5.cCursorCreate(_bchart.lChart, 1216, curveColor)
-                    BChart5.cCursorMove(_bchart.lChart, c1, x, y)
-                    BChart5.cCursorShow(_bchart.lChart, c1, -1)
+                    BChart5.cCursorDelete(_bchart.lChart, cursorId)
+                    cursorId = BChart5.cCursorCreate(_bchart.lChart, 1216, curveColor)
+                    BChart5.cCursorMove(_bchart.lChart, cursorId, x, y)
+                    BChart5.cCursorShow(_bchart.lChart, cursorId, -1)
                 End If
 
             End If
