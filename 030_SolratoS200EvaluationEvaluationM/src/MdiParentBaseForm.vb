@@ -71,12 +71,12 @@ Public Class MdiParentBaseForm : Inherits System.Windows.Forms.Form
       SuspendLayout()
       ' The previous flag value is restored rather than False, so nested calls keep the outer
       ' state. Finally restores it even if the state change throws.
-      Dim _IsActivatingWas As Boolean = IsActivating
+      Dim wasActivating As Boolean = IsActivating
       IsActivating = True
       Try
         child.WindowState = state
       Finally
-        IsActivating = _IsActivatingWas
+        IsActivating = wasActivating
         ResumeLayout()
       End Try
     End If
