@@ -288,8 +288,7 @@ Partial Friend Class PlotWindow
 				rowCount += 1
 			Next
 		End With
-		Dim yCartegory As String = _plotInstance.PlotSettings.YAxisResponseType
-		Select Case yCartegory
+		Select Case _plotInstance.PlotSettings.YAxisResponseType
 			Case _SLOPE_TEXT
 				_valueGridWrapper.SetColumnNumericalFormat(columnIndex, _NUMERICAL_FORMAT_G4)
 			Case Else
