@@ -435,30 +435,30 @@ Public Class ReportPointAdjustment
 
         ' Works on a fresh copy, so cancelling the form leaves the existing filter untouched.
         ' The copy only replaces the stored filter when the user presses OK.
-        Dim mdefiltering As MedianFiltering = New MedianFiltering(Me)
-        InitializeAdjustment(mdefiltering)
+        Dim filteringCopy As MedianFiltering = New MedianFiltering(Me)
+        InitializeAdjustment(filteringCopy)
 
         ' The GetSpecificAdjustment call adds an inactive MedianFiltering entry if none
         ' exists.
-        Dim meexist As MedianFiltering = GetSpecificAdjustment(AdjustmentType.MedianFiltering)
+        Dim existingFiltering As MedianFiltering = GetSpecificAdjustment(AdjustmentType.MedianFiltering)
 
         ' Carries over the current limits and window width so the form opens with the active
         ' settings.
-        If meexist.IsActive Then
-            mdefiltering.IsActive = True
-            mdefiltering.LowerLimit.Level = meexist.LowerLimit.Level
-            mdefiltering.UpperLimit.Level = meexist.UpperLimit.Level
-            mdefiltering.Window.Width = meexist.Window.Width
+        If existingFiltering.IsActive Then
+            filteringCopy.IsActive = True
+            filteringCopy.LowerLimit.Level = existingFiltering.LowerLimit.Level
+            filteringCopy.UpperLimit.Level = existingFiltering.UpperLimit.Level
+            filteringCopy.Window.Width = existingFiltering.Window.Width
         End If
 
         Dim dr As DialogResult _
-            = mdefiltering.OpenSettingsForm(parentForm, icon, selectedCurveNames, yAxisLabel, _responseUnit, _
+            = filteringCopy.OpenSettingsForm(parentForm, icon, selectedCurveNames, yAxisLabel, _responseUnit, _
                                       GetAdjustmentUpdateAcceptQuestion(AdjustmentType.MedianFiltering, rankingAcceptQuestion), False)
         If dr = DialogResult.OK Then
             If AxisAdjustments.ContainsKey(AdjustmentType.MedianFiltering) Then
-                AxisAdjustments(AdjustmentType.MedianFiltering) = mdefiltering
+                AxisAdjustments(AdjustmentType.MedianFiltering) = filteringCopy
             Else
-                AxisAdjustments.Add(AdjustmentType.MedianFiltering, mdefiltering)
+                AxisAdjustments.Add(AdjustmentType.MedianFiltering, filteringCopy)
             End If
             'Important that invalidate of adjustments is after the adjustment is set
             InactivateAdjustmentsAfter(AdjustmentType.MedianFiltering)
