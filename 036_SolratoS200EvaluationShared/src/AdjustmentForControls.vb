@@ -343,15 +343,15 @@ Public Class AdjustmentForControls
 
     Private Function GetControlSampleNameList() As ArrayList
         ' Each control sample name is listed once, in first-seen order.
-        Dim feValueList As New ArrayList
+        Dim controlSampleNames As New ArrayList
 
         For Each afcCurve As AFCCurveItem In _afcCurveTable.Values
-            If afcCurve.IsControlSample AndAlso Not feValueList.Contains(afcCurve.SampleName) Then
-                feValueList.Add(afcCurve.SampleName)
+            If afcCurve.IsControlSample AndAlso Not controlSampleNames.Contains(afcCurve.SampleName) Then
+                controlSampleNames.Add(afcCurve.SampleName)
             End If
         Next
 
-        Return feValueList
+        Return controlSampleNames
     End Function
 
     Private Sub LoadCurveData()
