@@ -1275,8 +1275,8 @@ Public Class ReportPointTable
        ''' </summary>
        Protected Overrides Function SaveToMethodPreview(ByRef evalItemPreview As String) As Boolean
 
-           Dim esfPreview As New EvalItemPreviewGenerator()
-           With esfPreview
+           Dim previewGenerator As New EvalItemPreviewGenerator()
+           With previewGenerator
                .AddUnderlinedRow("Report point table")
 
                ' Columns
@@ -1300,7 +1300,7 @@ Public Class ReportPointTable
                End If
            End With
 
-           evalItemPreview = esfPreview.ToString
+           evalItemPreview = previewGenerator.ToString
            Return True
 
        End Function
