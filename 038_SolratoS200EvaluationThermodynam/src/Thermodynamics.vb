@@ -1875,12 +1875,12 @@ Public Class Thermodynamics
         Dim ParameterSopts As Double = CDbl(_calculatedVantHoffParameterValues.Item(1))
         Dim sdParameterS As Double = CDbl(_vantHoffStandardErrors.Item(1))
 
-        Dim ParameterCsPts, sdParameterCp As Double
+        Dim ParameterCp, sdParameterCp As Double
         If _isFittingLinear Then
-            ParameterCsPts = Double.NaN
+            ParameterCp = Double.NaN
             sdParameterCp = Double.NaN
         Else
-            ParameterCsPts = CDbl(_calculatedVantHoffParameterValues.Item(2))
+            ParameterCp = CDbl(_calculatedVantHoffParameterValues.Item(2))
             sdParameterCp = CDbl(_vantHoffStandardErrors.Item(2))
         End If
 
@@ -1908,8 +1908,8 @@ Public Class Thermodynamics
         Dim currentThermodynamicCpPt As Double
 
         currentThermodynamicCpPt = Double.NaN
-        If Not Double.IsNaN(ParameterCsPts) Then
-            currentThermodynamicCpPt = ParameterCsPts / 1000.0
+        If Not Double.IsNaN(ParameterCp) Then
+            currentThermodynamicCpPt = ParameterCp / 1000.0
         End If
 
         sdCp = Double.NaN
