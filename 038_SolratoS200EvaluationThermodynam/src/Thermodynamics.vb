@@ -680,7 +680,7 @@ Public Class Thermodynamics
 
 
         Dim pointsToBeIncluded As List(Of String) = New List(Of String)
-        Dim legalESKey As LigandSampleKey
+        Dim groupKey As LigandSampleKey
 
         'find out which points had been excluded before
         If _evaluationMode = EvaluationMode.Edit Then
@@ -688,11 +688,11 @@ Public Class Thermodynamics
             ' In Edit mode this still reads the previous data object. Its excluded keys must
             ' be collected here because the object is replaced just below. pointsToBeIncluded
             ' holds the excluded keys.
-            legalESKey = New LigandSampleKey(_kineticAffinityData.Ligand, _kineticAffinityData.Sample)
+            groupKey = New LigandSampleKey(_kineticAffinityData.Ligand, _kineticAffinityData.Sample)
 
-            For Each kaKey As String In _kineticAffinityData.KineticAffinityGroupCollection(legalESKey).KineticAffinityItemSet.Keys
+            For Each kaKey As String In _kineticAffinityData.KineticAffinityGroupCollection(groupKey).KineticAffinityItemSet.Keys
 
-                Dim kAffinityGrp As KineticAffinityItem = _kineticAffinityData.KineticAffinityGroupCollection(legalESKey).KineticAffinityItemSet.Item(kaKey)
+                Dim kAffinityGrp As KineticAffinityItem = _kineticAffinityData.KineticAffinityGroupCollection(groupKey).KineticAffinityItemSet.Item(kaKey)
 
                 If kAffinityGrp IsNot Nothing AndAlso Not kAffinityGrp.Included Then
                     pointsToBeIncluded.Add(kaKey)
@@ -787,8 +787,8 @@ Public Class Thermodynamics
         'set back to excluded status 
         If _evaluationMode = EvaluationMode.Edit Then
 
-            legalESKey = New LigandSampleKey(_kineticAffinityData.Ligand, _kineticAffinityData.Sample)
-            Dim itemCollection As KineticAffinityItemCollection = _kineticAffinityData.KineticAffinityGroupCollection(legalESKey)
+            groupKey = New LigandSampleKey(_kineticAffinityData.Ligand, _kineticAffinityData.Sample)
+            Dim itemCollection As KineticAffinityItemCollection = _kineticAffinityData.KineticAffinityGroupCollection(groupKey)
 
             For Each kaKey As String In pointsToBeIncluded
                 If itemCollection.KineticAffinityItemSet.ContainsKey(kaKey) Then
@@ -796,7 +796,7 @@ Public Class Thermodynamics
                     ' excluded one at a time only while the fit minimum still holds. Example:
                     ' linear with 3 included and two old excluded keys re-excludes the first
                     ' (3 to 2) and leaves the second included.
-                    If IsNothing(CanPointBeExcluded(legalESKey.LigandName, legalESKey.SampleName)) Then
+                    If IsNothing(CanPointBeExcluded(groupKey.LigandName, groupKey.SampleName)) Then
                         CType(itemCollection.KineticAffinityItemSet.Item(kaKey), KineticAffinityItem).Included = False
                     End If
                 End If
@@ -818,13 +818,13 @@ Public Class Thermodynamics
                                        ByVal theKineticAffinityData As KineticAffinityData)
 
         Try
-            Dim legalESKey As LigandSampleKey = New LigandSampleKey(ligandName, analyteName)
-            If theCollection.ContainsKey(legalESKey) Then
-                theCollection(legalESKey).AddKineticAffinityItem(key, theKineticAffinityItem)
+            Dim groupKey As LigandSampleKey = New LigandSampleKey(ligandName, analyteName)
+            If theCollection.ContainsKey(groupKey) Then
+                theCollection(groupKey).AddKineticAffinityItem(key, theKineticAffinityItem)
             Else
                 theKineticAffinityItemCollection = New KineticAffinityItemCollection
                 theKineticAffinityItemCollection.AddKineticAffinityItem(key, theKineticAffinityItem)
-                theKineticAffinityData.AddKineticAffinityGroup(legalESKey, theKineticAffinityItemCollection)
+                theKineticAffinityData.AddKineticAffinityGroup(groupKey, theKineticAffinityItemCollection)
             End If
         Catch ex As Exception
             EvalMessageBox("Thermodynamics: AddCollectionGroupToDataObject: " & ex.StackTrace, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -1575,17 +1575,17 @@ Public Class Thermodynamics
                                             ByVal evaluationItemIndex As Integer) As Boolean
         Dim kineticAffinityItem As KineticAffinityItem
         Dim evalItemKey As String
-        Dim legalESKey As LigandSampleKey
+        Dim groupKey As LigandSampleKey
         Dim currentKineticAffinityGroupCollection As Dictionary(Of LigandSampleKey, KineticAffinityItemCollection)
         Dim theKineticAffinityItemCollection As KineticAffinityItemCollection = Nothing
 
         currentKineticAffinityGroupCollection = _kineticAffinityData.KineticAffinityGroupCollection
 
-        legalESKey = New LigandSampleKey(ligandName, sampleName)
+        groupKey = New LigandSampleKey(ligandName, sampleName)
 
         evalItemKey = evalItemName & ":" & modelNumber & ":" & evaluationItemIndex
         ' True only when the group exists and contains the key name:modelNumber:itemNumber.
-        If currentKineticAffinityGroupCollection.TryGetValue(legalESKey, theKineticAffinityItemCollection) = True Then
+        If currentKineticAffinityGroupCollection.TryGetValue(groupKey, theKineticAffinityItemCollection) = True Then
 
             kineticAffinityItem = CType(theKineticAffinityItemCollection.KineticAffinityItemSet.Item(evalItemKey), KineticAffinityItem)
         Else
@@ -1717,7 +1717,7 @@ Public Class Thermodynamics
 
         Dim nrOfPoints As Integer = 0
 
-        Dim legalESKey As LigandSampleKey
+        Dim groupKey As LigandSampleKey
         Dim nanIsPresent As Boolean = False
 
         'Sets a reference to the kineticAffinityData
@@ -1738,12 +1738,12 @@ Public Class Thermodynamics
             _eyringDissStandardErrors.Clear()
         End If
 
-        'Get legalESKey to obtain "kineticAffinityItemCollection" from the collection
-        legalESKey = New LigandSampleKey(_kineticAffinityData.Ligand, _kineticAffinityData.Sample)
+        'Get groupKey to obtain "kineticAffinityItemCollection" from the collection
+        groupKey = New LigandSampleKey(_kineticAffinityData.Ligand, _kineticAffinityData.Sample)
 
         ' Throws if there is no group for the stored ligand and sample. Callers rely on
         ' ImportData or LoadSettings having created it.
-        itemCollection = currentCollection(legalESKey).KineticAffinityItemSet.Items
+        itemCollection = currentCollection(groupKey).KineticAffinityItemSet.Items
 
         For Each item In itemCollection
 
@@ -2096,7 +2096,7 @@ Public Class Thermodynamics
         Dim evalItemKey As String
 
         currentKineticAffinityGroupCollection = _kineticAffinityData.KineticAffinityGroupCollection
-        Dim legalESKey As LigandSampleKey = New LigandSampleKey(_importEvaluationUserControl.SelectedLigand, _importEvaluationUserControl.SampleComboBox.Text)
+        Dim groupKey As LigandSampleKey = New LigandSampleKey(_importEvaluationUserControl.SelectedLigand, _importEvaluationUserControl.SampleComboBox.Text)
 
         For rowIndex As Integer = 0 To _theDataSet.Tables(IMPORT_TABLE).Rows.Count - 1
             theDataRow = _theDataSet.Tables(IMPORT_TABLE).Rows(rowIndex)
@@ -2105,7 +2105,7 @@ Public Class Thermodynamics
             'this might occur if an evaluation is removed from the list.  In the new list, this item will not
             'be there, but when reading this items in, it was imported by default.
 
-            If CType(currentKineticAffinityGroupCollection(legalESKey).KineticAffinityItemSet.Item(evalItemKey), KineticAffinityItem) Is Nothing Then
+            If CType(currentKineticAffinityGroupCollection(groupKey).KineticAffinityItemSet.Item(evalItemKey), KineticAffinityItem) Is Nothing Then
                 theDataRow(IMPORT_COLUMN_IMPORT) = False
             Else
                 theDataRow(IMPORT_COLUMN_IMPORT) = True
@@ -2156,9 +2156,9 @@ Public Class Thermodynamics
             sectionExcludedPoints = New XmlSection("<" & EXCLUDED_POINT_SECTION & "></" & EXCLUDED_POINT_SECTION & ">")
 
             'For each set of Ligand and sample
-            For Each eSKey As LigandSampleKey In currentKineticAffinityGroupCollection.Keys
+            For Each groupKey As LigandSampleKey In currentKineticAffinityGroupCollection.Keys
 
-                tempKineticAffinityItemCollection = currentKineticAffinityGroupCollection(eSKey)
+                tempKineticAffinityItemCollection = currentKineticAffinityGroupCollection(groupKey)
 
                 ' Keys of excluded items from every ligand and sample group.
                 ' LoadExcludedPointsSettings applies each key to every group that contains it.
@@ -2392,9 +2392,9 @@ Public Class Thermodynamics
 
 
             'For each set of Ligand and sample
-            For Each eSKey As LigandSampleKey In currentKineticAffinityGroupCollection.Keys
+            For Each groupKey As LigandSampleKey In currentKineticAffinityGroupCollection.Keys
 
-                theKineticAffinityItemCollection = currentKineticAffinityGroupCollection(eSKey)
+                theKineticAffinityItemCollection = currentKineticAffinityGroupCollection(groupKey)
 
                 ' The saved key is applied in every ligand and sample group that contains it.
                 If theKineticAffinityItemCollection.KineticAffinityItemSet.ContainsKey(sectionRowN.GetString) Then
@@ -2624,7 +2624,7 @@ Public Class Thermodynamics
     Private Sub PlotOverviewData(ByVal chart As AxBchart, ByVal currentChartType As ChartType)
         Dim markerStyle As psMarkerStyle
         Dim pointTagLabel As String
-        Dim legalESKey As LigandSampleKey
+        Dim groupKey As LigandSampleKey
         Dim temperature, yValue As Double
         Dim theKineticAffinityItem As KineticAffinityItem
         Dim theItemCollection As ArrayList
@@ -2636,8 +2636,8 @@ Public Class Thermodynamics
 
         Try
 
-            legalESKey = New LigandSampleKey(_kineticAffinityData.Ligand, _kineticAffinityData.Sample)
-            theKineticAffinityItemCollection = currentKineticAffinityGroupCollection(legalESKey)
+            groupKey = New LigandSampleKey(_kineticAffinityData.Ligand, _kineticAffinityData.Sample)
+            theKineticAffinityItemCollection = currentKineticAffinityGroupCollection(groupKey)
             theItemCollection = theKineticAffinityItemCollection.KineticAffinityItemSet.Items
 
 
@@ -2692,7 +2692,7 @@ Public Class Thermodynamics
         Dim pointTagLabel As String
         Dim theExpression As Expression = Nothing
         Dim yMaxExpression As String = ""
-        Dim legalKineticAffinityItemName As LigandSampleKey
+        Dim groupKey As LigandSampleKey
         Dim temperature As Double
         Dim xMin As Double = Double.MaxValue
         Dim xMax As Double = Double.MinValue
@@ -2706,11 +2706,11 @@ Public Class Thermodynamics
 
         currentKineticAffinityGroupCollection = _kineticAffinityData.KineticAffinityGroupCollection
 
-        legalKineticAffinityItemName = New LigandSampleKey(_kineticAffinityData.Ligand, _kineticAffinityData.Sample)
+        groupKey = New LigandSampleKey(_kineticAffinityData.Ligand, _kineticAffinityData.Sample)
 
         'Set a reference to the itemCollection which contains the items 
         'for the this specific ligand-sample combination   
-        theItemCollection = currentKineticAffinityGroupCollection(legalKineticAffinityItemName).KineticAffinityItemSet.Items
+        theItemCollection = currentKineticAffinityGroupCollection(groupKey).KineticAffinityItemSet.Items
 
 
         'Show message if a log(-ka/Temperature) or log (-kdlowerCase/Temperature) 
@@ -3149,14 +3149,14 @@ Public Class Thermodynamics
 
         currentKineticAffinityGroupCollection = _kineticAffinityData.KineticAffinityGroupCollection
 
-        ' Get legalESKey to obtain "kineticAffinityItemCollection" from the collection
-        Dim legalESKey As LigandSampleKey = New LigandSampleKey(ligandName, analyteName)
+        ' Get groupKey to obtain "kineticAffinityItemCollection" from the collection
+        Dim groupKey As LigandSampleKey = New LigandSampleKey(ligandName, analyteName)
 
-        If Not currentKineticAffinityGroupCollection.ContainsKey(legalESKey) Then
+        If Not currentKineticAffinityGroupCollection.ContainsKey(groupKey) Then
             Return -1
         End If
 
-        theItemList = currentKineticAffinityGroupCollection(legalESKey).KineticAffinityItemSet.Items
+        theItemList = currentKineticAffinityGroupCollection(groupKey).KineticAffinityItemSet.Items
 
         i = 0
 
@@ -3561,7 +3561,7 @@ Public Class Thermodynamics
         Dim evaluationItemIndexString As String
         Dim evaluationItemString As String
 
-        Dim legalESKey As LigandSampleKey
+        Dim groupKey As LigandSampleKey
 
         currentKineticAffinityGroupCollection = _kineticAffinityData.KineticAffinityGroupCollection
         theChart = sender
@@ -3592,10 +3592,10 @@ Public Class Thermodynamics
                 evaluationItemString = evaluationItemNameString & SEPARATOR & modelNumberString & SEPARATOR & evaluationItemIndexString
 
                 'set legal legal key
-                legalESKey = New LigandSampleKey(ligand, analyte)
+                groupKey = New LigandSampleKey(ligand, analyte)
 
-                If currentKineticAffinityGroupCollection.ContainsKey(legalESKey) Then
-                    currentKineticAffinityItem = CType(currentKineticAffinityGroupCollection(legalESKey).KineticAffinityItemSet.Item(evaluationItemString), KineticAffinityItem)
+                If currentKineticAffinityGroupCollection.ContainsKey(groupKey) Then
+                    currentKineticAffinityItem = CType(currentKineticAffinityGroupCollection(groupKey).KineticAffinityItemSet.Item(evaluationItemString), KineticAffinityItem)
 
                     If currentKineticAffinityItem.Included Then
                         selectedIncludeValue = True
@@ -3644,7 +3644,7 @@ Public Class Thermodynamics
         Dim modelNumberString As String
         Dim evaluationItemIndexString As String
         Dim evaluationItemString As String
-        Dim legalESKey As LigandSampleKey
+        Dim groupKey As LigandSampleKey
         Dim currentKineticAffinityGroupCollection As Dictionary(Of LigandSampleKey, KineticAffinityItemCollection)
         Dim currentKineticAffinityItem As KineticAffinityItem = Nothing
 
@@ -3667,11 +3667,11 @@ Public Class Thermodynamics
             evaluationItemString = evaluationItemNameString & SEPARATOR & modelNumberString & SEPARATOR & evaluationItemIndexString
 
 
-            'Set legalESKey to get the kineticAffinityItem
-            legalESKey = New LigandSampleKey(ligand, analyte)
+            'Set groupKey to get the kineticAffinityItem
+            groupKey = New LigandSampleKey(ligand, analyte)
 
-            If currentKineticAffinityGroupCollection.ContainsKey(legalESKey) Then
-                currentKineticAffinityItem = CType(currentKineticAffinityGroupCollection(legalESKey).KineticAffinityItemSet.Item(evaluationItemString), KineticAffinityItem)
+            If currentKineticAffinityGroupCollection.ContainsKey(groupKey) Then
+                currentKineticAffinityItem = CType(currentKineticAffinityGroupCollection(groupKey).KineticAffinityItemSet.Item(evaluationItemString), KineticAffinityItem)
             End If
 
         End If
@@ -3768,7 +3768,7 @@ Public Class Thermodynamics
         Dim modelNumber As String
         Dim evaluationItemIndex As String
         Dim currentKineticAffinityGroupCollection As Dictionary(Of LigandSampleKey, KineticAffinityItemCollection)
-        Dim legalESKey As LigandSampleKey
+        Dim groupKey As LigandSampleKey
         Dim evaluationItemNumber As String
         Dim ligandName As String = _importEvaluationUserControl.SelectedLigand
         Dim analyteName As String = _importEvaluationUserControl.SampleComboBox.Text
@@ -3801,9 +3801,9 @@ Public Class Thermodynamics
                     'Builds the itemkey for the collection
                     evaluationItemNumber = evalItemName & SEPARATOR & modelNumber & SEPARATOR & evaluationItemIndex
 
-                    legalESKey = New LigandSampleKey(ligandName, analyteName)
+                    groupKey = New LigandSampleKey(ligandName, analyteName)
 
-                    toolTipText = CType(currentKineticAffinityGroupCollection(legalESKey).KineticAffinityItemSet.Item(evaluationItemNumber), KineticAffinityItem).ToolTipText
+                    toolTipText = CType(currentKineticAffinityGroupCollection(groupKey).KineticAffinityItemSet.Item(evaluationItemNumber), KineticAffinityItem).ToolTipText
 
                 End If
 
