@@ -33,7 +33,7 @@ Module S200KinSummaryGlobal
 		If _applicationMajorVersionHasBeenRead Then
 			Return _applicationMajorVersion
 		Else
-			_applicationMajorVersion = CInt(Assembly.GetEntryAssembly.GetName.Version.Major)
+			_applicationMajorVersion = Assembly.GetEntryAssembly.GetName.Version.Major
 			_applicationMajorVersionHasBeenRead = True
 			Return _applicationMajorVersion
 		End If
@@ -42,7 +42,7 @@ Module S200KinSummaryGlobal
 		If _applicationMinorVersionHasBeenRead Then
 			Return _applicationMinorVersion
 		Else
-			_applicationMinorVersion = CInt(Assembly.GetEntryAssembly.GetName.Version.Minor)
+			_applicationMinorVersion = Assembly.GetEntryAssembly.GetName.Version.Minor
 			_applicationMinorVersionHasBeenRead = True
 			Return _applicationMinorVersion
 		End If
@@ -51,7 +51,7 @@ Module S200KinSummaryGlobal
         If _applicationBuildVersionHasBeenRead Then
             Return _applicationBuildVersion
         Else
-            _applicationBuildVersion = CInt(Assembly.GetEntryAssembly.GetName.Version.Build)
+            _applicationBuildVersion = Assembly.GetEntryAssembly.GetName.Version.Build
             _applicationBuildVersionHasBeenRead = True
             Return _applicationBuildVersion
         End If
