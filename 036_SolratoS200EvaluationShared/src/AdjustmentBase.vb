@@ -215,7 +215,7 @@ Public Class AdjustmentBase
   ''' </summary>
   Friend Function GetXposition(ByVal fileNumber As Integer, ByVal cycleNumber As Integer) As Integer
     Dim xPos As Integer
-    For i As Integer = 1 To CInt(fileNumber - 1)
+    For i As Integer = 1 To fileNumber - 1
       xPos = xPos + FileCyclesTable(i)
     Next
     Return xPos + cycleNumber
