@@ -213,8 +213,8 @@ Public Class Sensorgram
 
     Protected Overrides Sub updateName()
         If Not _sensorgramForm Is Nothing Then
-            DirectCast(_sensorgramForm, Control).Name = MyBase.Name
-            DirectCast(_sensorgramForm, Form).Text = MyBase.Name
+            _sensorgramForm.Name = MyBase.Name
+            _sensorgramForm.Text = MyBase.Name
         End If
     End Sub
 #Region " Initialization--- Called once from Evaluation Manager "
