@@ -4094,8 +4094,8 @@ Public Class Thermodynamics
 
     Protected Overrides Sub updateName()
         If Not _thermodynamicResultForm Is Nothing Then
-            CType(_thermodynamicResultForm, Control).Name = "Thermodynamics - " & Me.Name
-            CType(_thermodynamicResultForm, Form).Text = "Thermodynamics - " & Me.Name
+            _thermodynamicResultForm.Name = "Thermodynamics - " & Me.Name
+            _thermodynamicResultForm.Text = "Thermodynamics - " & Me.Name
         End If
 
     End Sub
