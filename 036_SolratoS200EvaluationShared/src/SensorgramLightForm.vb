@@ -163,7 +163,7 @@ Public Class SensorgramLightForm
                 For Each curveItem As CurveItem In _curves
                     sensorgramCurve = _
                         SensorgramShared.AdjustSensorgramCurve(_dataReader, curveItem, _
-                            CType(_adjustmentSettings, IAdjustmentSettings))
+                            _adjustmentSettings)
                     ' showError makes the missing-reference handling run at most once per
                     ' call. When defaultAdjustment is True (the first display from DoModal),
                     ' all adjustment is dropped without asking. Otherwise the user chooses:
