@@ -130,7 +130,7 @@ Friend Class MedianFilteringSettingsForm
         ' that case the ByRef isActive is left unchanged.
         Me.DialogResult = DialogResult.OK
 
-        ShowDialog(CType(parentForm, IWin32Window))
+        ShowDialog(parentForm)
 
         ' The charts are emptied once the dialog closes, whatever the result.
         ClearChart(_originalChart)
