@@ -2180,9 +2180,9 @@ RetryUpdate:
                Dim curves As String = ""
                For Each curveName As String In selectedCurveNames
                    If curves = "" Then
-                       curves = curveName.ToString
+                       curves = curveName
                    Else
-                       curves = curves & ", " & curveName.ToString
+                       curves = curves & ", " & curveName
                    End If
                Next
                .Variables.SetVariable("DataSelection.Curves", curves)
