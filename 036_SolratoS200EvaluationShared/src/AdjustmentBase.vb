@@ -269,7 +269,7 @@ Public Class AdjustmentBase
       Next
       Return True
     Catch ex As Exception
-      ErrorMessage.Append(ex.Message.ToString)
+      ErrorMessage.Append(ex.Message)
       Return False
     End Try
   End Function

@@ -384,7 +384,7 @@ Public Class AdjustmentItem
 					Catch ex As Exception
 						' The first failing cycle stops the scan. The message then makes Fit
 						' return False.
-						message.AppendMessage(ex.Message.ToString)
+						message.AppendMessage(ex.Message)
 						Return
 					End Try
 				Next
@@ -401,7 +401,7 @@ Public Class AdjustmentItem
 						_validCycles.Add(cyclNr)
 					End If
 				Catch ex As Exception
-					message.AppendMessage(ex.Message.ToString)
+					message.AppendMessage(ex.Message)
 					Return
 				End Try
 			Next

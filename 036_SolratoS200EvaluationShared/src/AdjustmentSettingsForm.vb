@@ -260,7 +260,7 @@ Friend Class AdjustmentSettingsForm
                     If _negativeControlCombo.Text.Equals(_EMPTY_TEXT) Then
                         _adjustmentForControls.NegativeControlName = ""
                     Else
-                        _adjustmentForControls.NegativeControlName = _negativeControlCombo.Text.ToString()
+                        _adjustmentForControls.NegativeControlName = _negativeControlCombo.Text
                     End If
                 End If
 
@@ -777,7 +777,7 @@ Friend Class AdjustmentSettingsForm
                 If (_negativeControlCombo.Text.Equals(_EMPTY_TEXT)) Then
                     _adjustmentForControls.NegativeControlName = ""
                 Else
-                    _adjustmentForControls.NegativeControlName = _negativeControlCombo.Text.ToString()
+                    _adjustmentForControls.NegativeControlName = _negativeControlCombo.Text
                 End If
 
                 ' Visibility is updated before the adjustment so the zero-level controls match the

@@ -192,7 +192,7 @@ Public Class BlankSubtractionCurveAdjustment
             ' gives False.
             IsValid = (From p As PointItem In PointItemsAdjusted Where p.IsValid Select p).Count > 0
         Catch ex As Exception
-            ErrorMessage = ex.Message.ToString()
+            ErrorMessage = ex.Message
             IsValid = False
         End Try
     End Sub

@@ -84,7 +84,7 @@ Public Class CaptureCurveAdjustment
             If Not IsValid AndAlso Not foundCaptureCycle Then ErrorMessage = "No capture injections found for curve " + CurveName + "."
         Catch ex As Exception
             ' An exception leaves PointItemsAdjusted only partly filled.
-            ErrorMessage = ex.Message.ToString
+            ErrorMessage = ex.Message
             IsValid = False
         End Try
 

@@ -77,7 +77,7 @@ Public Class MWCurveAdjustment
         Catch ex As Exception
             ' After an exception the list may be partly filled; the exception message replaces
             ' ErrorMessage and the curve is invalid.
-            Me.ErrorMessage = ex.Message.ToString
+            Me.ErrorMessage = ex.Message
             Me.IsValid = False
         End Try
 

@@ -99,7 +99,7 @@ Public Class MedianFilteringCurveAdjustment
         Catch ex As Exception
             ' Points processed before the exception remain in the debug output and the adjusted
             ' list.
-            ErrorMessage = ex.Message.ToString
+            ErrorMessage = ex.Message
             IsValid = False
         End Try
 
