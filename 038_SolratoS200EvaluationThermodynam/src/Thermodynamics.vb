@@ -4259,8 +4259,8 @@ Public Class Thermodynamics
         Dim measurementGroups As New System.Collections.Specialized.StringCollection
 
         'Ligand info
-        section.AddChildNode("/" & section.Root.Name.ToString(), "LigandName", _importEvaluationUserControl.SelectedLigand, XmlSectionValueNodeType.Text)
-        section.AddChildNode("/" & section.Root.Name.ToString(), "SampleName", _importEvaluationUserControl.SampleComboBox.Text, XmlSectionValueNodeType.Text)
+        section.AddChildNode("/" & section.Root.Name, "LigandName", _importEvaluationUserControl.SelectedLigand, XmlSectionValueNodeType.Text)
+        section.AddChildNode("/" & section.Root.Name, "SampleName", _importEvaluationUserControl.SampleComboBox.Text, XmlSectionValueNodeType.Text)
 
         'Import Table
         Dim grid As GridDataBoundGrid = _importEvaluationUserControl.ImportGrid
