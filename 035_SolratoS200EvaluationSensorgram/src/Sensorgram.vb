@@ -237,8 +237,7 @@ Public Class Sensorgram
             ' those with values 1 and 4. Names are returned here; GetSelectedCycleTypes returns
             ' the enum values.
             If _sensorgramSetting.SelectedCycleTypes And cycleType Then
-                Dim tmp As String = FirstDeclaredName(cycleType)
-                result.Add(tmp)
+                result.Add(FirstDeclaredName(cycleType))
             End If
         End While
 
@@ -274,8 +273,7 @@ Public Class Sensorgram
             Dim it As List(Of String).Enumerator = _dataReader.KeywordNames.GetEnumerator()
             Try
                 While (it.MoveNext())
-                    Dim name As String = it.Current
-                    _keyWordNames.Add(name)
+                    _keyWordNames.Add(it.Current)
                 End While
             Finally
                 it.Dispose()
