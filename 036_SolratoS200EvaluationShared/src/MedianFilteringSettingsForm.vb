@@ -259,8 +259,7 @@ Friend Class MedianFilteringSettingsForm
                 .LabelId = LabelPosition.LeftTop
                 .LabelVisible = False
                 .LabelId = LabelPosition.MiddleOfChart 'for removing statement in middle of a chart
-                Dim font As Font = _messageFont
-                .LabelFont = font
+                .LabelFont = _messageFont
                 .LabelOrientation = LabelOrientation.Horizontal
                 .LabelVisible = True
                 .LabelText = message
@@ -309,8 +308,7 @@ Friend Class MedianFilteringSettingsForm
                     _messageTextBox.Text = message
                 Else
                     .LabelId = LabelPosition.MiddleOfChart 'for removing statement in middle of a chart
-                    Dim font As Font = _messageFont
-                    .LabelFont = font
+                    .LabelFont = _messageFont
                     .LabelOrientation = LabelOrientation.Horizontal
                     .LabelVisible = True
                     .LabelText = message
