@@ -4142,12 +4142,9 @@ Public Class Thermodynamics
 
         'Export the Import Table
         workSheet.InsertTextRow("Kinetic & Affinity Data")
-        Dim ligand As String = _kineticAffinityData.Ligand
-        workSheet.InsertTextRow("Ligand:", ligand)
-        Dim sample As String = _kineticAffinityData.Sample
-        workSheet.InsertTextRow("Sample:", sample)
-        Dim model As String = _kineticAffinityData.Model
-        workSheet.InsertTextRow("Model:", model)
+        workSheet.InsertTextRow("Ligand:", _kineticAffinityData.Ligand)
+        workSheet.InsertTextRow("Sample:", _kineticAffinityData.Sample)
+        workSheet.InsertTextRow("Model:", _kineticAffinityData.Model)
         workSheet.GotoNextRow()
 
         Dim grid As New Syncfusion.Windows.Forms.Grid.GridControl()
