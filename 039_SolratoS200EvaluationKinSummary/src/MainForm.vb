@@ -1150,8 +1150,7 @@ Public Class MainForm
     ''' </summary>
     Private Sub _recentFileList1MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFileList1MenuItem.Click
         Try
-            Dim fn As String = _recentFileList.FileName(0)
-            FileOpen(fn)
+            FileOpen(_recentFileList.FileName(0))
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
@@ -1159,8 +1158,7 @@ Public Class MainForm
 
     Private Sub _recentFileList2MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFileList2MenuItem.Click
         Try
-            Dim fn As String = _recentFileList.FileName(1)
-            FileOpen(fn)
+            FileOpen(_recentFileList.FileName(1))
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
@@ -1168,8 +1166,7 @@ Public Class MainForm
 
     Private Sub _recentFileList3MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFileList3MenuItem.Click
         Try
-            Dim fn As String = _recentFileList.FileName(2)
-            FileOpen(fn)
+            FileOpen(_recentFileList.FileName(2))
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
@@ -1177,8 +1174,7 @@ Public Class MainForm
 
     Private Sub _recentFileList4MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFileList4MenuItem.Click
         Try
-            Dim fn As String = _recentFileList.FileName(3)
-            FileOpen(fn)
+            FileOpen(_recentFileList.FileName(3))
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
@@ -1186,8 +1182,7 @@ Public Class MainForm
 
     Private Sub _recentFileList5MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFileList5MenuItem.Click
         Try
-            Dim fn As String = _recentFileList.FileName(4)
-            FileOpen(fn)
+            FileOpen(_recentFileList.FileName(4))
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
@@ -1195,8 +1190,7 @@ Public Class MainForm
 
     Private Sub _recentFileList6MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFileList6MenuItem.Click
         Try
-            Dim fn As String = _recentFileList.FileName(5)
-            FileOpen(fn)
+            FileOpen(_recentFileList.FileName(5))
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
@@ -1204,8 +1198,7 @@ Public Class MainForm
 
     Private Sub _recentFileList7MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFileList7MenuItem.Click
         Try
-            Dim fn As String = _recentFileList.FileName(6)
-            FileOpen(fn)
+            FileOpen(_recentFileList.FileName(6))
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
@@ -1213,8 +1206,7 @@ Public Class MainForm
 
     Private Sub _recentFileList8MenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _recentFileList8MenuItem.Click
         Try
-            Dim fn As String = _recentFileList.FileName(7)
-            FileOpen(fn)
+            FileOpen(_recentFileList.FileName(7))
         Catch ex As Exception
             ExceptionManagement.ExceptionManager.Instance.ShowDialog(Me, ex)
         End Try
