@@ -172,8 +172,7 @@ Public Class HeterogeneousLigand
             If templateParameterItem.Name = "Rmax1" Then
                 _parametersTemplate.Remove(templateParameterItem)
                 For i As Integer = 1 To _curveSet.NoSubsets
-                    Dim l As TemplateParameterItem = New TemplateParameterItem(templateParameterItem, "Rmax1_" & i.ToString)
-                    _parametersTemplate.Insert(curveNumber, l)
+                    _parametersTemplate.Insert(curveNumber, New TemplateParameterItem(templateParameterItem, "Rmax1_" & i.ToString))
                     curveNumber = curveNumber + 1
                 Next
                 ' The collection was changed inside its own For Each, so the loop must stop
@@ -189,8 +188,7 @@ Public Class HeterogeneousLigand
             If templateParameterItem.Name = "Rmax2" Then
                 _parametersTemplate.Remove(templateParameterItem)
                 For i As Integer = 1 To _curveSet.NoSubsets
-                    Dim l As TemplateParameterItem = New TemplateParameterItem(templateParameterItem, "Rmax2_" & i.ToString)
-                    _parametersTemplate.Insert(curveNumber, l)
+                    _parametersTemplate.Insert(curveNumber, New TemplateParameterItem(templateParameterItem, "Rmax2_" & i.ToString))
                     curveNumber = curveNumber + 1
                 Next
                 Exit For
@@ -200,8 +198,7 @@ Public Class HeterogeneousLigand
 
         'i1...
         For i As Integer = 1 To _curveSet.NoSubsets
-            Dim l As TemplateParameterItem = New TemplateParameterItem("i" & i.ToString, ParameterFit.Constant, False, "0", PrmFormat.User, "", PrmInjection.Always, True)
-            _parametersTemplate.Add(l)
+            _parametersTemplate.Add(New TemplateParameterItem("i" & i.ToString, ParameterFit.Constant, False, "0", PrmFormat.User, "", PrmInjection.Always, True))
         Next
 
     End Sub
@@ -289,8 +286,7 @@ Public Class HeterogeneousAnalyte
             If templateParameterItem.Name = "Rmax2" Then
                 _parametersTemplate.Remove(templateParameterItem)
                 For i As Integer = 1 To _curveSet.NoSubsets
-                    Dim l As TemplateParameterItem = New TemplateParameterItem(templateParameterItem, "Rmax2_" & i.ToString)
-                    _parametersTemplate.Insert(curveNumber, l)
+                    _parametersTemplate.Insert(curveNumber, New TemplateParameterItem(templateParameterItem, "Rmax2_" & i.ToString))
                     curveNumber = curveNumber + 1
                 Next
                 Exit For
@@ -300,8 +296,7 @@ Public Class HeterogeneousAnalyte
 
         'i1...
         For i As Integer = 1 To _curveSet.NoSubsets
-            Dim l As TemplateParameterItem = New TemplateParameterItem("i" & i.ToString, ParameterFit.Constant, False, "0", PrmFormat.User, "", PrmInjection.Always, True)
-            _parametersTemplate.Add(l)
+            _parametersTemplate.Add(New TemplateParameterItem("i" & i.ToString, ParameterFit.Constant, False, "0", PrmFormat.User, "", PrmInjection.Always, True))
         Next
 
     End Sub
