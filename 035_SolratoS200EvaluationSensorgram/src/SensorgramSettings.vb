@@ -702,14 +702,14 @@ Friend Class SensorgramSettings
 
         For inCounter = 0 To _selectedCurveIndexList.Count - 1
             ' Each saved pair is resolved against the opened file. For a default template, a
-            ' pair that no longer resolves is replaced by CurveType 2 or else 1, each at index
+            ' pair that no longer resolves is replaced by CurveType.Active or else Undefined, each at index
             ' 0; if neither exists, verification stops with True and no message. Otherwise an
             ' unresolved pair is an error.
             If Not reader.GetCurveName(CType(_selectedCurveTypeList(inCounter), CurveType), CType(_selectedCurveIndexList(inCounter), Integer), curveName) Then
                 If defaultTemplate Then
                     ' AndAlso runs the second lookup only when the first fails, so curveName
                     ' holds the first curve found.
-                    If Not reader.GetCurveName(CType(2, CurveType), 0, curveName) AndAlso Not reader.GetCurveName(CType(1, CurveType), 0, curveName) Then
+                    If Not reader.GetCurveName(CurveType.Active, 0, curveName) AndAlso Not reader.GetCurveName(CurveType.Undefined, 0, curveName) Then
                         Return True
                     Else
                         selection.AddCurve(curveName)
