@@ -240,9 +240,9 @@ Public Class BlankSubtractionCurveAdjustment
                 _blankCyclesList.Add(New FileCycleKey(itm.FileNumber, itm.CycleNumber))
             Next
         Else
-            ' Otherwise, included points with Conc exactly 0.0 and the matching CycleASP count as
+            ' Otherwise, included Sample points with Conc exactly 0.0 count as
             ' blanks.
-            For Each itm As PointItem In (From p As PointItem In PointItems Where p.Conc = 0.0 AndAlso p.CycleASP = CType(8, Solrato.Data.EvaluationDataManagement.CycleASP) AndAlso p.IsIncluded Select p).ToList()
+            For Each itm As PointItem In (From p As PointItem In PointItems Where p.Conc = 0.0 AndAlso p.CycleASP = Solrato.Data.EvaluationDataManagement.CycleASP.Sample AndAlso p.IsIncluded Select p).ToList()
                 _blankCyclesList.Add(New FileCycleKey(itm.FileNumber, itm.CycleNumber))
             Next
         End If
