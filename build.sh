@@ -38,7 +38,7 @@ dotnet build Solrato.sln -nologo -v:q -clp:ErrorsOnly
 bash run.sh --config >/dev/null
 # the default report store that the programs print with
 mkdir -p bin/AppData
-bash run.sh --exec mono bin/ReportStore.exe 014_SolratoWindowsFormsReportControl/src/AppData/Default.txt bin/AppData/Default.brp
+bash run.sh --exec mono bin/ReportStore.exe src/Solrato.Windows.Forms.ReportControl/AppData/Default.txt bin/AppData/Default.brp
 runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 2>/dev/null || true)
 [ -n "$runner" ] || { dotnet restore tests/Solrato.Tests.vbproj -nologo -v:q >/dev/null; runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48; }
 set +e

@@ -14,7 +14,7 @@ Start:  python3 stubs/SqlServer/sqlserver.py [--port N] [--db FILE] [--schema FI
   port:   --port, else the environment variable SOLRATO_SQL_PORT, else 14330 (the port of bin/connections.config);
           listens on 127.0.0.1 only.
   db:     the sqlite file holding the data, made from the schema script when absent (bin/AppData/X100.sqlite).
-  schema: the T-SQL schema script (bin/Schema.sql, from 016_SolratoX100DatabaseInterface/src/Database/Schema.sql).
+  schema: the T-SQL schema script (bin/Schema.sql, from src/Solrato.X100.DatabaseInterface/Database/Schema.sql).
   cert:   PEM certificate and key (or --key) for 127.0.0.1 that Mono trusts (bin/sqlserver.pem, made by build.sh).
   admins: comma-separated SQL logins in the sysadmin role (IS_SRVROLEMEMBER, [dbo].[Is_SID_Administrator]);
           else the environment variable SOLRATO_SQL_ADMINS, else sa.
