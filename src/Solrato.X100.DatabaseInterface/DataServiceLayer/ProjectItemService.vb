@@ -134,6 +134,7 @@ Public Class ProjectItemService
         Dim db As IDatabaseInterface = DataAccessLayer.DatabaseInterface.Create
         Try
             Dim formatter As BinaryFormatter = New BinaryFormatter()
+            formatter.Binder = New ExportedDataSetBinder(GetType(ProjectItemDataSet))
             Dim tempProjectItemDs As ProjectItemDataSet = New ProjectItemDataSet()
             tempProjectItemDs.RemotingFormat = SerializationFormat.Binary
             Using stream As Stream = New FileStream(fileName, FileMode.Open)
@@ -380,5 +381,26 @@ Public Class ProjectItemService
         End Try
     End Sub
 
+End Class
+
+''' <summary>
+''' Lets an import file make only what the export writes: the data set (written with
+''' RemotingFormat Xml, so its tables come as XML strings) and the System.Version the data set
+''' adds. Any other type in the file stops the import before an object of it is made.
+''' </summary>
+Friend Class ExportedDataSetBinder
+    Inherits SerializationBinder
+
+    Private ReadOnly _dataSetType As Type
+
+    Public Sub New(ByVal dataSetType As Type)
+        _dataSetType = dataSetType
+    End Sub
+
+    Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+        If typeName = _dataSetType.FullName Then Return _dataSetType
+        If typeName = GetType(System.Version).FullName Then Return GetType(System.Version)
+        Throw New SerializationException(typeName & " is not part of an exported file.")
+    End Function
 End Class
 End Namespace
