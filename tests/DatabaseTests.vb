@@ -1,6 +1,8 @@
 Imports System.Data.SqlClient
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Runtime.Serialization
+Imports System.Runtime.Serialization.Formatters.Binary
 Imports Solrato.X100.DatabaseInterface
 Imports Solrato.X100.DatabaseInterface.DataAccessLayer
 Imports Solrato.X100.DatabaseInterface.DataServiceLayer
@@ -201,6 +203,23 @@ Public Class DatabaseTests
         Assert.Equal("Run [pH 7.4] (1)", items.GetProjectItem(importedId).PROJECTITEM(0).NAME)
     End Sub
 
+    ' A file holding some other object than an exported project item is refused before that object is made.
+    <Fact>
+    Public Sub ProjectItemFileHoldingAnotherObjectIsRefusedWithoutMakingIt()
+        Dim userId = CurrentUserId()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".X100FObject")
+        Using stream As New FileStream(file, FileMode.Create)
+            Call New BinaryFormatter().Serialize(stream, New NotAnExport())
+        End Using
+        NotAnExport.Made = False
+
+        Dim failed = Assert.Throws(Of DatabaseInterfaceException)(Sub() Call New ProjectItemService().ImportProjectItemWithMetaDataFromFile(file, New ProjectService().CreateProject("Refused import", Nothing, userId), userId))
+        System.IO.File.Delete(file)
+
+        Assert.Equal(DatabaseInterfaceExceptionType.ImportFailed, failed.Type)
+        Assert.False(NotAnExport.Made)
+    End Sub
+
     <Fact>
     Public Sub AssayWorkflowExportedWithItsProjectItemIsImportedIntoAnotherFolderUnchanged()
         Dim userId = CurrentUserId()
@@ -226,4 +245,15 @@ Public Class DatabaseTests
         Assert.Equal(blob, CType(items.GetProjectItem(mapped.PROJECTITEMID).PROJECTITEM(0)("DATABLOB"), Byte()))
     End Sub
 
+End Class
+
+''' <summary>An object of the tests' own, standing for anything in a file that is not an export.</summary>
+<Serializable>
+Public Class NotAnExport
+    Public Shared Made As Boolean
+
+    <OnDeserialized>
+    Private Sub Deserialized(context As StreamingContext)
+        Made = True
+    End Sub
 End Class

@@ -180,6 +180,7 @@ Public Class ProjectItemService
         Dim db As IDatabaseInterface = DataAccessLayer.DatabaseInterface.Create
         Try
             Dim formatter As BinaryFormatter = New BinaryFormatter()
+            formatter.Binder = New ExportedDataSetBinder(GetType(ProjectItemWithMetaDataDataSet))
             Dim tempProjectItemDS As ProjectItemWithMetaDataDataSet = New ProjectItemWithMetaDataDataSet()
             tempProjectItemDS.RemotingFormat = SerializationFormat.Binary
             Using stream As Stream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
