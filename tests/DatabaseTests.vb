@@ -221,6 +221,21 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Public Sub AssayWorkflowFileHoldingAnotherObjectIsRefusedWithoutMakingIt()
+        Dim userId = CurrentUserId()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".X100AWObject")
+        Using stream As New FileStream(file, FileMode.Create)
+            Call New BinaryFormatter().Serialize(stream, New NotAnExport())
+        End Using
+        NotAnExport.Made = False
+
+        Assert.Throws(Of DatabaseInterfaceException)(Sub() Call New GuidedAssayService().ImportGuidedAssayFromFile(file, New ProjectService().CreateProject("Refused workflow import", Nothing, userId), userId))
+        System.IO.File.Delete(file)
+
+        Assert.False(NotAnExport.Made)
+    End Sub
+
+    <Fact>
     Public Sub AssayWorkflowExportedWithItsProjectItemIsImportedIntoAnotherFolderUnchanged()
         Dim userId = CurrentUserId()
         Dim projects As New ProjectService()

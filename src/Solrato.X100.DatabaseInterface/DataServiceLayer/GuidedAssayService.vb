@@ -361,6 +361,7 @@ Namespace DataServiceLayer
 
             Try
                 Dim binaryFormatter As BinaryFormatter = New BinaryFormatter()
+                binaryFormatter.Binder = New ExportedDataSetBinder(GetType(GaWithProjectItems))
                 guidedAssay = New GaWithProjectItems()
                 Dim projectItemAccess As ProjectItemAccess = New ProjectItemAccess
                 Dim projectItemMapAccess As ProjectItemMapAccess = New ProjectItemMapAccess
