@@ -16,6 +16,11 @@ Namespace DataAccessLayer
         ''' </summary>
         Private _dbInterface As IDatabaseInterface
 
+        ''' <summary>
+        ''' The id CreateProjectItemMetaData drew last, returned by GetLatestProjectItemMetaDataID.
+        ''' </summary>
+        Private _lastProjectItemMetaDataId As Long
+
 #End Region
 
 #Region "Constructor"
@@ -40,12 +45,17 @@ Namespace DataAccessLayer
         ''' <param name="dbInterface">Database interface</param>
         Friend Sub CreateProjectItemMetaData(ByVal projectItemID As Long, ByVal key As String, ByVal value As String, ByVal dbInterface As IDatabaseInterface)
 
-            ' The id is drawn from the sequence X100.SPROJECTITEMMETADATAID inside the insert, so
-            ' callers never supply it. KEY is bracketed because it is a reserved word in T-SQL.
-            Dim sqlString As String = "INSERT INTO X100.PROJECTITEMMETADATA (PROJECTITEMMETADATAID,PROJECTITEMID,[KEY],VALUE) VALUES(NEXT VALUE FOR X100.SPROJECTITEMMETADATAID,@ProjectItemId,@Key,@Value)"
+            ' The id is drawn from the sequence X100.SPROJECTITEMMETADATAID before the insert and kept
+            ' for GetLatestProjectItemMetaDataID, so callers never supply it and get this row's id even
+            ' while other sessions insert. KEY is bracketed because it is a reserved word in T-SQL.
+            Dim idData As New DataSet
+            dbInterface.GetDataNoTransaction(idData, "SPROJECTITEMMETADATAID", "SELECT NEXT VALUE FOR X100.SPROJECTITEMMETADATAID")
+            _lastProjectItemMetaDataId = CLng(idData.Tables("SPROJECTITEMMETADATAID").Rows(0).Item(0))
+            Dim sqlString As String = "INSERT INTO X100.PROJECTITEMMETADATA (PROJECTITEMMETADATAID,PROJECTITEMID,[KEY],VALUE) VALUES(@ProjectItemMetaDataId,@ProjectItemId,@Key,@Value)"
 
             Dim paramBuilder As New ParameterBuilder()
 
+            paramBuilder.AddParameter("@ProjectItemMetaDataId", SqlDbType.BigInt, _lastProjectItemMetaDataId)
             paramBuilder.AddParameter(True, "@ProjectItemId", SqlDbType.Int, projectItemID)
             paramBuilder.AddParameter("@Key", SqlDbType.NVarChar, key)
 
@@ -69,6 +79,11 @@ Namespace DataAccessLayer
         ''' <returns>The latest project item metadata id</returns>
         Friend Function GetLatestProjectItemMetaDataID(ByVal dbInterface As IDatabaseInterface) As Long
             Dim ds As New DataSet
+
+            ' After an insert on this instance, the id that insert drew.
+            If _lastProjectItemMetaDataId <> 0 Then
+                Return _lastProjectItemMetaDataId
+            End If
 
             ' The sequence row is matched in sys.sequences by name only.
             Dim sqlString As String = "SELECT Current_Value from sys.sequences Where name= 'SPROJECTITEMMETADATAID'"
