@@ -8,6 +8,10 @@ Namespace DataAccessLayer
 
 #Region "Variables"
         Private _dbInterface As IDatabaseInterface
+        ''' <summary>
+        ''' The id CreateGuidedAssayMetaData drew last, returned by GetLatestGuidedAssayMetaDataID.
+        ''' </summary>
+        Private _lastGuidedAssayMetaDataId As Long
 #End Region
 
 #Region "Constructors"
@@ -22,9 +26,15 @@ Namespace DataAccessLayer
 
         Friend Sub CreateGuidedAssayMetaData(ByVal gaID As Long, ByVal key As String, ByVal value As String, ByVal dbInterface As IDatabaseInterface)
             Dim sql As String
-            sql = "INSERT INTO X100.GUIDEDASSAYMETADATA (GUIDEDASSAYMETADATAID,GAID,[KEY],VALUE) VALUES(NEXT VALUE FOR X100.SGUIDEDASSAYMETADATAID,@GAId,@Key,@Value)"
+            ' The id is drawn from the sequence before the insert and kept for
+            ' GetLatestGuidedAssayMetaDataID, so it is this row's even while other sessions insert.
+            Dim idData As New DataSet
+            dbInterface.GetDataNoTransaction(idData, "SGUIDEDASSAYMETADATAID", "SELECT NEXT VALUE FOR X100.SGUIDEDASSAYMETADATAID")
+            _lastGuidedAssayMetaDataId = CLng(idData.Tables("SGUIDEDASSAYMETADATAID").Rows(0).Item(0))
+            sql = "INSERT INTO X100.GUIDEDASSAYMETADATA (GUIDEDASSAYMETADATAID,GAID,[KEY],VALUE) VALUES(@GuidedAssayMetaDataId,@GAId,@Key,@Value)"
 
             Dim parameterBuilder As New ParameterBuilder
+            parameterBuilder.AddParameter("@GuidedAssayMetaDataId", SqlDbType.BigInt, _lastGuidedAssayMetaDataId)
             ' gaID is sent as given; unlike the delete and read methods, 0 is not turned into NULL
             ' here.
             parameterBuilder.AddParameter(True, "@GAId", SqlDbType.Int, gaID)
@@ -45,6 +55,10 @@ Namespace DataAccessLayer
         Friend Function GetLatestGuidedAssayMetaDataID(ByVal dbInterface As IDatabaseInterface) As Long
             Dim ds As New DataSet
             Dim sql As String
+            ' After an insert on this instance, the id that insert drew.
+            If _lastGuidedAssayMetaDataId <> 0 Then
+                Return _lastGuidedAssayMetaDataId
+            End If
             ' Current_Value is the last value the sequence handed out to any session. With
             ' concurrent inserts it need not be the row this caller just added.
             sql = "SELECT Current_Value from sys.sequences Where name= 'SGUIDEDASSAYMETADATAID'"
