@@ -12,6 +12,11 @@ Friend Class SystemEventLogAccess
     ''' </summary>
     Private _dbInterface As IDatabaseInterface
 
+    ''' <summary>
+    ''' The id CreateSystemEvent drew last, returned by GetLatestSystemEventLogID.
+    ''' </summary>
+    Private _lastSystemEventLogId As Long
+
     Sub New()
         _dbInterface = Solrato.X100.DatabaseInterface.DataAccessLayer.DatabaseInterface.Create()
     End Sub
@@ -28,7 +33,14 @@ Friend Class SystemEventLogAccess
                                  ByVal status As Int32, _
                                  ByVal dbInterface As IDatabaseInterface)
 
+        ' The id is drawn from the sequence before the insert and kept for GetLatestSystemEventLogID,
+        ' so it is this row's even while other sessions insert.
+        Dim idData As New DataSet
+        dbInterface.GetDataNoTransaction(idData, "SSYSTEMEVENTLOGID", "SELECT NEXT VALUE FOR X100.SSYSTEMEVENTLOGID")
+        _lastSystemEventLogId = CLng(idData.Tables("SSYSTEMEVENTLOGID").Rows(0).Item(0))
+
         Dim aParameterBuilder As New ParameterBuilder
+        aParameterBuilder.AddParameter("@SystemEventLogId", SqlDbType.BigInt, _lastSystemEventLogId)
         aParameterBuilder.AddParameter("@SystemEvent", SqlDbType.NVarChar, systemEvent)
         aParameterBuilder.AddParameter("@InstrumentID", SqlDbType.Int, instrumentId)
         aParameterBuilder.AddParameter("@UserID", SqlDbType.Int, userId)
@@ -52,7 +64,7 @@ Friend Class SystemEventLogAccess
         aParameterBuilder.AddParameter("@Status", SqlDbType.Int, status)
 
         Dim sqlStr As String = "INSERT INTO X100.SYSTEMEVENTLOG (SYSTEMEVENTLOGID,SYSTEMEVENT,INSTRUMENTID,USERID,PROJECTITEMID,RESULT,STATUS) " & _
-            "VALUES(NEXT VALUE FOR X100.SSYSTEMEVENTLOGID,@SystemEvent,@InstrumentID,@UserID,@ProjectItemId,@Result,@Status)"
+            "VALUES(@SystemEventLogId,@SystemEvent,@InstrumentID,@UserID,@ProjectItemId,@Result,@Status)"
         dbInterface.ExecuteNonQueryWithParametersNoTransaction(sqlStr, aParameterBuilder.Build())
 
     End Sub
@@ -254,11 +266,14 @@ Friend Class SystemEventLogAccess
     End Sub
 
     ''' <summary>
-    ''' Current_Value is the last number the sequence handed out to any connection. Rows(0) throws
-    ''' when no sequence with this name exists.
+    ''' After an insert on this instance, the id that insert drew. Else Current_Value, the last number
+    ''' the sequence handed out to any connection; Rows(0) throws when no sequence with this name exists.
     ''' </summary>
     Friend Function GetLatestSystemEventLogID(ByVal dbInterface As IDatabaseInterface) As Long
 
+        If _lastSystemEventLogId <> 0 Then
+            Return _lastSystemEventLogId
+        End If
         Dim SystemEventLogIDDS As New DataSet
         Dim aSQLString As String = "SELECT Current_Value from sys.sequences Where name= 'SSYSTEMEVENTLOGID'"
         dbInterface.GetDataNoTransaction(SystemEventLogIDDS, "SSYSTEMEVENTLOGID", aSQLString)
