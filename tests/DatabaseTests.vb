@@ -235,6 +235,18 @@ Public Class DatabaseTests
         Assert.False(NotAnExport.Made)
     End Sub
 
+    ' An export that cannot write its file (here: its folder is gone) says so, as the project item export does.
+    <Fact>
+    Public Sub AssayWorkflowExportThatCannotWriteItsFileFails()
+        Dim userId = CurrentUserId()
+        Dim workflows As New GuidedAssayService()
+        Dim gaId = workflows.CreateGuidedAssay(New ProjectService().CreateProject("Workflow export nowhere", Nothing, userId), "Unwritten", Nothing, "", "Kinetics", userId, "<Properties/>", "<Results/>")
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString(), "Unwritten.X100AWObject")
+
+        Dim failed = Assert.Throws(Of DatabaseInterfaceException)(Sub() workflows.ExportGuidedAssayToFile(workflows.GetGuidedAssayWithProjectItems(gaId), file))
+        Assert.Equal(DatabaseInterfaceExceptionType.ExportFailed, failed.Type)
+    End Sub
+
     <Fact>
     Public Sub AssayWorkflowExportedWithItsProjectItemIsImportedIntoAnotherFolderUnchanged()
         Dim userId = CurrentUserId()

@@ -346,7 +346,7 @@ Namespace DataServiceLayer
                 binaryFormatter.Serialize(serializationStream, gaDS)
                 serializationStream.Close()
             Catch ex As Exception
-
+                Throw New DatabaseInterfaceException(DatabaseInterfaceExceptionType.ExportFailed, ex)
             End Try
 
         End Sub
