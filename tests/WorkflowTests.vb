@@ -1,4 +1,5 @@
 Imports System.Windows.Forms
+Imports Solrato.X100.DatabaseInterface
 Imports Solrato.X100.DatabaseInterface.DataAccessLayer
 Imports Solrato.X100.ProjectManagement
 Imports Solrato.X100.SecurityManagement
@@ -67,6 +68,29 @@ Public Class WorkflowTests
 
         Assert.Equal(DialogResult.OK, result)
         Assert.Equal({"To edit", _folder.Name, "Kinetics/Affinity", "SA", "Protein G", "2-1", "ImmobilizationPh Immobilization KineticsAffinity"}, Stored(workflow))
+    End Sub
+
+    ' The result of a run as the control software stores it: made in the workflow's folder for the workflow, tagged
+    ' with the action's wizard, its wizard result setting the runtime parameter Capture.
+    Private Shared Sub NewRunResult(workflow As Workflow, wizard As String)
+        Dim result As New WizardResult("Wizard", wizard)
+        result.AddRuntimeParameterCommand(True, "Capture")
+        Dim metaData As New List(Of KeyValuePair(Of String, String)) From {New KeyValuePair(Of String, String)("Wizard", wizard)}
+        Dim run As New ProjectItem(wizard & " " & Guid.NewGuid().ToString("N"), Path.GetTempFileName(), workflow.Project, workflow, metaData, result.ToString(), ProjectItemType.Result)
+    End Sub
+
+    <Fact>
+    Public Sub RunResultSetsRuntimeParametersOnlyOnTheWorkflowItWasMadeIn()
+        Dim shown = CreateWorkflow(WorkflowPurpose.Kinetics, "Shown")
+        Dim other = CreateWorkflow(WorkflowPurpose.Kinetics, "Other")
+
+        Using view As New WorkflowControl()
+            view.DisplayWorkflow(shown, False)
+            NewRunResult(other, "Immobilization")
+            Assert.False(shown.RuntimeParameters.IsParameterSet("Capture"))
+            NewRunResult(shown, "Immobilization")
+            Assert.True(shown.RuntimeParameters.IsParameterSet("Capture"))
+        End Using
     End Sub
 
 End Class

@@ -313,9 +313,11 @@ Friend Class WorkflowActionUserControl
 
     Private Sub _projectManager_ProjectItemUpdated(ByVal sender As Object, ByVal e As ProjectItemUpdatedEventArgs)
         Try
-            ' This runs for any updated project item in the project, not only this action's, so
-            ' runtime parameters from any result are applied.
-            If e.ProjectItem.WizardResult IsNot Nothing Then
+            ' This runs for any updated project item, so runtime parameters are applied only from a
+            ' result made for this workflow in this action.
+            If e.ProjectItem.WizardResult IsNot Nothing AndAlso e.ProjectItem.Workflow IsNot Nothing AndAlso _
+                e.ProjectItem.Workflow.WorkflowId = _action.Workflow.WorkflowId AndAlso _
+                String.Equals(e.ProjectItem.GetMetaDataValue(FilterKeys.Wizard), _action.WizardId, StringComparison.OrdinalIgnoreCase) Then
                 UpdateRuntimeParametersFromResult(e.ProjectItem.WizardResult)
             End If
             SetVisibleStateOnAllResultsLinkLabel()
