@@ -137,7 +137,7 @@ Public Class ProjectItemService
             formatter.Binder = New ExportedDataSetBinder(GetType(ProjectItemDataSet))
             Dim tempProjectItemDs As ProjectItemDataSet = New ProjectItemDataSet()
             tempProjectItemDs.RemotingFormat = SerializationFormat.Binary
-            Using stream As Stream = New FileStream(fileName, FileMode.Open)
+            Using stream As Stream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
                 tempProjectItemDs = CType(formatter.Deserialize(stream), ProjectItemDataSet)
             End Using
 
