@@ -116,6 +116,25 @@ Public Class KineticsAffinityScreenTests
                                     End Sub)
     End Sub
 
+    ' Apply Method with a method whose screen names a model this computer lacks: that screen is not made and its
+    ' failure is listed, while the result file stays open.
+    <Fact>
+    Public Sub MethodWithAnUnknownModelFailsOnlyItsScreen()
+        WithScreen("KineticScreen", Sub(manager, main, item)
+                                        Dim method = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".evalmethod")
+                                        Try
+                                            manager.SaveMethod(method)
+                                            File.WriteAllText(method, File.ReadAllText(method).Replace("Name=""1:1 Binding""", "Name=""No Such Model"""))
+                                            manager.OpenMethod(main, method, False)
+                                            Assert.True(manager.IsFileOpen)
+                                            Assert.Empty(manager.EvaluationItems.OfType(Of ScreeningItemBase)())
+                                        Finally
+                                            File.Delete(method)
+                                        End Try
+                                    End Sub)
+        Assert.Contains(_shown, Function(text) text.Contains("Model 'No Such Model' not found"))
+    End Sub
+
     ' Fit Settings > Parameters: Rmax made constant at 40 RU (half the true Rmax) is applied to the curve set, and the
     ' next fit keeps Rmax at 40 and moves ka away from the true value.
     <Fact>

@@ -127,7 +127,7 @@ Public Class KineticsAffinity
     Friend Shared Function CreateModelFromModelSection(ByVal modelSection As Solrato.XmlManagement.XmlSection) As ModelBase
         Dim aModelBase As ModelBase = Nothing
         Dim aModelName As String = modelSection.GetAttribute("Name").Value
-        Dim aModelType As String = modelSection.GetAttribute("Type").Value
+        Dim aModelType As String = modelSection.GetAttribute("Type")?.Value
         Dim aModelDefinition As String = modelSection.GetAttribute("Definition").Value
 
         Dim aType As EnumsAndHelp.KineticsAffinityMode
@@ -140,7 +140,7 @@ Public Class KineticsAffinity
         End Try
 
         ' Definition must be PreDefined or UserDefined, and a user-defined model must be
-        ' Kinetics or Affinity; otherwise no model exists when OpenFromMethod is called.
+        ' Kinetics or Affinity; otherwise no model exists and Nothing is returned.
         Select Case aModelDefinition
             Case "PreDefined"
                 aModelBase = KineticsAffinity.ModelCreators.CreateModelFromDisplayName(aType, aModelName)
@@ -159,7 +159,7 @@ Public Class KineticsAffinity
 
         ' Whichever way the model was built, its saved settings are read from the same section
         ' afterwards.
-        aModelBase.OpenFromMethod(modelSection)
+        If aModelBase IsNot Nothing Then aModelBase.OpenFromMethod(modelSection)
 
         Return aModelBase
     End Function

@@ -303,6 +303,13 @@ Public MustInherit Class ScreeningItemBase
             Throw New InvalidOperationException("Settings already initialized.")
         End If
         Name = ChildDisplayName
+        ' A model that this computer does not have fails this item alone, as no samples do.
+        Dim modelSection As XmlSection = section.GetSection("Model")
+        If KineticsAffinity.CreateModelFromModelSection(modelSection) Is Nothing Then
+            cancel = True
+            cancelMessage = String.Format(System.Globalization.NumberFormatInfo.CurrentInfo, "Failed to create {0} evaluation." & vbCrLf & "Model '{1}' not found.", ChildDisplayName, modelSection.GetAttribute("Name").Value)
+            Exit Sub
+        End If
         Dim settings As New ScreeningSettings(KineticsAffinityMode)
         Try
             settings.SampleMultipleRmaxKeys = SampleDictionaryInfo.CreateKeysForMethod(_dataReader)
