@@ -12,6 +12,7 @@ Public Class S200PlotTests
     Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
     Private ReadOnly _shown As New List(Of String)
     Private _withReference As Boolean
+    Private _answer As Func(Of Form, Boolean)
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
@@ -58,6 +59,7 @@ Public Class S200PlotTests
                                                      main.MdiChildren.Single().Dispose()
                                                  End Sub,
                                Function(dialog)
+                                   If _answer IsNot Nothing AndAlso _answer(dialog) Then Return True
                                    If TypeOf dialog Is IPlotSettingsForm OrElse dialog.Name = "PlotWindow" Then
                                        Dim ok = dialog.Controls.Find("_okButton", True).OfType(Of Button)().First()
                                        dialog.BeginInvoke(New Action(AddressOf ok.PerformClick))
@@ -108,6 +110,37 @@ Public Class S200PlotTests
                              Dim ranking = Column(window, "Ranking")
                              Assert.Equal("Lowest Points", ranking("S5#10"))
                              Assert.Equal({"Low", "Low", "Low", "Medium", "Medium"}, {"S1#2", "S2#3", "S3#6", "S4#8", "S6#12"}.Select(Function(k) ranking(k)))
+                         End Sub)
+    End Sub
+
+    ' Ranking > Edit on the Medium ranking with the level "high": OK is refused with a message, and Cancel then leaves
+    ' the ranking's name and level as they were.
+    <Fact>
+    Public Sub QCPlotRankingEditCancelledAfterARefusedLevelKeepsTheRanking()
+        Dim [step] As Integer = 0
+        _answer = Function(dialog)
+                      If [step] = 1 AndAlso dialog.Text = "Solrato S200 Evaluation" Then
+                          [step] = 2
+                          dialog.Close()
+                      ElseIf TypeOf dialog Is RankingSettingsDialog AndAlso [step] <> 1 Then
+                          Dim button = If([step] = 0, "_okButton", "_cancelButton")
+                          If [step] = 0 Then dialog.Controls.Find("_nameTextBox", True).Single().Text = "Changed"
+                          If [step] = 0 Then dialog.Controls.Find("_levelTextBox", True).Single().Text = "high"
+                          [step] += 1
+                          dialog.BeginInvoke(New Action(AddressOf dialog.Controls.Find(button, True).OfType(Of Button)().Single().PerformClick))
+                      End If
+                      Return TypeOf dialog Is RankingSettingsDialog OrElse dialog.Text = "Solrato S200 Evaluation"
+                  End Function
+        WithPlot("Plot", Sub(item, window)
+                             Dim tabs = DirectCast(window.Controls.Find("_settingsTabControl", True).Single(), TabControl)
+                             tabs.SelectedTab = DirectCast(window.Controls.Find("_rankingCutOffTabPage", True).Single(), TabPage)
+                             Check(window, "_rankingRadioButton")
+                             window.Controls.Find("_createDefaultRankingButton", True).OfType(Of Button)().Single().PerformClick()
+                             DirectCast(window.Controls.Find("_rankingGridControl", True).Single(), GridControl).Selections.SelectRange(GridRangeInfo.Row(1), True)
+                             window.Controls.Find("_editRankingButton", True).OfType(Of Button)().Single().PerformClick()
+                             Assert.Equal(3, [step])
+                             Dim medium = item.PlotSettings.RankingCutOff.RankingList.Single(Function(r) r.Name = "Medium")
+                             Assert.Equal(50.0, medium.Level, 3)
                          End Sub)
     End Sub
 

@@ -75,21 +75,21 @@ Public Class RankingSettingsDialog
     End Sub
 
     ''' <summary>
-    ''' Name, Level and Value are written into _ranking as each one is checked, so a later failure
-    ''' leaves the earlier fields already changed.
+    ''' Name, Level and Value are written into _ranking only when all three are valid, so a failure
+    ''' leaves the ranking as it was.
     ''' </summary>
     Private Function VerifySettings() As Boolean
+        Dim level As Double = Me._ranking.Level
+        Dim value As Integer
         If Me._nameTextBox.Text = "" Then
             Me._nameTextBox.Select()
             Util.EvalMessageBox("Please enter a valid name.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
-        Else
-            Me._ranking.Name = Me._nameTextBox.Text
         End If
         ' For the lowest range the level box is never parsed, so its text, such as "NA", is
         ' ignored.
         If (Not Me._ranking.IsLowestRange) Then
-            If Not Double.TryParse(Me._levelTextBox.Text, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.CurrentInfo, Me._ranking.Level) Then
+            If Not Double.TryParse(Me._levelTextBox.Text, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.CurrentInfo, level) Then
                 Me._levelTextBox.Select()
                 Me._levelTextBox.SelectionStart = 0
                 Me._levelTextBox.SelectionLength = Me._levelTextBox.TextLength
@@ -97,13 +97,16 @@ Public Class RankingSettingsDialog
                 Return False
             End If
         End If
-        If Not Integer.TryParse(Me._valueTextBox.Text, Me._ranking.Value) Then
+        If Not Integer.TryParse(Me._valueTextBox.Text, value) Then
             Me._valueTextBox.Select()
             Me._valueTextBox.SelectionStart = 0
             Me._valueTextBox.SelectionLength = Me._valueTextBox.TextLength
             Util.EvalMessageBox("Please enter a numeric value.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return False
         Else
+            Me._ranking.Name = Me._nameTextBox.Text
+            Me._ranking.Level = level
+            Me._ranking.Value = value
             Return True
         End If
     End Function
