@@ -35,9 +35,8 @@ Friend Class ParametersDialog
     Private Const _ROW_FIT_COMBO As Integer = 1
     Private Const _ROW_GLOBAL As Integer = 2
     ''' <summary>
-    ''' Three significant digits, e.g. 0.012345 shows as "0.0123". Values are committed from the
-    ''' cell text, so a shown value is saved with only the digits displayed unless the user
-    ''' types more.
+    ''' Three significant digits, e.g. 0.012345 shows as "0.0123". A cell still showing its value
+    ''' keeps the full value when committed; only changed text is parsed.
     ''' </summary>
     Private Const _DOUBLE_FORMATTER As String = "G3"
 
@@ -171,6 +170,7 @@ Friend Class ParametersDialog
             Dim stringval As String
             Dim parameter As FittedParameterItem
             Dim doubleValue As Double
+            Dim shownValue As Double
             Dim templateParameter As TemplateParameterItem
             Dim isGlobal As Boolean
 
@@ -190,11 +190,18 @@ Friend Class ParametersDialog
                     ' For a global parameter every curve receives the single value from row 2.
                     If isGlobal Then
                         stringval = _grid.Item(_ROW_GLOBAL, curve).Text
+                        shownValue = CDbl(_grid.Item(_ROW_GLOBAL, curve).Tag)
                     Else
                         stringval = _grid.Item(row, curve).Text
+                        shownValue = parameter.Value
                     End If
-                    ' format stringval into double
-                    doubleValue = Double.Parse(stringval, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.CurrentInfo)
+                    ' format stringval into double, unless the cell still shows the value it
+                    ' was filled with
+                    If stringval = shownValue.ToString(_DOUBLE_FORMATTER) Then
+                        doubleValue = shownValue
+                    Else
+                        doubleValue = Double.Parse(stringval, Globalization.NumberStyles.Float, Globalization.NumberFormatInfo.CurrentInfo)
+                    End If
                     parameter.Value = doubleValue
 
                 Next 'Parameter
@@ -531,6 +538,8 @@ Friend Class ParametersDialog
                 Dim avg As Double = sumValues / numberOfValues
                 _grid.Item(_ROW_GLOBAL, colIndex).Text = _
                     avg.ToString(_DOUBLE_FORMATTER)
+                ' The full average is kept for DoModal, should the shown text stay unchanged.
+                _grid.Item(_ROW_GLOBAL, colIndex).Tag = avg
             End If
         Else
             _grid.Item(_ROW_GLOBAL, colIndex).Text = ""
