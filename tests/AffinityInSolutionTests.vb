@@ -122,4 +122,14 @@ Public Class AffinityInSolutionTests
         Assert.Empty(shown)
     End Sub
 
+    ' Calibration mostly of blanks (B at 0 nM): the 4-parameter fit the item starts with fails, the item is made all the
+    ' same and with the linear fit gives the KD.
+    <Fact>
+    Public Sub ItemIsMadeWhenTheFirstFitFails()
+        Dim shown As New List(Of String)
+        Dim kd = KDOfCreatedItem(MakeResultFile(10, 4, {0, 0, 0, 0, 0, 1, 2, 4, 8}, {2.5, 5, 10, 20, 40, 80}), shown)
+        Assert.InRange(kd, 0.0000000099, 0.0000000101)
+        Assert.Empty(shown)
+    End Sub
+
 End Class

@@ -1182,8 +1182,8 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
 
     ''' <summary>
     ''' For each item of the selected curve, estimates the concentration that gives its response
-    ''' on the current fit, limited to the curve's ConcB range. When EstimateX fails the item
-    ''' gets NaN, which the grid shows as N/A.
+    ''' on the current fit, limited to the curve's ConcB range. When no fit has succeeded yet or
+    ''' EstimateX fails the item gets NaN, which the grid shows as N/A.
     ''' </summary>
     Private Sub CalculateConcentrations(ByVal theCalibrationData As CalibrationData)
         Dim Xvalue As Double
@@ -1218,7 +1218,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
                     End Select
                 End If
 
-                If _expression.EstimateX(independentValue, theCalibrationCurve.MinValue, theCalibrationCurve.MaxValue, Xvalue) Then
+                If _expression IsNot Nothing AndAlso _expression.EstimateX(independentValue, theCalibrationCurve.MinValue, theCalibrationCurve.MaxValue, Xvalue) Then
                     theCalibrationItem.CalcConcB = Xvalue
                 Else
                     theCalibrationItem.CalcConcB = Double.NaN

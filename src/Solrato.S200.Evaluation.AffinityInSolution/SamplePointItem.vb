@@ -155,7 +155,7 @@ Friend Class SamplePointItem
         Dim X As Double
         ' Find ConcBCalculated and check the result
 
-        If expression.EstimateX(_value, minValue, maxValue, X) Then
+        If expression IsNot Nothing AndAlso expression.EstimateX(_value, minValue, maxValue, X) Then
             ' Bounds are inclusive, so X equal to minValue or maxValue is accepted.
             If X < minValue Or X > maxValue Then
                 _concBCalculated = Double.NaN
