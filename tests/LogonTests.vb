@@ -1,5 +1,6 @@
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Reflection
 Imports System.Security.Cryptography
 Imports System.Text
 Imports System.Windows.Forms
@@ -117,6 +118,31 @@ Public Class LogonTests
             Assert.Equal(ConnectionResult.ConnectionNotTested, LogonHandler.GetConnectionTestResult()._connectionResult)
         Finally
             handler.Remove("LogonTests")
+        End Try
+    End Sub
+
+    ' In the connection editor every connection is removed, then a new one is entered and saved (no default file to copy).
+    <Fact>
+    Public Sub NewConnectionIsSavedWhenNoneIsLeft()
+        Dim config = ConnectionStringHandler.GetFilePathFor("connections.config"), saved = File.ReadAllText(config)
+        Dim seed = Path.Combine(Path.GetDirectoryName(GetType(LogonTests).Assembly.Location), "connections.config")
+        File.Move(seed, seed & ".away")
+        Try
+            Dim view As LogonView = Nothing
+            AnswerMessages(Sub() view = New LogonView()) ' the tests' runner is no program to start: that message is closed
+            Dim click = Sub(name As String) GetType(LogonView).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(view, {view, EventArgs.Empty})
+            Dim find = Function(name As String) CType(GetType(LogonView).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(view), Control)
+            While CType(find("_editDatabaseComboBox"), ComboBox).Items.Count > 0
+                click("removeButton_Click")
+            End While
+            find("aliasTextBox").Text = "Lab 3"
+            find("serverNameTextBox").Text = "db.example"
+            find("databaseIdTextBox").Text = "X100"
+            click("saveButton_Click")
+            Assert.Equal({"Lab 3"}, New ConnectionsConfigFileHandler(config).AllSettings.Select(Function(c) c.Alias).ToArray())
+        Finally
+            File.Move(seed & ".away", seed)
+            File.WriteAllText(config, saved)
         End Try
     End Sub
 End Class

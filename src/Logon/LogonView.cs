@@ -289,9 +289,11 @@ namespace Logon
 			}
 			else
 			{
-				// This branch reuses the first entry of the freshly read file. First throws
-				// InvalidOperationException if the file has no entries either.
-				settingstoStore = _allConnectionSettings.First();
+				// This branch reuses the first entry of the freshly read file. If the file has no
+				// entries either, a new entry takes the defaults that a new alias is tested with.
+				settingstoStore = _allConnectionSettings.FirstOrDefault() ??
+								  new DatabaseConnectionSettings(aliasTextBox.Text, serverNameTextBox.Text, databaseIdTextBox.Text,
+																 DatabaseConnectionSettings.SqlClientProvider, DatabaseAuthenticationType.WindowsAuthentication);
 				settingstoStore.Alias = aliasTextBox.Text;
 				settingstoStore.ServerName = serverNameTextBox.Text;
 				settingstoStore.DatabaseName = databaseIdTextBox.Text;
