@@ -110,6 +110,18 @@ Public Class SolratoTests
         End Try
     End Sub
 
+    ' A save that cannot write the file (its folder is gone) tells the caller so.
+    <Fact>
+    Public Sub IniConfigurationSaveFailureIsReported()
+        Dim folder = Path.Combine(Path.GetTempPath(), "ini-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(Path.Combine(folder, "test.ini"), "[Plot]" & vbCrLf & "Color=Red" & vbCrLf)
+        Dim config As New IniConfiguration("test.ini", Path.Combine(folder, "test.ini"), False)
+        Directory.Delete(folder, True)
+        config.UpdateSetting("Plot/Color", "Blue")
+        Assert.Equal(ConfigurationExceptionType.ConfigurationCouldNotBeSaved, Assert.Throws(Of ConfigurationException)(Sub() config.SaveConfiguration()).Type)
+    End Sub
+
     ' Refresh reloads every cached configuration; its sections are built again on the next read.
     <Fact>
     Public Sub RefreshRereadsTheCachedConfigurations()

@@ -118,12 +118,11 @@ Namespace ConfigurationManagement.Configuration
                     ' empties the existing file.
                     Dim configuration As String = GenerateText()
 
-                    ' Write failures are only logged, not rethrown, so the caller is not told the
-                    ' save failed. The overload taking a file name rethrows.
+                    ' Write failures are logged and rethrown, as by the overload taking a file name.
                     Try
                         ' StreamWriter instances can throw a variety of exceptions,
                         ' including I/O exceptions, if something goes wrong.
-                        ' We catch that here and log it.
+                        ' We catch that here and throw a ConfigurationException.
                         stream = New StreamWriter(_filePath, False, System.Text.Encoding.GetEncoding(1252))
                         ' Written as Windows-1252, the same encoding LoadConfigurationFile reads
                         ' with, so a reload sees the same characters.
@@ -132,6 +131,7 @@ Namespace ConfigurationManagement.Configuration
                         stream.Close()
                     Catch ex As Exception
                         ExceptionManager.Instance.LogException(ex)
+                        Throw New ConfigurationException(ConfigurationExceptionType.ConfigurationCouldNotBeSaved, ex)
                     Finally
                         If Not stream Is Nothing Then
                             ' A close after a failed write retries the flush and throws again; the
