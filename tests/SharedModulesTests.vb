@@ -198,4 +198,13 @@ Public Class SharedModulesTests
         End Try
     End Sub
 
+    ' A progress bar whose maximum is set to zero still paints (as no progress).
+    <Fact>
+    Public Sub ProgressBarWithZeroMaximumPaints()
+        Using bar As New GradientProgressbar() With {.Maximum = 0}, bitmap As New System.Drawing.Bitmap(150, 215)
+            Dim panel As Control = bar.Controls(0)
+            panel.DrawToBitmap(bitmap, panel.ClientRectangle)
+        End Using
+    End Sub
+
 End Class

@@ -146,7 +146,8 @@ Public Class GradientProgressbar
         Dim path As New GraphicsPath
         Dim fontSize As Integer = 10
         ' '/' divides as floating point and CInt rounds, so 1 of 3 gives 33 and 2 of 3 gives 67.
-        Dim percentValue As Integer = CInt(100 * (_value / _maximum))
+        ' A maximum of zero shows no progress.
+        Dim percentValue As Integer = If(_maximum = 0, 0, CInt(100 * (_value / _maximum)))
 
         Console.WriteLine(Name + " " + percentValue.ToString() + "%")
 
