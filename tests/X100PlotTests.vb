@@ -39,6 +39,8 @@ Public Class X100PlotTests
                 action(manager, main)
             End Sub,
             Function(dialog)
+                ' The ranking dialog gets None chosen and is then closed as by Esc.
+                If dialog.GetType().Name = "RankingSettingsForm" Then DirectCast(dialog.Controls.Find("_noneRadioButton", True).Single(), RadioButton).Checked = True
                 If dialog.GetType().Name <> "PlotSettingsForm" OrElse _cancelSettings Then Return False
                 DirectCast(dialog.Controls.Find("_xAxisVariableComboBox", True).Single(), ComboBox).SelectedItem = "Conc"
                 DirectCast(dialog.Controls.Find("_finishButton", True).Single(), Button).PerformClick()
@@ -100,6 +102,28 @@ Public Class X100PlotTests
         Assert.Equal({"Plot"}, dialogs)
         Assert.Equal(50.0, ranking)
         Assert.Equal({"Fc=2", "Linear", "2.5", "10"}, Assert.Single(rows))
+    End Sub
+
+    ' Choosing None in the ranking dialog and then cancelling it keeps the plot's ranking.
+    <Fact>
+    Public Sub RankingDialogCancelledAfterChoosingNoneKeepsRanking()
+        Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim ranking As String = Nothing, high As Double
+        Dim dialogs = RunLinearPlot(
+            Sub(manager, main)
+                Dim plot = manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single()
+                Dim settings = plot.GetType().GetProperty("PlotSettings", flags).GetValue(plot)
+                Dim rankingType = settings.GetType().GetProperty("RankingType", flags), highValue = settings.GetType().GetProperty("HighRankingValue", flags)
+                rankingType.SetValue(settings, [Enum].Parse(rankingType.PropertyType, "One"))
+                highValue.SetValue(settings, 50.0)
+                Dim window = main.MdiChildren.Single(Function(f) f.Text = "Plot")
+                window.GetType().GetMethod("RankingMenuItem_Click", flags).Invoke(window, {Nothing, EventArgs.Empty})
+                ranking = rankingType.GetValue(settings).ToString()
+                high = CDbl(highValue.GetValue(settings))
+            End Sub)
+        Assert.Equal({"New Ranking"}, dialogs)
+        Assert.Equal("One", ranking)
+        Assert.Equal(50.0, high)
     End Sub
 
 End Class

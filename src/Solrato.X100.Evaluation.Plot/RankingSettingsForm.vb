@@ -53,8 +53,7 @@ Partial Friend Class RankingSettingsForm
 		Me._parent = parent
 
 		' Setting Checked here raises the matching CheckedChanged handler, which enables the
-		' text boxes. For None it also writes None and zero limits into the plot settings. If
-		' no type matches, no button is checked.
+		' text boxes. If no type matches, no button is checked.
 		If (_plotInstance.PlotSettings.RankingType = RankingType.None) Then
 			_noneRadioButton.Checked = True
 		ElseIf (_plotInstance.PlotSettings.RankingType = RankingType.One) Then
@@ -241,6 +240,10 @@ Partial Friend Class RankingSettingsForm
 					End With
 				End If
 			ElseIf _noneRadioButton.Checked Then
+				'reset in internal structure
+				_plotInstance.PlotSettings.RankingType = RankingType.None
+				_plotInstance.PlotSettings.HighRankingValue = 0.0
+				_plotInstance.PlotSettings.LowRankingValue = 0.0
 				DialogResult = System.Windows.Forms.DialogResult.OK
 			End If
 		Catch ex As Exception
@@ -283,19 +286,12 @@ Partial Friend Class RankingSettingsForm
 			' Do not handle any event from a radio button that are being unchecked.
 			If Not CType(sender, RadioButton).Checked Then Exit Sub
 
-			' This writes to the plot settings at once, before Finish, so a later Cancel does
-			' not bring back the earlier ranking. The first and second ranking values are left
-			' as they were.
+			' The plot settings change only on Finish, so Cancel keeps the earlier ranking.
 			ControlSettings(False, False)
 
 			'reset values				
 			_secondValueTextBox.Text = ""
 			_firstValueTextBox.Text = ""
-
-			'reset in internal structure
-			_plotInstance.PlotSettings.RankingType = RankingType.None
-			_plotInstance.PlotSettings.HighRankingValue = 0.0
-			_plotInstance.PlotSettings.LowRankingValue = 0.0
 
 		Catch ex As Exception
 			ExceptionManager.Instance.ShowDialog(Me, ex)
