@@ -70,6 +70,17 @@ Public Class X100CalibFreeConcTests
         Return columns.Select(Function(c, i) New KeyValuePair(Of String, String)(c, row(i))).ToDictionary(Function(p) p.Key, Function(p) p.Value)
     End Function
 
+    ' The blanks (result file and cycle) subtracted from the sample's curves, as "#file-cycle".
+    Private Shared Function BlanksUsed(manager As EvaluationManager) As String()
+        Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim item = manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single()
+        Dim curveSet = item.GetType().GetProperty("CurveSet", flags).GetValue(item)
+        Dim series = curveSet.GetType().GetMethod("GetSeries", flags, Nothing, {GetType(Integer)}, Nothing).Invoke(curveSet, {0})
+        Dim value = Function(curve As Object, name As String) curve.GetType().GetProperty(name, flags).GetValue(curve).ToString()
+        Return DirectCast(series.GetType().GetMethod("GetCurvesAfterCut", flags).Invoke(series, Nothing), ArrayList).Cast(Of Object)().
+            Select(Function(c) "#" & value(c, "BlankFileNumberForSubtraction") & "-" & value(c, "BlankCycleForSubtraction")).ToArray()
+    End Function
+
     ' Fitting the flow-rate series (5 and 100 ul/min, blank subtracted) recovers the sample's known concentration.
     <Fact>
     Public Sub MethodFitOfFlowRateSeriesRecoversKnownConcentration()
@@ -83,7 +94,7 @@ Public Class X100CalibFreeConcTests
         Assert.Empty(dialogs)
     End Sub
 
-    ' A saved evaluation opens again with the item's series, fit and concentration.
+    ' A saved evaluation opens again with the item's series, fit, concentration and the blanks subtracted.
     <Fact>
     Public Sub SavedEvaluationOpensWithFittedConcentration()
         Dim evaluation = Path.Combine(_folder, "cfca.x100eval")
@@ -92,11 +103,13 @@ Public Class X100CalibFreeConcTests
             Dim dialogs = ApplyMethod(
                 Sub(manager, main)
                     Dim fitted = ExportedRow(manager)
+                    Assert.Equal({"#1-1", "#1-2"}, BlanksUsed(manager))
                     Assert.True(manager.SaveFileAs(Nothing, evaluation))
                     manager.CloseFile()
                     manager.OpenFile(main, evaluation)
 
                     Assert.Equal(fitted, ExportedRow(manager))
+                    Assert.Equal({"#1-1", "#1-2"}, BlanksUsed(manager))
                 End Sub)
             Assert.Empty(dialogs)
         End Using

@@ -63,6 +63,7 @@ Public Class ConcCurveItem
     Private Const _SECTION_CURVE_INCLUDED As String = "Included"
     Private Const _SECTION_FLOW As String = "Flow"
     Private Const _SECTION_BLANK_CYCLE_FOR_SUBTRACTION As String = "BlankCycleForSubtraction"
+    Private Const _SECTION_BLANK_FILE_NUMBER_FOR_SUBTRACTION As String = "BlankFileNumberForSubtraction"
     ''' <summary>
     ''' Open reads back these same key texts, so changing any of these strings stops existing
     ''' files from loading.
@@ -859,6 +860,7 @@ Public Class ConcCurveItem
         curveSection.AddChildNode(_SECTION_CURVE_INCLUDED, _included)
         curveSection.AddChildNode(_SECTION_FLOW, _flow)
         curveSection.AddChildNode(_SECTION_BLANK_CYCLE_FOR_SUBTRACTION, _blankCycleForSubtraction)
+        curveSection.AddChildNode(_SECTION_BLANK_FILE_NUMBER_FOR_SUBTRACTION, _blankFileNumberForSubtraction)
         curveSection.AddChildNode(_SECTION_INITIAL_RATE, _initialRate)
 
         Dim injX As Solrato.XmlManagement.XmlSection = _
@@ -908,6 +910,8 @@ Public Class ConcCurveItem
         _included = curveSection.GetBoolean(_SECTION_CURVE_INCLUDED)
         _flow = curveSection.GetDouble(_SECTION_FLOW)
         _blankCycleForSubtraction = curveSection.GetInteger(_SECTION_BLANK_CYCLE_FOR_SUBTRACTION)
+        ' Files saved without it read 0.
+        _blankFileNumberForSubtraction = curveSection.GetInteger(_SECTION_BLANK_FILE_NUMBER_FOR_SUBTRACTION)
         _initialRate = curveSection.GetDouble(_SECTION_INITIAL_RATE)
 
         ' Get sample injections
