@@ -45,7 +45,7 @@ Public Class X100CalibFreeConcTests
 
     ' Applies an evaluation method with the Calibration-free Concentration item (its predefined model with the parameters
     ' of the model file, results in nM) to a result file with the sample at 5 nM, runs andThen and returns the closed dialogs.
-    Private Function ApplyMethod(andThen As Action(Of EvaluationManager, System.Windows.Forms.Form), Optional extraCycles As String = "") As List(Of String)
+    Private Function ApplyMethod(andThen As Action(Of EvaluationManager, System.Windows.Forms.Form), Optional extraCycles As String = "", Optional answer As Func(Of System.Windows.Forms.Form, Boolean) = Nothing) As List(Of String)
         Dim models = Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(GetType(X100CalibFreeConcTests).Assembly.Location), "Solrato.X100.Evaluation.CalibFreeConcAnalysis.Models.dll"))
         Dim model = XElement.Load(models.GetManifestResourceStream("Solrato.X100.Evaluation.CalibFreeConcAnalysis.Models.CalibFreeConcOneToOne.xml"))
         Dim blr = MakeResultFile(0.000000005, extraCycles), method = Path.Combine(_folder, "cfca.evalmethod")
@@ -57,7 +57,7 @@ Public Class X100CalibFreeConcTests
                 manager.OpenMethod(main, method, True)
                 Assert.Equal({"CalibrationFreeConc 1"}, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Select(Function(i) i.Name).ToArray())
                 andThen(manager, main)
-            End Sub)
+            End Sub, answer)
     End Function
 
     ' The item's XML export: the sample's row as column name and value.
@@ -113,6 +113,54 @@ Public Class X100CalibFreeConcTests
                 End Sub)
             Assert.Empty(dialogs)
         End Using
+    End Sub
+
+    ' A saved evaluation whose item names a model this computer lacks fails to open, naming the model.
+    <Fact>
+    Public Sub SavedEvaluationWithUnknownModelFailsNamingIt()
+        Dim evaluation = Path.Combine(_folder, "cfca.x100eval"), failure As String = Nothing
+        Using New DatabaseServerFixture()
+            Solrato.X100.SecurityManagement.SecurityManager.Instance.CheckUserAndSetCurrentUser(Solrato.X100.SecurityManagement.SecurityManager.ApplicationType.Evaluation)
+            ApplyMethod(
+                Sub(manager, main)
+                    Assert.True(manager.SaveFileAs(Nothing, evaluation))
+                    manager.CloseFile()
+                    Dim latin1 = Encoding.GetEncoding(28591)
+                    File.WriteAllBytes(evaluation, latin1.GetBytes(latin1.GetString(File.ReadAllBytes(evaluation)).Replace("Calibration-free concentration 1:1", "Calibration-free concentration 2:1")))
+                    manager.OpenFile(main, evaluation)
+                    Assert.False(manager.IsFileOpen)
+                End Sub, "",
+                Function(dialog)
+                    Dim text = dialog.GetType().GetField("_messageText", BindingFlags.NonPublic Or BindingFlags.Instance)
+                    If text Is Nothing Then Return False
+                    failure = CStr(text.GetValue(dialog))
+                    dialog.Close()
+                    Return True
+                End Function)
+        End Using
+        Assert.StartsWith("Model 'Calibration-free concentration 2:1' not found.", failure)
+    End Sub
+
+    ' A method naming a model this computer lacks makes no item and lists the model as not found; the file stays open.
+    <Fact>
+    Public Sub MethodWithUnknownModelListsItAsNotFound()
+        Dim method = Path.Combine(_folder, "unknown.evalmethod"), blr = MakeResultFile(0.000000005), failure As String = Nothing
+        File.WriteAllText(method, New XElement("EvaluationMethod", New XElement("EvaluationItems", New XElement("EvaluationItem0", New XAttribute("ClassName", "CalibrationFreeConc"),
+            New XElement("Version", 1), New XElement("ReferenceSubtractedData", True), New XElement("ConcentrationUnit", "nM"),
+            New XElement("Model", New XAttribute("Name", "Calibration-free concentration 2:1"), New XAttribute("Definition", "PreDefined"))))).ToString())
+        X100ItemTestRunner.Run(blr,
+            Sub(manager, main)
+                manager.OpenMethod(main, method, False)
+                Assert.True(manager.IsFileOpen)
+                Assert.Empty(manager.EvaluationItems)
+            End Sub,
+            Function(dialog)
+                If dialog.Text <> "Evaluation Method Failure" Then Return False
+                failure = dialog.Controls.Find("_textBox", True).Single().Text
+                dialog.Close()
+                Return True
+            End Function)
+        Assert.Contains("Model 'Calibration-free concentration 2:1' not found", failure)
     End Sub
 
     ' Reloading the data as active curves when the file has only reference-subtracted ones falls back to those, still

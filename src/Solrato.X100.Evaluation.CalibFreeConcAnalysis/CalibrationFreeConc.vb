@@ -264,6 +264,7 @@ Public Class CalibrationFreeConc
         Dim modelSection As XmlSection = section.GetSection("Model")
         If Not modelSection Is Nothing Then
             _currentModel = CreateModelFromModelSection(modelSection)
+            If _currentModel Is Nothing Then Throw New Solrato.ExceptionManagement.SolratoException("Model '" & _currentModelName & "' not found.")
             _currentModel.OpenFromMethod(modelSection)
         End If
 
@@ -353,14 +354,14 @@ Public Class CalibrationFreeConc
 
     ''' <summary>
     ''' The Name attribute read here is the one GetModelSection writes from model.ModelName. It is
-    ''' looked up by display name.
+    ''' looked up by display name, and Nothing is returned when no model has that name.
     ''' </summary>
     Friend Function CreateModelFromModelSection(ByVal modelSection As XmlSection) As ModelBase
 
         Dim modelName As String = modelSection.GetAttribute(CalibrationFreeConc._SECTION_NAME).Value
 
         Dim model As ModelBase = ModelCreators.CreateModelFromDisplayName(modelName)
-        model.OpenFromMethod(modelSection)
+        If model IsNot Nothing Then model.OpenFromMethod(modelSection)
         _currentModelName = modelName
 
         Return model
@@ -446,6 +447,11 @@ Public Class CalibrationFreeConc
             ' CreateModelFromModelSection also sets _currentModelName from the section's Name
             ' attribute.
             _currentModel = CreateModelFromModelSection(modelSection)
+            If _currentModel Is Nothing Then
+                message = My.Resources.MESSAGE_EVAL_METHOD_FAILED_TO_CREATE & vbCrLf & "Model '" & _currentModelName & "' not found."
+                cancel = True
+                Return
+            End If
             _wizardSettings.SetModel(modelSection)
 
             'Find the result values (fits) for the model and associated curveSet 
