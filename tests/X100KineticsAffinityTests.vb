@@ -160,6 +160,65 @@ Public Class X100KineticsAffinityTests
         Assert.Empty(dialogs)
     End Sub
 
+    ' A saved evaluation whose item was made by a method with a model this computer lacks: editing it with a changed
+    ' injection start, so that the fit step refits the method's model, says the model is not found and offers the
+    ' default model.
+    <Fact>
+    Public Sub EditRefitWithUnknownModelSaysNotFound()
+        Dim blr = MakeResultFile(100000.0, 0.001, {6.25, 12.5, 25, 50, 100}, 90), method = Path.Combine(_folder, "kinetics.evalmethod"), evaluation = Path.Combine(_folder, "kinetics.x100eval")
+        Dim wizard = X100KineticsAffinityTests.Wizard("1:1 Binding", False), editing = False, adjusted = False, chosen = False, messages As New List(Of String), offered As String = Nothing
+        Using New DatabaseServerFixture()
+            Solrato.X100.SecurityManagement.SecurityManager.Instance.CheckUserAndSetCurrentUser(Solrato.X100.SecurityManagement.SecurityManager.ApplicationType.Evaluation)
+            Dim dialogs = X100ItemTestRunner.Run(blr,
+                Sub(manager, main)
+                    manager.CreateEvaluationItem(main, "KineticsAffinity")
+                    manager.SaveMethod(method)
+                    manager.OpenMethod(main, method, True)
+                    Assert.True(manager.SaveFileAs(Nothing, evaluation))
+                    manager.CloseFile()
+                    Dim latin1 = Text.Encoding.GetEncoding(28591)
+                    File.WriteAllBytes(evaluation, latin1.GetBytes(latin1.GetString(File.ReadAllBytes(evaluation)).Replace("<Model Name=""1:1 Binding""", "<Model Name=""1:1 Bindinx""")))
+                    manager.OpenFile(main, evaluation)
+                    editing = True
+                    manager.EditEvaluationItem(main, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single().Name)
+                End Sub,
+                Function(dialog)
+                    Dim text = dialog.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                    If text IsNot Nothing Then messages.Add(CStr(text.GetValue(dialog)))
+                    Dim yes = dialog.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                    If yes IsNot Nothing Then yes.PerformClick() ' the cancel question
+                    If Not editing OrElse text IsNot Nothing Then Return wizard(dialog)
+                    If dialog.Text = "Adjust Injection Start" Then
+                        Dim charts = dialog.Controls.Find("_chart", True)
+                        Dim control = charts.First(Function(c) c.GetType().Name = "KinChartControl")
+                        Dim cursor = control.GetType().GetField("_verticalCursorId", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(control)
+                        Solrato.Data.DataManagementBase.BChart5.cCursorMove(charts.OfType(Of AxBchartLib.AxBchart)().Single().lChart, CInt(cursor), 5.0, 0.0)
+                        DirectCast(dialog.Controls.Find("_okButton", True).Single(), Button).PerformClick()
+                        Return True
+                    End If
+                    If Not dialog.Text.StartsWith("Kinetics / Affinity") Then Return False
+                    If Not adjusted AndAlso dialog.Text.Contains("- Select Curves") Then
+                        adjusted = True
+                        dialog.BeginInvoke(New MethodInvoker(Sub() DirectCast(dialog.Controls.Find("_modifyInjectionStartButton", True).Single(), Button).PerformClick()))
+                        Return True
+                    End If
+                    Dim models = dialog.Controls.Find("_newFitCb", True)
+                    If models.Length = 0 AndAlso dialog.Text.Contains("- Select Data") Then
+                        If Not chosen Then dialog.BeginInvoke(New MethodInvoker(Sub() DirectCast(dialog.Controls.Find("_kineticsButton", True).Single(), Button).PerformClick()))
+                        chosen = True
+                        Return True
+                    End If
+                    If models.Length = 0 Then Return wizard(dialog)
+                    If offered Is Nothing Then dialog.BeginInvoke(New MethodInvoker(Sub() DirectCast(dialog.Controls.Find("_cancelButton", True).Single(), Button).PerformClick()))
+                    offered = models(0).Text
+                    Return True
+                End Function)
+            Assert.DoesNotContain("Error", dialogs)
+        End Using
+        Assert.Contains("Model '1:1 Bindinx' not found", messages)
+        Assert.Equal("1:1 Binding", offered)
+    End Sub
+
     ' Models > Kinetics (Model Administration, called directly as the menu does: the menu stays behind the Plus Package
     ' check): New with the predefined 1:1 Binding as template, named in the equation editor and saved to User.model;
     ' opened again, the list shows the user model read back, which is removed.

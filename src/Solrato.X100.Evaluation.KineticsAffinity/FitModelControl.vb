@@ -551,11 +551,12 @@ Public Class FitModelControl
                     Dim model As XmlSection = Nothing
                     wizardSettings.GetModel(modelStr, model)
                     _currentModel = CreateModelFromDisplayName(modelStr)
-                    _currentModel.ParametersTemplate.Open(model)
+                    If _currentModel Is Nothing Then msg = "Model '" & modelStr & "' not found" Else _currentModel.ParametersTemplate.Open(model)
                 Case 2 'models previously saved using ModelSection
                     _currentModel = CreateModelFromModelSection(wizardSettings.GetModel())
+                    If _currentModel Is Nothing Then msg = "Model '" & wizardSettings.GetModel().GetAttribute("Name").Value & "' not found"
             End Select
-            If _currentModel.AddCurveSet(_curveSet, msg) Then
+            If _currentModel IsNot Nothing AndAlso _currentModel.AddCurveSet(_curveSet, msg) Then
                 ' A 1 ms Windows Forms timer only ticks once the message loop runs, so the
                 ' automatic refit starts after loading has finished rather than inside this call.
                 _autoFitTimer.Interval = 1
