@@ -62,6 +62,17 @@ Public Class X100KineticsAffinityTests
                End Function
     End Function
 
+    ' Moves the Adjust Injection Start dialog's cursor to 5 s and presses OK.
+    Private Shared Function AdjustInjectionStart(dialog As Form) As Boolean
+        If dialog.Text <> "Adjust Injection Start" Then Return False
+        Dim charts = dialog.Controls.Find("_chart", True)
+        Dim control = charts.First(Function(c) c.GetType().Name = "KinChartControl")
+        Dim cursor = control.GetType().GetField("_verticalCursorId", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(control)
+        Solrato.Data.DataManagementBase.BChart5.cCursorMove(charts.OfType(Of AxBchartLib.AxBchart)().Single().lChart, CInt(cursor), 5.0, 0.0)
+        DirectCast(dialog.Controls.Find("_okButton", True).Single(), Button).PerformClick()
+        Return True
+    End Function
+
     ' The value of the results window's grid in the row of the global values under the column header.
     Private Shared Function Result(window As Form, grid As String, header As String) As Double
         Dim table = DirectCast(window.Controls.Find(grid, True).Single(), GridControl)
@@ -125,14 +136,7 @@ Public Class X100KineticsAffinityTests
                 Assert.Equal(0.001, Result(window, "_parametersGrid", "kd (1/s)"), 0.001 * 0.005)
             End Sub,
             Function(dialog)
-                If dialog.Text = "Adjust Injection Start" Then
-                    Dim charts = dialog.Controls.Find("_chart", True)
-                    Dim control = charts.First(Function(c) c.GetType().Name = "KinChartControl")
-                    Dim cursor = control.GetType().GetField("_verticalCursorId", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(control)
-                    Solrato.Data.DataManagementBase.BChart5.cCursorMove(charts.OfType(Of AxBchartLib.AxBchart)().Single().lChart, CInt(cursor), 5.0, 0.0)
-                    DirectCast(dialog.Controls.Find("_okButton", True).Single(), Button).PerformClick()
-                    Return True
-                End If
+                If AdjustInjectionStart(dialog) Then Return True
                 If Not adjusted AndAlso dialog.Text.Contains("- Select Curves") Then
                     adjusted = True
                     dialog.BeginInvoke(New MethodInvoker(Sub() DirectCast(dialog.Controls.Find("_modifyInjectionStartButton", True).Single(), Button).PerformClick()))
@@ -188,14 +192,7 @@ Public Class X100KineticsAffinityTests
                     Dim yes = dialog.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
                     If yes IsNot Nothing Then yes.PerformClick() ' the cancel question
                     If Not editing OrElse text IsNot Nothing Then Return wizard(dialog)
-                    If dialog.Text = "Adjust Injection Start" Then
-                        Dim charts = dialog.Controls.Find("_chart", True)
-                        Dim control = charts.First(Function(c) c.GetType().Name = "KinChartControl")
-                        Dim cursor = control.GetType().GetField("_verticalCursorId", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(control)
-                        Solrato.Data.DataManagementBase.BChart5.cCursorMove(charts.OfType(Of AxBchartLib.AxBchart)().Single().lChart, CInt(cursor), 5.0, 0.0)
-                        DirectCast(dialog.Controls.Find("_okButton", True).Single(), Button).PerformClick()
-                        Return True
-                    End If
+                    If AdjustInjectionStart(dialog) Then Return True
                     If Not dialog.Text.StartsWith("Kinetics / Affinity") Then Return False
                     If Not adjusted AndAlso dialog.Text.Contains("- Select Curves") Then
                         adjusted = True
