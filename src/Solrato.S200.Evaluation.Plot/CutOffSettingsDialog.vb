@@ -46,7 +46,7 @@ Public Class CutOffSettingsDialog
     ''' <summary>
     ''' Initialize the dialog.
     ''' </summary>
-    ''' <remarks>The NrOfStDev is projected to _noStDevTextBox.Text. If _cutOff.NrOfStDev equals Double.NaN or the mode is Specify then the text property is set to "NA"</remarks>
+    ''' <remarks>The NrOfStDev is projected to _noStDevTextBox.Text. If _cutOff.NrOfStDev equals Double.NaN or the mode is Manual then the text property is set to "NA"</remarks>
     Private Sub Initialize(ByVal cutOffMode As CutOffMode)
         ' A disabled box cannot take focus, so its LostFocus handler never runs and _noStDev
         ' stays Nothing. Reading NrOfStDev may itself reset the CutOff's offset to NaN.
