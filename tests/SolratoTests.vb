@@ -122,6 +122,14 @@ Public Class SolratoTests
         Assert.Equal(ConfigurationExceptionType.ConfigurationCouldNotBeSaved, Assert.Throws(Of ConfigurationException)(Sub() config.SaveConfiguration()).Type)
     End Sub
 
+    ' A setting written to a file whose folder is gone is reported, not taken as saved.
+    <Fact>
+    Public Sub IniFileWriteFailureIsReported()
+        Dim fileName = Path.Combine(Path.GetTempPath(), "ini-" & Guid.NewGuid().ToString("N"), "test.ini")
+        Dim ini As New IniFile(fileName, True)
+        Assert.Equal(IniFileExceptionTypes.FailedToOpenFile, Assert.Throws(Of IniFileException)(Sub() ini.SetString("Plot", "Color", "Blue")).Type)
+    End Sub
+
     ' Refresh reloads every cached configuration; its sections are built again on the next read.
     <Fact>
     Public Sub RefreshRereadsTheCachedConfigurations()

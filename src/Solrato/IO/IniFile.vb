@@ -413,6 +413,10 @@ Namespace IO
 			' anything is written.
 			If _readWriteMode Then
 				rtncode = WritePrivateProfileString(section.ToString(), keyName, value, _fileName)
+				' The API returns 0 when the file could not be opened or written.
+				If rtncode = 0 Then
+					Throw New IniFileException(IniFileExceptionTypes.FailedToOpenFile)
+				End If
 			Else
 				Throw New IniFileException(IniFileExceptionTypes.SetNotAllowed)
 			End If
