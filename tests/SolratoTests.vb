@@ -130,6 +130,17 @@ Public Class SolratoTests
         Assert.Equal(IniFileExceptionTypes.FailedToOpenFile, Assert.Throws(Of IniFileException)(Sub() ini.SetString("Plot", "Color", "Blue")).Type)
     End Sub
 
+    ' The integer, boolean and double setters report a failed write as SetString does.
+    <Fact>
+    Public Sub IniFileTypedWriteFailureIsReported()
+        Dim fileName = Path.Combine(Path.GetTempPath(), "ini-" & Guid.NewGuid().ToString("N"), "test.ini")
+        Dim ini As New IniFile(fileName, True)
+        Assert.Throws(Of IniFileException)(Sub() ini.SetInteger("Plot", "Width", 2))
+        Assert.Throws(Of IniFileException)(Sub() ini.SetBoolean("Plot", "Grid", True))
+        Assert.Throws(Of IniFileException)(Sub() ini.SetBoolean("Plot", "Grid", False))
+        Assert.Throws(Of IniFileException)(Sub() ini.SetDouble("Plot", "Limit", 1.5))
+    End Sub
+
     ' Refresh reloads every cached configuration; its sections are built again on the next read.
     <Fact>
     Public Sub RefreshRereadsTheCachedConfigurations()

@@ -445,6 +445,9 @@ Namespace IO
 
 			If _readWriteMode Then
 				rtncode = WritePrivateProfileString(section, keyName, value.ToString(), _fileName)
+				If rtncode = 0 Then
+					Throw New IniFileException(IniFileExceptionTypes.FailedToOpenFile)
+				End If
 			Else
 				Throw New IniFileException(IniFileExceptionTypes.SetNotAllowed)
 			End If
@@ -479,6 +482,9 @@ Namespace IO
 					strValue = "No"
 					rtncode = WritePrivateProfileString(section, keyName, strValue, _fileName)
 				End If
+				If rtncode = 0 Then
+					Throw New IniFileException(IniFileExceptionTypes.FailedToOpenFile)
+				End If
 			Else
 				Throw New IniFileException(IniFileExceptionTypes.SetNotAllowed)
 			End If
@@ -510,6 +516,9 @@ Namespace IO
 				' value back on any locale.
 				strValue = value.ToString(NumberFormatInfo.InvariantInfo)
 				rtncode = WritePrivateProfileString(section, keyName, strValue, _fileName)
+				If rtncode = 0 Then
+					Throw New IniFileException(IniFileExceptionTypes.FailedToOpenFile)
+				End If
 			Else
 				Throw New IniFileException(IniFileExceptionTypes.SetNotAllowed)
 			End If
