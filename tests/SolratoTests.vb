@@ -141,6 +141,13 @@ Public Class SolratoTests
         Assert.Throws(Of IniFileException)(Sub() ini.SetDouble("Plot", "Limit", 1.5))
     End Sub
 
+    ' A file that opens but cannot take the text (a full disk, here /dev/full) is reported too.
+    <Fact>
+    Public Sub IniFileWriteToFullDiskIsReported()
+        Dim ini As New IniFile("/dev/full", True)
+        Assert.Throws(Of IniFileException)(Sub() ini.SetString("Plot", "Color", "Blue"))
+    End Sub
+
     ' Refresh reloads every cached configuration; its sections are built again on the next read.
     <Fact>
     Public Sub RefreshRereadsTheCachedConfigurations()

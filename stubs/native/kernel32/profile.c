@@ -216,7 +216,8 @@ int WritePrivateProfileStringA(const char *section, const char *key, const char 
 		if (at < -1 && i == -at - 2) fprintf(f, "%s=%s%s", key, value, ini.eol);
 	}
 	if (sec < 0 && key && value) fprintf(f, "[%s]%s%s=%s%s", section, ini.eol, key, value, ini.eol);
-	fclose(f);
+	i = ferror(f);                            /* a write or the final flush that failed (disk full) fails the call */
+	if (fclose(f)) i = 1;
 	ini_free(&ini);
-	return 1;
+	return !i;
 }
