@@ -148,6 +148,19 @@ Public Class SolratoTests
         Assert.Throws(Of IniFileException)(Sub() ini.SetString("Plot", "Color", "Blue"))
     End Sub
 
+    ' A message already handed out keeps its own text when the same message is formatted again for another exception.
+    <Fact>
+    Public Sub ExceptionMessageKeepsItsTextAfterTheNextOne()
+        Dim location = GetType(SolratoException).Assembly.Location
+        Dim configName = Path.GetFileName(location) & ".config"
+        Dim typeName = GetType(SolratoException).FullName
+        location = Path.GetDirectoryName(location)
+        Dim first = ExceptionMessageManager.Instance.GetMessage(configName, location, typeName, "default", New SolratoException("Disk is full"))
+        Dim second = ExceptionMessageManager.Instance.GetMessage(configName, location, typeName, "default", New SolratoException("File not found"))
+        Assert.Equal("Disk is full", first.Message)
+        Assert.Equal("File not found", second.Message)
+    End Sub
+
     ' Refresh reloads every cached configuration; its sections are built again on the next read.
     <Fact>
     Public Sub RefreshRereadsTheCachedConfigurations()

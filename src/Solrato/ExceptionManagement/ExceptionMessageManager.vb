@@ -154,8 +154,9 @@ Namespace ExceptionManagement
 			' Check if exception-type messages are cached
 			' If not find them, parse messages and replace vars and cache them.
 			Dim exMessage As ExceptionMessage = Me.GetExceptionMessage(callingAssemblyConfigName, callingAssemblyLocation, exceptionTypeName, type)
-			' Substitution writes into the cached instance. Read its values before another call
-			' for the same exception type and message type overwrites them.
+			' Substitution goes into a copy of the cached template, so the cached instance and
+			' the messages other calls returned keep their text.
+			exMessage = New ExceptionMessage(exMessage.Caption, exMessage.Message, exMessage.Code, exMessage.Measure)
 			exMessage.ReplaceInMessage(exception)
 			Return exMessage
 		End Function
