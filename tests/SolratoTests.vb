@@ -161,6 +161,19 @@ Public Class SolratoTests
         Assert.Equal("File not found", second.Message)
     End Sub
 
+    ' A message formatted with arguments keeps them when the same message is formatted with other arguments.
+    <Fact>
+    Public Sub ExceptionMessageKeepsItsArgumentsAfterTheNextOne()
+        Dim location = GetType(SolratoException).Assembly.Location
+        Dim configName = Path.GetFileName(location) & ".config"
+        Dim typeName = GetType(SolratoException).FullName
+        location = Path.GetDirectoryName(location)
+        Dim first = ExceptionMessageManager.Instance.GetMessage(configName, location, typeName, "default", New SolratoException("Curve {0} failed"), New String() {"A"})
+        Dim second = ExceptionMessageManager.Instance.GetMessage(configName, location, typeName, "default", New SolratoException("Curve {0} failed"), New String() {"B"})
+        Assert.Equal("Curve A failed", first.Message)
+        Assert.Equal("Curve B failed", second.Message)
+    End Sub
+
     ' Refresh reloads every cached configuration; its sections are built again on the next read.
     <Fact>
     Public Sub RefreshRereadsTheCachedConfigurations()

@@ -228,6 +228,7 @@ Namespace ExceptionManagement
 			' Check if exception-type messages are cached
 			' If not find them, parse messages and replace vars and cache them.
 			Dim exMessage As ExceptionMessage = Me.GetExceptionMessage(callingAssemblyConfigName, callingAssemblyLocation, exceptionTypeName, type)
+			exMessage = New ExceptionMessage(exMessage.Caption, exMessage.Message, exMessage.Code, exMessage.Measure)
 			exMessage.ReplaceInMessage(exception, arguments)
 			Return exMessage
 		End Function
