@@ -174,6 +174,23 @@ Public Class SolratoTests
         Assert.Equal("Curve B failed", second.Message)
     End Sub
 
+    ' The overloads taking a Type or reading the framework config keep each message's own text as well.
+    <Fact>
+    Public Sub ExceptionMessageOtherOverloadsKeepTheirText()
+        Dim location = GetType(SolratoException).Assembly.Location
+        Dim configName = Path.GetFileName(location) & ".config"
+        Dim typeName = GetType(SolratoException).FullName
+        location = Path.GetDirectoryName(location)
+        Dim manager = ExceptionMessageManager.Instance
+        Dim byType = manager.GetMessage(configName, location, GetType(SolratoException), "default", New SolratoException("by type"))
+        Dim byFramework = manager.GetMessage(typeName, "default", New SolratoException("by framework"))
+        Dim withArguments = manager.GetMessage(typeName, "default", New SolratoException("Curve {0} failed"), New String() {"A"})
+        manager.GetMessage(typeName, "default", New SolratoException("Curve {0} failed"), New String() {"B"})
+        Assert.Equal("by type", byType.Message)
+        Assert.Equal("by framework", byFramework.Message)
+        Assert.Equal("Curve A failed", withArguments.Message)
+    End Sub
+
     ' Refresh reloads every cached configuration; its sections are built again on the next read.
     <Fact>
     Public Sub RefreshRereadsTheCachedConfigurations()

@@ -11,7 +11,8 @@ Imports System.Reflection
 Namespace ExceptionManagement
 	''' <summary>
 	''' Process-wide cache from exception type name to a table that maps lowercased message type to
-	''' ExceptionMessage. Callers get the cached instances themselves.
+	''' ExceptionMessage. The overloads that substitute return a copy; the others return the cached
+	''' instances themselves.
 	''' </summary>
 	Public Class ExceptionMessageManager
 
@@ -169,13 +170,13 @@ Namespace ExceptionManagement
 			' Check if exception-type messages are cached
 			' If not find them, parse messages and replace vars and cache them.
 			Dim exMessage As ExceptionMessage = Me.GetExceptionMessage(callingAssemblyConfigName, callingAssemblyLocation, exceptionType, type)
+			exMessage = New ExceptionMessage(exMessage.Caption, exMessage.Message, exMessage.Code, exMessage.Measure)
 			exMessage.ReplaceInMessage(exception)
 			Return exMessage
 		End Function
 
 		''' <summary>
-		''' No substitution here. Message holds whatever the last substituting call left on this
-		''' cached instance, or the template if there was none.
+		''' No substitution here. Message holds the template of this cached instance.
 		''' </summary>
 		Friend Function GetMessage(ByVal callingAssemblyConfigName As String, _
 			ByVal callingAssemblyLocation As String, _
@@ -214,6 +215,7 @@ Namespace ExceptionManagement
 			End If
 
 			Dim exMessage As ExceptionMessage = GetExceptionMessage(frameworkAssemblyConfigName, assemblyLocation, exceptionTypeName, type)
+			exMessage = New ExceptionMessage(exMessage.Caption, exMessage.Message, exMessage.Code, exMessage.Measure)
 			exMessage.ReplaceInMessage(exception)
 			Return exMessage
 		End Function
@@ -246,6 +248,7 @@ Namespace ExceptionManagement
 			End If
 
 			Dim exMessage As ExceptionMessage = GetExceptionMessage(frameworkAssemblyConfigName, assemblyLocation, exceptionTypeName, type)
+			exMessage = New ExceptionMessage(exMessage.Caption, exMessage.Message, exMessage.Code, exMessage.Measure)
 			exMessage.ReplaceInMessage(exception, arguments)
 			Return exMessage
 		End Function
