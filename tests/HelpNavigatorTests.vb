@@ -41,6 +41,28 @@ Public Class HelpNavigatorTests
         Assert.Equal({"<connect />", "<resize height='600' width='490' x='1920' y='0' />"}, texts)
     End Sub
 
+    ' X100 Evaluation keeps the navigator object when the navigator's program cannot be started (its start is only
+    ' logged), and sends it sizes on every resize of its window: those come back at once instead of each waiting for a
+    ' pipe that no navigator opens.
+    <Fact>
+    Public Sub CommandsToANavigatorThatCouldNotStartReturnAtOnce()
+        Dim exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Solrato.X100.HelpNavigator.exe")
+        If File.Exists(exe) Then File.Move(exe, exe & ".away")
+        Try
+            Using owner As New Form
+                Dim navigator As New Solrato.X100.HelpNavigator.HelpNavigator(owner, "x100evaluation.htm", 1440, 480, 700, False, owner.Handle)
+                Dim watch = Diagnostics.Stopwatch.StartNew()
+                navigator.ResizeNavigator(1440, 0, 480, 700)
+                navigator.ExitTutorial()
+                navigator.ShowNavigator("Welcome.htm", "")
+                navigator.CloseNavigator()
+                Assert.InRange(watch.ElapsedMilliseconds, 0, 1000)
+            End Using
+        Finally
+            If File.Exists(exe & ".away") Then File.Move(exe & ".away", exe)
+        End Try
+    End Sub
+
     ' The navigator connects once its start page is loaded, shows the topic page it is asked for and answers a close.
     <Fact>
     Public Sub NavigatorShowsTheRequestedTopic()

@@ -241,6 +241,8 @@ Public Class HelpNavigator
     '   communincation commands
     ' ----------------------------------------
     Private Sub SendMessage(ByVal message As String)
+        ' A navigator that never connected (its start failed) has no pipe to wait for.
+        If Not _connected Then Exit Sub
         Try
 
             ' Each command uses a fresh connection: connect, write, read the reply, close. The
