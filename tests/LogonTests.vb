@@ -87,6 +87,18 @@ Public Class LogonTests
         Assert.Equal({"analyst", "it's"}, {built.UserID, built.Password})
     End Sub
 
+    ' Connection string keys are read in any case, as SqlConnectionStringBuilder reads them.
+    <Fact>
+    Public Sub ConnectionStringKeysAreReadInAnyCase()
+        Dim configFile = Path.Combine(_folder, "connections.config")
+        File.WriteAllText(configFile, "<connectionString>" &
+            "<add name='Lab 2' connectionString='data source=127.0.0.1,14330;initial catalog=X100;Integrated Security=false;' providerName='System.Data.SqlClient' authenticationType='SqlAuthentication' />" &
+            "<add name='Office' connectionString='SERVER=db.example;DATABASE=X100Test;' providerName='System.Data.SqlClient' authenticationType='WindowsAuthentication' /></connectionString>")
+        Dim readBack As New ConnectionsConfigFileHandler(configFile)
+        Assert.Equal(New DatabaseConnectionSettings("Lab 2", "127.0.0.1,14330", "X100", DatabaseConnectionSettings.SqlClientProvider, "Integrated Security=false;", DatabaseAuthenticationType.SqlAuthentication), readBack.GetSetting("Lab 2"))
+        Assert.Equal(New DatabaseConnectionSettings("Office", "db.example", "X100Test", DatabaseConnectionSettings.SqlClientProvider, "", DatabaseAuthenticationType.WindowsAuthentication), readBack.GetSetting("Office"))
+    End Sub
+
     <Fact>
     Public Sub TestConnectionIsOkWithTheServerUpAndNotOkWithItDown()
         Dim bin = Path.GetDirectoryName(GetType(LogonTests).Assembly.Location)

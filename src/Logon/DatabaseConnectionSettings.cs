@@ -116,23 +116,23 @@ namespace Logon
             string databaseName = null;
             foreach (Match match in matches)
             {
-                // Keys are matched case-sensitively after trimming; "server=" falls through to the
-                // default branch and is kept in the additional parameters.
+                // Keys are matched case-insensitively after trimming, as SqlConnectionStringBuilder
+                // reads them; "server=" is a server key.
                 string key = match.Groups[1].Value.Trim();
                 string value = match.Groups[2].Value.Trim();
 
-                switch (key)
+                switch (key.ToLowerInvariant())
                 {
-                    case "Data Source":
-                    case "Server":
-                    case "Address":
-                    case "Addr":
-                    case "Network Address":
+                    case "data source":
+                    case "server":
+                    case "address":
+                    case "addr":
+                    case "network address":
                         // If several server or database aliases appear, the last one wins.
                         serverName = value;
                         break;
-                    case "Initial Catalog":
-                    case "Database":
+                    case "initial catalog":
+                    case "database":
                         databaseName = value;
                         break;
                     default:
