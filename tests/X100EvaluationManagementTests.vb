@@ -123,6 +123,31 @@ Public Class X100EvaluationManagementTests
         End Using
     End Sub
 
+    ' An evaluation whose project item has no Project (the item of an evaluation kept in no project: 016 stores such an
+    ' item's PROJECTID as NULL and 013 then leaves Project Nothing; the stand-in's schema wants a PROJECTID, so the item
+    ' is read with the constructor that takes its project as given) opens with its items, and Save writes it back.
+    <Fact>
+    Public Sub EvaluationItemWithoutProjectOpensAndSaves()
+        Dim evaluation = Path.Combine(_folder, "evaluation.x100eval")
+        Using New DatabaseServerFixture()
+            Solrato.X100.SecurityManagement.SecurityManager.Instance.CheckUserAndSetCurrentUser(Solrato.X100.SecurityManagement.SecurityManager.ApplicationType.Evaluation)
+            Dim dialogs = X100ItemTestRunner.Run(X100ItemTestRunner.MakeResultFile(_folder),
+                Sub(manager, main)
+                    manager.CreateEvaluationItem(main, "ReportPointTable")
+                    Assert.True(manager.SaveFileAs(Nothing, evaluation))
+                    manager.CloseFile()
+                    Dim folder As New Solrato.X100.ProjectManagement.Project("Evaluations " & Guid.NewGuid().ToString("N"), "")
+                    Dim created = folder.CreateProjectItem("Evaluation", Solrato.X100.DatabaseInterface.ProjectItemType.EvaluationResult, evaluation)
+                    Dim item As New Solrato.X100.ProjectManagement.ProjectItem(created.ProjectItemId, CType(Nothing, Solrato.X100.ProjectManagement.Project))
+                    manager.OpenFileFromDB(main, item)
+                    Assert.True(manager.IsFileOpen)
+                    Assert.Same(item, manager.EvaluationProjectItem)
+                    Assert.Equal({"Report Point Table"}, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Select(Function(i) i.Name).ToArray())
+                End Sub)
+            Assert.Empty(dialogs)
+        End Using
+    End Sub
+
     ' A method naming an item type that this install lacks (a plus-package item on a basic install) applies the rest,
     ' and the opened file stays open.
     <Fact>

@@ -258,7 +258,7 @@ Friend Class FileItem
             _evaluationFileName = fileName
             If _evaluationProjectItem IsNot Nothing Then
                 _evaluationProjectName = _evaluationProjectItem.Name
-                If _evaluationProjectItem.Project.Name Is Nothing Then
+                If _evaluationProjectItem.Project Is Nothing OrElse _evaluationProjectItem.Project.Name Is Nothing Then
                     _evaluationProjectFolder = ""
                 Else
                     _evaluationProjectFolder = _evaluationProjectItem.Project.Name
