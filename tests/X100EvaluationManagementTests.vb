@@ -143,6 +143,8 @@ Public Class X100EvaluationManagementTests
                     Assert.True(manager.IsFileOpen)
                     Assert.Same(item, manager.EvaluationProjectItem)
                     Assert.Equal({"Report Point Table"}, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Select(Function(i) i.Name).ToArray())
+                    Assert.True(manager.SaveFile())
+                    Assert.False(manager.IsDirty)
                 End Sub)
             Assert.Empty(dialogs)
         End Using

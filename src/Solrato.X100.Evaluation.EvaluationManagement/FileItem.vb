@@ -444,7 +444,7 @@ Friend Class FileItem
             _evaluationProjectItem.Save()
             ' the project of which the _EvaluationProject is part could have changed...
             _evaluationProjectName = _evaluationProjectItem.Name
-            _evaluationProjectFolder = _evaluationProjectItem.Project.Name
+            _evaluationProjectFolder = If(_evaluationProjectItem.Project Is Nothing, "", _evaluationProjectItem.Project.Name)
         End If
 
         ' The dirty flag is cleared only when every step succeeded. Any early Return False
