@@ -133,4 +133,34 @@ Public Class X100ConcentrationAnalysisTests
         Assert.Equal({20.0, 30.0}, concentrations.Select(Function(c) System.Math.Round(c, 2)).ToArray())
     End Sub
 
+    ' A saved evaluation whose analysis lacks an entry (here its excluded points) still opens with the item, and
+    ' says that the analysis could not be read completely instead of showing it half read as if nothing were wrong.
+    <Fact>
+    Public Sub SavedAnalysisMissingAnEntryIsReportedOnOpen()
+        Dim evaluation = Path.Combine(_folder, "conc.x100eval")
+        Dim finish = Function(dialog As Form)
+                         If dialog.GetType().Name <> "ConcentrationAnalysisForm" Then Return False
+                         DirectCast(dialog.Controls.Find("_finishButton", True).Single(), Button).PerformClick()
+                         Return True
+                     End Function
+        Using New DatabaseServerFixture()
+            Solrato.X100.SecurityManagement.SecurityManager.Instance.CheckUserAndSetCurrentUser(Solrato.X100.SecurityManagement.SecurityManager.ApplicationType.Evaluation)
+            ' (A saved evaluation opens again only on a result file with its time.)
+            Dim dialogs = X100ItemTestRunner.Run(MakeResultFile("env ResulfFileTime=46005.25" & vbLf),
+                Sub(manager, main)
+                    manager.CreateEvaluationItem(main, "ConcentrationAnalysis")
+                    Assert.True(manager.SaveFileAs(Nothing, evaluation))
+                    manager.CloseFile()
+                    ' The tag renamed in place (same length), so the storage file stays whole.
+                    Dim saved = Encoding.GetEncoding(28591).GetString(File.ReadAllBytes(evaluation))
+                    Assert.Equal(1, saved.Split({"<ExcludedPoints"}, StringSplitOptions.None).Length - 1)
+                    File.WriteAllBytes(evaluation, Encoding.GetEncoding(28591).GetBytes(saved.Replace("ExcludedPoints", "ExcludedPointX")))
+                    manager.OpenFile(main, evaluation)
+                    Assert.True(manager.IsFileOpen)
+                    Assert.Equal({"Concentration Analysis"}, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Select(Function(i) i.Name).ToArray())
+                End Sub, finish)
+            Assert.Equal({"Solrato X100 Evaluation"}, dialogs)
+        End Using
+    End Sub
+
 End Class

@@ -588,8 +588,8 @@ Public Class CalibrationData
       ByVal concentrationAnalysisInstance As ConcentrationAnalysis, _
       ByVal openedFromTemplate As Boolean)
 
-    ' Any exception ends the load without a message or dialog. Values read before it, such as
-    ' the name or flow cell, keep their new values.
+    ' Any exception ends the load and adds its text to message, which the caller shows. Values
+    ' read before it, such as the name or flow cell, keep their new values.
     Try
       Dim calibEvalSecion As XmlSection
       ' Read concentration analysis data
@@ -724,7 +724,7 @@ Public Class CalibrationData
       End If
 
     Catch ex As Exception
-
+      message &= "The saved concentration analysis could not be read completely: " & ex.Message & vbCrLf
     End Try
   End Sub
 
