@@ -133,6 +133,31 @@ Public Class X100ConcentrationAnalysisTests
         Assert.Equal({20.0, 30.0}, concentrations.Select(Function(c) System.Math.Round(c, 2)).ToArray())
     End Sub
 
+    ' A file whose calibration cycles carry a Stability report point with a relative response makes the analysis
+    ' with Stability as its report point, read as on any other report point (S1 20 nM, S2 30 nM).
+    <Fact>
+    Public Sub DefaultReportPointIsStability()
+        MakeResultFile()
+        Dim blr = X100ItemTestRunner.MakeResultFile(_folder, File.ReadAllText(Path.Combine(_folder, "x100.txt")).Replace("rpoint 25 2 0 Binding", "rpoint 25 2 0 Stability"))
+        Dim selected As Object = Nothing
+        Dim finish = Function(dialog As Form)
+                         If dialog.GetType().Name <> "ConcentrationAnalysisForm" Then Return False
+                         selected = DirectCast(dialog.Controls.Find("_reportPointComboBox", True).Single(), ComboBox).SelectedItem
+                         DirectCast(dialog.Controls.Find("_finishButton", True).Single(), Button).PerformClick()
+                         Return True
+                     End Function
+        Dim concentrations As Double() = Nothing
+        Dim dialogs = X100ItemTestRunner.Run(blr,
+            Sub(manager, main)
+                Assert.NotNull(manager.CreateEvaluationItem(main, "ConcentrationAnalysis"))
+                Dim grid = DirectCast(Assert.Single(main.MdiChildren).Controls.Find("_sampleGrid", True).Single(), Syncfusion.Windows.Forms.Grid.GridControl)
+                concentrations = Enumerable.Range(1, grid.RowCount).Where(Function(r) grid(r, 3).Text <> "").Select(Function(r) CDbl(grid(r, 6).Text)).ToArray()
+            End Sub, finish)
+        Assert.Empty(dialogs)
+        Assert.Equal("Stability", selected)
+        Assert.Equal({20.0, 30.0}, concentrations.Select(Function(c) System.Math.Round(c, 2)).ToArray())
+    End Sub
+
     ' A saved evaluation whose analysis lacks an entry (here its excluded points) still opens with the item, and
     ' says that the analysis could not be read completely instead of showing it half read as if nothing were wrong.
     <Fact>

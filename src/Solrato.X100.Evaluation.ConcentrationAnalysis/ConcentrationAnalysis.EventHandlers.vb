@@ -478,8 +478,7 @@ Partial Public Class ConcentrationAnalysis
 
     ''' <summary>
     ''' Walks the cycles and uses the first flow cell in the combo box. The first matching
-    ''' report-point name returns its index as an Integer. With no match, it returns the first
-    ''' combo item itself rather than an index.
+    ''' report point returns its combo item. With no match, it returns the first combo item.
     ''' </summary>
     Private Function SetDefaultReportPoint() As Object
         Dim Index As Integer = 0
@@ -507,7 +506,7 @@ Partial Public Class ConcentrationAnalysis
 
                     ' The name comparison is case-insensitive through ToUpper.
                     If (reportPoint.Name.ToUpper() = "STABILITY") Or (reportPoint.Name.ToUpper() = "STABILITY_1") And (reportPoint.IsRelativeResponseValid) Then
-                        Return Index
+                        Return _concAnalysisUserContol.ReportPointComboBox.Items(Index)
                     End If
                 Next
             End If
