@@ -158,6 +158,26 @@ Public Class X100ConcentrationAnalysisTests
         Assert.Equal({20.0, 30.0}, concentrations.Select(Function(c) System.Math.Round(c, 2)).ToArray())
     End Sub
 
+    ' The default report point is Stability or Stability_1 only where its relative response is valid: a Stability
+    ' before the baseline (no relative response) is passed over for a valid Stability_1, not taken (and then
+    ' swapped for the first valid point by name, Binding).
+    <Fact>
+    Public Sub DefaultReportPointSkipsStabilityWithoutRelativeResponse()
+        MakeResultFile()
+        Dim blr = X100ItemTestRunner.MakeResultFile(_folder, File.ReadAllText(Path.Combine(_folder, "x100.txt")).Replace(
+            "rpoint 25 2 0 Binding", "rpoint 2 0 0 Stability" & vbLf & "rpoint 25 2 0 Binding" & vbLf & "rpoint 25 2 0 Stability_1"))
+        Dim selected As Object = Nothing
+        Dim finish = Function(dialog As Form)
+                         If dialog.GetType().Name <> "ConcentrationAnalysisForm" Then Return False
+                         selected = DirectCast(dialog.Controls.Find("_reportPointComboBox", True).Single(), ComboBox).SelectedItem
+                         DirectCast(dialog.Controls.Find("_finishButton", True).Single(), Button).PerformClick()
+                         Return True
+                     End Function
+        Dim dialogs = X100ItemTestRunner.Run(blr, Sub(manager, main) manager.CreateEvaluationItem(main, "ConcentrationAnalysis"), finish)
+        Assert.Empty(dialogs)
+        Assert.Equal("Stability_1", selected)
+    End Sub
+
     ' A saved evaluation whose analysis lacks an entry (here its excluded points) still opens with the item, and
     ' says that the analysis could not be read completely instead of showing it half read as if nothing were wrong.
     <Fact>

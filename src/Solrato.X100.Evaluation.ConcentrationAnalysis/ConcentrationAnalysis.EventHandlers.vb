@@ -505,7 +505,7 @@ Partial Public Class ConcentrationAnalysis
 
 
                     ' The name comparison is case-insensitive through ToUpper.
-                    If (reportPoint.Name.ToUpper() = "STABILITY") Or (reportPoint.Name.ToUpper() = "STABILITY_1") And (reportPoint.IsRelativeResponseValid) Then
+                    If ((reportPoint.Name.ToUpper() = "STABILITY") Or (reportPoint.Name.ToUpper() = "STABILITY_1")) And (reportPoint.IsRelativeResponseValid) Then
                         Return _concAnalysisUserContol.ReportPointComboBox.Items(Index)
                     End If
                 Next
