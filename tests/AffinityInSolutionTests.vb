@@ -14,8 +14,9 @@ Public Class AffinityInSolutionTests
         If Directory.Exists(_folder) Then Directory.Delete(_folder, True)
     End Sub
 
-    ' Calibration cycles: response 3 RU/nM * B + 10 RU (plus offset(i) on the i-th). Sample cycles: B fixed at bFix nM
-    ' with A at each concentration, the response given by the free B at equilibrium with the dissociation constant kd (nM).
+    ' Calibration cycles: response 3 RU/nM * B + 10 RU (plus offset(i) on the i-th; B NaN: a buffer cycle with neither
+    ' AssayStep nor ConcB-calibration keyword). Sample cycles: B fixed at bFix nM with A at each concentration, the
+    ' response given by the free B at equilibrium with the dissociation constant kd (nM).
     Private Function MakeResultFile(kd As Double, bFix As Double, calibration As Double(), concA As Double(), Optional offset As Double() = Nothing) As String
         Dim inv = CultureInfo.InvariantCulture
         Dim text As New Text.StringBuilder("desc app Solrato Control Software" & vbLf & "env EnvironmentType=SolratoS200" & vbLf & "env ProcessingUnit=SolratoS200" & vbLf & "env ResulfFileTime=46005.25" & vbLf & "filetag ConcUnit=nM" & vbLf)
@@ -30,8 +31,8 @@ Public Class AffinityInSolutionTests
                            text.Append("end" & vbLf)
                        End Sub
         For i As Integer = 0 To calibration.Length - 1
-            addCycle(3 * calibration(i) + 10 + If(offset Is Nothing, 0, offset(i)), "keyword AssayStepPurpose = Calibration" & vbLf & "keyword AssayStep = Calibration" & vbLf &
-                     "keyword Sample_1_Sample = B" & vbLf & "keyword Sample_1_ConcB-calibration = " & calibration(i).ToString("R", inv) & vbLf)
+            addCycle(If(Double.IsNaN(calibration(i)), 0, 3 * calibration(i)) + 10 + If(offset Is Nothing, 0, offset(i)), "keyword AssayStepPurpose = Calibration" & vbLf & "keyword Sample_1_Sample = B" & vbLf &
+                     If(Double.IsNaN(calibration(i)), "", "keyword AssayStep = Calibration" & vbLf & "keyword Sample_1_ConcB-calibration = " & calibration(i).ToString("R", inv) & vbLf))
         Next
         For Each a In concA
             Dim free = 0.5 * (bFix - a - kd) + System.Math.Sqrt(0.25 * (a + bFix + kd) ^ 2 - a * bFix)
@@ -128,6 +129,19 @@ Public Class AffinityInSolutionTests
     Public Sub ItemIsMadeWhenTheFirstFitFails()
         Dim shown As New List(Of String)
         Dim kd = KDOfCreatedItem(MakeResultFile(10, 4, {0, 0, 0, 0, 0, 1, 2, 4, 8}, {2.5, 5, 10, 20, 40, 80}), shown)
+        Assert.InRange(kd, 0.0000000099, 0.0000000101)
+        Assert.Empty(shown)
+    End Sub
+
+    ' The calibration series after a calibration cycle of buffer that has no AssayStep keyword: Edit of the item (the
+    ' file unchanged) goes through the wizard again and gives the same KD.
+    <Fact>
+    Public Sub EditWorksNextToACalibrationCycleWithoutAssayStep()
+        Dim shown As New List(Of String)
+        Dim blr = MakeResultFile(10, 20, {Double.NaN, 1, 2, 4, 8, 16, 32}, {2.5, 5, 10, 20, 40, 80})
+        Dim edited As Boolean
+        Dim kd = KDOfCreatedItem(blr, shown, inResult:=Sub(manager, main) edited = manager.EditEvaluationItem(main, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single().Name))
+        Assert.True(edited, String.Join(" | ", shown))
         Assert.InRange(kd, 0.0000000099, 0.0000000101)
         Assert.Empty(shown)
     End Sub

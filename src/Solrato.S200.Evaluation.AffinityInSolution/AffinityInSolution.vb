@@ -4478,7 +4478,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         ' has changed. The walk stops at the first cycle that could not belong to the curve.
         Do While i <> 0
             Dim sampleCycle As CycleItem = _dataReader.GetCycle(fileNumber, i)
-            If Not sampleCycle.CycleASP = CycleASP.Calibration OrElse sampleCycle.Curves.AnyCurve.GetKeyword(KeywordType.AssayStep).Value <> calibrationCurve.AssayStep Then
+            If Not sampleCycle.CycleASP = CycleASP.Calibration OrElse If(sampleCycle.Curves.AnyCurve.GetKeyword(KeywordType.AssayStep)?.Value, "") <> calibrationCurve.AssayStep Then
                 Exit Do
             ElseIf sampleCycle.IsIncluded Then
                 Return True
@@ -4504,7 +4504,7 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
         ' Same check going forward, up to the last cycle of the file.
         Do While i <= _dataReader.NumberOfCyclesInResultFile(fileNumber)
             Dim sampleCycle As CycleItem = _dataReader.GetCycle(fileNumber, i)
-            If Not sampleCycle.CycleASP = CycleASP.Calibration OrElse sampleCycle.Curves.AnyCurve.GetKeyword(KeywordType.AssayStep).Value <> calibrationCurve.AssayStep Then
+            If Not sampleCycle.CycleASP = CycleASP.Calibration OrElse If(sampleCycle.Curves.AnyCurve.GetKeyword(KeywordType.AssayStep)?.Value, "") <> calibrationCurve.AssayStep Then
                 Exit Do
             ElseIf sampleCycle.IsIncluded Then
                 Return True
