@@ -46,7 +46,7 @@ Public Class AffinityInSolutionTests
     ' is chosen and atCalibration runs, then Next and Finish (calculated affinity step). Returns the KD (M) the result
     ' window shows; messages shown on the way are noted in shown.
     Private Function KDOfCreatedItem(blr As String, shown As List(Of String), Optional atCalibration As Action(Of Form) = Nothing, Optional inResult As Action(Of EvaluationManager, MdiParentBaseForm) = Nothing) As Double
-        Dim text As String = Nothing
+        Dim text As String = Nothing, closed As New HashSet(Of Form)
         S200ItemTestRunner.Run(blr, Sub(manager, main)
                                         If manager.CreateEvaluationItem(main, "AffinityInSolution") Is Nothing Then Return
                                         If inResult IsNot Nothing Then inResult(manager, main)
@@ -67,7 +67,7 @@ Public Class AffinityInSolutionTests
                                        If atCalibration IsNot Nothing Then dialog.BeginInvoke(atCalibration, dialog) ' after this answer, so its messages are answered too
                                        Return True
                                    End If
-                                   If nextButton.Enabled Then nextButton.PerformClick() Else dialog.Close()
+                                   If nextButton.Enabled Then nextButton.PerformClick() Else If closed.Add(dialog) Then dialog.BeginInvoke(New Action(AddressOf dialog.Close)) ' once, after this answer: its question is answered above
                                    Return True
                                End Function)
         Assert.True(text IsNot Nothing, String.Join(" | ", shown))
@@ -139,6 +139,19 @@ Public Class AffinityInSolutionTests
     Public Sub EditWorksNextToACalibrationCycleWithoutAssayStep()
         Dim shown As New List(Of String)
         Dim blr = MakeResultFile(10, 20, {Double.NaN, 1, 2, 4, 8, 16, 32}, {2.5, 5, 10, 20, 40, 80})
+        Dim edited As Boolean
+        Dim kd = KDOfCreatedItem(blr, shown, inResult:=Sub(manager, main) edited = manager.EditEvaluationItem(main, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single().Name))
+        Assert.True(edited, String.Join(" | ", shown))
+        Assert.InRange(kd, 0.0000000099, 0.0000000101)
+        Assert.Empty(shown)
+    End Sub
+
+    ' A calibration series run from the highest concentration down: Edit of the item (the file unchanged) keeps the
+    ' calibration curve and sample chosen, goes through the wizard again and gives the same KD.
+    <Fact>
+    Public Sub EditKeepsTheChoiceWithACalibrationSeriesRunDownwards()
+        Dim shown As New List(Of String)
+        Dim blr = MakeResultFile(10, 20, {32, 16, 8, 4, 2, 1}, {2.5, 5, 10, 20, 40, 80})
         Dim edited As Boolean
         Dim kd = KDOfCreatedItem(blr, shown, inResult:=Sub(manager, main) edited = manager.EditEvaluationItem(main, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single().Name))
         Assert.True(edited, String.Join(" | ", shown))

@@ -4465,9 +4465,14 @@ Public Class AffinityInSolution : Inherits EvaluationItemBase
     ''' <remarks></remarks>
     Private Function HasResultFileChangedOnEdit(ByVal calibrationCurve As CalibrationCurveItem, ByVal sampleCurve As SampleCurveItem) As Boolean
         ' calibrationCurve must hold at least one point. Only the file of its first point is
-        ' examined here; the sample curve then checks its own files.
+        ' examined here; the sample curve then checks its own files. The points are sorted by
+        ' concentration, so the first and last cycles of the curve are looked for among them.
         Dim firstCalibrationPoint As CalibrationItem = CType(calibrationCurve.CalibrationItemSet.Item(0), CalibrationItem)
-        Dim lastCalibrationPoint As CalibrationItem = CType(calibrationCurve.CalibrationItemSet.Item(calibrationCurve.CalibrationItemSet.Count - 1), CalibrationItem)
+        Dim lastCalibrationPoint As CalibrationItem = firstCalibrationPoint
+        For Each point As CalibrationItem In calibrationCurve.CalibrationItemSet
+            If point.CycleNumberInteger < firstCalibrationPoint.CycleNumberInteger Then firstCalibrationPoint = point
+            If point.CycleNumberInteger > lastCalibrationPoint.CycleNumberInteger Then lastCalibrationPoint = point
+        Next
         Dim fileNumber As Integer = firstCalibrationPoint.FileNumber
         Dim i As Integer
 
