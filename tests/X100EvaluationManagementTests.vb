@@ -124,8 +124,7 @@ Public Class X100EvaluationManagementTests
     End Sub
 
     ' An evaluation whose project item has no Project (the item of an evaluation kept in no project: 016 stores such an
-    ' item's PROJECTID as NULL and 013 then leaves Project Nothing; the stand-in's schema wants a PROJECTID, so the item
-    ' is read with the constructor that takes its project as given) opens with its items, and Save writes it back.
+    ' item's PROJECTID as NULL and 013 then leaves Project Nothing) opens with its items, and Save writes it back.
     <Fact>
     Public Sub EvaluationItemWithoutProjectOpensAndSaves()
         Dim evaluation = Path.Combine(_folder, "evaluation.x100eval")
@@ -136,9 +135,8 @@ Public Class X100EvaluationManagementTests
                     manager.CreateEvaluationItem(main, "ReportPointTable")
                     Assert.True(manager.SaveFileAs(Nothing, evaluation))
                     manager.CloseFile()
-                    Dim folder As New Solrato.X100.ProjectManagement.Project("Evaluations " & Guid.NewGuid().ToString("N"), "")
-                    Dim created = folder.CreateProjectItem("Evaluation", Solrato.X100.DatabaseInterface.ProjectItemType.EvaluationResult, evaluation)
-                    Dim item As New Solrato.X100.ProjectManagement.ProjectItem(created.ProjectItemId, CType(Nothing, Solrato.X100.ProjectManagement.Project))
+                    Dim created As New Solrato.X100.ProjectManagement.ProjectItem("Evaluation", evaluation, Nothing, Nothing, New List(Of KeyValuePair(Of String, String)), "", Solrato.X100.DatabaseInterface.Enumerations.ProjectItemType.EvaluationResult)
+                    Dim item As New Solrato.X100.ProjectManagement.ProjectItem(created.ProjectItemId)
                     manager.OpenFileFromDB(main, item)
                     Assert.True(manager.IsFileOpen)
                     Assert.Same(item, manager.EvaluationProjectItem)
