@@ -133,30 +133,20 @@ Public Class AffinityInSolutionTests
         Assert.Empty(shown)
     End Sub
 
-    ' The calibration series after a calibration cycle of buffer that has no AssayStep keyword: Edit of the item (the
-    ' file unchanged) goes through the wizard again and gives the same KD.
+    ' Edit of the item (the file unchanged) keeps the calibration curve and sample chosen, goes through the wizard again
+    ' and gives the same KD: next to a calibration cycle of buffer that has no AssayStep keyword, and with a calibration
+    ' series run from the highest concentration down.
     <Fact>
-    Public Sub EditWorksNextToACalibrationCycleWithoutAssayStep()
-        Dim shown As New List(Of String)
-        Dim blr = MakeResultFile(10, 20, {Double.NaN, 1, 2, 4, 8, 16, 32}, {2.5, 5, 10, 20, 40, 80})
-        Dim edited As Boolean
-        Dim kd = KDOfCreatedItem(blr, shown, inResult:=Sub(manager, main) edited = manager.EditEvaluationItem(main, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single().Name))
-        Assert.True(edited, String.Join(" | ", shown))
-        Assert.InRange(kd, 0.0000000099, 0.0000000101)
-        Assert.Empty(shown)
-    End Sub
-
-    ' A calibration series run from the highest concentration down: Edit of the item (the file unchanged) keeps the
-    ' calibration curve and sample chosen, goes through the wizard again and gives the same KD.
-    <Fact>
-    Public Sub EditKeepsTheChoiceWithACalibrationSeriesRunDownwards()
-        Dim shown As New List(Of String)
-        Dim blr = MakeResultFile(10, 20, {32, 16, 8, 4, 2, 1}, {2.5, 5, 10, 20, 40, 80})
-        Dim edited As Boolean
-        Dim kd = KDOfCreatedItem(blr, shown, inResult:=Sub(manager, main) edited = manager.EditEvaluationItem(main, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single().Name))
-        Assert.True(edited, String.Join(" | ", shown))
-        Assert.InRange(kd, 0.0000000099, 0.0000000101)
-        Assert.Empty(shown)
+    Public Sub EditOfAnUnchangedFileGivesTheSameKD()
+        For Each calibration In {New Double() {Double.NaN, 1, 2, 4, 8, 16, 32}, New Double() {32, 16, 8, 4, 2, 1}}
+            Dim shown As New List(Of String)
+            Dim blr = MakeResultFile(10, 20, calibration, {2.5, 5, 10, 20, 40, 80})
+            Dim edited As Boolean
+            Dim kd = KDOfCreatedItem(blr, shown, inResult:=Sub(manager, main) edited = manager.EditEvaluationItem(main, manager.EvaluationItems.Cast(Of EvaluationItemBase)().Single().Name))
+            Assert.True(edited, String.Join(" | ", shown))
+            Assert.InRange(kd, 0.0000000099, 0.0000000101)
+            Assert.Empty(shown)
+        Next
     End Sub
 
 End Class

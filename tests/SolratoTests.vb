@@ -148,47 +148,27 @@ Public Class SolratoTests
         Assert.Throws(Of IniFileException)(Sub() ini.SetString("Plot", "Color", "Blue"))
     End Sub
 
-    ' A message already handed out keeps its own text when the same message is formatted again for another exception.
+    ' A message already handed out keeps its own text and arguments when the same message is formatted again, through
+    ' each overload that substitutes (by type name or Type, from the caller's or the framework's config).
     <Fact>
     Public Sub ExceptionMessageKeepsItsTextAfterTheNextOne()
         Dim location = GetType(SolratoException).Assembly.Location
         Dim configName = Path.GetFileName(location) & ".config"
         Dim typeName = GetType(SolratoException).FullName
         location = Path.GetDirectoryName(location)
-        Dim first = ExceptionMessageManager.Instance.GetMessage(configName, location, typeName, "default", New SolratoException("Disk is full"))
-        Dim second = ExceptionMessageManager.Instance.GetMessage(configName, location, typeName, "default", New SolratoException("File not found"))
-        Assert.Equal("Disk is full", first.Message)
-        Assert.Equal("File not found", second.Message)
-    End Sub
-
-    ' A message formatted with arguments keeps them when the same message is formatted with other arguments.
-    <Fact>
-    Public Sub ExceptionMessageKeepsItsArgumentsAfterTheNextOne()
-        Dim location = GetType(SolratoException).Assembly.Location
-        Dim configName = Path.GetFileName(location) & ".config"
-        Dim typeName = GetType(SolratoException).FullName
-        location = Path.GetDirectoryName(location)
-        Dim first = ExceptionMessageManager.Instance.GetMessage(configName, location, typeName, "default", New SolratoException("Curve {0} failed"), New String() {"A"})
-        Dim second = ExceptionMessageManager.Instance.GetMessage(configName, location, typeName, "default", New SolratoException("Curve {0} failed"), New String() {"B"})
-        Assert.Equal("Curve A failed", first.Message)
-        Assert.Equal("Curve B failed", second.Message)
-    End Sub
-
-    ' The overloads taking a Type or reading the framework config keep each message's own text as well.
-    <Fact>
-    Public Sub ExceptionMessageOtherOverloadsKeepTheirText()
-        Dim location = GetType(SolratoException).Assembly.Location
-        Dim configName = Path.GetFileName(location) & ".config"
-        Dim typeName = GetType(SolratoException).FullName
-        location = Path.GetDirectoryName(location)
         Dim manager = ExceptionMessageManager.Instance
+        Dim byName = manager.GetMessage(configName, location, typeName, "default", New SolratoException("Disk is full"))
+        Dim withArguments = manager.GetMessage(configName, location, typeName, "default", New SolratoException("Curve {0} failed"), New String() {"A"})
         Dim byType = manager.GetMessage(configName, location, GetType(SolratoException), "default", New SolratoException("by type"))
         Dim byFramework = manager.GetMessage(typeName, "default", New SolratoException("by framework"))
-        Dim withArguments = manager.GetMessage(typeName, "default", New SolratoException("Curve {0} failed"), New String() {"A"})
-        manager.GetMessage(typeName, "default", New SolratoException("Curve {0} failed"), New String() {"B"})
+        Dim frameworkWithArguments = manager.GetMessage(typeName, "default", New SolratoException("Curve {0} failed"), New String() {"C"})
+        manager.GetMessage(configName, location, typeName, "default", New SolratoException("Curve {0} failed"), New String() {"B"})
+        manager.GetMessage(typeName, "default", New SolratoException("Curve {0} failed"), New String() {"D"})
+        Assert.Equal("Disk is full", byName.Message)
+        Assert.Equal("Curve A failed", withArguments.Message)
         Assert.Equal("by type", byType.Message)
         Assert.Equal("by framework", byFramework.Message)
-        Assert.Equal("Curve A failed", withArguments.Message)
+        Assert.Equal("Curve C failed", frameworkWithArguments.Message)
     End Sub
 
     ' Refresh reloads every cached configuration; its sections are built again on the next read.
