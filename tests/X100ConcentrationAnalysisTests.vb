@@ -133,12 +133,14 @@ Public Class X100ConcentrationAnalysisTests
         Assert.Equal({20.0, 30.0}, concentrations.Select(Function(c) System.Math.Round(c, 2)).ToArray())
     End Sub
 
-    ' A file whose calibration cycles carry a Stability report point with a relative response makes the analysis
-    ' with Stability as its report point, read as on any other report point (S1 20 nM, S2 30 nM).
+    ' The default report point is a Stability or Stability_1 with a valid relative response. A file whose calibration
+    ' cycles carry a Stability with one makes the analysis with it, read as on any other report point (S1 20 nM, S2
+    ' 30 nM). A Stability before the baseline (no relative response) is passed over for a valid Stability_1, not taken
+    ' (and then swapped for the first valid point by name, Binding).
     <Fact>
-    Public Sub DefaultReportPointIsStability()
+    Public Sub DefaultReportPointIsAStabilityWithRelativeResponse()
         MakeResultFile()
-        Dim blr = X100ItemTestRunner.MakeResultFile(_folder, File.ReadAllText(Path.Combine(_folder, "x100.txt")).Replace("rpoint 25 2 0 Binding", "rpoint 25 2 0 Stability"))
+        Dim description = File.ReadAllText(Path.Combine(_folder, "x100.txt"))
         Dim selected As Object = Nothing
         Dim finish = Function(dialog As Form)
                          If dialog.GetType().Name <> "ConcentrationAnalysisForm" Then Return False
@@ -147,7 +149,7 @@ Public Class X100ConcentrationAnalysisTests
                          Return True
                      End Function
         Dim concentrations As Double() = Nothing
-        Dim dialogs = X100ItemTestRunner.Run(blr,
+        Dim dialogs = X100ItemTestRunner.Run(X100ItemTestRunner.MakeResultFile(_folder, description.Replace("rpoint 25 2 0 Binding", "rpoint 25 2 0 Stability")),
             Sub(manager, main)
                 Assert.NotNull(manager.CreateEvaluationItem(main, "ConcentrationAnalysis"))
                 Dim grid = DirectCast(Assert.Single(main.MdiChildren).Controls.Find("_sampleGrid", True).Single(), Syncfusion.Windows.Forms.Grid.GridControl)
@@ -156,24 +158,10 @@ Public Class X100ConcentrationAnalysisTests
         Assert.Empty(dialogs)
         Assert.Equal("Stability", selected)
         Assert.Equal({20.0, 30.0}, concentrations.Select(Function(c) System.Math.Round(c, 2)).ToArray())
-    End Sub
 
-    ' The default report point is Stability or Stability_1 only where its relative response is valid: a Stability
-    ' before the baseline (no relative response) is passed over for a valid Stability_1, not taken (and then
-    ' swapped for the first valid point by name, Binding).
-    <Fact>
-    Public Sub DefaultReportPointSkipsStabilityWithoutRelativeResponse()
-        MakeResultFile()
-        Dim blr = X100ItemTestRunner.MakeResultFile(_folder, File.ReadAllText(Path.Combine(_folder, "x100.txt")).Replace(
-            "rpoint 25 2 0 Binding", "rpoint 2 0 0 Stability" & vbLf & "rpoint 25 2 0 Binding" & vbLf & "rpoint 25 2 0 Stability_1"))
-        Dim selected As Object = Nothing
-        Dim finish = Function(dialog As Form)
-                         If dialog.GetType().Name <> "ConcentrationAnalysisForm" Then Return False
-                         selected = DirectCast(dialog.Controls.Find("_reportPointComboBox", True).Single(), ComboBox).SelectedItem
-                         DirectCast(dialog.Controls.Find("_finishButton", True).Single(), Button).PerformClick()
-                         Return True
-                     End Function
-        Dim dialogs = X100ItemTestRunner.Run(blr, Sub(manager, main) manager.CreateEvaluationItem(main, "ConcentrationAnalysis"), finish)
+        dialogs = X100ItemTestRunner.Run(X100ItemTestRunner.MakeResultFile(_folder, description.Replace(
+            "rpoint 25 2 0 Binding", "rpoint 2 0 0 Stability" & vbLf & "rpoint 25 2 0 Binding" & vbLf & "rpoint 25 2 0 Stability_1")),
+            Sub(manager, main) manager.CreateEvaluationItem(main, "ConcentrationAnalysis"), finish)
         Assert.Empty(dialogs)
         Assert.Equal("Stability_1", selected)
     End Sub
